@@ -1,0 +1,53 @@
+Partial Class frmETS_Profile
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MainMenuStrip As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolsMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WindowMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenFileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents SaveFileDialog As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ChartView As FenlaNia.ZalsaZo.chartControl
+    Friend WithEvents MainToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents NewButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents OpenButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SaveButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PrintButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents DeleteMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CopyButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PasteButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CutButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RenameMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RefreshMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SortMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FilterMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusLabel As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents ZoomMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetZoomMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrintMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PreviewMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolbarSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SecondaryToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents ZoomInButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ZoomOutButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents FitButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ActualSizeButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents UndoButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents RedoMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ProfileTreeList As BrightIdeasSoftware.TreeListView
+    Friend WithEvents ProfileColumn As BrightIdeasSoftware.OLVColumn
+    Friend WithEvents TreeToolStrip As System.Windows.Forms.ToolStrip
+    Friend WithEvents ExpandButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CollapseButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SelectAllButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ClearSelectionButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents HelpButton As System.Windows.Forms.ToolStripButton
+End Class

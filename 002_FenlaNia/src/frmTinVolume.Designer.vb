@@ -1,0 +1,192 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmTinVolume
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmTinVolume))
+        Me.SetupWizard = New NorlaTro.Wizard
+        Me.ResultPage = New NorlaTro.WizardPage
+        Me.LevelTextBox = New System.Windows.Forms.TextBox
+        Me.labS2 = New System.Windows.Forms.Label
+        Me.cmdResultShape = New System.Windows.Forms.Button
+        Me.txtResult = New System.Windows.Forms.TextBox
+        Me.cmbLay = New System.Windows.Forms.ComboBox
+        Me.labS1 = New System.Windows.Forms.Label
+        Me.labS0 = New System.Windows.Forms.Label
+        Me.SetupWizard.SuspendLayout()
+        Me.ResultPage.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'SetupWizard
+        '
+        Me.SetupWizard.Controls.Add(Me.ResultPage)
+        Me.SetupWizard.HelpTitle = "Calculate Tin Volume Wizard"
+        Me.SetupWizard.Location = New System.Drawing.Point(12, 12)
+        Me.SetupWizard.MaximumSize = New System.Drawing.Size(460, 290)
+        Me.SetupWizard.MinimumSize = New System.Drawing.Size(460, 290)
+        Me.SetupWizard.Name = "SetupWizard"
+        Me.SetupWizard.Pages.Add(Me.ResultPage)
+        Me.SetupWizard.Size = New System.Drawing.Size(460, 290)
+        Me.SetupWizard.StartItemIndex = 0
+        Me.SetupWizard.TabIndex = 0
+        '
+        'ResultPage
+        '
+        Me.ResultPage.BackEnabled = True
+        Me.ResultPage.Controls.Add(Me.LevelTextBox)
+        Me.ResultPage.Controls.Add(Me.labS2)
+        Me.ResultPage.Controls.Add(Me.cmdResultShape)
+        Me.ResultPage.Controls.Add(Me.txtResult)
+        Me.ResultPage.Controls.Add(Me.cmbLay)
+        Me.ResultPage.Controls.Add(Me.labS1)
+        Me.ResultPage.Controls.Add(Me.labS0)
+        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.HelpText = "Execute wizard"
+        Me.ResultPage.Location = New System.Drawing.Point(0, 50)
+        Me.ResultPage.Name = "ResultPage"
+        Me.ResultPage.NextEnabled = False
+        Me.ResultPage.Size = New System.Drawing.Size(285, 200)
+        Me.ResultPage.TabIndex = 21
+        Me.ResultPage.TabStop = False
+        '
+        'LevelTextBox
+        '
+        Me.LevelTextBox.Location = New System.Drawing.Point(18, 162)
+        Me.LevelTextBox.Name = "LevelTextBox"
+        Me.LevelTextBox.Size = New System.Drawing.Size(220, 20)
+        Me.LevelTextBox.TabIndex = 21
+        Me.LevelTextBox.Text = "0"
+        Me.LevelTextBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.LevelTextBox.Visible = False
+        '
+        'labS2
+        '
+        Me.labS2.BackColor = System.Drawing.SystemColors.Control
+        Me.labS2.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS2.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS2.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS2.Location = New System.Drawing.Point(15, 142)
+        Me.labS2.Name = "labS2"
+        Me.labS2.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS2.Size = New System.Drawing.Size(254, 17)
+        Me.labS2.TabIndex = 20
+        Me.labS2.Text = "Base level (0 for tubes):"
+        Me.labS2.Visible = False
+        '
+        'cmdResultShape
+        '
+        Me.cmdResultShape.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdResultShape.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdResultShape.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdResultShape.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdResultShape.Image = CType(resources.GetObject("cmdResultShape.Image"), System.Drawing.Image)
+        Me.cmdResultShape.Location = New System.Drawing.Point(244, 102)
+        Me.cmdResultShape.Name = "cmdResultShape"
+        Me.cmdResultShape.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdResultShape.Size = New System.Drawing.Size(25, 21)
+        Me.cmdResultShape.TabIndex = 19
+        Me.cmdResultShape.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdResultShape.UseVisualStyleBackColor = False
+        Me.cmdResultShape.Visible = False
+        '
+        'txtResult
+        '
+        Me.txtResult.AcceptsReturn = True
+        Me.txtResult.BackColor = System.Drawing.SystemColors.Window
+        Me.txtResult.Cursor = System.Windows.Forms.Cursors.IBeam
+        Me.txtResult.Enabled = False
+        Me.txtResult.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtResult.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txtResult.Location = New System.Drawing.Point(18, 102)
+        Me.txtResult.MaxLength = 0
+        Me.txtResult.Name = "txtResult"
+        Me.txtResult.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.txtResult.Size = New System.Drawing.Size(220, 20)
+        Me.txtResult.TabIndex = 18
+        Me.txtResult.Visible = False
+        '
+        'cmbLay
+        '
+        Me.cmbLay.BackColor = System.Drawing.SystemColors.Window
+        Me.cmbLay.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmbLay.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbLay.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmbLay.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.cmbLay.Location = New System.Drawing.Point(18, 45)
+        Me.cmbLay.Name = "cmbLay"
+        Me.cmbLay.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmbLay.Size = New System.Drawing.Size(220, 22)
+        Me.cmbLay.TabIndex = 17
+        '
+        'labS1
+        '
+        Me.labS1.BackColor = System.Drawing.SystemColors.Control
+        Me.labS1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS1.Location = New System.Drawing.Point(15, 82)
+        Me.labS1.Name = "labS1"
+        Me.labS1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS1.Size = New System.Drawing.Size(254, 17)
+        Me.labS1.TabIndex = 16
+        Me.labS1.Text = "File name for output Volume Formula:"
+        Me.labS1.Visible = False
+        '
+        'labS0
+        '
+        Me.labS0.BackColor = System.Drawing.SystemColors.Control
+        Me.labS0.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS0.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS0.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS0.Location = New System.Drawing.Point(15, 25)
+        Me.labS0.Name = "labS0"
+        Me.labS0.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS0.Size = New System.Drawing.Size(220, 17)
+        Me.labS0.TabIndex = 15
+        Me.labS0.Text = "Select Tin Layer:"
+        '
+        'frmTinVolume
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(484, 308)
+        Me.Controls.Add(Me.SetupWizard)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
+        Me.Name = "frmTinVolume"
+        Me.Text = "Calculating Volume of Tin Layer"
+        Me.SetupWizard.ResumeLayout(False)
+        Me.ResultPage.ResumeLayout(False)
+        Me.ResultPage.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents SetupWizard As NorlaTro.Wizard
+    Friend WithEvents ResultPage As NorlaTro.WizardPage
+    Public WithEvents cmdResultShape As System.Windows.Forms.Button
+    Public WithEvents txtResult As System.Windows.Forms.TextBox
+    Public WithEvents cmbLay As System.Windows.Forms.ComboBox
+    Public WithEvents labS1 As System.Windows.Forms.Label
+    Public WithEvents labS0 As System.Windows.Forms.Label
+    Public WithEvents labS2 As System.Windows.Forms.Label
+    Friend WithEvents LevelTextBox As System.Windows.Forms.TextBox
+End Class
