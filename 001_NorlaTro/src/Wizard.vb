@@ -295,6 +295,28 @@ Partial Public Class Wizard
         End If
     End Sub
 
+    ''' <summary>
+    ''' Puts the current page in front of the other pages, under the logo, help and nav panels.
+    ''' </summary>
+    Friend Sub SetZIndexes()
+        If CurrentPage IsNot Nothing Then CurrentPage.BringToFront()
+        pnlNav.BringToFront()
+        pnlHelp.BringToFront()
+        picLogo.BringToFront()
+    End Sub
+
+    ''' <summary>
+    ''' After a page is removed, moves the current index back into the collection and lays the
+    ''' pages and buttons out again.
+    ''' </summary>
+    Friend Sub ResetNavControls()
+        If m_lCurrentItem > Pages.Count - 1 Then m_lCurrentItem = Pages.Count - 1
+        If m_lCurrentItem < 0 Then m_lCurrentItem = 0
+        SetPageProperties()
+        SetZIndexes()
+        Invalidate()
+    End Sub
+
     Private Sub m_colPages_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_colPages.Changed
         Try
 

@@ -1,0 +1,81 @@
+Imports NorlaTro
+
+Public Class WizardTests
+
+    ''' <summary>
+    ''' A form holding a Wizard of three pages, wired as the wizard dialogs of FenlaNia wire theirs.
+    ''' </summary>
+    Private Class ThreePageForm
+        Inherits Form
+        Public WithEvents MainWizard As New Wizard
+        Public ReadOnly Pages() As WizardPage = {New WizardPage, New WizardPage, New WizardPage}
+        Public Moves As New List(Of WizardPage)
+        Public Finished, Cancelled As Integer
+
+        Public Sub New()
+            For i As Integer = 0 To 2
+                Pages(i).HelpText = "Step " & (i + 1)
+                Pages(i).NextEnabled = i < 2
+                Pages(i).BackEnabled = i > 0
+                MainWizard.Pages.Add(Pages(i))
+            Next
+            MainWizard.HelpTitle = "Three steps"
+            Controls.Add(MainWizard)
+        End Sub
+
+        Private Sub MainWizard_OnMoveNext(ByVal page As WizardPage) Handles MainWizard.OnMoveNext
+            Moves.Add(page)
+        End Sub
+        Private Sub MainWizard_FinishClick() Handles MainWizard.FinishClick
+            Finished += 1
+        End Sub
+        Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
+            Cancelled += 1
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub NextBackFinishAndCancelFollowThePages()
+        Using f As New ThreePageForm
+            f.Show()
+            Dim w As Wizard = f.MainWizard
+            w.StartItemIndex = 0
+            Assert.Same(f.Pages(0), w.CurrentPage)
+            Assert.True(f.Pages(0).Visible)
+            Assert.False(f.Pages(1).Visible)
+            Assert.Equal("Step 1", w.labDescription.Text)
+            Assert.Equal("Three steps", w.labTitle.Text)
+            Assert.False(w.cmdBack.Enabled)
+            Assert.False(w.cmdFinish.Enabled)
+
+            w.cmdNext.PerformClick()
+            w.cmdNext.PerformClick()
+            Assert.Same(f.Pages(2), w.CurrentPage)
+            Assert.Equal(New WizardPage() {f.Pages(1), f.Pages(2)}, f.Moves.ToArray())
+            Assert.Equal("Step 3", w.labDescription.Text)
+            Assert.False(w.cmdNext.Enabled)
+            ' The last page asks for Finish only once its input is complete.
+            Assert.False(w.cmdFinish.Enabled)
+            f.Pages(2).FinishEnabled = True
+            Assert.True(w.cmdFinish.Enabled)
+
+            w.cmdBack.PerformClick()
+            Assert.Same(f.Pages(1), w.CurrentPage)
+            Assert.True(f.Pages(1).Visible)
+            Assert.False(f.Pages(2).Visible)
+            Assert.False(w.cmdFinish.Enabled)
+            ' A state change of a page that is not shown leaves the buttons alone.
+            f.Pages(2).NextEnabled = True
+            Assert.True(w.cmdNext.Enabled)
+            f.Pages(0).NextEnabled = False
+            Assert.True(w.cmdNext.Enabled)
+
+            w.cmdNext.PerformClick()
+            w.cmdFinish.PerformClick()
+            w.cmdCancel.PerformClick()
+            Assert.Equal(1, f.Finished)
+            Assert.Equal(1, f.Cancelled)
+        End Using
+    End Sub
+
+End Class
