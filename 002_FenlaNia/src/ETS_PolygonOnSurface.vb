@@ -323,7 +323,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
             Dim pTolPolygon As IPolygon
             Dim pTolPolyline As IPolyline
             Dim pInvalid As IInvalidArea
-            Dim pProfile As ETprofile.Profile
+            Dim pProfile As ZalsaZo.Profile
             ' Each surface kind supplies the spatial reference the sketch is projected into; any
             ' other kind ends the command.
             Select Case LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName)

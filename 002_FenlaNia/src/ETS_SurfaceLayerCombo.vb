@@ -302,7 +302,7 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Remove(ProfName)
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Add(profl, profl.Name)
 
-                                        For Each lyeDef As ETprofile.layerDef In WindowInterop.ProfileForm.cControl.colNames
+                                        For Each lyeDef As ZalsaZo.layerDef In WindowInterop.ProfileForm.cControl.colNames
                                             If lyeDef.pName = ProfName Then
                                                 lyeDef.pName = newLayerName   'reset hash to new name
                                             End If
@@ -348,7 +348,7 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Remove(ProfName)
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Add(pInt, pInt.Name)
 
-                                        For Each lyeDef As ETprofile.layerDef In WindowInterop.ProfileForm.cControl.colNames
+                                        For Each lyeDef As ZalsaZo.layerDef In WindowInterop.ProfileForm.cControl.colNames
                                             If lyeDef.pName = ProfName Then
                                                 lyeDef.pName = newLayerName   'reset hash to new name
                                             End If
@@ -372,7 +372,7 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Remove(ProfName)
                                         WindowInterop.ProfileForm.cControl.ColProfiles.Add(pIntP, pIntP.Name)
 
-                                        For Each lyeDef As ETprofile.layerDef In WindowInterop.ProfileForm.cControl.colNames
+                                        For Each lyeDef As ZalsaZo.layerDef In WindowInterop.ProfileForm.cControl.colNames
                                             If lyeDef.pName = ProfName Then
                                                 lyeDef.pName = newLayerName   'reset hash to new name
                                             End If

@@ -9,7 +9,7 @@ Imports App
 ''' </summary>
 Public Class frmETS_InterLineOptions
 
-    Public workProfile As ETprofile.profileSymbology
+    Public workProfile As ZalsaZo.profileSymbology
     Dim pMainForm As frmETS_Profile
 
 
@@ -31,12 +31,12 @@ Public Class frmETS_InterLineOptions
     ''' Call this once for each form instance. Every call adds the combo choices and surface names
     ''' again.
     ''' </summary>
-    Public Sub initInterLineProperties(ByRef pProfileSym As ETprofile.profileSymbology)
+    Public Sub initInterLineProperties(ByRef pProfileSym As ZalsaZo.profileSymbology)
         '--------------------------------------------------------------------------
         'Initiate the form with the current workProfile interLineProperties values
         '--------------------------------------------------------------------------
-        Dim pInterLine As ETprofile.pInter
-        Dim apLayer As ETprofile.layerDef
+        Dim pInterLine As ZalsaZo.pInter
+        Dim apLayer As ZalsaZo.layerDef
 
         Try
             workProfile = pProfileSym
@@ -306,14 +306,14 @@ Public Class frmETS_InterLineOptions
             workProfile.symbol.labelPosition = intLabX + intLabLoc
 
 
-            Dim pInter As ETprofile.pInter
+            Dim pInter As ZalsaZo.pInter
             pInter = Me.pMainForm.cControl.ColProfiles.Item(workProfile.Name)
 
             ' The intersection is recalculated only when the surface name changes. Otherwise Apply
             ' just restyles the line.
             If pInter.Surface <> Me.SurfaceCombo.Text Then
                 pInter.Surface = Me.SurfaceCombo.Text
-                Dim aProfile As ETprofile.Profile = Me.pMainForm.cControl.ColProfiles.Item(pInter.Surface)
+                Dim aProfile As ZalsaZo.Profile = Me.pMainForm.cControl.ColProfiles.Item(pInter.Surface)
                 Call SurfaceLayerHelpers.updateInter(pInter, aProfile)
             End If
 

@@ -7,9 +7,9 @@ Imports App
 Public Class frmETS_PointPointOptions
     Dim pPlugin As frmETS_Profile
     Dim ProfileName As String
-    Dim pProfileSym As ETprofile.profileSymbology
-    Dim defList As New List(Of ETprofile.graphDefinition)
-    Dim pGraphicDef As ETprofile.graphDefinition
+    Dim pProfileSym As ZalsaZo.profileSymbology
+    Dim defList As New List(Of ZalsaZo.graphDefinition)
+    Dim pGraphicDef As ZalsaZo.graphDefinition
     Private symbolCol As Integer
     Dim objType As String
 
@@ -27,10 +27,10 @@ Public Class frmETS_PointPointOptions
         Try
             ProfileName = profName
             pProfileSym = pPlugin.cControl.ColSymbology.Item(ProfileName)
-            Dim pProfile As ETprofile.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
+            Dim pProfile As ZalsaZo.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
             objType = pProfile.Type
             'get a copy of the points in the profile
-            Dim pDef As ETprofile.graphDefinition
+            Dim pDef As ZalsaZo.graphDefinition
             ' Cloned so that colour, symbol and order edits in the list stay local until
             ' updatePointSymbol copies them back.
             For Each pDef In pProfile.definitionList
@@ -86,7 +86,7 @@ Public Class frmETS_PointPointOptions
             End Select
             ' The surface combo is a DropDownList, so it must be filled before its Text is set.
             ' Text only takes a value that matches an item.
-            For Each pClass As ETprofile.layerDef In pPlugin.cControl.colNames
+            For Each pClass As ZalsaZo.layerDef In pPlugin.cControl.colNames
                 If pClass.pType = StringTable.readString(41447) Then
                     SurfaceCombo.Items.Add(pClass.pName)
                 End If
@@ -108,7 +108,7 @@ Public Class frmETS_PointPointOptions
     ''' <summary>
     ''' Copies the stored label settings into the controls and binds defList to the list view.
     ''' </summary>
-    Public Sub initPointProperties(ByRef pProfileSym As ETprofile.profileSymbology)
+    Public Sub initPointProperties(ByRef pProfileSym As ZalsaZo.profileSymbology)
         Try
             LayerNameBox.Text = pProfileSym.Name
             setDefList(defList)
@@ -207,10 +207,10 @@ Public Class frmETS_PointPointOptions
     ''' the new type and a rebuilt preview image, so the Symbol column matches the graph type.
     ''' </summary>
     Private Sub changeGraphType(ByVal sender As Object, ByVal e As EventArgs) Handles GraphTypeCombo.TextChanged
-        Dim tmpProfile As ETprofile.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
+        Dim tmpProfile As ZalsaZo.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
         objType = GraphTypeCombo.Text
         'update the stored definitionlist with the proper symbology
-        For Each def As ETprofile.graphDefinition In defList
+        For Each def As ZalsaZo.graphDefinition In defList
             def.pType = objType
             Dim pImage As Bitmap = def.GetImage()
             def.pImage = pImage
@@ -321,13 +321,13 @@ Public Class frmETS_PointPointOptions
             End If
 
             'get the profile
-            Dim tmpProfile As ETprofile.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
+            Dim tmpProfile As ZalsaZo.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
 
             'fill the object
             tmpProfile.definitionList.Clear()
             ' Cloned again so later edits in the dialog do not change the profile until the next
             ' Apply.
-            For Each pDef As ETprofile.graphDefinition In defList
+            For Each pDef As ZalsaZo.graphDefinition In defList
                 tmpProfile.definitionList.Add(pDef.Clone)
             Next
             tmpProfile.Buffer = BufferBox.Text
@@ -352,7 +352,7 @@ Public Class frmETS_PointPointOptions
                 Dim minElev As Double = 999999999.0
                 Dim maxElev As Double = -999999999.0
                 If (tmplist.Count > 0) Then
-                    For Each pSP As ETprofile.sPoint In tmplist
+                    For Each pSP As ZalsaZo.sPoint In tmplist
                         ' A point is used only when both heights are known. Example: (b 10, p 12)
                         ' and (b 8, p 15) give min 8 and max 15.
                         If ((pSP.pHeight <> -1000000000.0) And (pSP.bHeight <> -1000000000.0)) Then
@@ -393,7 +393,7 @@ Public Class frmETS_PointPointOptions
     ''' Drops are allowed only between rows, never on a row or on the background. ModelDropped
     ''' relies on this and handles only AboveItem and BelowItem.
     ''' </summary>
-    Private Sub setDefList(ByRef defList As List(Of ETprofile.graphDefinition))
+    Private Sub setDefList(ByRef defList As List(Of ZalsaZo.graphDefinition))
         Try
 
             'set the objectlistview
@@ -422,7 +422,7 @@ Public Class frmETS_PointPointOptions
     ''' </summary>
     Private Sub ModelCanDrop(ByVal sender As Object, ByVal e As BrightIdeasSoftware.ModelDropEventArgs) Handles DefinitionListView.ModelCanDrop
         Try
-            Dim targetParameter As ETprofile.graphDefinition = CType(e.TargetModel, ETprofile.graphDefinition)
+            Dim targetParameter As ZalsaZo.graphDefinition = CType(e.TargetModel, ZalsaZo.graphDefinition)
             If (targetParameter Is Nothing) Then
                 e.Effect = DragDropEffects.None
             Else
@@ -441,7 +441,7 @@ Public Class frmETS_PointPointOptions
         Try
             If e.TargetModel Is Nothing Then Return
 
-            Dim sourceParameter As ETprofile.graphDefinition = CType(e.SourceModels(0), ETprofile.graphDefinition)
+            Dim sourceParameter As ZalsaZo.graphDefinition = CType(e.SourceModels(0), ZalsaZo.graphDefinition)
 
             ' index is the source row and newPosition is the target row, both in defList order.
             Dim index As Integer = defList.IndexOf(sourceParameter)
@@ -495,7 +495,7 @@ Public Class frmETS_PointPointOptions
 
             Dim lit As BrightIdeasSoftware.OLVListItem = e.ListViewItem
             If (lit Is Nothing = False) Then
-                Dim pDef As ETprofile.graphDefinition = lit.RowObject
+                Dim pDef As ZalsaZo.graphDefinition = lit.RowObject
                 If (e.Column.Index = FillColorColumn.Index) Then
                     ' Cancelling before the dialog opens keeps the list view from opening its own
                     ' editor. A cancelled dialog leaves the colour unchanged.
@@ -617,7 +617,7 @@ Public Class frmETS_PointPointOptions
             Dim lRow As BrightIdeasSoftware.OLVListItem = e.Item
             If (lRow Is Nothing = False) Then
                 Dim pRes As BrightIdeasSoftware.OLVListItem = e.Item
-                Dim pdef As ETprofile.graphDefinition = pRes.RowObject
+                Dim pdef As ZalsaZo.graphDefinition = pRes.RowObject
                 If (e.ColumnIndex = FillColorColumn.Index) Then
                     Dim colorCell As Color = pdef.pColor
                     e.SubItem.BackColor = colorCell

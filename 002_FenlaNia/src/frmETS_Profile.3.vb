@@ -280,7 +280,7 @@ nextIteration:
     Friend Sub newProfileCreation()
         Try
 
-            Dim pProfile As ETprofile.Profile = Nothing
+            Dim pProfile As ZalsaZo.Profile = Nothing
             Dim newProfileFile As String
 
             newProfileFile = WindowInterop.ProfileName
@@ -326,7 +326,7 @@ nextIteration:
     Friend Sub updateProfileCreation()
         Try
 
-            Dim pProfile As ETprofile.Profile
+            Dim pProfile As ZalsaZo.Profile
             ' Reuses the name stored by newProfileCreation, so that method must have run first.
             Dim newProfileFile As String = _titleText
             pProfile = SurfaceLayerHelpers.ET_updateChartVC(newProfileFile, _profilePolyline)

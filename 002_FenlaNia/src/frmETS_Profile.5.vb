@@ -17,14 +17,14 @@ Partial Public Class frmETS_Profile
 
     ''' <summary>
     ''' Uses only the first entry of the 1-based collection. If that entry is not an
-    ''' ETprofile.Profile, nothing is rebuilt. An empty collection throws here and the Catch only
+    ''' ZalsaZo.Profile, nothing is rebuilt. An empty collection throws here and the Catch only
     ''' logs it.
     ''' </summary>
     Public Sub updateVisibility()
         Try
             Dim pProfile As Object = cControl.ColProfiles.Item(1)
-            If TypeOf pProfile Is ETprofile.Profile Then
-                Dim p As ETprofile.Profile = CType(pProfile, ETprofile.Profile)
+            If TypeOf pProfile Is ZalsaZo.Profile Then
+                Dim p As ZalsaZo.Profile = CType(pProfile, ZalsaZo.Profile)
 
                 ' The chart is configured before the visibilities are built, and the extent is set
                 ' after them. The map drawing reads visCollection, so it must come last.
@@ -200,14 +200,14 @@ Partial Public Class frmETS_Profile
         Dim pSfLayers As Microsoft.VisualBasic.Collection
         Dim surfList As List(Of String)
 
-        Dim profLayer As ETprofile.layerDef
+        Dim profLayer As ZalsaZo.layerDef
         Dim pProfNameExists As Boolean
         Dim j As Integer
         Dim pForm As frmETS_AddSurface
         Dim pos As System.Drawing.Point
         Dim surfName As String
 
-        Dim pNewProfile As ETprofile.Profile
+        Dim pNewProfile As ZalsaZo.Profile
 
         Try
 
@@ -327,7 +327,7 @@ Partial Public Class frmETS_Profile
         Dim unsuitable As List(Of String)
         Dim layerList As List(Of String)
         Dim j As Integer 'loop variable
-        Dim layer As ETprofile.layerDef
+        Dim layer As ZalsaZo.layerDef
 
         Dim pAddLayer As frmETS_AddLayer
 
@@ -338,7 +338,7 @@ Partial Public Class frmETS_Profile
         Dim surface As String
         Dim elevation As String
         Dim stacked As Boolean
-        Dim def As List(Of ETprofile.graphDefinition)
+        Dim def As List(Of ZalsaZo.graphDefinition)
 
         Dim pFeatureLayer As IFeatureLayer
         Dim pFeatureClass As IFeatureClass
@@ -422,8 +422,8 @@ Partial Public Class frmETS_Profile
                 ' other than polygon, polyline and point add no profile.
                 If pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon _
                         Or pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
-                    Dim pTiInterProfiles As List(Of ETprofile.sInter) = SurfaceLayerHelpers.em(_profilePolyline, sname, gfield)
-                    Dim pInterProfile As New ETprofile.pInter(sname)
+                    Dim pTiInterProfiles As List(Of ZalsaZo.sInter) = SurfaceLayerHelpers.em(_profilePolyline, sname, gfield)
+                    Dim pInterProfile As New ZalsaZo.pInter(sname)
 
                     pInterProfile.NameField = gfield
                     If pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon Then
@@ -438,8 +438,8 @@ Partial Public Class frmETS_Profile
 
                 ElseIf pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint Then
                     'add point feature
-                    Dim pTiVectorProfiles As List(Of ETprofile.sPoint) = SurfaceLayerHelpers.en(_profilePolyline, sname, surface, gfield, height, dtype, elevation, stacked, def)
-                    Dim pVecProfile As New ETprofile.pPoint(sname)
+                    Dim pTiVectorProfiles As List(Of ZalsaZo.sPoint) = SurfaceLayerHelpers.en(_profilePolyline, sname, surface, gfield, height, dtype, elevation, stacked, def)
+                    Dim pVecProfile As New ZalsaZo.pPoint(sname)
 
                     'set definitions and heights
                     pVecProfile.NameField = gfield
@@ -465,7 +465,7 @@ Partial Public Class frmETS_Profile
                     top = -999999999.0
 
                     If pTiVectorProfiles.Count > 0 Then
-                        For Each pair As ETprofile.sPoint In pTiVectorProfiles
+                        For Each pair As ZalsaZo.sPoint In pTiVectorProfiles
                             If pair.pHeight <> -1000000000.0 And pair.bHeight <> -1000000000.0 Then
                                 ' Min and Max are taken because either height may be the lower
                                 ' one. Example: pairs (12, 10) and (8, 15) give MinHeight 8 and
@@ -510,7 +510,7 @@ Partial Public Class frmETS_Profile
     ''' </summary>
     Private Sub SaveToLayer(ByVal e As Object, ByVal g As System.EventArgs) Handles eyk.Click
 
-        Dim player As ETprofile.layerDef
+        Dim player As ZalsaZo.layerDef
         Dim pPoly As IFeatureLayer
         Dim geomTypes As List(Of ESRI.ArcGIS.Geometry.esriGeometryType)
 
@@ -560,7 +560,7 @@ Partial Public Class frmETS_Profile
     Private Sub SaveNewLayer(ByVal e As Object, ByVal g As EventArgs) Handles eyl.Click
 
         Dim form As frmETS_SaveNewLayer
-        Dim player As ETprofile.layerDef
+        Dim player As ZalsaZo.layerDef
 
         Try
 
@@ -588,7 +588,7 @@ Partial Public Class frmETS_Profile
     ''' </summary>
     Private Sub SaveData(ByVal e As Object, ByVal g As System.EventArgs) Handles eym.Click
 
-        Dim player As ETprofile.layerDef
+        Dim player As ZalsaZo.layerDef
         Dim form As frmETS_SaveData
 
         Try
@@ -619,7 +619,7 @@ Partial Public Class frmETS_Profile
     ''' </summary>
     Private Sub ShowStats(ByVal e As Object, ByVal g As System.EventArgs) Handles ezf.Click
 
-        Dim player As ETprofile.layerDef
+        Dim player As ZalsaZo.layerDef
         Dim form As frmETS_Stats
 
         Try

@@ -421,7 +421,7 @@ Partial Public Class frmETS_Profile
 
                 Dim profSymbol As profileSymbology = CType(cControl.ColSymbology.Item(e), profileSymbology)
 
-                If TypeOf cControl.ColProfiles.Item(e) Is ETprofile.Profile Then
+                If TypeOf cControl.ColProfiles.Item(e) Is ZalsaZo.Profile Then
                     Dim ot As New frmETS_ProfileOptions(Me)
                     ot.initProfileProperties(profSymbol)
                     ot.Location = pOffsetPoint

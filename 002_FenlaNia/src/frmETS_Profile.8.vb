@@ -29,26 +29,26 @@ Partial Public Class frmETS_Profile
             End If
 
             Dim item As BrightIdeasSoftware.OLVListItem
-            Dim tCol As ETprofile.layerDef = CType(g.SourceModels(0), ETprofile.layerDef) 'get the column
+            Dim tCol As ZalsaZo.layerDef = CType(g.SourceModels(0), ZalsaZo.layerDef) 'get the column
             Dim index As Integer = cControl.colNames.IndexOf(tCol)
             item = CType(g, BrightIdeasSoftware.OlvDropEventArgs).DropTargetItem
             Dim x As Object = CType(item.RowObject, Object)
             Dim parent = ProfileTreeList.GetParent(x)
             If parent Is Nothing Then
-                Dim tTo As ETprofile.layerDef = CType(x, ETprofile.layerDef) 'dropped on a column
+                Dim tTo As ZalsaZo.layerDef = CType(x, ZalsaZo.layerDef) 'dropped on a column
                 ' Matches by pName and the last match wins. If nothing matches, targetIx stays 0
                 ' and the layer moves to the top.
                 Dim i As Integer = 0
-                For Each c As ETprofile.layerDef In cControl.colNames
+                For Each c As ZalsaZo.layerDef In cControl.colNames
                     If tTo.pName = c.pName Then
                         targetIx = i
                     End If
                     i += 1
                 Next
             Else
-                Dim tTo As ETprofile.layerDef = CType(parent, ETprofile.layerDef) 'dropped on row
+                Dim tTo As ZalsaZo.layerDef = CType(parent, ZalsaZo.layerDef) 'dropped on row
                 Dim i As Integer = 0
-                For Each c As ETprofile.layerDef In cControl.colNames
+                For Each c As ZalsaZo.layerDef In cControl.colNames
                     If tTo.pName = c.pName Then
                         targetIx = i
                     End If
@@ -126,7 +126,7 @@ Partial Public Class frmETS_Profile
             t = g.Item.Text
             ' Every symbology entry whose Name equals the row text takes the check state, not just
             ' the first one.
-            For Each item As ETprofile.profileSymbology In cControl.ColSymbology
+            For Each item As ZalsaZo.profileSymbology In cControl.ColSymbology
                 If item.Name = t Then
                     item.visible = g.Item.Checked
                 End If
@@ -152,16 +152,16 @@ Partial Public Class frmETS_Profile
                 Dim x As Object = CType(item.RowObject, Object)
                 Dim parent = ProfileTreeList.GetParent(x)
                 ' A row that has a parent is a child row and opens no options. Only layer rows do.
-                Dim l As ETprofile.layerDef = TryCast(parent, ETprofile.layerDef)
+                Dim l As ZalsaZo.layerDef = TryCast(parent, ZalsaZo.layerDef)
                 If l Is Nothing = False Then
                     Exit Sub
                 End If
-                Dim lc As ETprofile.layerDef = TryCast(CType(item.RowObject, Object), ETprofile.layerDef)
+                Dim lc As ZalsaZo.layerDef = TryCast(CType(item.RowObject, Object), ZalsaZo.layerDef)
                 If lc Is Nothing Then
                     Exit Sub
                 End If
 
-                Dim t As String = CType(lc, ETprofile.layerDef).pName
+                Dim t As String = CType(lc, ZalsaZo.layerDef).pName
 
                 OpenSymbologyOptions(t)
             End If
@@ -180,7 +180,7 @@ Partial Public Class frmETS_Profile
             End If
             Dim x As Object = CType(item.RowObject, Object)
             Dim parent = ProfileTreeList.GetParent(x)
-            Dim l As ETprofile.layerDef = TryCast(parent, ETprofile.layerDef)
+            Dim l As ZalsaZo.layerDef = TryCast(parent, ZalsaZo.layerDef)
             ' Right-clicking a child row returns before a menu is assigned, so it shows no menu.
             If l Is Nothing = False Then
                 Exit Sub
@@ -188,12 +188,12 @@ Partial Public Class frmETS_Profile
 
 
             ' The row text is the key into both ColProfiles and ColSymbology.
-            Dim lc As ETprofile.layerDef = TryCast(CType(item.RowObject, Object), ETprofile.layerDef)
+            Dim lc As ZalsaZo.layerDef = TryCast(CType(item.RowObject, Object), ZalsaZo.layerDef)
             If lc Is Nothing = False Then
-                Dim t As String = CType(lc, ETprofile.layerDef).pName
+                Dim t As String = CType(lc, ZalsaZo.layerDef).pName
                 Dim pf As Object = cControl.ColProfiles.Item(t)
-                Dim pfi As ETprofile.Profile = TryCast(pf, ETprofile.Profile)
-                ' The three menu items apply only to ETprofile.Profile entries. For every other
+                Dim pfi As ZalsaZo.Profile = TryCast(pf, ZalsaZo.Profile)
+                ' The three menu items apply only to ZalsaZo.Profile entries. For every other
                 ' entry type they are disabled.
                 If pfi Is Nothing Then
                     ScaleMenuItem.Enabled = False
@@ -203,7 +203,7 @@ Partial Public Class frmETS_Profile
                     ScaleMenuItem.Enabled = True
                     ZoomMenuItem.Enabled = True
                     ResetZoomMenuItem.Enabled = True
-                    Dim profSym As ETprofile.profileSymbology = CType(cControl.ColSymbology.Item(t), ETprofile.profileSymbology)
+                    Dim profSym As ZalsaZo.profileSymbology = CType(cControl.ColSymbology.Item(t), ZalsaZo.profileSymbology)
                     ' Sets the check marks from the current state, so the click handlers below can
                     ' copy Checked straight back.
                     ScaleMenuItem.Checked = profSym.symbol.visible
@@ -220,9 +220,9 @@ Partial Public Class frmETS_Profile
         Try
             Dim tTab As String
             Dim lv As System.Drawing.Point
-            Dim s As ETprofile.profileSymbology
-            Dim pInterP As ETprofile.pInter
-            Dim pPointP As ETprofile.pPoint
+            Dim s As ZalsaZo.profileSymbology
+            Dim pInterP As ZalsaZo.pInter
+            Dim pPointP As ZalsaZo.pPoint
             Dim oi As frmETS_InterPointOptions
             Dim oil As frmETS_InterLineOptions
             Dim opp As frmETS_PointPointOptions
@@ -237,12 +237,12 @@ Partial Public Class frmETS_Profile
             ' Chooses the dialog by the type of the entry in ColProfiles. Both collections must
             ' hold the selected name for any dialog to open.
             If TypeOf (cControl.ColSymbology.Item(tTab)) Is  _
-                ETprofile.profileSymbology Then
+                ZalsaZo.profileSymbology Then
                 s = CType(cControl.ColSymbology.Item(tTab),  _
-                    ETprofile.profileSymbology)
+                    ZalsaZo.profileSymbology)
 
                 If TypeOf (cControl.ColProfiles.Item(tTab)) Is  _
-                    ETprofile.Profile Then
+                    ZalsaZo.Profile Then
                     'profile
                     Dim o As New frmETS_ProfileOptions(Me)
                     o.initProfileProperties(s)
@@ -254,9 +254,9 @@ Partial Public Class frmETS_Profile
                     Exit Sub
                 Else
                     If TypeOf (cControl.ColProfiles.Item(tTab)) Is  _
-                        ETprofile.pInter Then
+                        ZalsaZo.pInter Then
                         pInterP = CType(cControl.ColProfiles.Item(tTab),  _
-                        ETprofile.pInter)
+                        ZalsaZo.pInter)
                         ' pInter entries pick a dialog by their Type string. A Type that matches
                         ' neither case opens nothing.
                         Select Case pInterP.Type
@@ -278,10 +278,10 @@ Partial Public Class frmETS_Profile
                         End Select
                         Exit Sub
                     Else
-                        If TypeOf (cControl.ColProfiles.Item(tTab)) Is ETprofile.pPoint Then
+                        If TypeOf (cControl.ColProfiles.Item(tTab)) Is ZalsaZo.pPoint Then
                             'point
                             pPointP = CType(cControl.ColProfiles.Item(tTab),  _
-                                ETprofile.pPoint)
+                                ZalsaZo.pPoint)
                             ' Point options take the profile name rather than the symbology
                             ' object.
                             opp = New frmETS_PointPointOptions(Me, tTab)
@@ -301,12 +301,12 @@ Partial Public Class frmETS_Profile
     Private Sub ToggleSymbolVisible(ByVal e As Object, ByVal g As System.EventArgs) Handles ScaleMenuItem.Click
         Try
             Dim tTab As String
-            Dim s As ETprofile.profileSymbology
+            Dim s As ZalsaZo.profileSymbology
 
             ' Requires a selected row, like EditProfileOptions.
             tTab = ProfileTreeList.Items.Item(ProfileTreeList.SelectedIndex).Text
             s = CType(cControl.ColSymbology.Item(tTab),  _
-                ETprofile.profileSymbology)
+                ZalsaZo.profileSymbology)
             ' Copies the menu check state into the symbol's visibility, then redraws both the tree
             ' and the chart.
             If ScaleMenuItem.Checked = True Then
@@ -342,11 +342,11 @@ Partial Public Class frmETS_Profile
     Private Sub ToggleLabelPoints(ByVal e As Object, ByVal g As System.EventArgs) Handles ResetZoomMenuItem.Click
         Try
             Dim tTab As String
-            Dim s As ETprofile.profileSymbology
+            Dim s As ZalsaZo.profileSymbology
 
             tTab = ProfileTreeList.Items.Item(ProfileTreeList.SelectedIndex).Text
             s = CType(cControl.ColSymbology.Item(tTab),  _
-                ETprofile.profileSymbology)
+                ZalsaZo.profileSymbology)
             ' Copies the menu check state into labelPoints.
             If ResetZoomMenuItem.Checked = True Then
                 s.labelPoints = True

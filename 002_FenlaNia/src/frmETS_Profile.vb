@@ -25,7 +25,7 @@ Partial Public Class frmETS_Profile
     Friend WithEvents tsmSaveProject As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ofdProject As System.Windows.Forms.OpenFileDialog
     Friend WithEvents sfdProject As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents mainChart As ETprofile.chartControl
+    Friend WithEvents mainChart As ZalsaZo.chartControl
     Friend WithEvents mainToolbar As System.Windows.Forms.ToolStrip
     Friend WithEvents tZoomIn As System.Windows.Forms.ToolStripButton
     Friend WithEvents tZoomOut As System.Windows.Forms.ToolStripButton
@@ -88,12 +88,12 @@ Partial Public Class frmETS_Profile
     Friend WithEvents visExtent As System.Windows.Forms.ToolStripButton
     Friend WithEvents aniExtent As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsmExportStatistics As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents cControl As ETprofile.chartControl
+    Public WithEvents cControl As ZalsaZo.chartControl
 
 #Region "Field Variables"
     Private _profilePolyline As IPolyline
     Private _profileMode As String
-    Private _profiles As List(Of ETprofile.graphDefinition)
+    Private _profiles As List(Of ZalsaZo.graphDefinition)
     Private imlToolstrip As New ImageList
     Private _isReady As Boolean
     Private _lastUpdateTicks As Long
@@ -124,7 +124,7 @@ Partial Public Class frmETS_Profile
             Me._profileMode = dType
 
             'Create chart control
-            Me.cControl = New ETprofile.chartControl
+            Me.cControl = New ZalsaZo.chartControl
             Me.cControl.Name = "chartControl"
 
             ' The collection starts empty so that line-of-sight mode and an unmatched mode still
@@ -145,7 +145,7 @@ Partial Public Class frmETS_Profile
                 If Not IsNothing(colProfile) Then
                     cControl.ColProfiles = colProfile
                     If pZAware.ZAware Then
-                        Dim activeProfile As ETprofile.Profile
+                        Dim activeProfile As ZalsaZo.Profile
                         activeProfile = App.SurfaceLayerHelpers.setProfile(Me._profilePolyline)
                         ' The collection key is the profile name, so a name already used by a
                         ' surface profile raises an exception here; the Catch below logs it and
@@ -157,7 +157,7 @@ Partial Public Class frmETS_Profile
                         ' The collection is replaced because the helper returned nothing to add
                         ' to.
                         cControl.ColProfiles = New Collection
-                        Dim activeProfile As ETprofile.Profile
+                        Dim activeProfile As ZalsaZo.Profile
                         activeProfile = App.SurfaceLayerHelpers.setProfile(Me._profilePolyline)
                         cControl.ColProfiles.Add(activeProfile, activeProfile.Name)
                     Else

@@ -254,7 +254,7 @@ Public Class frmETS_ProfileOnView
         Dim pStationPoint As IPoint
         Dim pBaseLine As IPointCollection
         Dim pSegment As IPointCollection
-        Dim pProfile As ETprofile.Profile
+        Dim pProfile As ZalsaZo.Profile
         Dim sSurface As String
         Dim pPrevPoint As IPoint
         Dim pOffset As IPolyline
@@ -274,7 +274,7 @@ Public Class frmETS_ProfileOnView
             pDataSegments = New List(Of IPolyline)
             ' cmbSurface is not a drop-down list, so any typed name reaches this lookup. A name
             ' that is not in ColProfiles throws, and the error is logged by the handler below.
-            pProfile = CType(pFormProfile.cControl.ColProfiles(sSurface), ETprofile.Profile)
+            pProfile = CType(pFormProfile.cControl.ColProfiles(sSurface), ZalsaZo.Profile)
             iPoint = 0
             If Me.opLeft.Checked Then
                 sSide = "Left"
@@ -286,7 +286,7 @@ Public Class frmETS_ProfileOnView
             dZScale = CDbl(Me.txtZScale.Text)
             m_base = CDbl(Me.txtBase.Text)
             pBaseLine = New PolylineClass
-            For Each pProfPoint As ETprofile.profPoint In pProfile.pointList
+            For Each pProfPoint As ZalsaZo.profPoint In pProfile.pointList
                 ' Each profile station is measured as a distance along pPolyline (not a ratio) and
                 ' is not extended past either end. pPolyline must be set before Preview or Save
                 ' and needs at least two points, because Point(1) is read for the first station.

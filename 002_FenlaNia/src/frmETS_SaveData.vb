@@ -114,8 +114,8 @@ Public Class frmETS_SaveData
         Dim currentRow As DataGridViewRow
         Dim pColumn As Object
         Dim pColumnName As String
-        Dim pProfile As ETprofile.Profile
-        Dim pProfilePoint As ETprofile.profPoint
+        Dim pProfile As ZalsaZo.Profile
+        Dim pProfilePoint As ZalsaZo.profPoint
         Dim bStationPresent As Boolean
 
         Try

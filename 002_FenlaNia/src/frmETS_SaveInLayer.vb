@@ -45,10 +45,10 @@ Public Class frmETS_SaveInLayer
 
     Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged
         Dim pPoint As IPoint
-        Dim pProfile As ETprofile.Profile
+        Dim pProfile As ZalsaZo.Profile
         Dim sProfile As String
         Dim iRow As Integer
-        Dim pProfPoint As ETprofile.profPoint
+        Dim pProfPoint As ZalsaZo.profPoint
         Dim pRowDG As DataGridViewRow
         Try
             sProfile = SurfaceComboBox.Text

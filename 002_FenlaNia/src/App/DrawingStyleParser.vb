@@ -50,28 +50,28 @@ Module DrawingStyleParser
     ''' Gets the fill style.
     ''' </summary>
     ''' <param name="fillString">The fill string.</param>
-    ''' <returns>FenlaNia.ETprofile.fillType.</returns>
-    Public Function getFillStyle(ByVal fillString As String) As ETprofile.fillType
+    ''' <returns>FenlaNia.ZalsaZo.fillType.</returns>
+    Public Function getFillStyle(ByVal fillString As String) As ZalsaZo.fillType
         Try
 
-            ' Text that matches nothing returns the zero value of ETprofile.fillType.
+            ' Text that matches nothing returns the zero value of ZalsaZo.fillType.
             If (fillString = "Solid") Then
-                getFillStyle = ETprofile.fillType.Solid
+                getFillStyle = ZalsaZo.fillType.Solid
                 Exit Function
             End If
 
             If (fillString = "None") Then
-                getFillStyle = ETprofile.fillType.None
+                getFillStyle = ZalsaZo.fillType.None
                 Exit Function
             End If
 
             If (fillString = "Hatch") Then
-                getFillStyle = ETprofile.fillType.Hatch
+                getFillStyle = ZalsaZo.fillType.Hatch
                 Exit Function
             End If
 
             If (fillString = "Gradient") Then
-                getFillStyle = ETprofile.fillType.Gradient
+                getFillStyle = ZalsaZo.fillType.Gradient
                 Exit Function
             End If
 
@@ -141,39 +141,39 @@ Module DrawingStyleParser
     End Function
 
     '** Function to convert symbol string to ETProfile Symbol Type.
-    Public Function getSymbolType(ByVal symbolString As String) As ETprofile.symbolType
-        ' Text that matches nothing returns the zero value of ETprofile.symbolType.
+    Public Function getSymbolType(ByVal symbolString As String) As ZalsaZo.symbolType
+        ' Text that matches nothing returns the zero value of ZalsaZo.symbolType.
         Try
             If symbolString = "Circle" Then
-                getSymbolType = ETprofile.symbolType.Circle
+                getSymbolType = ZalsaZo.symbolType.Circle
                 Exit Function
             End If
             If symbolString = "Diamond" Then
-                getSymbolType = ETprofile.symbolType.Diamond
+                getSymbolType = ZalsaZo.symbolType.Diamond
                 Exit Function
             End If
             If symbolString = "Plus" Then
-                getSymbolType = ETprofile.symbolType.Plus
+                getSymbolType = ZalsaZo.symbolType.Plus
                 Exit Function
             End If
             If symbolString = "Square" Then
-                getSymbolType = ETprofile.symbolType.Square
+                getSymbolType = ZalsaZo.symbolType.Square
                 Exit Function
             End If
             If symbolString = "Star" Then
-                getSymbolType = ETprofile.symbolType.Star
+                getSymbolType = ZalsaZo.symbolType.Star
                 Exit Function
             End If
             If symbolString = "Triangle" Then
-                getSymbolType = ETprofile.symbolType.Triangle
+                getSymbolType = ZalsaZo.symbolType.Triangle
                 Exit Function
             End If
             If symbolString = "TriangleDown" Then
-                getSymbolType = ETprofile.symbolType.TriangleDown
+                getSymbolType = ZalsaZo.symbolType.TriangleDown
                 Exit Function
             End If
             If symbolString = "XCross" Then
-                getSymbolType = ETprofile.symbolType.XCross
+                getSymbolType = ZalsaZo.symbolType.XCross
                 Exit Function
             End If
         Catch ex As Exception

@@ -858,7 +858,7 @@ Module GraphicElementHelpers
 
     'draw a profile as a polyline with z-coordinates
     'the stations are used to derive coordinates on the original horizontal polyline
-    Function ETS_ProfileAsPolyline(ByRef pProfile As ETprofile.Profile, ByRef pPolyline As IPolyline) As IPolyline
+    Function ETS_ProfileAsPolyline(ByRef pProfile As ZalsaZo.Profile, ByRef pPolyline As IPolyline) As IPolyline
 
         Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
         Dim pZ As IZAware = pPoint
@@ -870,7 +870,7 @@ Module GraphicElementHelpers
             pZ.ZAware = True
 
             Dim pPointC As IPointCollection
-            Dim pProPt As ETprofile.profPoint
+            Dim pProPt As ZalsaZo.profPoint
 
             pPointC = New Polyline
 
@@ -899,7 +899,7 @@ Module GraphicElementHelpers
 
     'draw a profile as a polygon with z-coordinates
     'the stations are used to derive coordinates on the original horizontal polyline
-    Function ETS_ProfileAsPolygon(ByRef pProfile As ETprofile.Profile, ByRef pPolyline As IPolyline) As IPolygon
+    Function ETS_ProfileAsPolygon(ByRef pProfile As ZalsaZo.Profile, ByRef pPolyline As IPolyline) As IPolygon
 
         Dim pPoint As IPoint = New ESRI.ArcGIS.Geometry.Point
         Dim pZ As IZAware = pPoint
@@ -908,7 +908,7 @@ Module GraphicElementHelpers
         Try
 
             Dim pPointC As IPointCollection
-            Dim pProPt As ETprofile.profPoint
+            Dim pProPt As ZalsaZo.profPoint
 
             ' Points added to a Polygon form one ring in profile order.
             pPointC = New Polygon
@@ -1002,7 +1002,7 @@ Module GraphicElementHelpers
                 ETS_DeleteGraphicElements(sw(95694), True, False)
             End If
 
-            Dim pVis As ETprofile.sVisibility
+            Dim pVis As ZalsaZo.sVisibility
             For Each pVis In pCollection
                 If pVis.pList.Count > 0 And pVis.Description <> sw(42507) Then
                     Dim pPtCol As IPointCollection = New Polyline

@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
-Imports ETProfileControl
+Imports FenlaNia.ZalsaZo
 Imports System.Collections.Generic
 
 Namespace ZalsaZo
@@ -729,6 +729,110 @@ Namespace ZalsaZo
             End Try
         End Sub
 
+        ''' <summary>
+        ''' Draws label points (measure and identify marks): a vertical down to chartBase, the symbol
+        ''' and a label at every point. The label is the given text, or with none the point's
+        ''' station and height at labelPrecision. Heights of -1000000000 sit on chartBase.
+        ''' </summary>
+        Public Sub DrawLabelPoints(ByVal g As Graphics, ByRef symPoints As List(Of profPoint), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single, ByVal label As String)
+            Try
+                If symPoints Is Nothing OrElse symPoints.Count = 0 Then Exit Sub
+                If Me.mAntiAlias = True Then g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                Dim fmt As String = "f" & mPrecision.ToString
+                For Each pt As profPoint In symPoints
+                    Dim h As Single = If(pt.Height = -1000000000.0, chartBase, pt.Height)
+                    Dim ends() As PointF = {New PointF(pt.Station, h), New PointF(pt.Station, chartBase)}
+                    trMatrix.TransformPoints(ends)
+                    If mVertical IsNot Nothing Then mVertical.Draw(g, ends)
+                    DrawSymbolAt(g, ends(0))
+                    Dim text As String = label
+                    If String.IsNullOrEmpty(text) Then
+                        Dim z As String = If(pt.Height = -1000000000.0, "N/A", pt.Height.ToString(fmt))
+                        text = "X: " & pt.Station.ToString(fmt) & vbCrLf & "Z: " & z
+                    End If
+                    DrawLabelAt(g, text, ends(0))
+                Next
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Draws the marked vertices of a profile. Type is a bit set: a vertical, the symbol and the
+        ''' label are each drawn only when every bit of the point's Type is on in verticalVisible,
+        ''' pointVisible and labelVisible. Nothing is drawn while the symbol is not visible.
+        ''' </summary>
+        Public Sub DrawDataPoints(ByVal g As Graphics, ByRef symPoints As List(Of profPoint), ByRef trMatrix As Drawing2D.Matrix, ByRef chartBase As Single)
+            Try
+                If Not mVIsible OrElse symPoints Is Nothing Then Exit Sub
+                If Me.mAntiAlias = True Then g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+                Dim fmt As String = "f" & mPrecision.ToString
+                For Each pt As profPoint In symPoints
+                    If pt.Type = 0 Then Continue For
+                    Dim h As Single = If(pt.Height = -1000000000.0, chartBase, pt.Height)
+                    Dim ends() As PointF = {New PointF(pt.Station, h), New PointF(pt.Station, chartBase)}
+                    trMatrix.TransformPoints(ends)
+                    If (pt.Type And mVertVis) = pt.Type AndAlso mVertical IsNot Nothing Then mVertical.Draw(g, ends)
+                    If (pt.Type And mVisibility) = pt.Type Then DrawSymbolAt(g, ends(0))
+                    If (pt.Type And mLabelVis) = pt.Type Then
+                        Dim text As String
+                        If pt.Height = -1000000000.0 Then
+                            text = "N/A"
+                        ElseIf (pt.Type And 2) = 2 Then
+                            text = "Sta." & pt.Height.ToString(fmt)
+                        ElseIf (pt.Type And 4) = 4 Then
+                            text = "Off." & pt.Height.ToString(fmt)
+                        Else
+                            text = pt.Height.ToString(fmt)
+                        End If
+                        DrawLabelAt(g, text, ends(0))
+                    End If
+                Next
+            Catch ex As Exception
+            End Try
+        End Sub
+
+        'the symbol centred on a device point
+        Private Sub DrawSymbolAt(ByVal g As Graphics, ByVal p As PointF)
+            If mSize <= 0 Then Exit Sub
+            Using symPath As Drawing2D.GraphicsPath = Me.MakePath(g)
+                Dim curTransform As Drawing2D.Matrix = g.Transform
+                g.TranslateTransform(p.X, p.Y)
+                mFill.Draw(g, symPath)
+                mBorder.Draw(g, symPath)
+                g.Transform = curTransform
+            End Using
+        End Sub
+
+        'a label beside a device point, placed by the units digit of labelPosition
+        Private Sub DrawLabelAt(ByVal g As Graphics, ByVal text As String, ByVal p As PointF)
+            Dim strSize As SizeF = g.MeasureString(text, Me.labelFont)
+            Dim pos As Integer = mLabelPos Mod 10
+            Dim labelX As Single = p.X
+            Dim labelY As Single = p.Y
+            If pos = 1 Or pos = 4 Or pos = 7 Then
+                labelX = p.X - mSize - strSize.Width
+            ElseIf pos = 2 Or pos = 5 Or pos = 8 Then
+                labelX = p.X - (strSize.Width / 2)
+            ElseIf pos = 3 Or pos = 6 Or pos = 9 Then
+                labelX = p.X + mSize
+            End If
+            If pos = 1 Or pos = 2 Or pos = 3 Then
+                labelY = p.Y - mSize - strSize.Height
+            ElseIf pos = 4 Or pos = 5 Or pos = 6 Then
+                labelY = p.Y - (strSize.Height / 2)
+            ElseIf pos = 7 Or pos = 8 Or pos = 9 Then
+                labelY = p.Y + mSize
+            End If
+            If mLabelBackDisplay = True Then
+                Using labelBackBrush As New SolidBrush(mLabelBackground), labelBackPen As New Pen(mLabelBorder)
+                    g.FillRectangle(labelBackBrush, labelX, labelY, strSize.Width, strSize.Height)
+                    g.DrawRectangle(labelBackPen, labelX, labelY, strSize.Width, strSize.Height)
+                End Using
+            End If
+            Using labelForeBrush As New SolidBrush(mLabelColor)
+                g.DrawString(text, Me.labelFont, labelForeBrush, labelX, labelY)
+            End Using
+        End Sub
         ''' <summary>
         ''' Draws one symbol centred on sPoint in the current coordinates, without a label, and
         ''' restores the transform afterwards.

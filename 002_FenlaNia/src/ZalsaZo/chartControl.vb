@@ -1291,6 +1291,60 @@ Partial Public Class chartControl
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The 16 by 16 legend image of a layer, drawn with its symbology: a filled ground outline for
+    ''' a Profile, the symbol, a vertical line or a bar for a pPoint by its type, a line (or the
+    ''' symbol for points) for a pInter. A name without symbology gives a blank image.
+    ''' </summary>
+    Public Function createProfileImage(ByVal prName As String) As Bitmap
+        Dim bmp As New Bitmap(16, 16)
+        Try
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(Color.Transparent)
+                If m_ColSymbology Is Nothing OrElse Not m_ColSymbology.Contains(prName) Then Return bmp
+                Dim ls As profileSymbology = CType(m_ColSymbology.Item(prName), profileSymbology)
+                If ls Is Nothing Then Return bmp
+                Dim item As Object = Nothing
+                If m_ColProfiles IsNot Nothing AndAlso m_ColProfiles.Contains(prName) Then item = m_ColProfiles.Item(prName)
+                Dim kind As String = ls.Type
+                If TypeOf item Is pPoint Then kind = CType(item, pPoint).Type
+                If TypeOf item Is pInter Then kind = CType(item, pInter).Type
+
+                If TypeOf item Is Profile OrElse item Is Nothing Then
+                    Dim ground() As PointF = {New PointF(0, 15), New PointF(0, 10), New PointF(4, 6), New PointF(8, 9),
+                                              New PointF(12, 3), New PointF(15, 5), New PointF(15, 15)}
+                    Using path As New Drawing2D.GraphicsPath
+                        path.AddPolygon(ground)
+                        If ls.fill IsNot Nothing Then ls.fill.Draw(g, path)
+                        If ls.line IsNot Nothing Then ls.line.Draw(g, path)
+                    End Using
+                ElseIf kind = "Points" AndAlso ls.symbol IsNot Nothing Then
+                    Dim size As Single = ls.symbol.Size
+                    ls.symbol.Size = Math.Min(size, 6.0F)
+                    ls.symbol.Draw(g, New Point(8, 8))
+                    ls.symbol.Size = size
+                ElseIf kind = "Bars" Then
+                    Dim r As New RectangleF(4, 1, 8, 14)
+                    If ls.fill IsNot Nothing Then ls.fill.Draw(g, r)
+                    If ls.line IsNot Nothing Then ls.line.Draw(g, r)
+                ElseIf ls.line IsNot Nothing Then
+                    Dim pts() As PointF
+                    If TypeOf item Is pPoint Then
+                        pts = {New PointF(8, 1), New PointF(8, 15)}
+                    Else
+                        pts = {New PointF(1, 8), New PointF(15, 8)}
+                    End If
+                    Dim w As Single = ls.line.width
+                    ls.line.width = Math.Min(w, 4.0F)
+                    ls.line.Draw(g, pts)
+                    ls.line.width = w
+                End If
+            End Using
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry("Error: " & ex.Message & SpatialFunctions.ET_GetVerString, Me.Name & ".createProfileImage ", False)
+        End Try
+        Return bmp
+    End Function
 #Region "zoom + and zoom - + pan"
     ''' <summary>
     ''' The anchor is in pane pixels, X from the left edge and Y up from the bottom, as ApplyZoom

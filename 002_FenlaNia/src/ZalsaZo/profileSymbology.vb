@@ -404,16 +404,16 @@ Public Class profileSymbology
                 line.width = AppConfig.Settings.VisLineWidth
                 line.style = DrawingStyleParser.getDashStyle(AppConfig.Settings.VisLineStyle)
                 Select Case vSegment.Description
-                    Case "#!VISIBLE!#"
+                    Case "Visible"
                         line.color = AppConfig.Settings.VisColorVisible
                         line.Draw(g, hLine)
-                    Case "#!INVISIBLE!#"
+                    Case "Hidden"
                         line.color = AppConfig.Settings.VisColorInvisible
                         line.Draw(g, hLine)
                     ' No-data segments are not drawn. The colour is still set, so break lines for
                     ' this segment use it. An unrecognised description draws nothing and keeps the
                     ' previous colour.
-                    Case "#!NODATA!#"
+                    Case "NoData"
                         line.color = AppConfig.Settings.VisColorNoData
                 End Select
                 If AppConfig.Settings.VisDrawBreaklines Then
