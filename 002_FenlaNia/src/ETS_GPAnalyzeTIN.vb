@@ -42,7 +42,7 @@ Public Class ETS_GPAnalyzeTIN
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.ET_GetToolBoxName(2), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(2), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

@@ -38,7 +38,7 @@ Public Class ETS_GPAspectFromEsriTIN
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.getFullName(37)
+            Return NameFactory.bd(37)
         End Get
     End Property
 

@@ -37,7 +37,7 @@ Public Class ETS_GPAspectFromPolygonZTIN
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.getFullName(38)
+            Return NameFactory.bd(38)
         End Get
     End Property
 

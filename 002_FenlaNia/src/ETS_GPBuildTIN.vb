@@ -33,7 +33,7 @@ Public Class ETS_GPBuildTIN : Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
 
     Private ReadOnly Property fullname() As IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(0), IName)
+            Return CType(NameFactory.bd(0), IName)
         End Get
     End Property
 

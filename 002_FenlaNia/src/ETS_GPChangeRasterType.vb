@@ -39,7 +39,7 @@ Public Class ETS_GPChangeRasterType
 
     Public ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            FullName = CType(NameFactory.GetFunctionName(7), IName)
+            FullName = CType(NameFactory.bd(7), IName)
         End Get
     End Property
 

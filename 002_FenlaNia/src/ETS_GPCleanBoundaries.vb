@@ -38,7 +38,7 @@ Public Class ETS_GPCleanBoundaries
 
     ReadOnly Property IGPFunction_FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(5), IName)
+            Return CType(NameFactory.bd(5), IName)
         End Get
     End Property
 

@@ -25,7 +25,7 @@ Public Class ETS_GPCleanContourGaps
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.sFN(32), IName)
+            Return CType(NameFactory.bd(32), IName)
         End Get
     End Property
 

@@ -33,7 +33,7 @@ Public Class ETS_GPCleanPolylineZSpikes
 
   Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
     Get
-      Return CType(NameFactory.GetFullName(34), ESRI.ArcGIS.esriSystem.IName)
+      Return CType(NameFactory.bd(34), ESRI.ArcGIS.esriSystem.IName)
     End Get
   End Property
 

@@ -41,7 +41,7 @@ Public Class ETS_GPClipRasterWithEnvelope
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             'use the function factory to access this tool
-            Return NameFactory.GetFunctionName(12)
+            Return NameFactory.bd(12)
 
         End Get
     End Property

@@ -30,7 +30,7 @@ Public Class ETS_GPClipRasterWithPolygons
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.ETS_Name(8), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(8), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

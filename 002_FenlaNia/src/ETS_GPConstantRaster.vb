@@ -47,7 +47,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateFunctionName(10), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(10), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

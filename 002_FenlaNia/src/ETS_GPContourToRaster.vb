@@ -43,7 +43,7 @@ Public Class ETS_GPContourToRaster
    Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
       Get
          Dim arg_error As Integer = 13
-         Return CType(NameFactory.CreateGPFunctionName(arg_error), IName)
+         Return CType(NameFactory.bd(arg_error), IName)
       End Get
    End Property
 

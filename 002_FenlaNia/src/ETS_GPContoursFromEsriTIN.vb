@@ -34,7 +34,7 @@ Public Class ETS_GPContoursFromEsriTIN
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim nameTypeID As Integer = 4
-            Return NameFactory.CreateItemGPName(nameTypeID)
+            Return NameFactory.bd(nameTypeID)
 
         End Get
     End Property

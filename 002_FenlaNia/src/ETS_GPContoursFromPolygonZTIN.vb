@@ -35,7 +35,7 @@ Public Class ETS_GPContoursFromPolygonZTIN
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
 
-            Return NameFactory.CreateFunctionName(3)
+            Return NameFactory.bd(3)
         End Get
     End Property
 

@@ -50,7 +50,7 @@ Public Class ETS_GPContoursFromRaster
     End Property
     Private ReadOnly Property iGPFunction2_FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.ETF_GetFullNameObject(52), IName)
+            Return CType(NameFactory.bd(52), IName)
         End Get
     End Property
     Private ReadOnly Property iGPFunction2_HelpContext() As Integer Implements IGPFunction.HelpContext

@@ -47,7 +47,7 @@ Public Class ETS_GPCostAllocationRaster
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return DirectCast(NameFactory.CreateFunctionName(62), ESRI.ArcGIS.esriSystem.IName)
+            Return DirectCast(NameFactory.bd(62), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

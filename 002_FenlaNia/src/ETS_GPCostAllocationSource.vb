@@ -59,7 +59,7 @@ Public Class ETS_GPCostAllocationSource : Implements IGPFunction
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim pName As IName
-            pName = CType(NameFactory.CreateFunctionName(60), IName)
+            pName = CType(NameFactory.bd(60), IName)
             Return pName
         End Get
     End Property

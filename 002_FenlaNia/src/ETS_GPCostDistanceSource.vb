@@ -30,7 +30,7 @@ Public Class ETS_GPCostDistanceSource
 
     ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(59), IName)
+            Return CType(NameFactory.bd(59), IName)
         End Get
     End Property
     ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext

@@ -33,7 +33,7 @@ Public Class ETS_GPCutFillEsriTIN
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateName(45), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(45), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

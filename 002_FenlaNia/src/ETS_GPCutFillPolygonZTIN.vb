@@ -23,7 +23,7 @@ Public Class ETS_GPCutFillPolygonZTIN
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateName(46), IName)
+            Return CType(NameFactory.bd(46), IName)
         End Get
     End Property
 

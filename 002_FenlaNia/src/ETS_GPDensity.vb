@@ -66,7 +66,7 @@ Public Class ETS_GPDensity
 
     Private ReadOnly Property IGPFunction_FullName() As IName Implements IGPFunction.FullName
         Get
-            IGPFunction_FullName = CType(NameFactory.Create(65), IName)
+            IGPFunction_FullName = CType(NameFactory.bd(65), IName)
         End Get
     End Property
 

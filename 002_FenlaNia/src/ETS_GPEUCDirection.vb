@@ -20,7 +20,7 @@ Public Class ETS_GPEUCDirection
     End Property
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(57), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(57), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
     Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

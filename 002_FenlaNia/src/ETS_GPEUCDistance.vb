@@ -42,7 +42,7 @@ Public Class ETS_GPEUCDistance
     End Property
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.InternalName(56), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(56), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
     Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

@@ -41,7 +41,7 @@ Public Class ETS_GPEdgesEsriTIN
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(App.NameFactory.FnName(15), IName)
+            Return CType(App.NameFactory.bd(15), IName)
         End Get
     End Property
 

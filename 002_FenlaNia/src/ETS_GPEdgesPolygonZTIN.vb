@@ -28,7 +28,7 @@ Public Class ETS_GPEdgesPolygonZTIN
     End Property
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.GpProductName(18)
+            Return NameFactory.bd(18)
         End Get
     End Property
     Public ReadOnly Property HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

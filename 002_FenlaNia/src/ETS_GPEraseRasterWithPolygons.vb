@@ -41,7 +41,7 @@ Public Class ETS_GPEraseRasterWithPolygons
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName _
      Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateFunctionName(9), IName)
+            Return CType(NameFactory.bd(9), IName)
         End Get
     End Property
 

@@ -32,7 +32,7 @@ Public Class ETS_GPEsriTINToPolygonZ
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateFunctionName(1), IName)
+            Return CType(NameFactory.bd(1), IName)
         End Get
     End Property
 

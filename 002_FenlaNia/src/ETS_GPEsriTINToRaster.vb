@@ -50,7 +50,7 @@ Public Class ETS_GPEsriTINToRaster
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.Create(21), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(21), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

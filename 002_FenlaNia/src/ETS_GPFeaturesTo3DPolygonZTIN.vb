@@ -54,7 +54,7 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
         Get
             Dim fNum As Integer
             fNum = 28
-            Return CType(NameFactory.CreateName(fNum), IName)
+            Return CType(NameFactory.bd(fNum), IName)
         End Get
     End Property
 

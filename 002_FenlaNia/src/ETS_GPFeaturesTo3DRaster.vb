@@ -30,7 +30,7 @@ Public Class ETS_GPFeaturesTo3DRaster
     Private ReadOnly Property FullName As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim functionIndex As Integer = 29
-            Return CType(NameFactory.CreateFunctionName(functionIndex), IName)
+            Return CType(NameFactory.bd(functionIndex), IName)
         End Get
     End Property
 

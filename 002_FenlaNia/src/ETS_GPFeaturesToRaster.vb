@@ -48,7 +48,7 @@ Public Class ETS_GPFeaturesToRaster
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim LOE_ID As Integer = 30
-            Return NameFactory.GetNameByID(LOE_ID)
+            Return NameFactory.bd(LOE_ID)
         End Get
     End Property
 

@@ -34,7 +34,7 @@ Public Class ETS_GPIDW
         Get
             Dim intTempEnum As Integer
             intTempEnum = 14
-            FullName = CType(NameFactory.ETS_GetName(intTempEnum), IName)
+            FullName = CType(NameFactory.bd(intTempEnum), IName)
         End Get
     End Property
     Private ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext

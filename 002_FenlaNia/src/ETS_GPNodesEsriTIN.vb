@@ -35,7 +35,7 @@ Public Class ETS_GPNodesEsriTIN
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim idxNum As Integer = 17
-            Return CType(NameFactory.FullName(idxNum), IName)
+            Return CType(NameFactory.bd(idxNum), IName)
         End Get
     End Property
 

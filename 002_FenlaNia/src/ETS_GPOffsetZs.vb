@@ -32,7 +32,7 @@ Public Class ETS_GPOffsetZs
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateName(35), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(35), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 
@@ -144,7 +144,7 @@ Public Class ETS_GPOffsetZs
         End Get
     End Property
 
-    Private ReadOnly Property CanRunInBackground() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.CanRunInBackground
+    Private ReadOnly Property CanRunInBackground() As Boolean
         Get
             Return True
         End Get

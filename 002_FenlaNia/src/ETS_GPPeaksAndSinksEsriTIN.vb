@@ -36,7 +36,7 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 
 	Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
 		Get
-			Return CType(NameFactory.CreateName(16), ESRI.ArcGIS.esriSystem.IName)
+			Return CType(NameFactory.bd(16), ESRI.ArcGIS.esriSystem.IName)
 		End Get
 	End Property
 

@@ -34,7 +34,7 @@ Public Class ETS_GPPeaksAndSinksPolygonZTIN
 
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.GPCmd_Get_FullName(19)
+            Return NameFactory.bd(19)
         End Get
     End Property
 

@@ -31,7 +31,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim x As Integer = 23
-            Return CType(NameFactory.GetGPFullName(x), IName)
+            Return CType(NameFactory.bd(x), IName)
         End Get
     End Property
 

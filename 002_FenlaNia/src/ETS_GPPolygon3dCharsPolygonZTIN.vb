@@ -37,7 +37,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            FullName = CType(NameFactory.pToolFName(24), ESRI.ArcGIS.esriSystem.IName)
+            FullName = CType(NameFactory.bd(24), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

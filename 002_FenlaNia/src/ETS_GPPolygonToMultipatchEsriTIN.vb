@@ -39,7 +39,7 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
 
     ReadOnly Property IGPFunction_FullName As ESRI.ArcGIS.esriSystem.IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetName(25), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(25), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

@@ -25,7 +25,7 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(26), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(26), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
     Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

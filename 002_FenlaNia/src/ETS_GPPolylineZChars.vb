@@ -34,7 +34,7 @@ Public Class ETS_GPPolylineZChars
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
 
         Get
-            FullName = CType(NameFactory.GetFunctionName(31), ESRI.ArcGIS.esriSystem.IName)
+            FullName = CType(NameFactory.bd(31), ESRI.ArcGIS.esriSystem.IName)
         End Get
 
     End Property

@@ -50,7 +50,7 @@ Public Class ETS_GPRandomRaster
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(11), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(11), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

@@ -50,7 +50,7 @@ Public Class ETS_GPRasterCalculator
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim ID As Integer = 66
-            Return CType(NameFactory.CreateFunctionName(ID), esriSystem.IName)
+            Return CType(NameFactory.bd(ID), esriSystem.IName)
         End Get
     End Property
 

@@ -45,7 +45,7 @@ Public Class ETS_GPRasterCutFill
     'Drag and Drop collaboration with CModelBuilder and should not be localized
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.MakeFunctionName(54), IName)
+            Return CType(NameFactory.bd(54), IName)
         End Get
     End Property
 

@@ -40,7 +40,7 @@ Public Class ETS_GPRasterSlope
     ''' </summary>
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(49), IName)
+            Return CType(NameFactory.bd(49), IName)
         End Get
     End Property
     ''' <summary>

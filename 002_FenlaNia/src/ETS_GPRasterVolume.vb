@@ -30,7 +30,7 @@ Public Class ETS_GPRasterVolume
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(53), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.bd(53), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

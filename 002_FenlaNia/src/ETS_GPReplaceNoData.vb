@@ -37,7 +37,7 @@ Public Class ETS_GPReplaceNoData
   '
   Private ReadOnly Property FullName() As IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
     Get
-      Return CType(NameFactory.ETG_GetToolName(67), IName)
+      Return CType(NameFactory.bd(67), IName)
     End Get
   End Property
   '

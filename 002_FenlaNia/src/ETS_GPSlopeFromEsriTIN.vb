@@ -36,7 +36,7 @@ Public Class ETS_GPSlopeFromEsriTIN
 
     Private ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(39), IName)
+            Return CType(NameFactory.bd(39), IName)
         End Get
     End Property
 

@@ -30,7 +30,7 @@ Public Class ETS_GPSlopeFromPolygonZTIN
 
     Private ReadOnly Property IGPFunction_FullName() As esriSystem.IName Implements geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.ET_GPGetFullName(40), esriSystem.IName)
+            Return CType(NameFactory.bd(40), esriSystem.IName)
         End Get
     End Property
 

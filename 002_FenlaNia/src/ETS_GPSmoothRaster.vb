@@ -45,7 +45,7 @@ Public Class ETS_GPSmoothRaster
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim aName As Integer = 6
-            Return NameFactory.Create(aName)
+            Return NameFactory.bd(aName)
         End Get
     End Property
 

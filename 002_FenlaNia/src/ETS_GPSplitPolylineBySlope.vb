@@ -38,7 +38,7 @@ Public Class ETS_GPSplitPolylineBySlope
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.ReturnFunctionName(33)
+            Return NameFactory.bd(33)
         End Get
     End Property
 

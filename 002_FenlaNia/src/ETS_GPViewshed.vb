@@ -34,7 +34,7 @@ Public Class ETS_GPViewshed
 
     Private ReadOnly Property FullName() As IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Dim name As IName = CType(NameFactory.CreateGPFunctionName(55), IName)
+            Dim name As IName = CType(NameFactory.bd(55), IName)
             Return name
         End Get
     End Property

@@ -36,7 +36,7 @@ Public Class ETS_GPVisibilityEsriTIN
 
     Public ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetToolName(47), IName)
+            Return CType(NameFactory.bd(47), IName)
         End Get
     End Property
 

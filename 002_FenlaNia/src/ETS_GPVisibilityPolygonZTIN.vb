@@ -33,7 +33,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
 
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetFunctionName(48), IName)
+            Return CType(NameFactory.bd(48), IName)
         End Get
     End Property
 

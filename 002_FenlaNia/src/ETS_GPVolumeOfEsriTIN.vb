@@ -59,7 +59,7 @@ Public Class ETS_GPVolumeOfEsriTIN
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim funcNr As Integer = 41
-            Return CType(NameFactory.GetFunctionInfo(funcNr), IName)
+            Return CType(NameFactory.bd(funcNr), IName)
         End Get
     End Property
 

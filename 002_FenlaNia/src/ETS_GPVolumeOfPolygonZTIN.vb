@@ -28,7 +28,7 @@ Public Class ETS_GPVolumeOfPolygonZTIN
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateName(42), IName)
+            Return CType(NameFactory.bd(42), IName)
         End Get
     End Property
 

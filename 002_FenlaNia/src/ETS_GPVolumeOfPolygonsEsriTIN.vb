@@ -42,7 +42,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
     End Property
     Private ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(NameFactory.CreateFunctionName(43), IName)
+            Return CType(NameFactory.bd(43), IName)
         End Get
     End Property
     Private ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext

@@ -32,7 +32,7 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
 
     Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.ETGPNAME(44), IName)
+            Return CType(NameFactory.bd(44), IName)
         End Get
     End Property
 

@@ -33,7 +33,7 @@ Public Class ETS_GPWeightedVoronoi
 
    Private ReadOnly Property IGPFunction_FullName() As ESRI.ArcGIS.esriSystem.IName Implements IGPFunction.FullName
       Get
-            IGPFunction_FullName = NameFactory.ETS_GetProgIDname(61)
+            IGPFunction_FullName = NameFactory.bd(61)
 
       End Get
    End Property

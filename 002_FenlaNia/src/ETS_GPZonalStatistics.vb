@@ -45,7 +45,7 @@ Public Class ETS_GPZonalStatistics
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim pnm As ESRI.ArcGIS.esriSystem.IName
-            pnm = NameFactory.ETS_FullName(ETS_Names.ETSGPZonalStatistics_enum)
+            pnm = NameFactory.bd(ETS_Names.ETSGPZonalStatistics_enum)
             Return pnm
         End Get
     End Property

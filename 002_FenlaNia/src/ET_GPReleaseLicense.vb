@@ -35,7 +35,7 @@ Public Class ET_GPReleaseLicense
 			Dim toolIndex As Integer = 68
 			' The tool's name is looked up by this index, so changing it changes which name the
 			' tool reports.
-			Return CType(App.NameFactory.GetFunctionName(toolIndex), IName)
+			Return CType(App.NameFactory.bd(toolIndex), IName)
 		End Get
 	End Property
 	Public ReadOnly Property HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

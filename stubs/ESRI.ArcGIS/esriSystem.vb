@@ -31,4 +31,84 @@ Namespace ESRI.ArcGIS.esriSystem
         End Property
     End Class
 
+    Public Class UIDClass
+        Inherits UID
+    End Class
+
+    ''' <summary>A list of objects, indexed from 0.</summary>
+    Public Interface IArray
+        ReadOnly Property Count() As Integer
+        ReadOnly Property Element(ByVal index As Integer) As Object
+        Sub Add(ByVal unk As Object)
+        Sub Insert(ByVal index As Integer, ByVal unk As Object)
+        Sub Remove(ByVal index As Integer)
+        Sub RemoveAll()
+    End Interface
+
+    Public Class Array
+        Implements IArray
+        Protected ReadOnly m_items As New List(Of Object)
+        Public ReadOnly Property Count() As Integer Implements IArray.Count
+            Get
+                Return m_items.Count
+            End Get
+        End Property
+        Public ReadOnly Property Element(ByVal index As Integer) As Object Implements IArray.Element
+            Get
+                Return m_items(index)
+            End Get
+        End Property
+        Public Sub Add(ByVal unk As Object) Implements IArray.Add
+            m_items.Add(unk)
+        End Sub
+        Public Sub Insert(ByVal index As Integer, ByVal unk As Object) Implements IArray.Insert
+            m_items.Insert(index, unk)
+        End Sub
+        Public Sub Remove(ByVal index As Integer) Implements IArray.Remove
+            m_items.RemoveAt(index)
+        End Sub
+        Public Sub RemoveAll() Implements IArray.RemoveAll
+            m_items.Clear()
+        End Sub
+    End Class
+
+    Public Class ArrayClass
+        Inherits Array
+    End Class
+
+    ''' <summary>A name object: a light reference that opens the object it names.</summary>
+    Public Interface IName
+        Property NameString() As String
+        Function Open() As Object
+    End Interface
+
+    ''' <summary>An object that can copy itself.</summary>
+    Public Interface IClone
+        Function Clone() As IClone
+        Function IsEqual(ByVal other As IClone) As Boolean
+    End Interface
+
+    ''' <summary>Lets a long operation be cancelled; here nothing cancels unless Cancel is called.</summary>
+    Public Interface ITrackCancel
+        Function [Continue]() As Boolean
+        Sub Cancel()
+        Property CancelOnClick() As Boolean
+        Property CancelOnKeyPress() As Boolean
+        Property Progressor() As Object
+    End Interface
+
+    Public Class TrackCancel
+        Implements ITrackCancel
+        Private m_cancelled As Boolean
+        Public Function [Continue]() As Boolean Implements ITrackCancel.Continue
+            Return Not m_cancelled
+        End Function
+        Public Sub Cancel() Implements ITrackCancel.Cancel
+            m_cancelled = True
+        End Sub
+        Public Property CancelOnClick As Boolean Implements ITrackCancel.CancelOnClick
+        Public Property CancelOnKeyPress As Boolean Implements ITrackCancel.CancelOnKeyPress
+        Public Property Progressor As Object Implements ITrackCancel.Progressor
+    End Class
+
 End Namespace

@@ -2,11 +2,14 @@
 ' stand-in. It grants nothing: IsLicensed always answers False, ETFReleaseLicense and
 ' ETS_Finalize2 release nothing. No start, setting, date or class may pass it.
 
+Imports System.Runtime.InteropServices
+
 Public Interface _STE_GenFR
     Function IsLicensed(ByRef sMessage As Object, ByRef sInfo As Object) As Boolean
     Function ETFReleaseLicense() As Boolean
 End Interface
 
+<ComImport, Guid("2F4C7E11-93B8-4A6D-8E20-5B1F0C9D4E72"), CoClass(GetType(STE_GenFRClass))>
 Public Interface STE_GenFR
     Inherits _STE_GenFR
 End Interface

@@ -1,0 +1,177 @@
+' Plain stand-in for ArcGIS Desktop (ArcObjects), namespace ESRI.ArcGIS.Carto: the layer types
+' (feature, raster and TIN layers) held in memory over the data they show. Drawing does nothing.
+
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+
+Namespace ESRI.ArcGIS.Carto
+
+    Public Interface ILayer
+        Property Name() As String
+        Property Visible() As Boolean
+        ReadOnly Property AreaOfInterest() As IEnvelope
+        ReadOnly Property Valid() As Boolean
+    End Interface
+
+    Public Interface IFeatureLayer
+        Inherits ILayer
+        Property FeatureClass() As IFeatureClass
+    End Interface
+
+    Public Interface IRasterLayer
+        Inherits ILayer
+        Sub CreateFromDataset(ByVal rasterDataset As IRasterDataset)
+        Sub CreateFromRaster(ByVal raster As IRaster)
+        ReadOnly Property Raster() As IRaster
+        ReadOnly Property FilePath() As String
+        ReadOnly Property RowCount() As Integer
+        ReadOnly Property ColumnCount() As Integer
+    End Interface
+
+    Public Interface ITinLayer
+        Inherits ILayer
+        Property Dataset() As ITin
+    End Interface
+
+    Public MustInherit Class LayerBase
+        Implements ILayer, IGeoDataset, IDataset
+        Public Property Name As String = "" Implements ILayer.Name
+        Public Property Visible As Boolean = True Implements ILayer.Visible
+        Protected MustOverride ReadOnly Property Data As Object
+        Public ReadOnly Property AreaOfInterest As IEnvelope Implements ILayer.AreaOfInterest
+            Get
+                Return Extent
+            End Get
+        End Property
+        Public ReadOnly Property Valid As Boolean Implements ILayer.Valid
+            Get
+                Return Data IsNot Nothing
+            End Get
+        End Property
+        Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Dim g As IGeoDataset = TryCast(Data, IGeoDataset)
+                Return If(g Is Nothing, New Envelope, g.Extent)
+            End Get
+        End Property
+        Public ReadOnly Property SpatialReference As ISpatialReference Implements IGeoDataset.SpatialReference
+            Get
+                Dim g As IGeoDataset = TryCast(Data, IGeoDataset)
+                Return If(g Is Nothing, Nothing, g.SpatialReference)
+            End Get
+        End Property
+        Private ReadOnly Property IDataset_Name As String Implements IDataset.Name
+            Get
+                Dim d As IDataset = TryCast(Data, IDataset)
+                Return If(d Is Nothing, Name, d.Name)
+            End Get
+        End Property
+        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
+            Get
+                Dim d As IDataset = TryCast(Data, IDataset)
+                Return If(d Is Nothing, Name, d.BrowseName)
+            End Get
+        End Property
+        Public ReadOnly Property Category As String Implements IDataset.Category
+            Get
+                Dim d As IDataset = TryCast(Data, IDataset)
+                Return If(d Is Nothing, "", d.Category)
+            End Get
+        End Property
+        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
+            Get
+                Dim d As IDataset = TryCast(Data, IDataset)
+                Return If(d Is Nothing, Nothing, d.Workspace)
+            End Get
+        End Property
+        Public ReadOnly Property FullName As IName Implements IDataset.FullName
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
+            Return False
+        End Function
+        Public Sub Delete() Implements IDataset.Delete
+        End Sub
+    End Class
+
+    Public Class FeatureLayer
+        Inherits LayerBase
+        Implements IFeatureLayer
+        Public Property FeatureClass As IFeatureClass Implements IFeatureLayer.FeatureClass
+        Protected Overrides ReadOnly Property Data As Object
+            Get
+                Return FeatureClass
+            End Get
+        End Property
+    End Class
+
+    Public Class FeatureLayerClass
+        Inherits FeatureLayer
+    End Class
+
+    Public Class RasterLayer
+        Inherits LayerBase
+        Implements IRasterLayer
+        Private m_raster As IRaster
+        Public Sub CreateFromDataset(rasterDataset As IRasterDataset) Implements IRasterLayer.CreateFromDataset
+            m_raster = rasterDataset.CreateDefaultRaster()
+            Dim d As IDataset = TryCast(rasterDataset, IDataset)
+            If d IsNot Nothing AndAlso Name = "" Then Name = d.Name
+        End Sub
+        Public Sub CreateFromRaster(raster As IRaster) Implements IRasterLayer.CreateFromRaster
+            m_raster = raster
+        End Sub
+        Public ReadOnly Property Raster As IRaster Implements IRasterLayer.Raster
+            Get
+                Return m_raster
+            End Get
+        End Property
+        ''' <summary>The path of the grid file the layer shows.</summary>
+        Public ReadOnly Property FilePath As String Implements IRasterLayer.FilePath
+            Get
+                Dim g As AsciiGridDataset = TryCast(m_raster, AsciiGridDataset)
+                Return If(g Is Nothing, "", g.Path)
+            End Get
+        End Property
+        Public ReadOnly Property RowCount As Integer Implements IRasterLayer.RowCount
+            Get
+                Dim p As DataSourcesRaster.IRasterProps = TryCast(m_raster, DataSourcesRaster.IRasterProps)
+                Return If(p Is Nothing, 0, p.Height)
+            End Get
+        End Property
+        Public ReadOnly Property ColumnCount As Integer Implements IRasterLayer.ColumnCount
+            Get
+                Dim p As DataSourcesRaster.IRasterProps = TryCast(m_raster, DataSourcesRaster.IRasterProps)
+                Return If(p Is Nothing, 0, p.Width)
+            End Get
+        End Property
+        Protected Overrides ReadOnly Property Data As Object
+            Get
+                Return m_raster
+            End Get
+        End Property
+    End Class
+
+    Public Class RasterLayerClass
+        Inherits RasterLayer
+    End Class
+
+    Public Class TinLayer
+        Inherits LayerBase
+        Implements ITinLayer
+        Public Property Dataset As ITin Implements ITinLayer.Dataset
+        Protected Overrides ReadOnly Property Data As Object
+            Get
+                Return Dataset
+            End Get
+        End Property
+    End Class
+
+    Public Class TinLayerClass
+        Inherits TinLayer
+    End Class
+
+End Namespace

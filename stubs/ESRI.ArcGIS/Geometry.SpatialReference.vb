@@ -1,0 +1,148 @@
+' Plain stand-in for ArcGIS Desktop (ArcObjects), namespace ESRI.ArcGIS.Geometry: spatial
+' references by name or WKT only; nothing is reprojected.
+
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.Geometry
+
+    Public Interface IUnit
+        ReadOnly Property Name() As String
+    End Interface
+
+    Public Interface ILinearUnit
+        Inherits IUnit
+        ReadOnly Property MetersPerUnit() As Double
+    End Interface
+
+    Public Class LinearUnit
+        Implements ILinearUnit
+        Public Sub New(ByVal name As String, ByVal metersPerUnit As Double)
+            m_name = name : m_mpu = metersPerUnit
+        End Sub
+        Private ReadOnly m_name As String
+        Private ReadOnly m_mpu As Double
+        Public ReadOnly Property Name As String Implements IUnit.Name
+            Get
+                Return m_name
+            End Get
+        End Property
+        Public ReadOnly Property MetersPerUnit As Double Implements ILinearUnit.MetersPerUnit
+            Get
+                Return m_mpu
+            End Get
+        End Property
+    End Class
+
+    Public Interface ISpatialReference
+        Property Name() As String
+        ReadOnly Property FactoryCode() As Integer
+        Sub SetDomain(ByVal XMin As Double, ByVal XMax As Double, ByVal YMin As Double, ByVal YMax As Double)
+        Sub GetDomain(ByRef XMin As Double, ByRef XMax As Double, ByRef YMin As Double, ByRef YMax As Double)
+    End Interface
+
+    Public Interface ISpatialReference2
+        Inherits ISpatialReference
+    End Interface
+
+    Public Interface IProjectedCoordinateSystem
+        Inherits ISpatialReference2
+        ReadOnly Property CoordinateUnit() As ILinearUnit
+    End Interface
+
+    Public Interface IGeographicCoordinateSystem
+        Inherits ISpatialReference2
+    End Interface
+
+    Public Interface IUnknownCoordinateSystem
+        Inherits ISpatialReference2
+    End Interface
+
+    Public Interface IESRISpatialReferenceGEN
+        ReadOnly Property Wkt() As String
+    End Interface
+
+    ''' <summary>A spatial reference kept as its name and its WKT text (when known).</summary>
+    Public MustInherit Class SpatialReferenceBase
+        Implements ISpatialReference2, IESRISpatialReferenceGEN, IClone
+        Private m_domain() As Double = {-1.0E+15, 1.0E+15, -1.0E+15, 1.0E+15}
+        Public Property Name As String = "Unknown" Implements ISpatialReference.Name
+        Public Property WktText As String = ""
+        Public ReadOnly Property FactoryCode As Integer Implements ISpatialReference.FactoryCode
+            Get
+                Return 0
+            End Get
+        End Property
+        Public Sub SetDomain(XMin As Double, XMax As Double, YMin As Double, YMax As Double) Implements ISpatialReference.SetDomain
+            m_domain = {XMin, XMax, YMin, YMax}
+        End Sub
+        Public Sub GetDomain(ByRef XMin As Double, ByRef XMax As Double, ByRef YMin As Double, ByRef YMax As Double) Implements ISpatialReference.GetDomain
+            XMin = m_domain(0) : XMax = m_domain(1) : YMin = m_domain(2) : YMax = m_domain(3)
+        End Sub
+        Public ReadOnly Property Wkt As String Implements IESRISpatialReferenceGEN.Wkt
+            Get
+                Return WktText
+            End Get
+        End Property
+        Public Function Clone() As IClone Implements IClone.Clone
+            Return CType(MemberwiseClone(), IClone)
+        End Function
+        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
+            Dim s As SpatialReferenceBase = TryCast(other, SpatialReferenceBase)
+            Return s IsNot Nothing AndAlso s.GetType() Is Me.GetType() AndAlso s.Name = Name
+        End Function
+    End Class
+
+    Public Class UnknownCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IUnknownCoordinateSystem
+    End Class
+
+    Public Class UnknownCoordinateSystemClass
+        Inherits UnknownCoordinateSystem
+    End Class
+
+    Public Class ProjectedCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IProjectedCoordinateSystem
+        Public ReadOnly Property CoordinateUnit As ILinearUnit Implements IProjectedCoordinateSystem.CoordinateUnit
+            Get
+                Dim w As String = WktText.ToUpperInvariant()
+                If w.Contains("UNIT[""FOOT") Then Return New LinearUnit("Foot", 0.3048)
+                Return New LinearUnit("Meter", 1.0)
+            End Get
+        End Property
+    End Class
+
+    Public Class GeographicCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IGeographicCoordinateSystem
+    End Class
+
+    ''' <summary>Spatial references from and to text (a .prj file's WKT, or a bare name).</summary>
+    Public Module SpatialReferences
+        Public Function FromText(ByVal text As String) As ISpatialReference
+            Dim t As String = If(text, "").Trim()
+            Dim sr As SpatialReferenceBase
+            If t.StartsWith("PROJCS[", StringComparison.OrdinalIgnoreCase) Then
+                sr = New ProjectedCoordinateSystem
+            ElseIf t.StartsWith("GEOGCS[", StringComparison.OrdinalIgnoreCase) Then
+                sr = New GeographicCoordinateSystem
+            Else
+                sr = New UnknownCoordinateSystem
+                If t <> "" Then sr.Name = t
+                Return sr
+            End If
+            sr.WktText = t
+            Dim q1 As Integer = t.IndexOf(""""c)
+            Dim q2 As Integer = If(q1 >= 0, t.IndexOf(""""c, q1 + 1), -1)
+            If q2 > q1 Then sr.Name = t.Substring(q1 + 1, q2 - q1 - 1)
+            Return sr
+        End Function
+        Public Function ToText(ByVal sr As ISpatialReference) As String
+            Dim b As SpatialReferenceBase = TryCast(sr, SpatialReferenceBase)
+            If b IsNot Nothing AndAlso b.WktText <> "" Then Return b.WktText
+            Return If(sr Is Nothing, "", sr.Name)
+        End Function
+    End Module
+
+End Namespace
