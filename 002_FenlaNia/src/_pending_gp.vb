@@ -2,6 +2,7 @@
 ' frmETS_Profile and ProfileOptions in; the lead reconciles them at merge.
 
 Partial Public Class frmETS_Profile
+    Public ReadOnly Property pPolyline As Object
 End Class
 
 Public Class ProfileOptions

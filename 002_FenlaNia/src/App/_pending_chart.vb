@@ -114,11 +114,6 @@ Namespace Global.App
         End Sub
     End Module
 
-    ' PENDING: WindowInterop (the profile form is not in the build yet).
-    Module WindowInterop
-        Public ProfileForm As Object
-    End Module
-
     ' PENDING: SurfaceLayerHelpers (profile helper).
     Module SurfaceLayerHelpers
         ''' <summary>Metres to the profile's linear unit; 1 until the surface's unit is read.</summary>
