@@ -46,17 +46,17 @@ Friend Module PolylineKernels
         Dim result As New List(Of (Height As Double, Points As P3()))
         Dim groups As New Dictionary(Of Double, List(Of List(Of P3)))
         Dim heights As New List(Of Double)
-        For Each l In lines
+        For Each l As (Height As Double, Points As P3()) In lines
             If l.Points Is Nothing OrElse l.Points.Length = 0 Then Continue For
             If Not groups.ContainsKey(l.Height) Then groups.Add(l.Height, New List(Of List(Of P3))) : heights.Add(l.Height)
             groups(l.Height).Add(New List(Of P3)(l.Points))
         Next
-        For Each h In heights
+        For Each h As Double In heights
             Dim open As List(Of List(Of P3)) = groups(h)
             Do
                 Dim best As Double = Double.PositiveInfinity
-                Dim bi, bj As Integer
-                Dim bEndI, bEndJ As Boolean
+                Dim bi As Integer = -1, bj As Integer = -1
+                Dim bEndI As Boolean = False, bEndJ As Boolean = False
                 For i As Integer = 0 To open.Count - 1
                     If IsClosed(open(i)) Then Continue For
                     ' The piece's own gap.
@@ -66,8 +66,8 @@ Friend Module PolylineKernels
                     End If
                     For j As Integer = i + 1 To open.Count - 1
                         If IsClosed(open(j)) Then Continue For
-                        For Each ei In {False, True}
-                            For Each ej In {False, True}
+                        For Each ei As Boolean In {False, True}
+                            For Each ej As Boolean In {False, True}
                                 Dim d As Double = Dist2D(EndOf(open(i), ei), EndOf(open(j), ej))
                                 If d < best Then best = d : bi = i : bj = j : bEndI = ei : bEndJ = ej
                             Next
@@ -88,7 +88,7 @@ Friend Module PolylineKernels
                 a.AddRange(b)
                 open.RemoveAt(bj)
             Loop
-            For Each l In open
+            For Each l As List(Of P3) In open
                 result.Add((h, l.ToArray()))
             Next
         Next
@@ -137,15 +137,17 @@ Friend Module PolylineKernels
     End Function
 
     ''' <summary>The polyline with its spikes cleaned (CleanSpikes): each inner vertex is judged
-    ''' against its original neighbours; a spike is dropped, or, when setZ is not NaN, kept with
-    ''' Z = setZ (the no-data value). End vertices stay.</summary>
+    ''' between the last vertex that was no spike and the next vertex; a spike is dropped, or, when
+    ''' setZ is not NaN, kept with Z = setZ (the no-data value). End vertices stay.</summary>
     Public Function CleanSpikes(ByVal pts As IList(Of P3), ByVal isSpike As Func(Of P3, P3, P3, Boolean), Optional ByVal setZ As Double = Double.NaN) As P3()
         Dim result As New List(Of P3)
+        Dim prev As P3 = Nothing
         For i As Integer = 0 To pts.Count - 1
-            If i > 0 AndAlso i < pts.Count - 1 AndAlso isSpike(pts(i - 1), pts(i), pts(i + 1)) Then
+            If i > 0 AndAlso i < pts.Count - 1 AndAlso isSpike(prev, pts(i), pts(i + 1)) Then
                 If Not Double.IsNaN(setZ) Then result.Add(New P3(pts(i).X, pts(i).Y, setZ))
             Else
                 result.Add(pts(i))
+                prev = pts(i)
             End If
         Next
         Return result.ToArray()

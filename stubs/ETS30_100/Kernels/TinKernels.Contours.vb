@@ -25,14 +25,14 @@ Friend Module TinContourKernels
     Public Function Contours(ByVal tris As IList(Of P3()), ByVal baseZ As Double, ByVal interval As Double) As List(Of (Height As Double, Points As P3()))
         Dim result As New List(Of (Height As Double, Points As P3()))
         Dim zMin As Double = Double.PositiveInfinity, zMax As Double = Double.NegativeInfinity
-        For Each t In tris
-            For Each v In t
+        For Each t As P3() In tris
+            For Each v As P3 In t
                 zMin = Math.Min(zMin, v.Z) : zMax = Math.Max(zMax, v.Z)
             Next
         Next
-        For Each h In ContourLevels(zMin, zMax, baseZ, interval)
+        For Each h As Double In ContourLevels(zMin, zMax, baseZ, interval)
             Dim segs As New List(Of (P3, P3))
-            For Each t In tris
+            For Each t As P3() In tris
                 Dim pts As New List(Of P3)
                 For k As Integer = 0 To 2
                     Dim a As P3 = t(k), b As P3 = t((k + 1) Mod 3)
@@ -40,7 +40,7 @@ Friend Module TinContourKernels
                 Next
                 If pts.Count = 2 AndAlso Not pts(0).Key.Equals(pts(1).Key) Then segs.Add((pts(0), pts(1)))
             Next
-            For Each line In JoinSegments(segs)
+            For Each line As P3() In JoinSegments(segs)
                 result.Add((h, line))
             Next
         Next
@@ -64,7 +64,7 @@ Friend Module TinContourKernels
     Public Function JoinSegments(ByVal segs As IList(Of (P3, P3))) As List(Of P3())
         Dim atKey As New Dictionary(Of (Double, Double), List(Of Integer))
         For i As Integer = 0 To segs.Count - 1
-            For Each p In New P3() {segs(i).Item1, segs(i).Item2}
+            For Each p As P3 In New P3() {segs(i).Item1, segs(i).Item2}
                 Dim l As List(Of Integer) = Nothing
                 If Not atKey.TryGetValue(p.Key, l) Then
                     l = New List(Of Integer)
@@ -77,14 +77,14 @@ Friend Module TinContourKernels
         Dim result As New List(Of P3())
         Dim starts As New List(Of (P3, Integer))
         For i As Integer = 0 To segs.Count - 1
-            For Each p In New P3() {segs(i).Item1, segs(i).Item2}
+            For Each p As P3 In New P3() {segs(i).Item1, segs(i).Item2}
                 If atKey(p.Key).Count Mod 2 = 1 Then starts.Add((p, i))
             Next
         Next
         For i As Integer = 0 To segs.Count - 1
             starts.Add((segs(i).Item1, i))
         Next
-        For Each st In starts
+        For Each st As (P3, Integer) In starts
             If used(st.Item2) Then Continue For
             Dim line As New List(Of P3) From {st.Item1}
             Dim cur As P3 = st.Item1
@@ -95,7 +95,7 @@ Friend Module TinContourKernels
                 line.Add(other)
                 cur = other
                 seg = -1
-                For Each j In atKey(cur.Key)
+                For Each j As Integer In atKey(cur.Key)
                     If Not used(j) Then seg = j : Exit For
                 Next
             Loop While seg >= 0

@@ -45,7 +45,7 @@ Friend Module TinVisibilityKernels
             Dim dense As New List(Of Double)
             For i As Integer = 0 To ts.Count - 2
                 dense.Add(ts(i))
-                Dim n As Integer = CInt(Math.Ceiling((ts(i + 1) - ts(i)) * 256))
+                Dim n As Integer = CInt(Math.Ceiling((ts(i + 1) - ts(i)) * 1024))
                 For k As Integer = 1 To n - 1
                     dense.Add(ts(i) + (ts(i + 1) - ts(i)) * k / n)
                 Next
@@ -55,7 +55,7 @@ Friend Module TinVisibilityKernels
         End If
 
         Dim prof As New List(Of (T As Double, Ground As Double, Eff As Double))
-        For Each t In ts
+        For Each t As Double In ts
             Dim x As Double = observer.X + t * (target.X - observer.X)
             Dim y As Double = observer.Y + t * (target.Y - observer.Y)
             Dim g As Double = index.ZAt(x, y)
@@ -106,7 +106,7 @@ Friend Module TinVisibilityKernels
         targetVisible = (tgtEff - eye) / len >= before - 0.000000000001
 
         ' Merge neighbouring pieces of one kind into polylines of ground points.
-        For Each p In pieces
+        For Each p As (T0 As Double, T1 As Double, Visible As Boolean) In pieces
             If p.T1 <= p.T0 Then Continue For
             Dim pa As P3 = GroundAt(index, observer, target, p.T0)
             Dim pb As P3 = GroundAt(index, observer, target, p.T1)

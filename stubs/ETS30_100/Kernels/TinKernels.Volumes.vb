@@ -30,7 +30,7 @@ Friend Module TinVolumeKernels
     ''' unit square at height 2 against level 0: VolumeAbove 2, Area2DAbove 1.</summary>
     Public Function VolumeAgainstLevel(ByVal tris As IEnumerable(Of P3()), ByVal level As Double) As LevelVolume
         Dim r As New LevelVolume
-        For Each t In tris
+        For Each t As P3() In tris
             Dim parts = SplitAtLevel(t, level)
             AddPiece(r, t, parts.Above, level, True)
             AddPiece(r, t, parts.Below, level, False)
@@ -47,13 +47,13 @@ Friend Module TinVolumeKernels
         If poly.IsEmpty Then Return r
         Dim prep As IPreparedGeometry = PreparedGeometryFactory.Prepare(poly)
         Dim env As Envelope = poly.EnvelopeInternal
-        For Each i In index.Candidates(env.MinX, env.MinY, env.MaxX, env.MaxY)
+        For Each i As Integer In index.Candidates(env.MinX, env.MinY, env.MaxX, env.MaxY)
             Dim t As P3() = index.Triangles(i)
             Dim tg As Geometry = Flat(t)
             If tg Is Nothing OrElse Not prep.Intersects(tg) Then Continue For
             Dim inside As Boolean = prep.Contains(tg)
             Dim parts = SplitAtLevel(t, level)
-            For Each side In {True, False}
+            For Each side As Boolean In {True, False}
                 Dim piece As List(Of P3) = If(side, parts.Above, parts.Below)
                 If piece.Count < 3 Then Continue For
                 If inside Then
@@ -82,7 +82,7 @@ Friend Module TinVolumeKernels
         Dim env As Envelope = poly.EnvelopeInternal
         Dim ids As New List(Of Integer)(index.Candidates(env.MinX, env.MinY, env.MaxX, env.MaxY))
         ids.Sort()
-        For Each i In ids
+        For Each i As Integer In ids
             Dim t As P3() = index.Triangles(i)
             Dim tg As Geometry = Flat(t)
             If tg Is Nothing OrElse Not prep.Intersects(tg) Then Continue For
@@ -116,8 +116,8 @@ Friend Module TinVolumeKernels
         Dim lowest As New Dictionary(Of (Double, Double), Double)
         Dim flats As New List(Of Geometry)
         Dim kept As New List(Of P3())
-        For Each t In tris
-            For Each v In t
+        For Each t As P3() In tris
+            For Each v As P3 In t
                 Dim z As Double
                 If Not lowest.TryGetValue(v.Key, z) OrElse v.Z < z Then lowest(v.Key) = v.Z
             Next
@@ -131,7 +131,7 @@ Friend Module TinVolumeKernels
             If pg Is Nothing OrElse pg.IsEmpty Then Continue For
             Dim rings As New List(Of P3())
             rings.Add(RingWithZ(pg.Shell, lowest, kept, True))
-            For Each hole In pg.Holes
+            For Each hole As LinearRing In pg.Holes
                 rings.Add(RingWithZ(hole, lowest, kept, False))
             Next
             result.Add(rings)
@@ -142,11 +142,11 @@ Friend Module TinVolumeKernels
     Private Function RingWithZ(ByVal ring As LineString, ByVal lowest As Dictionary(Of (Double, Double), Double),
                                ByVal tris As List(Of P3()), ByVal clockwise As Boolean) As P3()
         Dim pts As New List(Of P3)
-        For Each c In ring.Coordinates
+        For Each c As Coordinate In ring.Coordinates
             Dim z As Double
             If Not lowest.TryGetValue((c.X, c.Y), z) Then
                 z = Double.PositiveInfinity
-                For Each t In tris
+                For Each t As P3() In tris
                     If TinKernels.Contains(t, c.X, c.Y) Then z = Math.Min(z, TinKernels.PlaneZ(t, c.X, c.Y))
                 Next
                 If Double.IsInfinity(z) Then z = Double.NaN
@@ -162,7 +162,7 @@ Friend Module TinVolumeKernels
     ''' what it encloses, so outer rings and holes need no particular orientation.</summary>
     Public Function PolygonFromRings(ByVal rings As IEnumerable(Of P3())) As Geometry
         Dim result As Geometry = Factory.CreatePolygon()
-        For Each r In rings
+        For Each r As P3() In rings
             Dim g As Geometry = Flat(r)
             If g Is Nothing Then Continue For
             result = result.SymmetricDifference(g)
@@ -173,7 +173,7 @@ Friend Module TinVolumeKernels
     ''' <summary>The 2D polygon of a ring (closing point optional); Nothing when it has no area.</summary>
     Private Function Flat(ByVal ring As IList(Of P3)) As Geometry
         Dim cs As New List(Of Coordinate)
-        For Each v In ring
+        For Each v As P3 In ring
             cs.Add(New Coordinate(v.X, v.Y))
         Next
         If cs.Count > 0 AndAlso Not cs(0).Equals2D(cs(cs.Count - 1)) Then cs.Add(cs(0).Copy())

@@ -64,7 +64,7 @@ Friend Module TinKernels
     Public Function BuildTin(ByVal points As IEnumerable(Of P3)) As List(Of P3())
         Dim byKey As New Dictionary(Of (Double, Double), P3)
         Dim coords As New List(Of Coordinate)
-        For Each p In points
+        For Each p As P3 In points
             If Double.IsNaN(p.X) OrElse Double.IsNaN(p.Y) OrElse Double.IsNaN(p.Z) Then Continue For
             If byKey.ContainsKey(p.Key) Then Continue For
             byKey.Add(p.Key, p)
@@ -114,7 +114,7 @@ Friend Module TinKernels
     ''' vertices is one triangle; rings with more vertices are fanned into triangles.</summary>
     Public Function TrianglesFromRings(ByVal rings As IEnumerable(Of P3())) As List(Of P3())
         Dim result As New List(Of P3())
-        For Each r In rings
+        For Each r As P3() In rings
             Dim n As Integer = r.Length
             If n > 1 AndAlso r(0).X = r(n - 1).X AndAlso r(0).Y = r(n - 1).Y Then n -= 1
             For k As Integer = 1 To n - 2
@@ -143,7 +143,7 @@ Friend Module TinKernels
         c.MaxZ = Double.NegativeInfinity
         Dim nx, ny, nz, zArea, zSum As Double
         Dim zCount As Integer
-        For Each t In tris
+        For Each t As P3() In tris
             Dim a As P3 = t(0), b As P3 = t(1), d As P3 = t(2)
             Dim cx As Double = (b.Y - a.Y) * (d.Z - a.Z) - (b.Z - a.Z) * (d.Y - a.Y)
             Dim cy As Double = (b.Z - a.Z) * (d.X - a.X) - (b.X - a.X) * (d.Z - a.Z)
@@ -154,7 +154,7 @@ Friend Module TinKernels
             c.Area3D += Math.Sqrt(cx * cx + cy * cy + cz * cz) / 2
             c.Area2D += cz / 2
             zArea += cz / 2 * (a.Z + b.Z + d.Z) / 3
-            For Each v In New P3() {a, b, d}
+            For Each v As P3 In New P3() {a, b, d}
                 c.MinZ = Math.Min(c.MinZ, v.Z)
                 c.MaxZ = Math.Max(c.MaxZ, v.Z)
                 zSum += v.Z
@@ -230,7 +230,7 @@ Friend Module TinKernels
     Public Function Edges(ByVal tris As IEnumerable(Of P3())) As List(Of TinEdge)
         Dim index As New Dictionary(Of ((Double, Double), (Double, Double)), Integer)
         Dim result As New List(Of TinEdge)
-        For Each t In tris
+        For Each t As P3() In tris
             For k As Integer = 0 To 2
                 Dim a As P3 = t(k), b As P3 = t((k + 1) Mod 3)
                 If a.Key.Equals(b.Key) Then Continue For
@@ -258,8 +258,8 @@ Friend Module TinKernels
     Public Function Nodes(ByVal tris As IEnumerable(Of P3())) As List(Of P3)
         Dim seen As New HashSet(Of (Double, Double))
         Dim result As New List(Of P3)
-        For Each t In tris
-            For Each v In t
+        For Each t As P3() In tris
+            For Each v As P3 In t
                 If seen.Add(v.Key) Then result.Add(v)
             Next
         Next
@@ -270,7 +270,7 @@ Friend Module TinKernels
     ''' coincident nodes).</summary>
     Public Function AllVertices(ByVal tris As IEnumerable(Of P3())) As List(Of P3)
         Dim result As New List(Of P3)
-        For Each t In tris
+        For Each t As P3() In tris
             result.AddRange(t)
         Next
         Return result
@@ -283,7 +283,7 @@ Friend Module TinKernels
         Dim nodeOf As New Dictionary(Of (Double, Double), P3)
         Dim neighbours As New Dictionary(Of (Double, Double), HashSet(Of (Double, Double)))
         Dim order As New List(Of (Double, Double))
-        For Each t In tris
+        For Each t As P3() In tris
             For k As Integer = 0 To 2
                 Dim a As P3 = t(k)
                 If Not nodeOf.ContainsKey(a.Key) Then
@@ -300,11 +300,11 @@ Friend Module TinKernels
             Next
         Next
         Dim result As New List(Of (Node As P3, Kind As Integer))
-        For Each key In order
+        For Each key As (Double, Double) In order
             Dim z As Double = nodeOf(key).Z
             If neighbours(key).Count = 0 Then Continue For
-            Dim higher, lower, equal As Integer
-            For Each nk In neighbours(key)
+            Dim higher As Integer = 0, lower As Integer = 0, equal As Integer = 0
+            For Each nk As (Double, Double) In neighbours(key)
                 Dim nz As Double = nodeOf(nk).Z
                 If z > nz Then
                     higher += 1
@@ -363,7 +363,7 @@ Friend Module TinKernels
         Dim result As New List(Of P3)
         For i As Integer = 0 To pts.Count - 1
             If i > 0 AndAlso Not ownVerticesOnly Then
-                For Each t In index.EdgeCrossings(pts(i - 1), pts(i))
+                For Each t As Double In index.EdgeCrossings(pts(i - 1), pts(i))
                     Dim x As Double = pts(i - 1).X + t * (pts(i).X - pts(i - 1).X)
                     Dim y As Double = pts(i - 1).Y + t * (pts(i).Y - pts(i - 1).Y)
                     result.Add(New P3(x, y, index.ZAt(x, y)))
@@ -382,8 +382,8 @@ Friend Module TinKernels
     Public Function Extent(ByVal tris As IEnumerable(Of P3())) As (XMin As Double, YMin As Double, XMax As Double, YMax As Double)
         Dim x0 As Double = Double.PositiveInfinity, y0 As Double = Double.PositiveInfinity
         Dim x1 As Double = Double.NegativeInfinity, y1 As Double = Double.NegativeInfinity
-        For Each t In tris
-            For Each v In t
+        For Each t As P3() In tris
+            For Each v As P3 In t
                 x0 = Math.Min(x0, v.X) : y0 = Math.Min(y0, v.Y)
                 x1 = Math.Max(x1, v.X) : y1 = Math.Max(y1, v.Y)
             Next
@@ -403,7 +403,7 @@ Friend Module TinKernels
                 grid(r, c) = noData
             Next
         Next
-        For Each t In tris
+        For Each t As P3() In tris
             Dim tx0 As Double = Math.Min(t(0).X, Math.Min(t(1).X, t(2).X))
             Dim tx1 As Double = Math.Max(t(0).X, Math.Max(t(1).X, t(2).X))
             Dim ty0 As Double = Math.Min(t(0).Y, Math.Min(t(1).Y, t(2).Y))
@@ -472,7 +472,7 @@ Friend NotInheritable Class TinIndex
         If Triangles.Count = 0 OrElse Double.IsNaN(x) OrElse Double.IsNaN(y) Then Return -1
         Dim b As List(Of Integer) = m_buckets(Cx(x), Cy(y))
         If b Is Nothing Then Return -1
-        For Each i In b
+        For Each i As Integer In b
             If TinKernels.Contains(Triangles(i), x, y) Then Return i
         Next
         Return -1
@@ -502,7 +502,7 @@ Friend NotInheritable Class TinIndex
     Public Function EdgeCrossings(ByVal a As P3, ByVal b As P3) As List(Of Double)
         Dim ts As New List(Of Double)
         Dim dx As Double = b.X - a.X, dy As Double = b.Y - a.Y
-        For Each i In Candidates(Math.Min(a.X, b.X), Math.Min(a.Y, b.Y), Math.Max(a.X, b.X), Math.Max(a.Y, b.Y))
+        For Each i As Integer In Candidates(Math.Min(a.X, b.X), Math.Min(a.Y, b.Y), Math.Max(a.X, b.X), Math.Max(a.Y, b.Y))
             Dim t As P3() = Triangles(i)
             For k As Integer = 0 To 2
                 Dim p As P3 = t(k), q As P3 = t((k + 1) Mod 3)
@@ -516,7 +516,7 @@ Friend NotInheritable Class TinIndex
         Next
         ts.Sort()
         Dim result As New List(Of Double)
-        For Each s In ts
+        For Each s As Double In ts
             If result.Count = 0 OrElse s - result(result.Count - 1) > 0.000000001 Then result.Add(s)
         Next
         Return result
