@@ -16,7 +16,6 @@ Imports App
 ''' window from hWnd on the toolbar instead of a plain button.
 ''' </summary>
 <ProgId("FenlaNia.ETSCommand"), _
-Guid("25210a21-f6c5-4604-bab6-d6b361e0a184"), _
 ComClass(ETSCommand.ClassId, ETSCommand.InterfaceId, ETSCommand.EventsId)> _
 Public NotInheritable Class ETSCommand
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

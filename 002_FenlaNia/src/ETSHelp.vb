@@ -11,7 +11,6 @@ Imports App
 ''' This command opens the help contents page.
 ''' </summary>
 <ProgId("FenlaNia.ETSHelp"), _
-Guid("924dacf8-27bd-4f1e-a1c0-07aea025da53"), _
 ComClass(ETSHelp.ClassId, ETSHelp.InterfaceId, ETSHelp.EventsId)> _
 Public NotInheritable Class ETSHelp
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

@@ -7,9 +7,7 @@ Imports App
 ''' This menu groups all the commands. It registers under MxCommandBars, not MxCommands, so ArcMap
 ''' lists it as a command bar.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None), _
-ProgId("FenlaNia.ETSHelpMenu"), _
-Guid("6bb4de29-2fc4-47c2-b596-34efab6219e3"), _
+<ProgId("FenlaNia.ETSHelpMenu"), _
 ComClass(ETSHelpMenu.ClassId, ETSHelpMenu.InterfaceId, ETSHelpMenu.EventsId)> _
 Public NotInheritable Class ETSHelpMenu
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseMenu

@@ -9,9 +9,7 @@ Imports App
 ''' <summary>
 ''' This command shows the log viewer as a modal dialog.
 ''' </summary>
-<Guid("c0968067-2b91-4e45-a604-ef8c03eee848"), _
-ProgId("FenlaNia.ETSLog"), _
-ClassInterface(ClassInterfaceType.None), _
+<ProgId("FenlaNia.ETSLog"), _
 ComClass(ETSLog.ClassId, ETSLog.InterfaceId, ETSLog.EventsId)> _
 Public NotInheritable Class ETSLog
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

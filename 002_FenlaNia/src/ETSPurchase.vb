@@ -11,7 +11,6 @@ Imports App
 ''' This command opens the purchase page in the default browser.
 ''' </summary>
 <ProgId("FenlaNia.ETSPurchase"), _
-Guid("06d5d7cb-222d-420a-a1c0-a911661445b1"), _
 ComClass(ETSPurchase.ClassId, ETSPurchase.InterfaceId, ETSPurchase.EventsId)> _
 Public NotInheritable Class ETSPurchase
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

@@ -10,7 +10,6 @@ Imports App
 ''' This command opens the raster calculator form.
 ''' </summary>
 <ProgId("FenlaNia.ETSRasterCalc"), _
-Guid("22fd84f5-afa1-45e5-8865-f324542b0515"), _
 ComClass(ETSRasterCalc.ClassId, ETSRasterCalc.InterfaceId, ETSRasterCalc.EventsId)> _
 Public NotInheritable Class ETSRasterCalc
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

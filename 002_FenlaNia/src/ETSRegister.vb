@@ -9,9 +9,7 @@ Imports App
 ''' <summary>
 ''' This command registers a licence or releases it, depending on bFloating.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None), _
-ProgId("FenlaNia.ETSRegister"), _
-Guid("6fee51ea-7df2-432f-b16b-279de30440c7"), _
+<ProgId("FenlaNia.ETSRegister"), _
 ComClass(ETSRegister.ClassId, ETSRegister.InterfaceId, ETSRegister.EventsId)> _
 Public NotInheritable Class ETSRegister
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseCommand

@@ -18,16 +18,14 @@ Imports App
 ''' ArcMap command that opens either the licence dialog or the request form, depending on bFloating.
 ''' Both branches wait for the modal form to close.
 ''' </summary>
-<Guid("8ffeaf71-72c8-4fa3-88c3-6745f661fee7"),
-    ComClass("8ffeaf71-72c8-4fa3-88c3-6745f661fee7", "a46e4d5e-785f-4409-b572-f3f47ed73a45", "45622fd8-16dc-47bb-b426-b3ed5bc67a07"),
-    ProgId("FenlaNia.ETSRequest"),
-    ClassInterface(ClassInterfaceType.None)>
+<ComClass("8ffeaf71-72c8-4fa3-88c3-6745f661fee7", "a46e4d5e-785f-4409-b572-f3f47ed73a45", "45622fd8-16dc-47bb-b426-b3ed5bc67a07"),
+    ProgId("FenlaNia.ETSRequest")>
 Public NotInheritable Class ETSRequest
     Inherits BaseCommand
 
 #Region "COM GUIDs"
     ''' <summary>
-    ''' These values must stay equal to the Guid attribute and the ComClass arguments above, or COM
+    ''' These values must stay equal to the ComClass arguments above, or COM
     ''' registration will disagree with the class.
     ''' </summary>
     Public Const ClassId As String = "8ffeaf71-72c8-4fa3-88c3-6745f661fee7"

@@ -18,15 +18,13 @@ Imports App
 ''' ArcMap command that opens the settings form modally.
 ''' </summary>
 <ProgId("FenlaNia.ETSSettings"), _
-    Guid("e88961e9-42d5-4931-b11a-958b375a5902"), _
-    ClassInterface(ClassInterfaceType.None), _
     ComClass("e88961e9-42d5-4931-b11a-958b375a5902", "2b1c14df-0163-49b9-9d5d-9dd1d4529a46", "cb429a14-e775-44a8-85bf-9e45ac8a91f5")> _
    Public NotInheritable Class ETSSettings
     Inherits BaseCommand
 
 #Region "COM GUIDs"
     ''' <summary>
-    ''' These values must match the Guid attribute and the ComClass arguments.
+    ''' These values must match the ComClass arguments.
     ''' </summary>
     Public Const ClassId As String = "e88961e9-42d5-4931-b11a-958b375a5902"
     Public Const InterfaceId As String = "2b1c14df-0163-49b9-9d5d-9dd1d4529a46"

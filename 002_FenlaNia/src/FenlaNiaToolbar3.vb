@@ -6,9 +6,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' <summary>
 ''' ArcMap toolbar that groups the analysis commands and the data-request command.
 ''' </summary>
-<Guid("fed437a1-27fd-4249-9591-220da72a719c"), _
-ClassInterface(ClassInterfaceType.None), _
-ProgId("FenlaNia.FenlaNiaToolbar3"), _
+<ProgId("FenlaNia.FenlaNiaToolbar3"), _
 ComClass("fed437a1-27fd-4249-9591-220da72a719c", "ca5faad5-cad2-45d5-b320-70d8efed6e30", "dbf13d04-f51c-44c6-aeeb-84930244264a")> _
 Public NotInheritable Class FenlaNiaToolbar3
     Inherits BaseToolbar

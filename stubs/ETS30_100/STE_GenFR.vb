@@ -7,6 +7,7 @@ Public Interface _STE_GenFR
     Function ETFReleaseLicense() As Boolean
 End Interface
 
+<System.Runtime.InteropServices.CoClass(GetType(STE_GenFRClass))>
 Public Interface STE_GenFR
     Inherits _STE_GenFR
 End Interface

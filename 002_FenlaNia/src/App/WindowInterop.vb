@@ -35,7 +35,7 @@ Module WindowInterop
     Private lKeyPress As Integer
 
     ' HTML Help commands
-    Private Const HH_DISPLAY_TOPIC As Integer = 0
+    Friend Const HH_DISPLAY_TOPIC As Integer = 0
     Private Const HH_SET_WIN_TYPE As Integer = 4
     Private Const HH_GET_WIN_TYPE As Integer = 5
     Private Const HH_GET_WIN_HANDLE As Integer = 6
@@ -47,12 +47,12 @@ Module WindowInterop
     Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal wNewLong As Integer) As Long
     Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
     Declare Function GetWindowRect Lib "user32.dll" (ByVal hwnd As Integer, ByRef lpRect As RECT) As Integer
-    Private Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As String) As Integer
+    Friend Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelpA" (ByVal hwndCaller As Integer, ByVal pszFile As String, ByVal uCommand As Integer, ByVal dwData As String) As Integer
 
     ''' <summary>
     ''' A single shared options instance, created when the module is first used.
     ''' </summary>
-    Public Options As ProfileOptions = New ProfileOptions
+    Public Options As LayerComboForm = New LayerComboForm
 
     Public IsBusy As Boolean = False
     Public IsLoaded As Boolean = False
