@@ -1,8 +1,13 @@
 Imports System.Reflection
 Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.SystemUI
 
 ''' <summary>
-''' Plays ArcMap's part: creates a class of FenlaNia by its ProgId or full name, as ArcMap does.
+''' Plays ArcMap's part: builds the stand-in application (its focus map holds one layer per --layer),
+''' creates a class of FenlaNia by its ProgId or full name, as ArcMap does, and uses it: a command is
+''' created with the application as hook and clicked (a map tool then gets the clicks of the ARGs),
+''' a toolbar or menu lists its items, the GP factory goes to GPHost.RunFactory.
 ''' Usage: FenlaNiaHost [--layer PATH]... CLASS [ARG]...
 ''' </summary>
 Module Program
@@ -19,6 +24,18 @@ Module Program
             Return 2
         End If
         Dim className As String = args(i)
+        Dim rest() As String = args.Skip(i + 1).ToArray()
+
+        Dim app As New MxApplication()
+        Dim doc As IMxDocument = CType(app.Document, IMxDocument)
+        For Each path As String In layers
+            Dim layer As ESRI.ArcGIS.Carto.ILayer = GPHost.OpenLayer(path)
+            doc.FocusMap.AddLayer(layer)
+            Console.WriteLine("layer " & layer.Name)
+        Next
+
+        If className = "FenlaNia.ETS_GPFactory" Then Return GPHost.RunFactory(rest)
+
         Dim classType As Type = FindClass(className)
         If classType Is Nothing Then
             Console.Error.WriteLine("no class " & className)
@@ -26,7 +43,128 @@ Module Program
         End If
         Dim instance As Object = Activator.CreateInstance(classType)
         Console.WriteLine("created " & classType.FullName)
+
+        If TypeOf instance Is ICommand Then Return RunCommand(CType(instance, ICommand), app, rest)
+        If TypeOf instance Is IToolBarDef Then
+            Dim bar As IToolBarDef = CType(instance, IToolBarDef)
+            Console.WriteLine("toolbar " & bar.Name & " """ & bar.Caption & """")
+            PrintItems(bar.ItemCount, AddressOf bar.GetItemInfo)
+            Return 0
+        End If
+        If TypeOf instance Is IMenuDef Then
+            Dim menu As IMenuDef = CType(instance, IMenuDef)
+            Console.WriteLine("menu " & menu.Name & " """ & menu.Caption & """")
+            PrintItems(menu.ItemCount, AddressOf menu.GetItemInfo)
+            Return 0
+        End If
+        If TypeOf instance Is System.Configuration.Install.Installer Then
+            ' A RunInstaller class is run by the setup program, which calls Install.
+            Try
+                CType(instance, System.Configuration.Install.Installer).Install(New Hashtable())
+                Console.WriteLine("installed")
+                Return 0
+            Catch ex As Exception
+                Console.WriteLine("error " & ex.GetType().Name & ": " & ex.Message)
+                Return 1
+            End Try
+        End If
+        Console.Error.WriteLine(classType.FullName & " is no command, tool, toolbar or menu")
+        Return 1
+    End Function
+
+    ''' <summary>OnCreate with the application as hook, then the click; a tool control's window is put
+    ''' on a toolbar window first, and a map tool gets the clicks of the ARGs. The program ends when
+    ''' every window it opened is closed.</summary>
+    Function RunCommand(ByVal cmd As ICommand, ByVal app As MxApplication, ByVal clicks() As String) As Integer
+        Try
+            cmd.OnCreate(app)
+            Console.WriteLine("caption " & cmd.Caption)
+            Console.WriteLine("enabled " & cmd.Enabled)
+            Dim toolControl As IToolControl = TryCast(cmd, IToolControl)
+            If toolControl IsNot Nothing Then ShowOnToolbar(toolControl, cmd.Caption)
+            Console.WriteLine("click")
+            cmd.OnClick()
+            Dim tool As ITool = TryCast(cmd, ITool)
+            If tool IsNot Nothing Then Mouse(tool, app, clicks)
+        Catch ex As Exception
+            Console.WriteLine("error " & ex.GetType().Name & ": " & ex.Message)
+            WaitForWindows()
+            Return 1
+        End Try
+        WaitForWindows()
         Return 0
+    End Function
+
+    ''' <summary>ARG "x,y" (map units) is a press and release of the left button there; "dbl" a
+    ''' double click.</summary>
+    Sub Mouse(ByVal tool As ITool, ByVal app As MxApplication, ByVal clicks() As String)
+        Dim doc As IMxDocument = CType(app.Document, IMxDocument)
+        For Each arg As String In clicks
+            If arg = "dbl" Then
+                Console.WriteLine("double click")
+                tool.OnDblClick()
+                Continue For
+            End If
+            Dim xy() As String = arg.Split(","c)
+            Dim p As New ESRI.ArcGIS.Geometry.Point()
+            p.X = Double.Parse(xy(0), Globalization.CultureInfo.InvariantCulture)
+            p.Y = Double.Parse(xy(1), Globalization.CultureInfo.InvariantCulture)
+            Dim px, py As Integer
+            doc.ActiveView.ScreenDisplay.DisplayTransformation.FromMapPoint(p, px, py)
+            Console.WriteLine("click at " & arg)
+            tool.OnMouseDown(1, 0, px, py)
+            tool.OnMouseUp(1, 0, px, py)
+        Next
+    End Sub
+
+    ''' <summary>ArcMap hosts a tool control's window (hWnd) on a toolbar: here a small window.</summary>
+    Sub ShowOnToolbar(ByVal toolControl As IToolControl, ByVal caption As String)
+        Console.WriteLine("drop on toolbar " & toolControl.OnDrop(esriCmdBarType.esriCmdBarTypeToolbar))
+        Dim child As Control = Control.FromHandle(New IntPtr(toolControl.hWnd))
+        Dim bar As New Form()
+        bar.Text = caption
+        bar.FormBorderStyle = FormBorderStyle.FixedToolWindow
+        bar.ClientSize = child.Size
+        bar.Controls.Add(child)
+        bar.Show()
+    End Sub
+
+    ''' <summary>Runs the windows' messages until every open window is closed.</summary>
+    Sub WaitForWindows()
+        Application.DoEvents()
+        While Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Visible)
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    Sub PrintItems(ByVal count As Integer, ByVal getItem As Action(Of Integer, IItemDef))
+        For pos As Integer = 0 To count - 1
+            Dim item As New ItemDef()
+            getItem(pos, item)
+            If item.Group Then Console.WriteLine("  ----")
+            Dim found As Type = FindItem(item.ID)
+            Console.WriteLine("  " & item.ID & If(found Is Nothing, "  (no such command)", "  -> " & found.FullName))
+        Next
+    End Sub
+
+    ''' <summary>An item of a toolbar or menu, as ArcMap reads it.</summary>
+    Class ItemDef
+        Implements IItemDef
+        Public Property ID As String Implements IItemDef.ID
+        Public Property Group As Boolean Implements IItemDef.Group
+        Public Property SubType As Integer Implements IItemDef.SubType
+    End Class
+
+    ''' <summary>An item of a bar, named by ProgId or by the command's Name, as ArcMap finds it.</summary>
+    Function FindItem(ByVal id As String) As Type
+        Dim t As Type = FindClass(id)
+        If t IsNot Nothing Then Return t
+        For Each c As Type In Assembly.Load("FenlaNia").GetTypes()
+            If c.IsAbstract OrElse Not GetType(ICommand).IsAssignableFrom(c) OrElse c.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
+            If CType(Activator.CreateInstance(c), ICommand).Name = id Then Return c
+        Next
+        Return Nothing
     End Function
 
     ''' <summary>The class of FenlaNia whose ProgId attribute or full name is the given name.</summary>

@@ -28,8 +28,12 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Implements IMxDocument
 
         Private m_map As IMap = New Map()
-        Private ReadOnly m_layout As IPageLayout = New PageLayout()
+        Private ReadOnly m_layout As New PageLayout()
         Private m_view As IActiveView
+
+        Public Sub New()
+            m_layout.ShownMap = m_map
+        End Sub
 
         Public Property FocusMap() As IMap Implements IMxDocument.FocusMap
             Get
@@ -37,6 +41,7 @@ Namespace ESRI.ArcGIS.ArcMapUI
             End Get
             Set(ByVal value As IMap)
                 m_map = value
+                m_layout.ShownMap = value
                 m_view = Nothing
             End Set
         End Property
