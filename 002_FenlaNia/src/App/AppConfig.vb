@@ -50,7 +50,7 @@ Namespace Global.App
         Public Property wizLeft As Integer = 100
         Public Property wizTop As Integer = 100
         Public Property wizWidth As Integer = 640
-        Public Property wizHeight As Integer = 520
+        Public Property wizHeight As Integer = 720
         Public Property activeIndex As Integer = 0
         Public Property activeCategory As String = String.Empty
         Public Property helpDisplay As Boolean = True

@@ -40,6 +40,7 @@ Namespace Global.App
             Dim sLog As String = String.Empty
             If LogFile.ET_ReadLog(sLog) Then
                 txtLog.Text = sLog.TrimStart(ChrW(13)).Replace(vbCr, vbCrLf)
+                txtLog.SelectionStart = txtLog.TextLength
             Else
                 txtLog.Text = String.Empty
             End If

@@ -79,7 +79,7 @@ Partial Friend Class WizardForm
             Dim b As Button = categoryButtons(i)
             b.Text = CategoryNames(i)
             b.Tag = i + 1
-            b.Height = 26
+            b.Height = 22
             b.FlatStyle = FlatStyle.Flat
             b.TextAlign = ContentAlignment.MiddleLeft
             b.BackgroundImageLayout = ImageLayout.Stretch
