@@ -4,6 +4,3 @@
 Partial Public Class frmETS_Profile
     Public ReadOnly Property pPolyline As Object
 End Class
-
-Public Class ProfileOptions
-End Class

@@ -1,12 +1,14 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects), namespace ESRI.ArcGIS.Carto: the layer types
 ' (feature, raster and TIN layers) held in memory over the data they show. Drawing does nothing.
 
+Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geodatabase
 
 Namespace ESRI.ArcGIS.Carto
 
+    <Guid("34C20002-4D3C-11D0-92D8-00805F7C28B0")>
     Public Interface ILayer
         Property Name() As String
         Property Visible() As Boolean
@@ -14,11 +16,13 @@ Namespace ESRI.ArcGIS.Carto
         ReadOnly Property Valid() As Boolean
     End Interface
 
+    <Guid("40A9E885-5533-11d0-98BE-00805F7CED21")>
     Public Interface IFeatureLayer
         Inherits ILayer
         Property FeatureClass() As IFeatureClass
     End Interface
 
+    <Guid("D02371C7-35F7-11D2-B1F2-00C04F8EDEFF")>
     Public Interface IRasterLayer
         Inherits ILayer
         Sub CreateFromDataset(ByVal rasterDataset As IRasterDataset)
@@ -174,4 +178,15 @@ Namespace ESRI.ArcGIS.Carto
         Inherits TinLayer
     End Class
 
+End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+    <Guid("BA119BC4-939A-11D2-A2F4-080009B6F22B")>
+    Public Interface ICompositeLayer
+        ReadOnly Property Count() As Integer
+        ReadOnly Property Layer(ByVal Index As Integer) As ILayer
+    End Interface
+    Public Interface IFeatureSelection
+        ReadOnly Property SelectionSet() As ESRI.ArcGIS.Geodatabase.ISelectionSet
+    End Interface
 End Namespace

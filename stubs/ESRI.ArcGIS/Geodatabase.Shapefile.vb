@@ -433,6 +433,10 @@ Namespace ESRI.ArcGIS.DataSourcesFile
             If Not System.IO.Directory.Exists(fileName) Then Throw New System.Runtime.InteropServices.COMException("No folder " & fileName)
             Return New Geodatabase.FolderWorkspace(fileName)
         End Function
+        ''' <summary>Opens the folder named by the connection's DATABASE property.</summary>
+        Public Function Open(ConnectionProperties As esriSystem.IPropertySet, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.Open
+            Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
+        End Function
         Public Function IsWorkspace(fileName As String) As Boolean Implements Geodatabase.IWorkspaceFactory.IsWorkspace
             Return System.IO.Directory.Exists(fileName)
         End Function

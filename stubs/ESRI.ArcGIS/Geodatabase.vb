@@ -350,11 +350,13 @@ Namespace ESRI.ArcGIS.Geodatabase
         ReadOnly Property PathName() As String
         ReadOnly Property Type() As esriWorkspaceType
         ReadOnly Property WorkspaceFactory() As IWorkspaceFactory
+        ReadOnly Property DatasetNames(ByVal DatasetType As esriDatasetType) As IEnumDatasetName
     End Interface
 
     Public Interface IWorkspaceFactory
         Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As IWorkspace
         Function IsWorkspace(ByVal fileName As String) As Boolean
+        Function Open(ByVal ConnectionProperties As IPropertySet, ByVal hWnd As Integer) As IWorkspace
     End Interface
 
     Public Interface IWorkspaceFactory2
@@ -395,6 +397,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property Geometry() As IGeometry
         Property GeometryField() As String
         Property SpatialRel() As esriSpatialRelEnum
+        Sub set_OutputSpatialReference(ByVal FieldName As String, ByVal OutputSpatialReference As ISpatialReference)
     End Interface
 
     Public Class QueryFilter
@@ -413,6 +416,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property Geometry As IGeometry Implements ISpatialFilter.Geometry
         Public Property GeometryField As String = "Shape" Implements ISpatialFilter.GeometryField
         Public Property SpatialRel As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects Implements ISpatialFilter.SpatialRel
+        ''' <summary>Plain: nothing is reprojected, so the output reference is only kept.</summary>
+        Public Sub set_OutputSpatialReference(ByVal FieldName As String, ByVal OutputSpatialReference As ISpatialReference) Implements ISpatialFilter.set_OutputSpatialReference
+            m_outputReference = OutputSpatialReference
+        End Sub
+        Private m_outputReference As ISpatialReference
     End Class
 
     Public Class SpatialFilterClass

@@ -47,10 +47,13 @@ Namespace ESRI.ArcGIS.Geometry
     Public Interface IProjectedCoordinateSystem
         Inherits ISpatialReference2
         ReadOnly Property CoordinateUnit() As ILinearUnit
+        ReadOnly Property GeographicCoordinateSystem() As IGeographicCoordinateSystem
     End Interface
 
     Public Interface IGeographicCoordinateSystem
         Inherits ISpatialReference2
+        ReadOnly Property Datum() As IDatum
+        ReadOnly Property CoordinateUnit() As IUnit
     End Interface
 
     Public Interface IUnknownCoordinateSystem
@@ -111,11 +114,56 @@ Namespace ESRI.ArcGIS.Geometry
                 Return New LinearUnit("Meter", 1.0)
             End Get
         End Property
+        ''' <summary>The GEOGCS part of the WKT.</summary>
+        Public ReadOnly Property GeographicCoordinateSystem As IGeographicCoordinateSystem Implements IProjectedCoordinateSystem.GeographicCoordinateSystem
+            Get
+                Dim i As Integer = WktText.IndexOf("GEOGCS[", StringComparison.OrdinalIgnoreCase)
+                If i < 0 Then Return New GeographicCoordinateSystem
+                Dim depth As Integer = 0, j As Integer = i
+                Do While j < WktText.Length
+                    If WktText(j) = "["c Then depth += 1
+                    If WktText(j) = "]"c Then depth -= 1 : If depth = 0 Then Exit Do
+                    j += 1
+                Loop
+                Return CType(SpatialReferences.FromText(WktText.Substring(i, Math.Min(j + 1, WktText.Length) - i)), IGeographicCoordinateSystem)
+            End Get
+        End Property
     End Class
 
     Public Class GeographicCoordinateSystem
         Inherits SpatialReferenceBase
         Implements IGeographicCoordinateSystem
+        ''' <summary>The DATUM named in the WKT; its factory code is a number made from that name.</summary>
+        Public ReadOnly Property Datum As IDatum Implements IGeographicCoordinateSystem.Datum
+            Get
+                Dim i As Integer = WktText.IndexOf("DATUM[" & ChrW(34), StringComparison.OrdinalIgnoreCase)
+                Dim name As String = ""
+                If i >= 0 Then name = WktText.Substring(i + 7, WktText.IndexOf(ChrW(34), i + 7) - i - 7)
+                Return New NamedDatum(name)
+            End Get
+        End Property
+        Public ReadOnly Property CoordinateUnit As IUnit Implements IGeographicCoordinateSystem.CoordinateUnit
+            Get
+                Return New LinearUnit("Degree", 0)
+            End Get
+        End Property
+    End Class
+
+    Public Class NamedDatum
+        Implements IDatum
+        Private ReadOnly m_name As String
+        Public Sub New(ByVal name As String)
+            m_name = name
+        End Sub
+        Public ReadOnly Property FactoryCode As Integer Implements IDatum.FactoryCode
+            Get
+                Dim code As Integer = 0
+                For Each c As Char In m_name.ToUpperInvariant()
+                    code = (code * 31 + AscW(c)) And &HFFFFFF
+                Next
+                Return code
+            End Get
+        End Property
     End Class
 
     ''' <summary>Spatial references from and to text (a .prj file's WKT, or a bare name).</summary>
@@ -145,4 +193,10 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
     End Module
 
+End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+    Public Interface IDatum
+        ReadOnly Property FactoryCode() As Integer
+    End Interface
 End Namespace

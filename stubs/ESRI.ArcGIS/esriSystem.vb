@@ -112,3 +112,23 @@ Namespace ESRI.ArcGIS.esriSystem
     End Class
 
 End Namespace
+
+Namespace ESRI.ArcGIS.esriSystem
+    Public Interface IPropertySet
+        Sub SetProperty(ByVal Name As String, ByVal Value As Object)
+        Function GetProperty(ByVal Name As String) As Object
+    End Interface
+
+    Public Class PropertySet
+        Implements IPropertySet
+        Private ReadOnly m_values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Public Sub SetProperty(ByVal Name As String, ByVal Value As Object) Implements IPropertySet.SetProperty
+            m_values(Name) = Value
+        End Sub
+        Public Function GetProperty(ByVal Name As String) As Object Implements IPropertySet.GetProperty
+            Dim v As Object = Nothing
+            m_values.TryGetValue(Name, v)
+            Return v
+        End Function
+    End Class
+End Namespace

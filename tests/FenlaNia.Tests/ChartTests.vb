@@ -44,8 +44,8 @@ Public Class ChartTests
                 Assert.Equal(400, bmp.Width)
                 ' Under the ridge's top (150 at station 500 lies below 200): the profile's fill.
                 Assert.Equal(Color.Red.ToArgb(), PixelAt(bmp, c.chartPane, 500, 150).ToArgb())
-                ' Above the flank (station 100 has ground at 120): the chart's own fill.
-                Assert.Equal(App.AppConfig.Settings.ChartFillColor.ToArgb(), PixelAt(bmp, c.chartPane, 100, 180).ToArgb())
+                ' Above the flank (station 130 has ground at 126), off the grid lines: the chart's own fill.
+                Assert.Equal(App.AppConfig.Settings.ChartFillColor.ToArgb(), PixelAt(bmp, c.chartPane, 130, 173).ToArgb())
             End Using
             ' The layer list names the profile, with its legend image.
             Assert.Equal("Ridge", c.colNames(0).pName)
