@@ -95,7 +95,7 @@ Public Class ETS_GPRasterCalculator
         Dim GeoDecimalsCharacter As String = ET_GetDecimalSign()
         ' The parser is built here with the current decimal sign, so expressions parse with the
         ' same separator the user sees.
-        myParser = GetParser(GeoDecimalsCharacter)
+        myParser = App.ExpressionEvaluator.ETG_InitParser(GeoDecimalsCharacter)
 
         ' The generator form is created only on first use and is then reused on later calls.
         If GeneratorForm Is Nothing Then

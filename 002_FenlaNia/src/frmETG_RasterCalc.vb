@@ -32,7 +32,7 @@ Public Class frmETG_RasterCalc
 
         sDecimal = ET_GetDecimalSign()
 
-        m_pParser = ET_GetParser(sDecimal)
+        m_pParser = App.ExpressionEvaluator.ETG_InitParser(sDecimal)
 
         'declare custom tooltips:
         If sDecimal = ds.sETDefaultDecimalSeperator Then

@@ -284,9 +284,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             Set(value As Integer)
             End Set
         End Property
+        ''' <summary>Read: one value a band, as an array (callers index it by band).</summary>
         Public Property NoDataValue As Object Implements IRasterProps.NoDataValue
             Get
-                Return Grid.NoData
+                Return New Double() {Grid.NoData}
             End Get
             Set(value As Object)
                 Grid.NoData = Convert.ToDouble(If(TypeOf value Is System.Array, CType(value, System.Array).GetValue(0), value))

@@ -2,8 +2,9 @@
 ' raster calculator builds (its keypad and the typed text). Numbers with the decimal sign set by
 ' SetDecSep, variables bound by DefineVar to a ParserVariable (read at each Eval), parentheses,
 ' + - * / ^ (power), comparisons (= <> < > <= >= =>), and / or / xor, the
-' constant pi and the functions sin cos tan asin acos atan ln log log10 exp abs sqrt sqr int round
-' ceiling rad not if min max sum average, arguments split by the sign set by SetArgSep.
+' constant pi and the functions sin cos tan asin acos atan ln log log10 exp abs int if min max sum
+' average, arguments split by the sign set by SetArgSep; more functions of one argument come from
+' the caller through DefineFun (the calculator adds ceiling, round, floor, not, sqr, sqrt, rad).
 ' Truth values are numbers: a comparison gives 1 or 0, and any value other than 0 counts as true.
 ' Function names and pi are matched whatever their case; variable names exactly as defined.
 
@@ -242,16 +243,7 @@ Public Class Parser
             Case "log10" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Log10(a(0)())
             Case "exp" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Exp(a(0)())
             Case "abs" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Abs(a(0)())
-            Case "sqrt" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Sqrt(a(0)())
-            Case "sqr" : CheckArgs(name, start, n, 1, 1) : Return Function()
-                                                                    Dim x As Double = a(0)()
-                                                                    Return x * x
-                                                                End Function
             Case "int" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Floor(a(0)())
-            Case "round" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Round(a(0)())
-            Case "ceiling" : CheckArgs(name, start, n, 1, 1) : Return Function() Math.Ceiling(a(0)())
-            Case "rad" : CheckArgs(name, start, n, 1, 1) : Return Function() a(0)() * Math.PI / 180.0
-            Case "not" : CheckArgs(name, start, n, 1, 1) : Return Function() If(a(0)() = 0, 1.0, 0.0)
             Case "if"
                 CheckArgs(name, start, n, 3, 3)
                 Return Function() If(a(0)() <> 0, a(1)(), a(2)())

@@ -1056,7 +1056,7 @@ FoundOutFunction:
                     sPixelType = ETG_GetPixelType(pRaster, iPixelType)
                     ' An unsupported pixel type counts as invalid, the same as a coordinate system
                     ' failure.
-                    If sPixelType = gETNotSupported Then
+                    If sPixelType Is Nothing Then
                         lInvalidCount += 1
                         GoTo NextLayer
                     End If

@@ -377,7 +377,7 @@ Module GridUtilities
             End If
 
             sType = RasterHelpers.ETG_GetPixelType(pRasterIn, iRepeat)
-            If sType = My.Resources.Text_Unknown Then
+            If sType Is Nothing Then
                 LogFile.ET_WriteLogEntry(My.Resources.ET_PixelTypeNotSupported,
                                  My.Resources.ET_SubChangeDataType, False)
                 Return Nothing
@@ -411,7 +411,7 @@ Module GridUtilities
             ' With bPerm False, the output goes to a temporary name in the PathHelper.cc() folder,
             ' and sDir, sName and sFormat are ignored.
             If bPerm = False Then
-                pRDsOut = RasterHelpers.ETG_CreateRasterDataset(PathHelper.cc(),
+                pRDsOut = RasterHelpers.ETG_CreateRasterDataset(LicenseChecks.cc(),
                                                   RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, ""), My.Resources.Text_Type, pLLPointOrig,
                                 iCols, iRows, dCellSize, ePixelOut,
                                 pRPtyIn, True, iBandCount)
