@@ -1892,7 +1892,7 @@ Module RasterCalculator
                                         End If
                                     Else
                                         val1 = CDbl(dNDRaA)
-                                        val2 = CDbl(dValue)
+                                        val2 = CDbl(dPixelValB)
                                         nPiTy = rstPixelType.PT_DOUBLE
                                     End If
 
@@ -1901,7 +1901,7 @@ Module RasterCalculator
                                         ' B is NoData too, so the cell stays NoData.
                                         pValArray.SetValue(val1, nC, nR)
                                     Else
-                                        pValArray.SetValue(dPixelValB, nC, nR)
+                                        pValArray.SetValue(val2, nC, nR)
                                     End If
                                 Else
                                     ' Without B, every NoData cell of A gets the fixed replacement
