@@ -232,7 +232,7 @@ Public Class ETS_GPAnalyzeTIN
                             ' Strip the disk prefix and store the shortened text back into the
                             ' value.
                             If strPolygonName.Contains(ET_Global.ReadOnlyConstants.cDiskFilePrefix) Then
-                                strPolygonName = FileTypeResolver.ET_RemovePathPrefix(strPolygonName)
+                                strPolygonName = FileTypeResolver.ETG_ConvertPathToETSFormat(strPolygonName)
                                 Dim valueMsg As IGPMessage = m_inValue.SetAsText(strPolygonName)
                             End If
                         Else
@@ -259,12 +259,12 @@ Public Class ETS_GPAnalyzeTIN
                         ' If output layer exists, create output fields if necessary
                         Dim strValue As String = m_inValue.GetAsText()
                         If strValue.Contains(ET_Global.ReadOnlyConstants.cDiskFilePrefix) Then
-                            strValue = FileTypeResolver.ET_RemovePathPrefix(strValue)
+                            strValue = FileTypeResolver.ETG_ConvertPathToETSFormat(strValue)
                         End If
 
                         ' The workspace name chooses the metadata field set. An empty name means
                         ' the destination is not known yet, so the schema is left alone.
-                        Dim strWorkspaceName As String = FileTypeResolver.ET_GetWorkspaceName(strValue)
+                        Dim strWorkspaceName As String = FileTypeResolver.ETG_GetFileType(strValue)
 
                         If strWorkspaceName = String.Empty Then Continue For
 

@@ -175,7 +175,7 @@ Public Class ETS_GPAspectFromEsriTIN
                                 ' and written back into the value.
                                 If strInDS.Contains(g_ET.ETs.ETS) Then
                                     'strip one "'"
-                                    strInDS = FileTypeResolver.PathStrip1Quot(strInDS)
+                                    strInDS = FileTypeResolver.ETG_FileNameWithoutQuotes(strInDS)
 
                                     m_inputInTin.SetAsText(strInDS)
                                 End If
@@ -195,9 +195,9 @@ Public Class ETS_GPAspectFromEsriTIN
                             Dim outPath As String = m_inputInTin.GetAsText
                             If outPath.Contains(g_ET.ETs.ETS) Then
                                 'strip one "'"
-                                outPath = FileTypeResolver.PathStrip1Quot(outPath)
+                                outPath = FileTypeResolver.ETG_FileNameWithoutQuotes(outPath)
                             End If
-                            Dim outFile As String = FileTypeResolver.PathGetFileName(outPath)
+                            Dim outFile As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(outPath)
                             ' Nothing is described until the output path has a file name.
                             If outFile <> String.Empty Then
                                 Dim qFieldsEdit As IFieldsEdit = Nothing

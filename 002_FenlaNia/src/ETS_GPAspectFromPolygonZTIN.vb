@@ -180,7 +180,7 @@ Public Class ETS_GPAspectFromPolygonZTIN
                                 ' pass then sees the stripped path.
                                 If strInDS.Contains(g_ET.ETs.ETS) Then
                                     'strip one "'"
-                                    strInDS = FileTypeResolver.PathStrip1Quot(strInDS)
+                                    strInDS = FileTypeResolver.ETG_FileNameWithoutQuotes(strInDS)
 
                                     m_inputInTin.SetAsText(strInDS)
                                 End If
@@ -203,9 +203,9 @@ Public Class ETS_GPAspectFromPolygonZTIN
                             Dim outPath As String = m_inputInTin.GetAsText
                             If outPath.Contains(g_ET.ETs.ETS) Then
                                 'strip one "'"
-                                outPath = FileTypeResolver.PathStrip1Quot(outPath)
+                                outPath = FileTypeResolver.ETG_FileNameWithoutQuotes(outPath)
                             End If
-                            Dim outFile As String = FileTypeResolver.PathGetFileName(outPath)
+                            Dim outFile As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(outPath)
                             ' With no file name yet there is nothing to describe, so no schema is
                             ' packed.
                             If outFile <> String.Empty Then

@@ -237,7 +237,7 @@ Public Class ETS_GPBuildTIN : Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
                         ' A value holding ";" is reduced to a single entry by FileTypeResolver
                         ' before it is written back.
                         If dirtyField.Contains(";") Then
-                            dirtyField = FileTypeResolver.ParseString(dirtyField)
+                            dirtyField = FileTypeResolver.GetFirstName(dirtyField)
                             Dim NewMessage As IGPMessage = Me.pValue.SetAsText(dirtyField)
                         End If
 
@@ -246,12 +246,12 @@ Public Class ETS_GPBuildTIN : Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
                     dirtyField = Me.pValue.GetAsText
 
                     If dirtyField.Contains(";") Then
-                        dirtyField = FileTypeResolver.ParseString(dirtyField)
+                        dirtyField = FileTypeResolver.GetFirstName(dirtyField)
                     End If
 
                     ' The output value decides which ET height field the output schema gets; an
                     ' empty result leaves the output untouched.
-                    Dim pField As String = FileTypeResolver.ParseFeildString(dirtyField)
+                    Dim pField As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(dirtyField)
 
                     If pField = String.Empty Then
                     Else

@@ -218,7 +218,7 @@ Public Class ETS_GPChangeRasterType
                                 ' and later checks see the resolved form rather than the typed
                                 ' path.
                                 If val.Contains("\") Then 'its not job
-                                    val = FileTypeResolver.ETG_GetValueFromString(val)
+                                    val = FileTypeResolver.ETG_ConvertPathToETSFormat(val)
                                     m_InputValue.SetAsText(val)
                                 End If
                                 If m_InputValue.DataType.Name = "DERasterDataset" Then
@@ -252,7 +252,7 @@ Public Class ETS_GPChangeRasterType
                             val = m_InputValue.GetAsText()
 
                             If val.Contains("\") Then 'its not job
-                                val = FileTypeResolver.ETG_GetValueFromString(val)
+                                val = FileTypeResolver.ETG_ConvertPathToETSFormat(val)
                                 m_InputValue.SetAsText(val)
                             End If
                             outputstring = RasterFileUtils.ETG_IsValidRasterName(val, outputName, outputLocation, outputFormat, xx, True)

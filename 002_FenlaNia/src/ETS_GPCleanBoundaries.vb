@@ -180,7 +180,7 @@ Public Class ETS_GPCleanBoundaries
                         If m_gpUtilities.Exists(m_value) Then
                             ' Paths containing "@" are normalized and written back into the value,
                             ' so later steps see the normalized text.
-                            If path.Contains("@") Then path = FileTypeResolver.validNameString(path)
+                            If path.Contains("@") Then path = FileTypeResolver.ETG_ConvertPathToETSFormat(path)
                             Dim gpMessage As IGPMessage = m_value.SetAsText(path)
                             If m_value.DataType.Name = "Raster Layer" Then
                                 inrLayer = CType(m_gpUtilities.OpenDataset(m_value), IRasterLayer)
@@ -223,7 +223,7 @@ Public Class ETS_GPCleanBoundaries
                         Dim tempPath As String = m_value.GetAsText
 
                         If tempPath.Contains("@") Then
-                            tempPath = FileTypeResolver.validNameString(tempPath)
+                            tempPath = FileTypeResolver.ETG_ConvertPathToETSFormat(tempPath)
                             Dim gpMessage As IGPMessage = m_value.SetAsText(tempPath)
                         End If
 

@@ -197,15 +197,15 @@ Public Class ETS_GPCleanContourGaps
                                 sErrString = gp.GetAsText()
                                 'Check to see if a valid table name was supplied by the user.
                                 If sErrString.Contains("\") = True Then
-                                    sErrString = FileTypeResolver.mParseWorkspacePath(sErrString)
+                                    sErrString = FileTypeResolver.ETG_ConvertPathToETSFormat(sErrString)
                                     pGPVal = gp.SetAsText(sErrString)      'Update the display string
                                 End If
                             End If
                         Case 1
                             sErrString = gp.GetAsText()
                             'Check to see if a valid table name was supplied by the user.
-                            If sErrString.Contains("\") = True Then sErrString = FileTypeResolver.mParseWorkspacePath(sErrString)
-                            Dim outputDataset As String = FileTypeResolver.mGetFileName(sErrString)
+                            If sErrString.Contains("\") = True Then sErrString = FileTypeResolver.ETG_ConvertPathToETSFormat(sErrString)
+                            Dim outputDataset As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(sErrString)
 
                             ' An empty file name leaves the output parameter untouched, with no
                             ' error raised.
@@ -223,7 +223,7 @@ Public Class ETS_GPCleanContourGaps
                             Dim ipField As IFieldsEdit = CType(pVal.Clone, IFieldsEdit)
 
                             Dim outputFields As IFields = Nothing
-                            ' The exact text returned by mGetFileName picks which field layout the
+                            ' The exact text returned by ET_GetFeatureClassNameFromPath picks which field layout the
                             ' output gets.
                             If outputDataset = "POINTS" Then
                                 outputFields = FileTypeResolver.mConfigureFields(CType(ipField, IFields))

@@ -252,7 +252,7 @@ Public Class ETS_GPCleanPolylineZSpikes
               ' mit 'CATALOGPATH:' vorangestellt werden.
               ' Dies entfernen, der aktive Catalog enthält das intern.
               If pInputWS.Contains(My.Resources.strCatalogPath) Then
-                pInputWS = FileTypeResolver.GetCatalogPathString(pInputWS)
+                pInputWS = FileTypeResolver.ETG_ConvertPathToETSFormat(pInputWS)
                 Dim pOutPut As IGPMessage = pGPValue.SetAsText(pInputWS)
               End If
 
@@ -280,10 +280,10 @@ Public Class ETS_GPCleanPolylineZSpikes
               ' mit 'CATALOGPATH:' vorangestellt werden.
               ' Dies entfernen, der aktive Catalog enthält das intern.
               If pInputWS.Contains(My.Resources.strCatalogPath) Then
-                pInputWS = FileTypeResolver.GetCatalogPathString(pInputWS)
+                pInputWS = FileTypeResolver.ETG_ConvertPathToETSFormat(pInputWS)
               End If
 
-              paramName = FileTypeResolver.GetToken(pInputWS)
+              paramName = FileTypeResolver.ET_GetFeatureClassNameFromPath(pInputWS)
 
               If paramName = String.Empty Then
                 Exit Select

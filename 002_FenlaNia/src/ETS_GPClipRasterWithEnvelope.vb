@@ -238,7 +238,7 @@ Public Class ETS_GPClipRasterWithEnvelope
                         If m_gpUtils.Exists(m_inputVal) Then
                             ' resolve a relative name to its full name from the toc.
                             If inputRasterStr.Contains(StringTable.GetString(28454)) Then
-                                inputRasterStr = FileTypeResolver.GetFullNameFromToc(inputRasterStr)
+                                inputRasterStr = FileTypeResolver.ETG_ConvertPathToETSFormat(inputRasterStr)
                                 m_inputVal.SetAsText(inputRasterStr)
                             End If
 
@@ -277,7 +277,7 @@ Public Class ETS_GPClipRasterWithEnvelope
                         outputname = String.Empty : outputWorkspace = String.Empty : errormessage = String.Empty : promptForDelete = False
                         Dim _outputRaster As String = m_inputVal.GetAsText()
                         If _outputRaster.Contains(StringTable.GetString(28454)) Then
-                            _outputRaster = FileTypeResolver.GetFullNameFromToc(_outputRaster)
+                            _outputRaster = FileTypeResolver.ETG_ConvertPathToETSFormat(_outputRaster)
                             m_inputVal.SetAsText(_outputRaster)
                         End If
 
@@ -305,7 +305,7 @@ Public Class ETS_GPClipRasterWithEnvelope
                         _inputDatasetStr = m_inputVal.GetAsText()
                         If m_gpUtils.Exists(m_inputVal) Then
                             If _inputDatasetStr.Contains(StringTable.GetString(28454)) Then
-                                _inputDatasetStr = FileTypeResolver.GetFullNameFromToc(_inputDatasetStr)
+                                _inputDatasetStr = FileTypeResolver.ETG_ConvertPathToETSFormat(_inputDatasetStr)
                                 m_inputVal.SetAsText(_inputDatasetStr)
                             End If
                             ' This is a reference comparison. Revalidating with the same features

@@ -209,7 +209,7 @@ Public Class ETS_GPClipRasterWithPolygons
                             ' OpenDataset sees the decoded text.
                             If sFN.Contains(ETS_Const.cInOutMemory) Then
                                 'Decode VB String which contain characters that are not valid in an URL
-                                sFN = FileTypeResolver.DecodeStringForURL(sFN)
+                                sFN = FileTypeResolver.ETG_ConvertPathToETSFormat(sFN)
                                 pIGPValue.SetAsText(sFN)
                             End If
 
@@ -241,7 +241,7 @@ Public Class ETS_GPClipRasterWithPolygons
                             sFN = pIGPValue.GetAsText
                             If sFN.Contains(ETS_Const.cInOutMemory) Then
                                 'Decode VB String which contain characters that are not valid in an URL
-                                sFN = FileTypeResolver.DecodeStringForURL(sFN)
+                                sFN = FileTypeResolver.ETG_ConvertPathToETSFormat(sFN)
                                 Dim pMsg2 As IGPMessage = pIGPValue.SetAsText(sFN)
                             End If
 
@@ -259,7 +259,7 @@ Public Class ETS_GPClipRasterWithPolygons
                         bDelFlag = False
                         sFN = pIGPValue.GetAsText
                         If sFN.Contains(ETS_Const.cInOutMemory) Then
-                            sFN = FileTypeResolver.DecodeStringForURL(sFN)
+                            sFN = FileTypeResolver.ETG_ConvertPathToETSFormat(sFN)
                             pIGPValue.SetAsText(sFN)
                         End If
 

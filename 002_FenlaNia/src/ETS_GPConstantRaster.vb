@@ -269,7 +269,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                             ' If the string value contains quotes "", then we kill them!
 
                             If sVal.Contains("""") Then
-                                sVal = FileTypeResolver.ETText_RemoveQuotes(sVal)
+                                sVal = FileTypeResolver.ETG_FileNameWithoutQuotes(sVal)
                                 msg = m_value.SetAsText(sVal)
                             End If
 
@@ -310,7 +310,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                             If m_gpUtilities.Exists(m_value) Then
                                 ' If the string value contains quotes "", then we kill them!
                                 If sVal.Contains("""") Then
-                                    sVal = FileTypeResolver.ETText_RemoveQuotes(sVal)
+                                    sVal = FileTypeResolver.ETG_FileNameWithoutQuotes(sVal)
                                     msg = m_value.SetAsText(sVal)
                                 End If
 

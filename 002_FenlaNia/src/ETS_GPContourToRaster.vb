@@ -217,10 +217,10 @@ Public Class ETS_GPContourToRaster
                   If (m_gpUtilities.Exists(m_cash) = True) Then
                      Dim tmpVal As String = m_cash.GetAsText
                      ' A value containing ":" is passed through
-                     ' FileTypeResolver.STE_StripVolFromPath, and the result is written back into
+                     ' FileTypeResolver.ETG_ConvertPathToETSFormat, and the result is written back into
                      ' the value.
                      If tmpVal.Contains(":") = True Then
-                        tmpVal = FileTypeResolver.STE_StripVolFromPath(tmpVal)
+                        tmpVal = FileTypeResolver.ETG_ConvertPathToETSFormat(tmpVal)
                         Dim argMsg As IGPMessage = m_cash.SetAsText(tmpVal)
                      End If
                      m_gpUtilities.DecodeFeatureLayer(m_cash, pFeatureClass, Nothing)
@@ -240,7 +240,7 @@ Public Class ETS_GPContourToRaster
                   Dim tmppath As String = m_cash.GetAsText
 
                   If (tmppath.Contains(":") = True) Then
-                     tmppath = FileTypeResolver.STE_StripVolFromPath(tmppath)
+                     tmppath = FileTypeResolver.ETG_ConvertPathToETSFormat(tmppath)
                      Dim argMsg As IGPMessage = m_cash.SetAsText(tmppath)
                   End If
 

@@ -194,7 +194,7 @@ Public Class ETS_GPContoursFromEsriTIN
                     If aString.Contains("\") Then
                         ' The normalized path is written back into the value. The message returned
                         ' by SetAsText is ignored.
-                        aString = FileTypeResolver.fNormalizePath(aString)
+                        aString = FileTypeResolver.ETG_ConvertPathToETSFormat(aString)
                         Dim pMessage As IGPMessage = pValue.SetAsText(aString)
                     End If
                     If pValue.DataType.Name.Equals("TinLayer") Or pValue.DataType.Name.Equals("TIN") Then
@@ -204,8 +204,8 @@ Public Class ETS_GPContoursFromEsriTIN
                     End If
                 ElseIf pOutputChk = 1 Then ' Make sure that it is a FeatureClass Name
                     pLayerFileName = pValue.GetAsText
-                    If pLayerFileName.Contains("\") Then pLayerFileName = FileTypeResolver.fNormalizePath(pLayerFileName)
-                    aFileType = FileTypeResolver.ResolveFileType(pLayerFileName)
+                    If pLayerFileName.Contains("\") Then pLayerFileName = FileTypeResolver.ETG_ConvertPathToETSFormat(pLayerFileName)
+                    aFileType = FileTypeResolver.ETG_GetFileType(pLayerFileName)
                     ' The schema is only set when the output path resolves to a known file type;
                     ' otherwise the value is left as entered.
                     If Not aFileType = String.Empty Then

@@ -233,7 +233,7 @@ Public Class ETS_GPContoursFromPolygonZTIN
 
                                 'Check for layers
                                 If inFeatName.Contains(StringTable.GetString(28454)) Then
-                                    inFeatName = FileTypeResolver.sGetNameFromLayerString(inFeatName)
+                                    inFeatName = FileTypeResolver.ETG_ConvertPathToETSFormat(inFeatName)
                                     ' The layer string is rewritten to the resolved name before
                                     ' DecodeFeatureLayer reads it.
                                     propG_Message = m_FenlaNiaParam_LyrInputTIN.SetAsText(inFeatName)
@@ -260,10 +260,10 @@ Public Class ETS_GPContoursFromPolygonZTIN
                             Dim outputworkspace As String = m_FenlaNiaParam_LyrInputTIN.GetAsText()
 
                             If outputworkspace.Contains(StringTable.GetString(28454)) Then
-                                outputworkspace = FileTypeResolver.sGetNameFromLayerString(outputworkspace)
+                                outputworkspace = FileTypeResolver.ETG_ConvertPathToETSFormat(outputworkspace)
                             End If
                             'strip the path from the name
-                            Dim WorkspaceName As String = FileTypeResolver.strGetShortFileName(outputworkspace)
+                            Dim WorkspaceName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(outputworkspace)
                             ' With no usable short name, no output description is packed.
                             If WorkspaceName = String.Empty Then Exit Select
 

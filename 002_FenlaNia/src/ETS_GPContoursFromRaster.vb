@@ -236,7 +236,7 @@ Public Class ETS_GPContoursFromRaster
                             ' result is written back into m_value, so OpenDataset below opens the
                             ' resolved path. The message returned by SetAsText is discarded.
                             If strInput.Contains(StringTable.sw(28454)) Then
-                                strInput = FileTypeResolver.ETF_PrependPath(strInput)
+                                strInput = FileTypeResolver.ETG_ConvertPathToETSFormat(strInput)
                                 Dim junk As IGPMessage = m_value.SetAsText(strInput)
                             End If
 
@@ -282,10 +282,10 @@ Public Class ETS_GPContoursFromRaster
                         strInput = m_value.GetAsText
 
                         If strInput.Contains(StringTable.sw(28454)) Then
-                            strInput = FileTypeResolver.ETF_PrependPath(strInput)
+                            strInput = FileTypeResolver.ETG_ConvertPathToETSFormat(strInput)
                         End If
                         Dim strParam As String
-                        strParam = FileTypeResolver.ETF_ReturnNameFromPath(strInput)
+                        strParam = FileTypeResolver.ET_GetFeatureClassNameFromPath(strInput)
 
                         ' The output schema is declared only when a name can be taken from the
                         ' path.

@@ -308,7 +308,7 @@ Public Class ETS_GPCostAllocationSource : Implements IGPFunction
                                 If sLongInput.Contains(ETG_STEXT3) Then
                                     ' The text is rewritten and set back on the value so that
                                     ' DecodeFeatureLayer works on the rewritten path.
-                                    sLongInput = FileTypeResolver.ETG_MidDel(sLongInput)
+                                    sLongInput = FileTypeResolver.ETG_FileNameWithoutQuotes(sLongInput)
                                     Dim qqv As IGPMessage = pGPValue.SetAsText(sLongInput)
                                 End If
                                 pFilter = Nothing
@@ -335,7 +335,7 @@ Public Class ETS_GPCostAllocationSource : Implements IGPFunction
                             sOIF = pGPValue.GetAsText
                             ' cut "'"
                             If sOIF.Contains(ETG_STEXT3) Then
-                                sOIF = FileTypeResolver.ETG_MidDel(sOIF)
+                                sOIF = FileTypeResolver.ETG_FileNameWithoutQuotes(sOIF)
                                 Dim qqv As IGPMessage = pGPValue.SetAsText(sOIF)
                             End If
                             pExistInfo = RasterFileUtils.ETG_IsValidRasterName(sOIF, sFolder, sFileName, sDataType, bMultiBand, True)

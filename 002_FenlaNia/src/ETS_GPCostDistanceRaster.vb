@@ -225,11 +225,11 @@ Public Class ETS_GPCostDistanceRaster
                             If CType(gputils, IGPUtilities).Exists(gpinputparams) Then
                                 Dim shapefilename As String
                                 shapefilename = gpinputparams.GetAsText
-                                ' Names containing this marker go through FileTypeResolver.bv
+                                ' Names containing this marker go through FileTypeResolver.ETG_ConvertPathToETSFormat
                                 ' and are written back into the value, so later steps read the
                                 ' resolved text.
                                 If shapefilename.Contains(StringTable.sw(28454)) Then
-                                    shapefilename = FileTypeResolver.bv(shapefilename)
+                                    shapefilename = FileTypeResolver.ETG_ConvertPathToETSFormat(shapefilename)
                                     gpinputparams.SetAsText(shapefilename)
                                 End If
 
@@ -247,7 +247,7 @@ Public Class ETS_GPCostDistanceRaster
 
                             If CType(gputils, IGPUtilities).Exists(gpinputparams) Then
                                 If InputGridName.Contains(StringTable.sw(28454)) Then
-                                    InputGridName = FileTypeResolver.bv(InputGridName)
+                                    InputGridName = FileTypeResolver.ETG_ConvertPathToETSFormat(InputGridName)
                                     vMessage = gpinputparams.SetAsText(InputGridName)
                                 End If
 
@@ -295,7 +295,7 @@ Public Class ETS_GPCostDistanceRaster
 
                             pOuputGridName = gpinputparams.GetAsText
                             If pOuputGridName.Contains(StringTable.sw(28454)) Then
-                                pOuputGridName = FileTypeResolver.bv(pOuputGridName)
+                                pOuputGridName = FileTypeResolver.ETG_ConvertPathToETSFormat(pOuputGridName)
                                 vMessage = gpinputparams.SetAsText(pOuputGridName)
                             End If
 

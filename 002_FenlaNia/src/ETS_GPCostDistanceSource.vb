@@ -231,7 +231,7 @@ Public Class ETS_GPCostDistanceSource
                             ' written back, so the later steps see the dataset rather than the
                             ' layer.
                             If sLayerPath.Contains(gc_sLayerBackSlash) Then
-                                sLayerPath = FileTypeResolver.StripLayerName(sLayerPath)
+                                sLayerPath = FileTypeResolver.ETG_ConvertPathToETSFormat(sLayerPath)
 
                                 Dim gpMsg As IGPMessage = pGPvalue.SetAsText(sLayerPath)
                             End If
@@ -259,7 +259,7 @@ Public Class ETS_GPCostDistanceSource
                         sLayerPath = pGPvalue.GetAsText
 
                         If sLayerPath.Contains(gc_sLayerBackSlash) Then
-                            sLayerPath = FileTypeResolver.StripLayerName(sLayerPath)
+                            sLayerPath = FileTypeResolver.ETG_ConvertPathToETSFormat(sLayerPath)
 
                             pGPvalue.SetAsText(sLayerPath)
                         End If

@@ -220,7 +220,7 @@ Public Class ETS_GPCutFillEsriTIN
                             ' Text containing this marker is reduced by FileTypeResolver and
                             ' written back before the layer is decoded.
                             If tmp_layer.Contains(StringTable.GetString(28454)) Then
-                                tmp_layer = FileTypeResolver.ExtratctExtratedNameFromString(tmp_layer)
+                                tmp_layer = FileTypeResolver.ETG_ConvertPathToETSFormat(tmp_layer)
                                 m_value.SetAsText(tmp_layer)
                             End If
                             arcGIS.DecodeFeatureLayer(m_value, fcInputLayer, Nothing)
@@ -232,7 +232,7 @@ Public Class ETS_GPCutFillEsriTIN
                             Dim tmp_lyr As String = m_value.GetAsText()
                             Dim vObj As Object
                             If tmp_lyr.Contains(StringTable.GetString(28454)) Then
-                                tmp_lyr = FileTypeResolver.ExtratctExtratedNameFromString(tmp_lyr)
+                                tmp_lyr = FileTypeResolver.ETG_ConvertPathToETSFormat(tmp_lyr)
                                 vObj = CType(m_value.SetAsText(tmp_lyr), IGPMessage)
                             End If
                             ' Only these two data type names are accepted. Execute branches on the
@@ -246,9 +246,9 @@ Public Class ETS_GPCutFillEsriTIN
                     ElseIf (i = 2) Then
                         Dim sField As String = m_value.GetAsText
                         If sField.Contains(StringTable.GetString(28454)) Then
-                            sField = FileTypeResolver.ExtratctExtratedNameFromString(sField)
+                            sField = FileTypeResolver.ETG_ConvertPathToETSFormat(sField)
                         End If
-                        Dim fieldname As String = FileTypeResolver.ExtractFieldFromString(sField)
+                        Dim fieldname As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(sField)
 
                         If fieldname <> String.Empty Then
                             Dim pApplicationParam As IGPParameter

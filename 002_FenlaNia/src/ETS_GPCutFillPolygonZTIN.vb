@@ -221,7 +221,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                                 ' The normalised path is written back into the value before
                                 ' decoding, so the layer is opened with the replaced separator.
                                 If strX.Contains(My.Resources.ResourceManager.GetString("ET_PathSeperator")) Then
-                                    strX = FileTypeResolver.ET_ReplacePathSeperator(strX)
+                                    strX = FileTypeResolver.ETG_ConvertPathToETSFormat(strX)
                                     ipGPValue.SetAsText(strX)
                                 End If
 
@@ -233,7 +233,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                             If mipUtils.Exists(ipGPValue) Then
                                 Dim strX = ipGPValue.GetAsText
                                 If strX.Contains(My.Resources.ResourceManager.GetString("ET_PathSeperator")) Then
-                                    strX = FileTypeResolver.ET_ReplacePathSeperator(strX)
+                                    strX = FileTypeResolver.ETG_ConvertPathToETSFormat(strX)
                                     ipGPValue.SetAsText(strX)
                                 End If
 
@@ -251,11 +251,11 @@ Public Class ETS_GPCutFillPolygonZTIN
 
                             strType = ipGPValue.GetAsText
                             If strType.Contains(My.Resources.ResourceManager.GetString("ET_PathSeperator")) Then
-                                strType = FileTypeResolver.ET_ReplacePathSeperator(strType)
+                                strType = FileTypeResolver.ETG_ConvertPathToETSFormat(strType)
                             End If
                             ' If no name is left after the separator replacement, the output
                             ' schema is left as it is.
-                            Dim strField As String = FileTypeResolver.ET_ReplaceStrSeperator(strType)
+                            Dim strField As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(strType)
                             If strField = String.Empty Then Continue For
 
                             ' The output schema always comes from the first input layer, whatever

@@ -214,7 +214,7 @@ Public Class ETS_GPDensity
                             Dim inputFeatureClassName As String = pInputParamValue.GetAsText()
                             'FC Layer option doesn't handle OLE path names. Convert if necessary.
                             If inputFeatureClassName.Contains(StringTable.GetString(28454)) Then
-                                inputFeatureClassName = FileTypeResolver.ET_RemoveOLE(inputFeatureClassName)
+                                inputFeatureClassName = FileTypeResolver.ETG_ConvertPathToETSFormat(inputFeatureClassName)
                                 pInputParamValue.SetAsText(inputFeatureClassName)
                             End If
                             pUtils.DecodeFeatureLayer(pInputParamValue, inputFeatureClass, Nothing)
@@ -239,7 +239,7 @@ Public Class ETS_GPDensity
                         Dim outputRasterName As String = pInputParamValue.GetAsText()
                         'Test if output string contains OLE
                         If outputRasterName.Contains(StringTable.GetString(28454)) Then
-                            outputRasterName = FileTypeResolver.ET_RemoveOLE(outputRasterName)
+                            outputRasterName = FileTypeResolver.ETG_ConvertPathToETSFormat(outputRasterName)
                             pInputParamValue.SetAsText(outputRasterName)
                         End If
                         Dim nameResult As String = RasterFileUtils.ETG_IsValidRasterName(outputRasterName, outputTheRasterWorkspaceName, outputTheRasterDatasetName, _

@@ -170,7 +170,7 @@ Public Class ETS_GPEUCDirection
                             ' A path containing pETGDBName is repaired and written back into the
                             ' value, so the later steps see the repaired path.
                             If sTmpPath.Contains(pETGDBName) Then
-                                sTmpPath = FileTypeResolver.TestAndRepairPName(sTmpPath)
+                                sTmpPath = FileTypeResolver.ETG_ConvertPathToETSFormat(sTmpPath)
                                 pMsg = m_pInValue.SetAsText(sTmpPath)
                             End If
                             m_gpUtils.DecodeFeatureLayer(m_pInValue, pFeatClass, Nothing)
@@ -193,7 +193,7 @@ Public Class ETS_GPEUCDirection
                         pURL = m_pInValue.GetAsText
 
                         If pURL.Contains(pETGDBName) Then
-                            pURL = FileTypeResolver.TestAndRepairPName(pURL)
+                            pURL = FileTypeResolver.ETG_ConvertPathToETSFormat(pURL)
                             pMsg = m_pInValue.SetAsText(pURL)
                         End If
 

@@ -207,7 +207,7 @@ Public Class ETS_GPEUCDistance
                                 ' The in-memory prefix is stripped and written back into the value
                                 ' before any existence or name checks.
                                 If sVal.Contains(LocalData.STE_InMemPrefix) Then
-                                    sVal = FileTypeResolver.DeleteInmemPrefix(sVal)
+                                    sVal = FileTypeResolver.ETG_ConvertPathToETSFormat(sVal)
                                     Dim pGxParam As IGPMessage = m_pParam.SetAsText(sVal)
                                 End If
 
@@ -233,7 +233,7 @@ Public Class ETS_GPEUCDistance
                             Dim sVal As String
                             sVal = m_pParam.GetAsText
                             If sVal.Contains(LocalData.STE_InMemPrefix) Then
-                                sVal = FileTypeResolver.DeleteInmemPrefix(sVal)
+                                sVal = FileTypeResolver.ETG_ConvertPathToETSFormat(sVal)
                                 Dim pGxParam As IGPMessage = m_pParam.SetAsText(sVal)
                             End If
 

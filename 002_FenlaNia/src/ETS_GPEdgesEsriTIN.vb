@@ -216,7 +216,7 @@ Public Class ETS_GPEdgesEsriTIN
                                 Dim strTinName As String = m_pGPValue.GetAsText
                                 ' check to see if the output name has a path name supplied.
                                 If strTinName.Contains(g_strRelPath) Then
-                                    strTinName = App.FileTypeResolver.GetCatalogPath(strTinName)
+                                    strTinName = App.FileTypeResolver.ETG_ConvertPathToETSFormat(strTinName)
                                     Dim pSetMsg As IGPMessage = m_pGPValue.SetAsText(strTinName)
                                 End If
                                 'check to see if this is a tin
@@ -233,9 +233,9 @@ Public Class ETS_GPEdgesEsriTIN
                             Dim strOutputEdges As String = m_pGPValue.GetAsText
                             ' check to see if the output name has a path name supplied.
                             If strOutputEdges.Contains(g_strRelPath) Then
-                                strOutputEdges = App.FileTypeResolver.GetCatalogPath(strOutputEdges)
+                                strOutputEdges = App.FileTypeResolver.ETG_ConvertPathToETSFormat(strOutputEdges)
                             End If
-                            Dim cmpString As String = App.FileTypeResolver.GetPathInfo(strOutputEdges)
+                            Dim cmpString As String = App.FileTypeResolver.ET_GP_GetParentPath(strOutputEdges)
                             ' If no path information can be resolved, validation stops before the
                             ' output schema is built.
                             If cmpString = String.Empty Then

@@ -158,7 +158,7 @@ Public Class ETS_GPEdgesPolygonZTIN
                             ' Whitespace is stripped only when the marker text is found, and the
                             ' message returned by SetAsText is not used.
                             If strWorkname.Contains(StringTable.ETSTextRes(28454)) Then
-                                strWorkname = FileTypeResolver.ET_StringStripWhiteSpace(strWorkname)
+                                strWorkname = FileTypeResolver.ETG_ConvertPathToETSFormat(strWorkname)
                                 Dim pMsg As IGPMessage = pEdgesVar.SetAsText(strWorkname)
                             End If
                             Dim pQueryFilter As IQueryFilter = Nothing
@@ -173,8 +173,8 @@ Public Class ETS_GPEdgesPolygonZTIN
                             End If
                         Case 1 'Output
                             strWorkname = pEdgesVar.GetAsText
-                            If strWorkname.Contains(StringTable.ETSTextRes(28454)) Then strWorkname = FileTypeResolver.ET_StringStripWhiteSpace(strWorkname)
-                            Dim strDbFromName As String = FileTypeResolver.ET_ExtractDBNameFromString(strWorkname)
+                            If strWorkname.Contains(StringTable.ETSTextRes(28454)) Then strWorkname = FileTypeResolver.ETG_ConvertPathToETSFormat(strWorkname)
+                            Dim strDbFromName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(strWorkname)
                             ' Without a database name in the path there is no schema to preview,
                             ' so the output value is left as the user entered it.
                             If strDbFromName = String.Empty Then Continue For

@@ -236,11 +236,11 @@ Public Class ETS_GPEraseRasterWithPolygons
 
                             If m_GPUtils.Exists(m_InRasterDEObj) = True Then
 
-                                ' Text containing that marker is reduced by ParseString and
+                                ' Text containing that marker is reduced by GetFirstName and
                                 ' written back into the value, so the opens below work on the
                                 ' parsed form.
                                 If sDsName.Contains(StringTable.sw(28454)) = True Then
-                                    sDsName = FileTypeResolver.ParseString(sDsName)
+                                    sDsName = FileTypeResolver.GetFirstName(sDsName)
                                     Dim pSetTextMsg As IGPMessage = m_InRasterDEObj.SetAsText(sDsName)
                                 End If
 
@@ -297,7 +297,7 @@ Public Class ETS_GPEraseRasterWithPolygons
                                 Dim sLayerName As String = m_InRasterDEObj.GetAsText()
 
                                 If sLayerName.Contains(StringTable.sw(28454)) = True Then
-                                    sLayerName = FileTypeResolver.ParseString(sLayerName)
+                                    sLayerName = FileTypeResolver.GetFirstName(sLayerName)
                                     Dim pSetTextMsg As IGPMessage = m_InRasterDEObj.SetAsText(sLayerName)
                                 End If
                                 m_GPUtils.DecodeFeatureLayer(m_InRasterDEObj, pInPolyDs, Nothing)
@@ -319,7 +319,7 @@ Public Class ETS_GPEraseRasterWithPolygons
                             Dim sRelPathPlusName As String = m_InRasterDEObj.GetAsText()
 
                             If sRelPathPlusName.Contains(StringTable.sw(28454)) = True Then
-                                sRelPathPlusName = FileTypeResolver.ParseString(sRelPathPlusName)
+                                sRelPathPlusName = FileTypeResolver.GetFirstName(sRelPathPlusName)
                                 m_InRasterDEObj.SetAsText(sRelPathPlusName)
                             End If
 

@@ -229,7 +229,7 @@ NoRun:
                             If dName.Contains(";") Then
                                 dName = FileTypeResolver.GetFirstName(dName)
                             End If
-                            sExt = FileTypeResolver.GetFileType(dName)
+                            sExt = FileTypeResolver.ETG_GetFileType(dName)
                             ' Without a recognised file type no schema is attached, so the output
                             ' parameter keeps whatever schema it already had.
                             If sExt = String.Empty Then Exit Select

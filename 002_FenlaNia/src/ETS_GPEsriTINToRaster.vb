@@ -208,7 +208,7 @@ Public Class ETS_GPEsriTINToRaster
                                 ' FileTypeResolver and written back into the value, so later
                                 ' checks and the dialog use the new name.
                                 If sInTin.Contains(goUtility.sDefaultGeodatabasePath) Then
-                                    sInTin = FileTypeResolver.GetNewName(sInTin)
+                                    sInTin = FileTypeResolver.ETG_ConvertPathToETSFormat(sInTin)
                                     pInValueArray.SetAsText(sInTin)
                                 End If
                                 If pInValueArray.DataType.Name = "Tin" Then
@@ -235,7 +235,7 @@ Public Class ETS_GPEsriTINToRaster
                             sName = String.Empty : sPath = String.Empty : sExt = String.Empty : bHasError = False
                             sInTin = pInValueArray.GetAsText
                             If sInTin.Contains(goUtility.sDefaultGeodatabasePath) Then
-                                sInTin = FileTypeResolver.GetNewName(sInTin)
+                                sInTin = FileTypeResolver.ETG_ConvertPathToETSFormat(sInTin)
                                 pInValueArray.SetAsText(sInTin)
                             End If
                             ' The path, name and extension are returned through the ByRef

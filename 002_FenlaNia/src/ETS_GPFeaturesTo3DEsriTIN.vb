@@ -178,7 +178,7 @@ Public Class ETS_GPFeaturesTo3DEsriTIN
                         ' A path containing the marker is resolved and written back into the
                         ' value, so checks after this point see the resolved path.
                         If strDirectory.Contains(StringTable.sw(28454)) Then
-                            strDirectory = FileTypeResolver.bv(strDirectory)
+                            strDirectory = FileTypeResolver.ETG_ConvertPathToETSFormat(strDirectory)
                             pMsg = m_pArguments.SetAsText(strDirectory)
                         End If
 
@@ -190,7 +190,7 @@ Public Class ETS_GPFeaturesTo3DEsriTIN
 
                         strDirectory = m_pArguments.GetAsText
                         If strDirectory.Contains(StringTable.sw(28454)) Then
-                            strDirectory = FileTypeResolver.bv(strDirectory)
+                            strDirectory = FileTypeResolver.ETG_ConvertPathToETSFormat(strDirectory)
                             pMsg = m_pArguments.SetAsText(strDirectory)
                         End If
 
@@ -205,9 +205,9 @@ Public Class ETS_GPFeaturesTo3DEsriTIN
                         ' parameter text is left as entered.
                         strDirectory = m_pArguments.GetAsText
                         If strDirectory.Contains(StringTable.sw(28454)) Then
-                            strDirectory = FileTypeResolver.bv(strDirectory)
+                            strDirectory = FileTypeResolver.ETG_ConvertPathToETSFormat(strDirectory)
                         End If
-                        Dim strParentDirectory As String = FileTypeResolver.bt(strDirectory)
+                        Dim strParentDirectory As String = FileTypeResolver.ETG_GetFileType(strDirectory)
                         ' With no parent directory there is nothing to derive a schema from, so
                         ' this parameter is skipped.
                         If strParentDirectory = String.Empty Then GoTo Finish
@@ -232,9 +232,9 @@ Public Class ETS_GPFeaturesTo3DEsriTIN
                         ' parameter is not checked in this pass.
                         Select Case strParentDirectory
                             Case StringTable.sw(27872)
-                                pFields = FileTypeResolver.be(CType(pClonedFieldsEdit, IFields))
+                                pFields = FileTypeResolver.ETG_CreateFeatFields(CType(pClonedFieldsEdit, IFields))
                             Case StringTable.sw(27891)
-                                pFields = FileTypeResolver.bp(CType(pClonedFieldsEdit, IFields))
+                                pFields = FileTypeResolver.ETG_CreateGDBFeatFields(CType(pClonedFieldsEdit, IFields))
                             Case Else
                                 pMessages.ReplaceError(intIdx, 2, pParameter.DisplayName & StringTable.sw(30458))
                                 Exit For

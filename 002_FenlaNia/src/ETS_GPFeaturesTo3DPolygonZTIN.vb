@@ -229,7 +229,7 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
                         ' Paths that contain the marker are normalised and written back into the
                         ' value, so both later checks and Execute see the normalised form.
                         If pathFC_def.Contains(StringTable.GetString(28454)) Then
-                            pathFC_def = FileTypeResolver.NormalizePath(pathFC_def)
+                            pathFC_def = FileTypeResolver.ETG_ConvertPathToETSFormat(pathFC_def)
                             gpari.SetAsText(pathFC_def)
                         End If
                         m_utilities.DecodeFeatureLayer(gpari, insideclipFeatureClass, Nothing)
@@ -241,7 +241,7 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
                     If m_utilities.Exists(gpari) Then
                         pathFC_def = gpari.GetAsText
                         If pathFC_def.Contains(StringTable.GetString(28454)) Then
-                            pathFC_def = FileTypeResolver.NormalizePath(pathFC_def)
+                            pathFC_def = FileTypeResolver.ETG_ConvertPathToETSFormat(pathFC_def)
                             Dim msg As IGPMessage = gpari.SetAsText(pathFC_def)
                         End If
                         m_utilities.DecodeFeatureLayer(gpari, insideclipFeatureClass, Nothing)
@@ -261,11 +261,11 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
                 ElseIf i = 2 Then  'output feature class
                     pathFC = gpari.GetAsText
                     If pathFC.Contains(StringTable.GetString(28454)) Then
-                        pathFC = FileTypeResolver.NormalizePath(pathFC)
+                        pathFC = FileTypeResolver.ETG_ConvertPathToETSFormat(pathFC)
                     End If
                     ' An empty result means the output type is not recognised as a path yet. In
                     ' that case the output schema is left unchanged.
-                    Dim fcName As String = FileTypeResolver.GetOutputType(pathFC)
+                    Dim fcName As String = FileTypeResolver.ETG_GetFileType(pathFC)
                     If fcName <> String.Empty Then
 
                         Dim gtpStr As IGPParameter = paramvalues.Element(0)
@@ -281,9 +281,9 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
                         Dim fldz As IFields = Nothing
                         Select Case fcName ' based on the output fc type
                             Case StringTable.GetString(27872)
-                                fldz = FileTypeResolver.FieldsForFirstType(CType(flds_edit, IFields))
+                                fldz = FileTypeResolver.ETG_CreateFeatFields(CType(flds_edit, IFields))
                             Case StringTable.GetString(27891)
-                                fldz = FileTypeResolver.FieldsForSecondType(CType(flds_edit, IFields))
+                                fldz = FileTypeResolver.ETG_CreateGDBFeatFields(CType(flds_edit, IFields))
                             ' Any output type other than the two handled field layouts is an
                             ' error, and validation stops at that point.
                             Case Else

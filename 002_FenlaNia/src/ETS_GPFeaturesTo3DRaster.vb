@@ -208,7 +208,7 @@ Public Class ETS_GPFeaturesTo3DRaster
 
                             'remove quotes if there are any
                             If strFeatText.Contains("""") Then
-                                strFeatText = FileTypeResolver.ETG_RemoveSpacialQuotes(strFeatText)
+                                strFeatText = FileTypeResolver.ETG_FileNameWithoutQuotes(strFeatText)
                                 ' The unquoted text is written back so the decode below, and later
                                 ' runs, see the plain path.
                                 m_ParamValues.SetAsText(strFeatText)
@@ -225,7 +225,7 @@ Public Class ETS_GPFeaturesTo3DRaster
                         If m_Utilities.Exists(m_ParamValues) Then
                             'remove quotes if there are any
                             If strRasterText.Contains("""") Then
-                                strRasterText = FileTypeResolver.ETG_RemoveSpacialQuotes(strRasterText)
+                                strRasterText = FileTypeResolver.ETG_FileNameWithoutQuotes(strRasterText)
                                 m_ParamValues.SetAsText(strRasterText)
                             End If
 
@@ -259,7 +259,7 @@ Public Class ETS_GPFeaturesTo3DRaster
                         If strParamText.Contains("""") Then
                             ' Unlike the inputs, the stripped text is only used to detect the
                             ' format and is not written back to the value.
-                            strParamText = FileTypeResolver.ETG_RemoveSpacialQuotes(strParamText)
+                            strParamText = FileTypeResolver.ETG_FileNameWithoutQuotes(strParamText)
                         End If
 
                         Dim strOutputFormat As String = FileTypeResolver.ETG_GetFileType(strParamText)

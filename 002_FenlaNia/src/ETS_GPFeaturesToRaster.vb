@@ -278,9 +278,9 @@ Public Class ETS_GPFeaturesToRaster
                             If gpUtil.Exists(m_value) Then
                                 Dim fgDS As String = m_value.GetAsText()
                                 ' A path containing this string-table text is rewritten by
-                                ' ET_UNCToDriveLetter and stored back into the parameter value.
+                                ' ETG_ConvertPathToETSFormat and stored back into the parameter value.
                                 If fgDS.Contains(StringTable.GetString(28454)) Then
-                                    fgDS = FileTypeResolver.ET_UNCToDriveLetter(fgDS)
+                                    fgDS = FileTypeResolver.ETG_ConvertPathToETSFormat(fgDS)
                                     Dim gpmsg As IGPMessage = m_value.SetAsText(fgDS)
                                 End If
                                 Dim pFilter As IQueryFilter = Nothing
@@ -300,7 +300,7 @@ Public Class ETS_GPFeaturesToRaster
                             Dim blnMPF As Boolean = False
                             Dim strVal As String = m_value.GetAsText()
                             If strVal.Contains(StringTable.GetString(28454)) Then
-                                strVal = FileTypeResolver.ET_UNCToDriveLetter(strVal)
+                                strVal = FileTypeResolver.ETG_ConvertPathToETSFormat(strVal)
                                 m_value.SetAsText(strVal)
                             End If
                             strCheckRasterName = RasterFileUtils.ETG_IsValidRasterName(strVal, strDataDesc, strArgDir, strRasterDesc, blnMPF, True)

@@ -246,11 +246,11 @@ Public Class ETS_GPIDW
                     ' any other type throws into the Catch, which adds one general error.
                     If pGPUtilities.Exists(pInputObj) = True Then
                         sFilename = pInputObj.GetAsText
-                        ' Text containing string 28454 is passed through ETS_ParseValue and
+                        ' Text containing string 28454 is passed through ETG_ConvertPathToETSFormat and
                         ' written back into the value, so later steps and the packed parameter see
                         ' the parsed form.
                         If sFilename.Contains(StringTable.ETS_GetLocString(28454)) Then
-                            sFilename = FileTypeResolver.ETS_ParseValue(sFilename)
+                            sFilename = FileTypeResolver.ETG_ConvertPathToETSFormat(sFilename)
                             pInputObj.SetAsText(sFilename)
                         End If
                         'If input feature layer has a selection set, then create an in memory feature class
@@ -272,10 +272,10 @@ Public Class ETS_GPIDW
                     sFilename = String.Empty
                     Dim bInvalid As Boolean = False
                     sCellSize = pInputObj.GetAsText
-                    ' The output name gets the same ETS_ParseValue treatment as the input before
+                    ' The output name gets the same ETG_ConvertPathToETSFormat treatment as the input before
                     ' its name is checked.
                     If sCellSize.Contains(StringTable.ETS_GetLocString(28454)) Then
-                        sCellSize = FileTypeResolver.ETS_ParseValue(sCellSize)
+                        sCellSize = FileTypeResolver.ETG_ConvertPathToETSFormat(sCellSize)
                         pInputObj.SetAsText(sCellSize)
                     End If
 

@@ -187,7 +187,7 @@ Public Class ETS_GPNodesEsriTIN
                                 If tinName.Contains(StringTable.GetString(28454)) Then
                                     '..yes there is a pathing issue because it can happen when user browses from their desktop
                                     '..we need to reformat it so that it will work.
-                                    tinName = FileTypeResolver.REconstructSDE_Address(tinName)
+                                    tinName = FileTypeResolver.ETG_ConvertPathToETSFormat(tinName)
                                     Dim checkitout As IGPMessage = pTinIn.SetAsText(tinName)
                                 End If
                                 ' check for TIN or Tin Layer 
@@ -210,12 +210,12 @@ Public Class ETS_GPNodesEsriTIN
                             If textString.Contains(StringTable.GetString(28454)) Then
                                 '..it has a pathing issue, these are Esrien carrots and appear when the user
                                 '..browses using their desktop.
-                                textString = FileTypeResolver.REconstructSDE_Address(textString)
+                                textString = FileTypeResolver.ETG_ConvertPathToETSFormat(textString)
 
                             End If
-                            ' NoPathFC leaves only the feature class name. An empty result means
+                            ' ET_GetFeatureClassNameFromPath leaves only the feature class name. An empty result means
                             ' no output name has been typed yet.
-                            Dim fcName As String = FileTypeResolver.NoPathFC(textString)
+                            Dim fcName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(textString)
 
                             '..If there is NONE - then don't worry - it's OK
                             If fcName = String.Empty Then

@@ -177,7 +177,7 @@ Public Class ETS_GPNodesPolygonZTIN
                                 ' written back into the value, so later steps see the resolved
                                 ' text.
                                 If sFeatureClass.Contains(App.StringTable.sw(28454)) Then
-                                    sFeatureClass = App.FileTypeResolver.bv(sFeatureClass)
+                                    sFeatureClass = App.FileTypeResolver.ETG_ConvertPathToETSFormat(sFeatureClass)
                                     gpValue_Input_Polygon.SetAsText(sFeatureClass)
                                 End If
                                 gpUtilities.DecodeFeatureLayer(gpValue_Input_Polygon, pInputFClass, Nothing)
@@ -197,9 +197,9 @@ Public Class ETS_GPNodesPolygonZTIN
                         Case 1
                             Dim sDEOutputFCLass As String = gpValue_Input_Polygon.GetAsText
                             If sDEOutputFCLass.Contains(App.StringTable.sw(28454)) Then
-                                sDEOutputFCLass = App.FileTypeResolver.bv(sDEOutputFCLass)
+                                sDEOutputFCLass = App.FileTypeResolver.ETG_ConvertPathToETSFormat(sDEOutputFCLass)
                             End If
-                            Dim sFullPath As String = App.FileTypeResolver.bt(sDEOutputFCLass)
+                            Dim sFullPath As String = App.FileTypeResolver.ETG_GetFileType(sDEOutputFCLass)
                             ' If the path cannot be resolved, no schema is attached to the
                             ' output.
                             If sFullPath = String.Empty Then

@@ -196,7 +196,7 @@ Public Class ETS_GPOffsetZs
                             ' Tokens are replaced and the cleaned text is written back before the
                             ' layer is decoded.
                             If strTextIN.Contains(StringTable.sw(28454)) Then
-                                strTextIN = FileTypeResolver.ET_ReplaceNoDataTokens(strTextIN)
+                                strTextIN = FileTypeResolver.ETG_ConvertPathToETSFormat(strTextIN)
                                 argInParameters.SetAsText(strTextIN)
                             End If
 
@@ -216,9 +216,9 @@ Public Class ETS_GPOffsetZs
                         ' Set the output accordingly
                         Dim strTemp As String = argInParameters.GetAsText
                         If strTemp.Contains(StringTable.sw(28454)) Then
-                            strTemp = FileTypeResolver.ET_ReplaceNoDataTokens(strTemp)
+                            strTemp = FileTypeResolver.ETG_ConvertPathToETSFormat(strTemp)
                         End If
-                        Dim strOutput As String = FileTypeResolver.ET_GetFeatureClassFromPath(strTemp)
+                        Dim strOutput As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(strTemp)
                         ' If no feature class type can be read from the output path, the output
                         ' value is left unchanged.
                         If strOutput = String.Empty Then

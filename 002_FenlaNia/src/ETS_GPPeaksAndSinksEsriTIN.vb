@@ -187,7 +187,7 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 						' A path carrying the SmartFilePrefix is cleaned and written back, so the
 						' type check and later steps see the plain path.
 						If pTinPath.Contains(ETShared.SmartFilePrefix) Then
-							pTinPath = FileTypeResolver.CleanLayerPath(pTinPath)
+							pTinPath = FileTypeResolver.ETG_ConvertPathToETSFormat(pTinPath)
 							m_inValue.SetAsText(pTinPath)
 						End If
 						If m_inValue.DataType.Name = "GPTinLayerType" Or m_inValue.DataType.Name = "DETinType" Then
@@ -198,8 +198,8 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 					ElseIf TIndex = 1 Then
 						' Test for overwrite of the output feature class
 						Dim sOutTable As String = m_inValue.GetAsText()
-						If sOutTable.Contains(ETShared.SmartFilePrefix) Then sOutTable = FileTypeResolver.CleanLayerPath(sOutTable)
-						Dim sOutPathName As String = FileTypeResolver.ExtractFolder(sOutTable)
+						If sOutTable.Contains(ETShared.SmartFilePrefix) Then sOutTable = FileTypeResolver.ETG_ConvertPathToETSFormat(sOutTable)
+						Dim sOutPathName As String = FileTypeResolver.ET_GP_GetParentPath(sOutTable)
 						' Without a folder in the output path, no schema is prepared.
 						If sOutPathName = String.Empty Then Continue For
 

@@ -183,7 +183,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
                         ' A path containing this marker is expanded to a full path and written
                         ' back into the parameter before it is decoded.
                         If strPath.Contains(StringTable.GetString(28454)) Then
-                            strPath = FileTypeResolver.GetFullPath(strPath)
+                            strPath = FileTypeResolver.ETG_ConvertPathToETSFormat(strPath)
                             Dim msg As IGPMessage = m_value.SetAsText(strPath)
                         End If
                         Dim queryFilter As IQueryFilter = Nothing
@@ -196,7 +196,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
 
                         Dim strPath As String = m_value.GetAsText()
                         If strPath.Contains(StringTable.GetString(28454)) Then
-                            strPath = FileTypeResolver.GetFullPath(strPath)
+                            strPath = FileTypeResolver.ETG_ConvertPathToETSFormat(strPath)
                             m_value.SetAsText(strPath)
                         End If
 
@@ -216,11 +216,11 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
                         ' from the input rather than the output.
                         Dim outFeatureClass As String = m_value.GetAsText()
                         If outFeatureClass.Contains(StringTable.GetString(28454)) Then
-                            outFeatureClass = FileTypeResolver.GetFullPath(outFeatureClass)
+                            outFeatureClass = FileTypeResolver.ETG_ConvertPathToETSFormat(outFeatureClass)
                         End If
 
                         ' An empty output type leaves the output schema untouched.
-                        Dim outType As String = FileTypeResolver.GetOutputType(outFeatureClass)
+                        Dim outType As String = FileTypeResolver.ETG_GetFileType(outFeatureClass)
                         If outType <> String.Empty Then
                             'Create - Polygon 3DChar Feature Class
                             Dim inParam As IGPParameter = paramvalues.Element(0)

@@ -195,7 +195,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                     If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
                         ' The constraint form of the path is resolved and written back into the
                         ' value, so the decode below works on the resolved name.
-                        strInTinFC = FileTypeResolver.pValidateConstraintFC(strInTinFC)   ''  must do
+                        strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)   ''  must do
                         m_pInputValue.SetAsText(strInTinFC)
                     End If
 
@@ -207,7 +207,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                     strInTinFC = m_pInputValue.GetAsText
 
                     If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
-                        strInTinFC = FileTypeResolver.pValidateConstraintFC(strInTinFC)    ''  must do
+                        strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)    ''  must do
                         Dim pEP2Value As ESRI.ArcGIS.Geodatabase.IGPMessage
                         pEP2Value = m_pInputValue.SetAsText(strInTinFC)
                     End If
@@ -226,13 +226,13 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                     strInTinFC = m_pInputValue.GetAsText
 
                     If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
-                        strInTinFC = FileTypeResolver.pValidateConstraintFC(strInTinFC)    ''  must do
+                        strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)    ''  must do
                     End If
 
 
                     ' An empty result leaves the output schema untouched. Any other value must be
                     ' one of the two field options below, or the output is flagged as an error.
-                    Dim strParam1 As String = FileTypeResolver.pChkOutConstraintEnd(strInTinFC)
+                    Dim strParam1 As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(strInTinFC)
 
                     If strParam1 <> String.Empty Then
                         ' The output schema comes from parameter 0, the surface layer, not from

@@ -182,7 +182,7 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
                                 ' The database name is stripped before the value is decoded, so
                                 ' the path resolves on its own.
                                 If txt.Contains(ET_dbname) Then
-                                    txt = FileTypeResolver.UCstripdbname(txt)
+                                    txt = FileTypeResolver.ETG_ConvertPathToETSFormat(txt)
                                     pGPval.SetAsText(txt)
                                 End If
                                 MyGPutils.DecodeFeatureLayer(pGPval, pVTab, pQueryFilter)
@@ -192,7 +192,7 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
                             If MyGPutils.Exists(pGPval) Then
                                 txt = pGPval.GetAsText
                                 If txt.Contains(ET_dbname) Then
-                                    txt = FileTypeResolver.UCstripdbname(txt)
+                                    txt = FileTypeResolver.ETG_ConvertPathToETSFormat(txt)
                                     Call pGPval.SetAsText(txt)
                                 End If
                                 ' Only a TIN layer or a TIN dataset is accepted. Any other type
@@ -204,9 +204,9 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
 
                         Case 2 ' Output feature class
                             txt = pGPval.GetAsText
-                            If txt.Contains(ET_dbname) Then txt = FileTypeResolver.UCstripdbname(txt)
+                            If txt.Contains(ET_dbname) Then txt = FileTypeResolver.ETG_ConvertPathToETSFormat(txt)
                             ' Check output file extension
-                            Dim fcext As String = FileTypeResolver.StripShapefileExtension(txt)
+                            Dim fcext As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(txt)
                             ' The schema is rebuilt only when a non-empty suffix comes back.
                             ' Otherwise the output value is left as the user set it.
                             If fcext <> String.Empty Then

@@ -178,7 +178,7 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
                         ' Paths containing this marker are reformatted and written back, so later
                         ' steps read the normalized path.
                         If argPath.Contains(StringTable.sw(28454)) Then
-                            argPath = FileTypeResolver.XE_FormatGDBPath(argPath)
+                            argPath = FileTypeResolver.ETG_ConvertPathToETSFormat(argPath)
                             Dim msg10 As IGPMessage = m_paramvalues.SetAsText(argPath)
                         End If
 
@@ -189,7 +189,7 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
 
                         argPath = m_paramvalues.GetAsText
                         If argPath.Contains(StringTable.sw(28454)) Then
-                            argPath = FileTypeResolver.XE_FormatGDBPath(argPath)
+                            argPath = FileTypeResolver.ETG_ConvertPathToETSFormat(argPath)
                             Dim msg11 As IGPMessage = m_paramvalues.SetAsText(argPath)
                         End If
 
@@ -206,10 +206,10 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
                         ' inputs, the parameter value itself is left unchanged.
                         Dim path As String = m_paramvalues.GetAsText
                         If path.Contains(StringTable.sw(28454)) Then
-                            path = FileTypeResolver.XE_FormatGDBPath(path)
+                            path = FileTypeResolver.ETG_ConvertPathToETSFormat(path)
                         End If
 
-                        Dim baseName As String = FileTypeResolver.GetGDBFileName(path)
+                        Dim baseName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(path)
                         ' An empty base name means no output name has been entered yet, so no
                         ' schema is built.
                         If baseName = "" Then

@@ -266,7 +266,7 @@ Public Class ETS_GPRandomRaster
                             ' connection string and written back into the value, so later steps
                             ' see the resolved form.
                             If pRasterName.Contains("\Database Connections\") Then
-                                pRasterName = FileTypeResolver.ETG_GetConnString(pRasterName)
+                                pRasterName = FileTypeResolver.ETG_ConvertPathToETSFormat(pRasterName)
                                 Dim pGPMsgQ As ESRI.ArcGIS.Geodatabase.IGPMessage
                                 pGPMsgQ = m_pGpValue.SetAsText(pRasterName)
                             End If
@@ -306,7 +306,7 @@ Public Class ETS_GPRandomRaster
                             If m_pGPUti.Exists(m_pGpValue) Then
 
                                 If pRefData.Contains("\Database Connections\") Then
-                                    pRefData = FileTypeResolver.ETG_GetConnString(pRefData)
+                                    pRefData = FileTypeResolver.ETG_ConvertPathToETSFormat(pRefData)
                                     pGPMsg = m_pGpValue.SetAsText(pRefData)
                                 End If
 

@@ -144,10 +144,10 @@ Public Class ETS_GPRasterAspect
                             strMessage = m_pInDE.GetAsText
                             If m_gpUtilities.Exists(m_pInDE) Then
                                 ' A path containing a backslash is rewritten by
-                                ' FileTypeResolver.bv, and the result is written back into the
+                                ' FileTypeResolver.ETG_ConvertPathToETSFormat, and the result is written back into the
                                 ' value so later steps and the dialog see the rewritten text.
                                 If strMessage.Contains("\") Then
-                                    strMessage = FileTypeResolver.bv(strMessage)
+                                    strMessage = FileTypeResolver.ETG_ConvertPathToETSFormat(strMessage)
                                     Dim pGPMsg As IGPMessage = m_pInDE.SetAsText(strMessage)
                                 End If
                                 Select Case m_pInDE.DataType.Name
@@ -186,7 +186,7 @@ Public Class ETS_GPRasterAspect
                             strMessage = m_pInDE.GetAsText
                             ' Ensure no illegal path separator in string 
                             If strMessage.Contains("\") Then
-                                strMessage = FileTypeResolver.bv(strMessage)
+                                strMessage = FileTypeResolver.ETG_ConvertPathToETSFormat(strMessage)
                                 Dim pGPMsg As IGPMessage = m_pInDE.SetAsText(strMessage)
                             End If
                             Dim strName As String = RasterFileUtils.ETG_IsValidRasterName(strMessage, strDrive, strPath, strRasterName, pFileSystem, True)

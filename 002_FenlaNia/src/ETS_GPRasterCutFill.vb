@@ -240,7 +240,7 @@ Public Class ETS_GPRasterCutFill
                         ' The connection text is rewritten and written back into the value, so
                         ' DecodeFeatureLayer and later steps see the corrected path.
                         If strInputFile.Contains("<") Then     'selected from map
-                            strInputFile = FileTypeResolver.ETG_ConnectFix(strInputFile)
+                            strInputFile = FileTypeResolver.ETG_ConvertPathToETSFormat(strInputFile)
                             InputPtValue.SetAsText(strInputFile)
                         End If
                         m_gpUtilities.DecodeFeatureLayer(InputPtValue, inputFeatureClass, Nothing)
@@ -250,7 +250,7 @@ Public Class ETS_GPRasterCutFill
                     Dim inRasterName As String = InputPtValue.GetAsText
                     If m_gpUtilities.Exists(InputPtValue) Then
                         If inRasterName.Contains("<") Then     'selected from map
-                            inRasterName = FileTypeResolver.ETG_ConnectFix(inRasterName)
+                            inRasterName = FileTypeResolver.ETG_ConvertPathToETSFormat(inRasterName)
                             gpMessage = InputPtValue.SetAsText(inRasterName)
                         End If
                         If InputPtValue.DataType.Name = "Raster Layer" Then
@@ -287,7 +287,7 @@ Public Class ETS_GPRasterCutFill
                     bCheckOut = False
                     strRasterOut = InputPtValue.GetAsText
                     If strRasterOut.Contains("<") Then     'selected from map
-                        strRasterOut = FileTypeResolver.ETG_ConnectFix(strRasterOut)
+                        strRasterOut = FileTypeResolver.ETG_ConvertPathToETSFormat(strRasterOut)
                         gpMessage = InputPtValue.SetAsText(strRasterOut)
                     End If
 

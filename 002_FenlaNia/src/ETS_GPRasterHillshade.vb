@@ -214,10 +214,10 @@ Public Class ETS_GPRasterHillshade
                             ' and pixel type. An input that does not exist yet is read from its
                             ' data element instead.
                             If CType(m_GPUtilities, IGPUtilities).Exists(m_Value) Then
-                                ' Text containing this marker is rewritten by FileTypeResolver.bv
+                                ' Text containing this marker is rewritten by FileTypeResolver.ETG_ConvertPathToETSFormat
                                 ' and stored back, so later steps see the rewritten path.
                                 If ins.Contains(StringTable.sw(28454)) Then
-                                    ins = FileTypeResolver.bv(ins)
+                                    ins = FileTypeResolver.ETG_ConvertPathToETSFormat(ins)
                                     m_Value.SetAsText(ins)
                                 End If
                                 Select Case m_Value.DataType.Name
@@ -254,7 +254,7 @@ Public Class ETS_GPRasterHillshade
                             ' Same rewrite as for the input, so the name check sees the rewritten
                             ' text.
                             If ins.Contains(StringTable.sw(28454)) Then
-                                ins = FileTypeResolver.bv(ins)
+                                ins = FileTypeResolver.ETG_ConvertPathToETSFormat(ins)
                                 Dim rep As IGPMessage = m_Value.SetAsText(ins)
                             End If
 

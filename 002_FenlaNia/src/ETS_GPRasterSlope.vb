@@ -241,7 +241,7 @@ Public Class ETS_GPRasterSlope
                                 ' connection. The parsed name is written back into the value
                                 ' before the dataset is opened.
                                 If strValueIs.Contains(ET_TempIndicator) = True Then
-                                    strValueIs = FileTypeResolver.ETG_ParseCatalogTreeString(strValueIs)
+                                    strValueIs = FileTypeResolver.ETG_ConvertPathToETSFormat(strValueIs)
                                     Dim pTextMessage As IGPMessage = pParam.SetAsText(strValueIs)
                                 End If
 
@@ -290,7 +290,7 @@ Public Class ETS_GPRasterSlope
 
                             'The layer/dataset name is coming from a ArcCatalog connection
                             If strErrorMessage.Contains(ET_TempIndicator) = True Then
-                                strErrorMessage = FileTypeResolver.ETG_ParseCatalogTreeString(strErrorMessage)
+                                strErrorMessage = FileTypeResolver.ETG_ConvertPathToETSFormat(strErrorMessage)
                                 pParam.SetAsText(strErrorMessage)
                             End If
 

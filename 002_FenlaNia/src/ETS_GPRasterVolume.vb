@@ -184,7 +184,7 @@ Public Class ETS_GPRasterVolume
                                 ' Quotes are removed from the path and the cleaned text is written
                                 ' back, so later steps see the bare path.
                                 If strDataPath.Contains(Chr(34)) Then
-                                    strDataPath = FileTypeResolver.RemoveQuotes(strDataPath)
+                                    strDataPath = FileTypeResolver.ETG_FileNameWithoutQuotes(strDataPath)
                                     Dim pDummyMsg As ESRI.ArcGIS.Geodatabase.IGPMessage = pGpValue.SetAsText(strDataPath)
                                 End If
                                 Select Case pGpValue.DataType.Name
@@ -218,7 +218,7 @@ Public Class ETS_GPRasterVolume
                             Dim exists As Boolean = False
                             Dim strVal As String = pGpValue.GetAsText
                             If strVal.Contains(Chr(34)) Then
-                                strVal = FileTypeResolver.RemoveQuotes(strVal)
+                                strVal = FileTypeResolver.ETG_FileNameWithoutQuotes(strVal)
                                 pGpValue.SetAsText(strVal)
                             End If
 

@@ -211,7 +211,7 @@ Public Class ETS_GPSlopeFromEsriTIN
                     ' A full path is cut to its last folder part and written back into the value.
                     ' The message SetAsText returns is not used.
                     If pTheOutputRasterName.Contains("\") Then
-                        pTheOutputRasterName = FileTypeResolver.ExtractLastFolder(pTheOutputRasterName)
+                        pTheOutputRasterName = FileTypeResolver.ET_GetLeafName(pTheOutputRasterName)
                         'Now put it back in the parameter
                         Dim pID As IGPMessage = m_Value.SetAsText(pTheOutputRasterName)
                     End If
@@ -231,12 +231,12 @@ Public Class ETS_GPSlopeFromEsriTIN
                     ' fields before the run.
                     Dim pOutputRasterLayerName As String = m_Value.GetAsText
                     If pOutputRasterLayerName.Contains("\") Then
-                        pOutputRasterLayerName = FileTypeResolver.ExtractLastFolder(pOutputRasterLayerName)
+                        pOutputRasterLayerName = FileTypeResolver.ET_GetLeafName(pOutputRasterLayerName)
                     End If
 
                     'lets check if they appended the right extension
                     Dim pUnit As String
-                    pUnit = FileTypeResolver.ExtractBaseNameAndExtension(pOutputRasterLayerName)
+                    pUnit = FileTypeResolver.ET_GetFeatureClassNameFromPath(pOutputRasterLayerName)
                     ' The schema is set only when a base name and extension can be taken from the
                     ' path.
                     If pUnit <> String.Empty Then

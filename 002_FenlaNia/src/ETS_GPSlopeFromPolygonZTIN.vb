@@ -196,7 +196,7 @@ Public Class ETS_GPSlopeFromPolygonZTIN
                                 strFClassName = v_Value.GetAsText
 
                                 If strFClassName.Contains(et_Resources.InsertGDBPath) Then
-                                    strFClassName = FileTypeResolver.ShortFileName2LongFileName(strFClassName)
+                                    strFClassName = FileTypeResolver.ETG_ConvertPathToETSFormat(strFClassName)
                                     ' The resolved long name is written back into the value, so
                                     ' DecodeFeatureLayer below works on the long path.
                                     Dim ogpval As IGPMessage = v_Value.SetAsText(strFClassName)
@@ -219,7 +219,7 @@ Public Class ETS_GPSlopeFromPolygonZTIN
 
                             strOutputFC = v_Value.GetAsText
                             If strOutputFC.Contains(et_Resources.InsertGDBPath) Then
-                                strOutputFC = FileTypeResolver.ShortFileName2LongFileName(strOutputFC)
+                                strOutputFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strOutputFC)
                             End If
 
                             Dim strOutPath As String = FileTypeResolver.ET_GP_GetParentPath(strOutputFC)

@@ -206,7 +206,7 @@ Public Class ETS_GPSmoothRaster
                         ' Names containing com31 are resolved and written back into the value,
                         ' so later checks work on the resolved name.
                         If (sTag.Contains(ET_SurfaceString.com31)) Then
-                            sTag = FileTypeResolver.GetTrueRasterName(sTag)
+                            sTag = FileTypeResolver.ETG_ConvertPathToETSFormat(sTag)
                             pGPEnv.SetAsText(sTag)
                         End If
                         ' A raster layer is opened through its layer, and a raster dataset is
@@ -254,7 +254,7 @@ Public Class ETS_GPSmoothRaster
                     sTag = pGPEnv.GetAsText
 
                     If sTag.Contains(ET_SurfaceString.com31) Then
-                        sTag = FileTypeResolver.GetTrueRasterName(sTag)
+                        sTag = FileTypeResolver.ETG_ConvertPathToETSFormat(sTag)
                         pGPEnv.SetAsText(sTag)
 
                     End If

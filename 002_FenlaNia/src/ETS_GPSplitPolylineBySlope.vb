@@ -272,7 +272,7 @@ Public Class ETS_GPSplitPolylineBySlope
                             ' back into the value before decoding; otherwise the layer would not
                             ' be found.
                             If layerName.Contains(ETS_Constants.Lft) = True Then
-                                layerName = FileTypeResolver.RemoveLeftBracket(layerName)
+                                layerName = FileTypeResolver.ETG_ConvertPathToETSFormat(layerName)
                                 pInValue.SetAsText(layerName)
                             End If
                             gpUtilities2.DecodeFeatureLayer(pInValue, pInValue1, Nothing)
@@ -289,13 +289,13 @@ Public Class ETS_GPSplitPolylineBySlope
                         Dim layerName As String = pInValue.GetAsText
 
                         If layerName.Contains(ETS_Constants.Lft) = True Then
-                            layerName = FileTypeResolver.RemoveLeftBracket(layerName)
+                            layerName = FileTypeResolver.ETG_ConvertPathToETSFormat(layerName)
 
                         End If
                         ' The output schema is chosen from the base name without its suffix. Only
                         ' "ETError" and ETErrorPoint get a schema; any other name is reported as
                         ' not creatable.
-                        Dim errorLayerName As String = FileTypeResolver.RemoveSuffix(layerName)
+                        Dim errorLayerName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(layerName)
                         If errorLayerName <> String.Empty Then
                             Dim pGPParameter1 As IGPParameter = paramvalues.Element(0)
                             Dim pInValue0 As IGPValue = gpUtilities2.UnpackGPValue(pGPParameter1)

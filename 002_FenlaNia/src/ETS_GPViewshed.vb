@@ -252,7 +252,7 @@ Public Class ETS_GPViewshed
                         ' is stripped so the value names the layer itself, and SetAsText
                         ' writes the shorter path back into m_value.
                         If lyrPath.Contains(c_General.GROUP_LAYER_TOKEN) Then
-                            lyrPath = FileTypeResolver.StripMapLayerName(lyrPath)
+                            lyrPath = FileTypeResolver.ETG_ConvertPathToETSFormat(lyrPath)
                             Dim mymsg As IGPMessage = m_value.SetAsText(lyrPath)
                         End If
 
@@ -271,7 +271,7 @@ Public Class ETS_GPViewshed
                             Continue For
                         End If
                         If rsPath.Contains(c_General.GROUP_LAYER_TOKEN) Then
-                            rsPath = FileTypeResolver.StripMapLayerName(rsPath)
+                            rsPath = FileTypeResolver.ETG_ConvertPathToETSFormat(rsPath)
                             Dim mymsg As IGPMessage = m_value.SetAsText(rsPath)
                         End If
 
@@ -305,7 +305,7 @@ Public Class ETS_GPViewshed
 
                         Dim rsRasterPth As String = m_value.GetAsText
                         If rsRasterPth.Contains(c_General.GROUP_LAYER_TOKEN) Then
-                            rsRasterPth = FileTypeResolver.StripMapLayerName(rsRasterPth)
+                            rsRasterPth = FileTypeResolver.ETG_ConvertPathToETSFormat(rsRasterPth)
                             m_value.SetAsText(rsRasterPth)
                         End If
 

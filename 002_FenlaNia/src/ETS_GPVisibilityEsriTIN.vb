@@ -328,7 +328,7 @@ Public Class ETS_GPVisibilityEsriTIN
                             Dim sourcename As String = gpVar.GetAsText
                             ' //check for out quotes
                             If sourcename.Contains(Chr(34)) Then
-                                sourcename = FileTypeResolver.RemoveOutQuote(sourcename)
+                                sourcename = FileTypeResolver.ETG_FileNameWithoutQuotes(sourcename)
                                 pMessage = gpVar.SetAsText(sourcename)
                             End If
 
@@ -340,7 +340,7 @@ Public Class ETS_GPVisibilityEsriTIN
                             Dim sourcename As String = gpVar.GetAsText
                             ' //check for out quotes
                             If sourcename.Contains(Chr(34)) Then
-                                sourcename = FileTypeResolver.RemoveOutQuote(sourcename)
+                                sourcename = FileTypeResolver.ETG_FileNameWithoutQuotes(sourcename)
                                 pMessage = gpVar.SetAsText(sourcename)
                             End If
 
@@ -352,7 +352,7 @@ Public Class ETS_GPVisibilityEsriTIN
                             Dim sourcename As String = gpVar.GetAsText
                             ' //check for out quotes
                             If sourcename.Contains(Chr(34)) Then
-                                sourcename = FileTypeResolver.RemoveOutQuote(sourcename)
+                                sourcename = FileTypeResolver.ETG_FileNameWithoutQuotes(sourcename)
                                 pMessage = gpVar.SetAsText(sourcename)
                             End If
 
@@ -367,9 +367,9 @@ Public Class ETS_GPVisibilityEsriTIN
                         ' Nothing here checks whether the output exists. Overwrite is decided
                         ' in Execute from the environment settings.
                         Dim tempStr As String = gpVar.GetAsText
-                        If tempStr.Contains(Chr(34)) Then tempStr = FileTypeResolver.RemoveOutQuote(tempStr)
+                        If tempStr.Contains(Chr(34)) Then tempStr = FileTypeResolver.ETG_FileNameWithoutQuotes(tempStr)
 
-                        Dim srcCheck As String = FileTypeResolver.ShapefileTest(tempStr)
+                        Dim srcCheck As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(tempStr)
 
                         ' The output schema is derived only when the path test returns a code.
                         ' An empty result leaves the output value unchanged.

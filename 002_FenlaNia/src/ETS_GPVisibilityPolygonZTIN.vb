@@ -275,7 +275,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                                 ' into the value, so later steps see the normalised text. The
                                 ' message returned by SetAsText is ignored.
                                 If flString.Contains("\"c) Then
-                                    flString = FileTypeResolver.Set_PathStrWin(flString)
+                                    flString = FileTypeResolver.ETG_ConvertPathToETSFormat(flString)
                                     Dim result As IGPMessage = pValue.SetAsText(flString)
                                 End If
                                 ' DecodeFeatureLayer fills the feature class by reference. The
@@ -287,7 +287,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                             If pGPUtil.Exists(pValue) Then
                                 flString = pValue.GetAsText
                                 If flString.Contains("\"c) Then
-                                    flString = FileTypeResolver.Set_PathStrWin(flString)
+                                    flString = FileTypeResolver.ETG_ConvertPathToETSFormat(flString)
                                     Dim result As IGPMessage = pValue.SetAsText(flString)
                                 End If
                                 pGPUtil.DecodeFeatureLayer(pValue, pOutFC, pQueryFilter)
@@ -297,7 +297,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                             If pGPUtil.Exists(pValue) Then
                                 flString = pValue.GetAsText
                                 If flString.Contains("\"c) Then
-                                    flString = FileTypeResolver.Set_PathStrWin(flString)
+                                    flString = FileTypeResolver.ETG_ConvertPathToETSFormat(flString)
                                     Dim result As IGPMessage = pValue.SetAsText(flString)
                                 End If
                                 pGPUtil.DecodeFeatureLayer(pValue, pInFC, pQueryFilter)
@@ -314,14 +314,14 @@ Public Class ETS_GPVisibilityPolygonZTIN
                             ' and is not written back into the value.
                             flString = pValue.GetAsText()
                             If flString.Contains("\"c) Then
-                                flString = FileTypeResolver.Set_PathStrWin(flString)
+                                flString = FileTypeResolver.ETG_ConvertPathToETSFormat(flString)
                             End If
 
                             ' The last item of the output path selects the output field layout.
                             ' For example, a path ending in "\c_Header" gets the header layout,
                             ' one ending in "\cc_Header" gets the cc layout, and any other name is
                             ' an error.
-                            Dim fieldName As String = FileTypeResolver.ET_ExtractLastItemFromPath_2(flString)
+                            Dim fieldName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(flString)
                             If (fieldName <> String.Empty) Then
                                 ' The output schema starts from the fields of parameter 0, the
                                 ' observer layer.

@@ -215,7 +215,7 @@ Public Class ETS_GPVolumeOfEsriTIN
                             ' When the path text contains this marker it is stripped and written
                             ' back into the value before the type check.
                             If sFile.Contains(StringTable.GetString(28454)) Then
-                                sFile = FileTypeResolver.ET_RemoveStringFromPass(sFile)
+                                sFile = FileTypeResolver.ETG_ConvertPathToETSFormat(sFile)
                                 Dim pSetMessage As IGPMessage = _gpValue.SetAsText(sFile)
 
                             End If

@@ -184,7 +184,7 @@ Public Class ETS_GPVolumeOfPolygonZTIN
                                 ' The resolved path is written back into the value before
                                 ' decoding, so DecodeFeatureLayer works on the resolved path.
                                 If sDataset.Contains(My.Resources.S_DatasetPathMarker) Then
-                                    sDataset = FileTypeResolver.ResolvePath(sDataset)
+                                    sDataset = FileTypeResolver.ETG_ConvertPathToETSFormat(sDataset)
                                     m_GPValue.SetAsText(sDataset)
                                 End If
                                 m_GPUtilities.DecodeFeatureLayer(m_GPValue, pFc, Nothing)

@@ -227,7 +227,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                                 ' A path holding this token is quoted before being written back
                                 ' into the value.
                                 If sSource.Contains(StringTable.GetString(28454)) = True Then
-                                    sSource = FileTypeResolver.QuotedStr(sSource)
+                                    sSource = FileTypeResolver.ETG_ConvertPathToETSFormat(sSource)
                                     pGPMsg = inParamPolygon.SetAsText(sSource)
                                 End If
 
@@ -238,7 +238,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                             If gpUtils.Exists(inParamPolygon) Then
                                 sSource = inParamPolygon.GetAsText
                                 If sSource.Contains(StringTable.GetString(28454)) = True Then
-                                    sSource = FileTypeResolver.QuotedStr(sSource)
+                                    sSource = FileTypeResolver.ETG_ConvertPathToETSFormat(sSource)
                                     pGPMsg = inParamPolygon.SetAsText(sSource)
                                 End If
 
@@ -256,8 +256,8 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                         ' postfix is split off.
                         Case 2              ' out_feature_class
                             sSource = inParamPolygon.GetAsText
-                            If sSource.Contains(StringTable.GetString(28454)) = True Then sSource = FileTypeResolver.QuotedStr(sSource)
-                            sPostfix = FileTypeResolver.SplitTextParam(sSource)
+                            If sSource.Contains(StringTable.GetString(28454)) = True Then sSource = FileTypeResolver.ETG_ConvertPathToETSFormat(sSource)
+                            sPostfix = FileTypeResolver.ETG_GetFileType(sSource)
                             ' An empty postfix leaves the output value as entered, with no schema
                             ' built.
                             If sPostfix <> String.Empty Then     ' No check needed

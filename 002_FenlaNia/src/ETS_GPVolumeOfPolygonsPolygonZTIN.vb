@@ -211,7 +211,7 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                                 ' A layer entry name inside the path is removed before decoding.
                                 ' SetAsText writes the cleaned path back into the value.
                                 If strCalcField.Contains(StringTable.sSupport(28454)) Then
-                                    strCalcField = FileTypeResolver.removeEntryLayerName(strCalcField)
+                                    strCalcField = FileTypeResolver.ETG_ConvertPathToETSFormat(strCalcField)
                                     Dim pGPMsg As IGPMessage = pInVal.SetAsText(strCalcField)
                                 End If
                                 ' pFClass is shared by cases 0 and 1. Case 1 overwrites it with
@@ -222,7 +222,7 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                             If pGPUtil.Exists(pInVal) = True Then
                                 strCalcField = pInVal.GetAsText
                                 If strCalcField.Contains(StringTable.sSupport(28454)) Then
-                                    strCalcField = FileTypeResolver.removeEntryLayerName(strCalcField)
+                                    strCalcField = FileTypeResolver.ETG_ConvertPathToETSFormat(strCalcField)
                                     Dim pGPMsg As IGPMessage = pInVal.SetAsText(strCalcField)
                                 End If
                                 pGPUtil.DecodeFeatureLayer(pInVal, pFClass, Nothing)
@@ -236,9 +236,9 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                             End If
                         Case 2
                             strCalcField = pInVal.GetAsText
-                            If strCalcField.Contains(StringTable.sSupport(28454)) Then strCalcField = FileTypeResolver.removeEntryLayerName(strCalcField)
+                            If strCalcField.Contains(StringTable.sSupport(28454)) Then strCalcField = FileTypeResolver.ETG_ConvertPathToETSFormat(strCalcField)
                             'no special characters for feature class name possible
-                            Dim stOut As String = FileTypeResolver.checkInputForPattern(strCalcField)
+                            Dim stOut As String = FileTypeResolver.ETG_GetFileType(strCalcField)
                             ' Output fields are only prepared when the name passes the pattern
                             ' check. The result picks which field set the output gets.
                             If Not stOut = String.Empty Then
@@ -258,9 +258,9 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                                 Dim pFields As IFields = Nothing
                                 Select Case stOut
                                     Case StringTable.sSupport(27872)
-                                        pFields = FileTypeResolver.GetETGPFields(CType(pNewFieldsEdit, IFields))
+                                        pFields = FileTypeResolver.GenVolField(CType(pNewFieldsEdit, IFields))
                                     Case StringTable.sSupport(27891)
-                                        pFields = FileTypeResolver.getRasterFields(CType(pNewFieldsEdit, IFields))
+                                        pFields = FileTypeResolver.GenAreaField(CType(pNewFieldsEdit, IFields))
                                     Case Else
                                         ' An unknown pattern result is an error, and the remaining
                                         ' parameters are not validated.

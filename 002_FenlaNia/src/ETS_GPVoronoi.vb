@@ -203,11 +203,11 @@ Public Class ETS_GPVoronoi
                             If pGPUtil.Exists(pInv) Then
                                 pName = pInv.GetAsText
                                 ' A value holding a backslash is treated as a path. It is passed
-                                ' through FileTypeResolver.bv and written back into the value
+                                ' through FileTypeResolver.ETG_ConvertPathToETSFormat and written back into the value
                                 ' before it is decoded.
                                 If (pName.Contains("\")) Then
 
-                                    pName = FileTypeResolver.bv(pName)
+                                    pName = FileTypeResolver.ETG_ConvertPathToETSFormat(pName)
                                     pInv.SetAsText(pName)
 
                                 End If
@@ -232,7 +232,7 @@ Public Class ETS_GPVoronoi
                             Dim l_sGrid As String = pInv.GetAsText
 
                             If (l_sGrid.Contains("\")) Then
-                                l_sGrid = FileTypeResolver.bv(l_sGrid)
+                                l_sGrid = FileTypeResolver.ETG_ConvertPathToETSFormat(l_sGrid)
                                 Dim err = pInv.SetAsText(l_sGrid)
                             End If
 

@@ -279,7 +279,7 @@ Public Class ETS_GPWeightedVoronoi
                             ' Quoted paths are cleaned and written back into the value, so later
                             ' steps and Execute see the path without quotes.
                             If observeddata.Contains(Chr(34)) Then
-                                observeddata = FileTypeResolver.deblank(observeddata)
+                                observeddata = FileTypeResolver.ETG_FileNameWithoutQuotes(observeddata)
                                 m_value.SetAsText(observeddata)
                             End If
 
@@ -305,7 +305,7 @@ Public Class ETS_GPWeightedVoronoi
                         Dim status As String = m_value.GetAsText
 
                         If status.Contains(Chr(34)) Then
-                            status = FileTypeResolver.deblank(status)
+                            status = FileTypeResolver.ETG_FileNameWithoutQuotes(status)
                             Dim pMSg As IGPMessage = m_value.SetAsText(status)
                         End If
                         Dim validName As String = RasterFileUtils.ETG_IsValidRasterName(status, filepath, filename, extension, okext, True)
