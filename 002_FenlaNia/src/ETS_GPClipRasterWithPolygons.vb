@@ -271,7 +271,7 @@ Public Class ETS_GPClipRasterWithPolygons
                             Case ETS_Const.cDatObj_Ok
                             Case ETS_Const.cDatObj_Inv
                                 pGPMessages.ReplaceError(iIndx, 2, _
-                                        ETS_TextString(511))
+                                        StringTable.sw(511))
                             Case Else
                                 pGPMessages.ReplaceError(iIndx, 2, _
                                         pParam.Name & ": " & sMsg)
@@ -306,7 +306,7 @@ Public Class ETS_GPClipRasterWithPolygons
             IGPFunction_Validate = pGPMessages
 
         Catch
-            pGPMessages.AddError(2, ETS_TextString(462) & Err.Description & ETS_TextString(455))
+            pGPMessages.AddError(2, StringTable.sw(462) & Err.Description & StringTable.sw(455))
             IGPFunction_Validate = pGPMessages
         End Try
 
@@ -385,11 +385,11 @@ Public Class ETS_GPClipRasterWithPolygons
                     ' same name. If it cannot be opened or deleted, an error is added.
                     Dim pDEDaset = RasterHelpers.ETG_OpenRasterDataset(sOutWorkspace, sOutRasterName)
                     If pDEDaset Is Nothing Then
-                        sMsg = ETS_TextString(510) & sOutputRaster : message.AddError(2, sMsg) : Exit Select
+                        sMsg = StringTable.sw(510) & sOutputRaster : message.AddError(2, sMsg) : Exit Select
                     Else
                         bDelete = RasterFileUtils.ETG_DeleteTempRaster(pDEDaset)
                         If bDelete = False Then
-                            sMsg = ETS_TextString(510) & sOutputRaster : message.AddError(2, sMsg)
+                            sMsg = StringTable.sw(510) & sOutputRaster : message.AddError(2, sMsg)
                         Else
                             sMsg = ETS_Const.cDatObj_Ok
                         End If
@@ -409,7 +409,7 @@ Public Class ETS_GPClipRasterWithPolygons
             Dim sOurRaster = String.Empty
 
             'Log File
-            LogFile.ET_WriteLogEntry(ETS_TextString(468), DisplayName, True)
+            LogFile.ET_WriteLogEntry(StringTable.sw(468), DisplayName, True)
 
             Dim pTmpDataset = CType(Nothing, IRasterDataset2)
 
@@ -419,10 +419,10 @@ Public Class ETS_GPClipRasterWithPolygons
                 Dim sTmpRasterFile = LicenseChecks.ETG_GetTempETGrid(), sTmpRasterName = RasterFileUtils.ETG_GetTempRasterName(ETS_PcstInputOutputString.TempETGrid, "")
                 ' The conversion runs only when ETG_CanChangeType accepts the target type.
                 ' Otherwise the original raster is clipped unchanged.
-                If GridUtilities.ETG_CanChangeType(pRaster, 0, ETS_TextString(527), 0, 0) = True Then
+                If GridUtilities.ETG_CanChangeType(pRaster, 0, StringTable.sw(527), 0, 0) = True Then
                     '32_BIT_FLOAT
                     pTmpDataset = GridUtilities.ETG_ChangeDataType(pRaster, sTmpRasterFile, sTmpRasterName, ETS_PcstInputOutputString.TempETGrid, _
-                                            ETS_TextString(527), False, False, DisplayName)
+                                            StringTable.sw(527), False, False, DisplayName)
                     pRaster = Nothing : pRaster = pTmpDataset.CreateFullRaster
                     bOK = RasterFileUtils.ETG_DeleteTempRaster(pTmpDataset)
                 End If
@@ -436,13 +436,13 @@ Public Class ETS_GPClipRasterWithPolygons
             ' A Nothing result is the only failure signal from the clip. It is reported as an
             ' error and recorded with two log entries.
             If pRasterDataset Is Nothing Then
-                message.AddError(2, ETS_TextString(466) & DisplayName)
-                bOK = LogFile.ET_WriteLogEntry(ETS_TextString(469), DisplayName, True)
-                bOK = LogFile.ET_WriteLogEntry(ETS_TextString(470), ETS_TextString(471), False)
+                message.AddError(2, StringTable.sw(466) & DisplayName)
+                bOK = LogFile.ET_WriteLogEntry(StringTable.sw(469), DisplayName, True)
+                bOK = LogFile.ET_WriteLogEntry(StringTable.sw(470), StringTable.sw(471), False)
             Else
                 ' The leading two characters of the ArcGIS version choose between IRasterPyramid2
                 ' and IRasterPyramid.
-                If Left(SpatialFunctions.ET_GetArcGISVersion, 2) = ETS_TextString(388) Then
+                If Left(SpatialFunctions.ET_GetArcGISVersion, 2) = StringTable.sw(388) Then
                     pRasterPyr = CType(pRasterDataset, IRasterPyramid2)
                     ' Pyramids are built only when absent, so a rerun does not rebuild existing
                     ' ones.
@@ -453,12 +453,12 @@ Public Class ETS_GPClipRasterWithPolygons
                 End If
 
                 'Log File
-                bOK = LogFile.ET_WriteLogEntry(ETS_TextString(472), DisplayName, True)
-                bOK = LogFile.ET_WriteLogEntry(ETS_TextString(470), ETS_TextString(471), False)
+                bOK = LogFile.ET_WriteLogEntry(StringTable.sw(472), DisplayName, True)
+                bOK = LogFile.ET_WriteLogEntry(StringTable.sw(470), StringTable.sw(471), False)
             End If
 
         Catch
-            message.AddError(2, DisplayName & ETS_TextString(473) & Err.Description)
+            message.AddError(2, DisplayName & StringTable.sw(473) & Err.Description)
         End Try
     End Sub
 #End Region

@@ -50,7 +50,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
 #Region "Name"
     Private ReadOnly Property DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
-            DisplayName = flmTranslate(12480)
+            DisplayName = StringTable.sw(12480)
         End Get
     End Property
 
@@ -75,19 +75,19 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
     Private ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
             ' The help file is looked up relative to the add-in's install directory.
-            HelpFile = My.Application.Info.DirectoryPath & flmTranslate(28457)
+            HelpFile = My.Application.Info.DirectoryPath & StringTable.sw(28457)
         End Get
     End Property
 
     Private ReadOnly Property MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
         Get
-            MetadataFile = flmTranslate(31251)
+            MetadataFile = StringTable.sw(31251)
         End Get
     End Property
 
     Private ReadOnly Property Name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
         Get
-            Name = flmTranslate(3437)
+            Name = StringTable.sw(3437)
         End Get
     End Property
 
@@ -140,8 +140,8 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                 ' one.
                 param1.Value = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayerClass()
                 param1.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                param1.DisplayName = flmTranslate(29521)
-                param1.Name = flmTranslate(29548)
+                param1.DisplayName = StringTable.sw(29521)
+                param1.Name = StringTable.sw(29548)
                 param1.Enabled = True
                 param1.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 [paramArray].Add(param1)
@@ -155,9 +155,9 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                 param1.DataType = New ESRI.ArcGIS.Geodatabase.DEFeatureClassTypeClass()
                 param1.Value = New ESRI.ArcGIS.Geodatabase.DEFeatureClassClass()
                 param1.Direction = esriGPParameterDirection.esriGPParameterDirectionOutput
-                param1.DisplayName = flmTranslate(28569)
+                param1.DisplayName = StringTable.sw(28569)
                 param1.Enabled = True
-                param1.Name = flmTranslate(28610)
+                param1.Name = StringTable.sw(28610)
                 param1.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
 
                 [paramArray].Add(param1)
@@ -212,8 +212,8 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                                 sOut = m_pGpValue.GetAsText()
                                 ' If the path text contains this token, it is rewritten by
                                 ' ETS_ReplaceDBRoot and stored back in the value.
-                                If sOut.Contains(flmTranslate(28454)) Then
-                                    sOut = ETS_ReplaceDBRoot(sOut)
+                                If sOut.Contains(StringTable.sw(28454)) Then
+                                    sOut = FileTypeResolver.ETG_ConvertPathToETSFormat(sOut)
                                     pMessage = m_pGpValue.SetAsText(sOut)
                                 End If
                                 m_gpUtilities.DecodeFeatureLayer(m_pGpValue, fTmp, pQueryFilter)
@@ -221,12 +221,12 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                             End If
                         Case 1  'output feature
                             Dim fileIn As String = m_pGpValue.GetAsText()
-                            If fileIn.Contains(flmTranslate(28454)) Then
-                                fileIn = ETS_ReplaceDBRoot(fileIn)
+                            If fileIn.Contains(StringTable.sw(28454)) Then
+                                fileIn = FileTypeResolver.ETG_ConvertPathToETSFormat(fileIn)
                             End If
                             ' The output schema is chosen by the base name alone. An empty name
                             ' ends this case with no error and no schema.
-                            Dim sName As String = ETS_Basename(fileIn)
+                            Dim sName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(fileIn)
                             ' graue it if left empty -------------------------
                             If sName = String.Empty Then Exit Select
                             ' Get input featurename to copy its structure ----
@@ -242,16 +242,16 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
 
                             Dim pOFields As IFields = Nothing  'as input definition
                             Select Case sName
-                                Case flmTranslate(27872)
+                                Case StringTable.sw(27872)
                                     pOFields = ETS_PointDefinit(pOIFieldsEdit)
                                     ' 	point 
-                                Case flmTranslate(27891)
+                                Case StringTable.sw(27891)
                                     ' 	Polygons
                                     pOFields = ETS_PolygonDefinit(pOIFieldsEdit)
                                 ' An unrecognised name replaces this parameter's message with an
                                 ' error and stops checking any later parameter.
                                 Case Else
-                                    returnMessages.ReplaceError(idx, 2, pGPParam.DisplayName & flmTranslate(30458))
+                                    returnMessages.ReplaceError(idx, 2, pGPParam.DisplayName & StringTable.sw(30458))
                                     Exit For
                             End Select
 
@@ -264,66 +264,66 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                             ' Each field is added only when FindField returns -1. Validate can run
                             ' many times on one dialog, and this check stops a field from being
                             ' added twice.
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(29815))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(29815))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(29815)
+                                pcityField.Name = StringTable.sw(29815)
                                 pcityField.Type = esriFieldType.esriFieldTypeInteger
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(29826))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(29826))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(29826)
+                                pcityField.Name = StringTable.sw(29826)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(29843))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(29843))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(29843)
+                                pcityField.Name = StringTable.sw(29843)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(31310))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(31310))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(31310)
+                                pcityField.Name = StringTable.sw(31310)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(31333))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(31333))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(31333)
+                                pcityField.Name = StringTable.sw(31333)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(31354))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(31354))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(31354)
+                                pcityField.Name = StringTable.sw(31354)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(29896))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(29896))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(29896)
+                                pcityField.Name = StringTable.sw(29896)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(31375))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(31375))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(31375)
+                                pcityField.Name = StringTable.sw(31375)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
-                            jxc = pOIFieldsEdit.FindField(flmTranslate(29930))
+                            jxc = pOIFieldsEdit.FindField(StringTable.sw(29930))
                             If jxc = -1 Then
                                 pcityField = New FieldClass()
-                                pcityField.Name = flmTranslate(29930)
+                                pcityField.Name = StringTable.sw(29930)
                                 pcityField.Type = esriFieldType.esriFieldTypeDouble
                                 pOIFieldsEdit.AddField(pcityField)
                             End If
@@ -349,7 +349,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
         Catch ex As Exception
             ' Any failure is returned as an error message, and the messages gathered so far are
             ' kept.
-            returnMessages.AddError(2, flmTranslate(28942) & Err.Description & flmTranslate(28949))
+            returnMessages.AddError(2, StringTable.sw(28942) & Err.Description & StringTable.sw(28949))
             Return returnMessages
         End Try
 
@@ -413,10 +413,10 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             If m_gpUtilities.Exists(m_pGpValue) Then
                 Dim bOverwriteResult As Boolean = pgeoprcsrGPSettings.OverwriteOutput
                 If bOverwriteResult = True Then
-                    message.AddWarning(sOutputFeat & flmTranslate(29070))
+                    message.AddWarning(sOutputFeat & StringTable.sw(29070))
                     m_gpUtilities.Delete(m_pGpValue)
                 Else
-                    message.AddError(2, sOutputFeat & flmTranslate(29133))
+                    message.AddError(2, sOutputFeat & StringTable.sw(29133))
                 End If
             End If
 
@@ -424,7 +424,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             ' ============================================================================
             ' 2.3.0  write to log that entering the extraction tool
             Dim msgSTR As String = String.Empty
-            Dim msgSTR_title As String = flmTranslate(29319)
+            Dim msgSTR_title As String = StringTable.sw(29319)
             ' This entry opens the run in the log. Both outcomes below close it with the same
             ' final entry.
             Call ET_WriteLogEntry(msgSTR_title, DisplayName, True)
@@ -434,23 +434,23 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             ' message.
             Dim pOutputFeat As IFeatureClass = WindowInterop.CoreEngine.MultipatchToPolygon(multipatchClass, sOutputFeat, msgSTR)
             If pOutputFeat Is Nothing Then
-                message.AddError(2, flmTranslate(29330) & DisplayName & msgSTR)
-                msgSTR_title = flmTranslate(29365)
+                message.AddError(2, StringTable.sw(29330) & DisplayName & msgSTR)
+                msgSTR_title = StringTable.sw(29365)
                 Call ET_WriteLogEntry(msgSTR_title, DisplayName, True)
                 ' The failure path writes the closing entry before it leaves early.
-                Call ET_WriteLogEntry(flmTranslate(29376), flmTranslate(29445), False)
+                Call ET_WriteLogEntry(StringTable.sw(29376), StringTable.sw(29445), False)
                 Exit Sub
             Else
-                msgSTR_title = flmTranslate(29448)
+                msgSTR_title = StringTable.sw(29448)
 
                 Call ET_WriteLogEntry(msgSTR_title, DisplayName, True)
-                Call ET_WriteLogEntry(flmTranslate(29376), flmTranslate(29445), False)
+                Call ET_WriteLogEntry(StringTable.sw(29376), StringTable.sw(29445), False)
             End If
 
         Catch ex As Exception
             ' Exceptions are reported as a tool error message instead of being raised to the
             ' caller.
-            message.AddError(2, DisplayName & flmTranslate(30517) & Err.Description)
+            message.AddError(2, DisplayName & StringTable.sw(30517) & Err.Description)
 
         End Try
 

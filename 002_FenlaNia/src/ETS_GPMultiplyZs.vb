@@ -199,7 +199,7 @@ Public Class ETS_GPMultiplyZs
                             ' Get_UserValue_From_Key returns and written back into the value
                             ' before the layer is decoded.
                             If strValue.Contains(ORIGINAL_GP_VAR) Then
-                                strValue = Get_UserValue_From_Key(strValue)
+                                strValue = FileTypeResolver.ETG_ConvertPathToETSFormat(strValue)
                                 Dim msg As IGPMessage = pGPValue.SetAsText(strValue)
 
                             End If
@@ -227,10 +227,10 @@ Public Class ETS_GPMultiplyZs
                         ' The same key lookup is applied to the output path, but the result is
                         ' only used for the name check and is not written back.
                         If sOutRastorFile.Contains(ORIGINAL_GP_VAR) Then
-                            sOutRastorFile = Get_UserValue_From_Key(sOutRastorFile)
+                            sOutRastorFile = FileTypeResolver.ETG_ConvertPathToETSFormat(sOutRastorFile)
                         End If
 
-                        Dim sName As String = ET_GetRasterNameFromPath(sOutRastorFile)
+                        Dim sName As String = FileTypeResolver.ET_GetFeatureClassNameFromPath(sOutRastorFile)
 
                         ' An empty name means the output has not been named yet, so no schema is
                         ' set for it.

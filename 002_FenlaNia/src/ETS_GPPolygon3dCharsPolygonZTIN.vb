@@ -31,7 +31,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 #Region "IGPFunction Members"
     Public ReadOnly Property DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
-            DisplayName = FenlaNia.GPMessages.sGP_3DChars_TI
+            DisplayName = Polygon3dCharsMessages.sGP_3DChars_TI
         End Get
     End Property
 
@@ -51,21 +51,21 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
     Public ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
             ' The help location is resolved relative to the application's install directory.
-            HelpFile = My.Application.Info.DirectoryPath & GPMessages.sETS_HelpURL
+            HelpFile = My.Application.Info.DirectoryPath & Polygon3dCharsMessages.sETS_HelpURL
         End Get
     End Property
 
 
     Public ReadOnly Property MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
         Get
-            MetadataFile = GPMessages.sMYETS_GPPolygon3dCharsPolygonZTIN_XML
+            MetadataFile = Polygon3dCharsMessages.sMYETS_GPPolygon3dCharsPolygonZTIN_XML
         End Get
     End Property
 
 
     Public ReadOnly Property Name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
         Get
-            Name = GPMessages.sMYETS_GPPolygon3dCharsPolygonZTIN_Name
+            Name = Polygon3dCharsMessages.sMYETS_GPPolygon3dCharsPolygonZTIN_Name
         End Get
     End Property
 
@@ -119,8 +119,8 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 pParamEdit.Domain = pFeatureDomain
                 pParamEdit.Value = New GPFeatureLayer
                 pParamEdit.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
-                pParamEdit.DisplayName = FenlaNia.GPMessages.sDefInputTinFC
-                pParamEdit.Name = GPMessages.sMYInputTinFC
+                pParamEdit.DisplayName = Polygon3dCharsMessages.sDefInputTinFC
+                pParamEdit.Name = Polygon3dCharsMessages.sMYInputTinFC
                 pParamEdit.Enabled = True
                 pParamEdit.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
                 _pv.Add(pParamEdit)
@@ -133,8 +133,8 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 pParamEdit.Domain = pFeatureDomain
                 pParamEdit.Value = New GPFeatureLayer
                 pParamEdit.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
-                pParamEdit.DisplayName = FenlaNia.GPMessages.sDefPolygonFC
-                pParamEdit.Name = GPMessages.sMYPolygonFC
+                pParamEdit.DisplayName = Polygon3dCharsMessages.sDefPolygonFC
+                pParamEdit.Name = Polygon3dCharsMessages.sMYPolygonFC
                 pParamEdit.Enabled = True
                 pParamEdit.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
                 _pv.Add(pParamEdit)
@@ -147,9 +147,9 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 pParamEdit.Value = New ESRI.ArcGIS.Geodatabase.DEFeatureClass
 
                 pParamEdit.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionOutput
-                pParamEdit.DisplayName = FenlaNia.GPMessages.sOutputTinFC
+                pParamEdit.DisplayName = Polygon3dCharsMessages.sOutputTinFC
                 pParamEdit.Enabled = True
-                pParamEdit.Name = GPMessages.sOutTinFC
+                pParamEdit.Name = Polygon3dCharsMessages.sOutTinFC
                 pParamEdit.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
 
                 _pv.Add(pParamEdit)
@@ -192,7 +192,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 
                     strInTinFC = m_pInputValue.GetAsText
 
-                    If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
+                    If strInTinFC.Contains(Polygon3dCharsMessages.sToolboxConstraint) = True Then
                         ' The constraint form of the path is resolved and written back into the
                         ' value, so the decode below works on the resolved name.
                         strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)   ''  must do
@@ -206,7 +206,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 
                     strInTinFC = m_pInputValue.GetAsText
 
-                    If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
+                    If strInTinFC.Contains(Polygon3dCharsMessages.sToolboxConstraint) = True Then
                         strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)    ''  must do
                         Dim pEP2Value As ESRI.ArcGIS.Geodatabase.IGPMessage
                         pEP2Value = m_pInputValue.SetAsText(strInTinFC)
@@ -217,7 +217,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                     ' The polygon layer must carry Z values. Without them an error replaces the
                     ' message for this parameter.
                     If SpatialFunctions.ET_FCHasZ(pPolygonFC) = False Then
-                        Validate.ReplaceError(iEval, 2, pParam.DisplayName & FenlaNia.GPMessages.sFeatureClassNotHaveZ)
+                        Validate.ReplaceError(iEval, 2, pParam.DisplayName & Polygon3dCharsMessages.sFeatureClassNotHaveZ)
                         ' Leaving the loop here means the output parameter is neither checked nor
                         ' given its schema while this error stands.
                         Exit For
@@ -225,7 +225,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 ElseIf iEval = 2 Then
                     strInTinFC = m_pInputValue.GetAsText
 
-                    If strInTinFC.Contains(FenlaNia.GPMessages.sToolboxConstraint) = True Then
+                    If strInTinFC.Contains(Polygon3dCharsMessages.sToolboxConstraint) = True Then
                         strInTinFC = FileTypeResolver.ETG_ConvertPathToETSFormat(strInTinFC)    ''  must do
                     End If
 
@@ -250,12 +250,12 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 
                         Dim pInFields As IFields = Nothing
 
-                        If strParam1 = FenlaNia.GPMessages.sFieldsConstraint Then
+                        If strParam1 = Polygon3dCharsMessages.sFieldsConstraint Then
                             pInFields = FileTypeResolver.pValidateFieldsConstraint(pInFieldsEdit)
-                        ElseIf strParam1 = FenlaNia.GPMessages.sFieldsAllField Then
+                        ElseIf strParam1 = Polygon3dCharsMessages.sFieldsAllField Then
                             pInFields = FileTypeResolver.pValidateAllFields(pInFieldsEdit)
                         Else
-                            Validate.ReplaceError(iEval, 2, pParam.DisplayName & FenlaNia.GPMessages.sErrorTINInputParameter)
+                            Validate.ReplaceError(iEval, 2, pParam.DisplayName & Polygon3dCharsMessages.sErrorTINInputParameter)
                             Exit For
                         End If
 
@@ -267,42 +267,42 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
 
                         ' Each result field is added only when missing, so repeated validation
                         ' passes do not add it twice. All five fields are doubles.
-                        iFieldIdx = pInFieldsEdit.FindField(FenlaNia.GPMessages.sFldFace)
+                        iFieldIdx = pInFieldsEdit.FindField(Polygon3dCharsMessages.sFldFace)
                         If iFieldIdx = -1 Then
                             Dim pNewField As IFieldEdit = New Field
-                            pNewField.Name = FenlaNia.GPMessages.sFldFace
+                            pNewField.Name = Polygon3dCharsMessages.sFldFace
                             pNewField.Type = esriFieldType.esriFieldTypeDouble
                             pInFieldsEdit.AddField(pNewField)
                         End If
 
-                        iFieldIdx = pInFieldsEdit.FindField(FenlaNia.GPMessages.sFldType)
+                        iFieldIdx = pInFieldsEdit.FindField(Polygon3dCharsMessages.sFldType)
                         If iFieldIdx = -1 Then
                             Dim pNewField As IFieldEdit = New Field
-                            pNewField.Name = FenlaNia.GPMessages.sFldType
+                            pNewField.Name = Polygon3dCharsMessages.sFldType
                             pNewField.Type = esriFieldType.esriFieldTypeDouble
                             pInFieldsEdit.AddField(pNewField)
                         End If
 
-                        iFieldIdx = pInFieldsEdit.FindField(FenlaNia.GPMessages.sFldAngle)
+                        iFieldIdx = pInFieldsEdit.FindField(Polygon3dCharsMessages.sFldAngle)
                         If iFieldIdx = -1 Then
                             Dim pNewField As IFieldEdit = New Field
-                            pNewField.Name = FenlaNia.GPMessages.sFldAngle
+                            pNewField.Name = Polygon3dCharsMessages.sFldAngle
                             pNewField.Type = esriFieldType.esriFieldTypeDouble
                             pInFieldsEdit.AddField(pNewField)
                         End If
 
-                        iFieldIdx = pInFieldsEdit.FindField(FenlaNia.GPMessages.sFldDip)
+                        iFieldIdx = pInFieldsEdit.FindField(Polygon3dCharsMessages.sFldDip)
                         If iFieldIdx = -1 Then
                             Dim pNewField As IFieldEdit = New Field
-                            pNewField.Name = FenlaNia.GPMessages.sFldDip
+                            pNewField.Name = Polygon3dCharsMessages.sFldDip
                             pNewField.Type = esriFieldType.esriFieldTypeDouble
                             pInFieldsEdit.AddField(pNewField)
                         End If
 
-                        iFieldIdx = pInFieldsEdit.FindField(FenlaNia.GPMessages.sFldSlope)
+                        iFieldIdx = pInFieldsEdit.FindField(Polygon3dCharsMessages.sFldSlope)
                         If iFieldIdx = -1 Then
                             Dim pNewField As IFieldEdit = New Field
-                            pNewField.Name = FenlaNia.GPMessages.sFldSlope
+                            pNewField.Name = Polygon3dCharsMessages.sFldSlope
                             pNewField.Type = esriFieldType.esriFieldTypeDouble
                             pInFieldsEdit.AddField(pNewField)
                         End If
@@ -335,7 +335,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
         Catch ex As Exception
             ' Any exception is added as an error after the messages collected so far, and the same
             ' message set is returned.
-            Validate.AddError(2, GPMessages.sValError + Err.Description + ")")
+            Validate.AddError(2, Polygon3dCharsMessages.sValError + Err.Description + ")")
             Return Validate
         End Try
     End Function
@@ -391,10 +391,10 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
             ' environment.
             If m_gpUtilities.Exists(m_pInputValue) Then
                 If pGPEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(strOutTinFC & FenlaNia.GPMessages.sOverwriteExistFileOK)
+                    message.AddWarning(strOutTinFC & Polygon3dCharsMessages.sOverwriteExistFileOK)
                     m_gpUtilities.Delete(m_pInputValue)
                 Else
-                    message.AddError(2, strOutTinFC & FenlaNia.GPMessages.sOverwriteExistFileErr)
+                    message.AddError(2, strOutTinFC & Polygon3dCharsMessages.sOverwriteExistFileErr)
                 End If
             End If
 
@@ -407,7 +407,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
             Dim bSuccess As Boolean
 
 
-            strHeader = FenlaNia.GPMessages.sMsgExecuteStart
+            strHeader = Polygon3dCharsMessages.sMsgExecuteStart
             strMyName = Me.DisplayName
             bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, True)
 
@@ -416,34 +416,34 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
             ' A result of Nothing is treated as failure. The end entry and separator are still
             ' written, so the log stays paired with the start entry.
             If pOutGpFClass Is Nothing Then
-                message.AddError(2, FenlaNia.GPMessages.sMsgGenericErr + Me.DisplayName + strMsgBreak)
+                message.AddError(2, Polygon3dCharsMessages.sMsgGenericErr + Me.DisplayName + strMsgBreak)
 
-                strHeader = FenlaNia.GPMessages.sMsgExecuteEnd
+                strHeader = Polygon3dCharsMessages.sMsgExecuteEnd
                 strMyName = Me.DisplayName
                 bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, True)
-                strHeader = FenlaNia.GPMessages.sMsgNewLine
-                strMyName = FenlaNia.GPMessages.sMsgLogSeparateLine
+                strHeader = Polygon3dCharsMessages.sMsgNewLine
+                strMyName = Polygon3dCharsMessages.sMsgLogSeparateLine
                 bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, False)
 
                 Exit Sub
             End If
 
-            strHeader = FenlaNia.GPMessages.sMsgSuccessOK
+            strHeader = Polygon3dCharsMessages.sMsgSuccessOK
             strMyName = Me.DisplayName
             bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, True)
 
-            strHeader = FenlaNia.GPMessages.sMsgExecuteEnd
+            strHeader = Polygon3dCharsMessages.sMsgExecuteEnd
             strMyName = Me.DisplayName
             bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, True)
 
-            strHeader = FenlaNia.GPMessages.sMsgNewLine
-            strMyName = FenlaNia.GPMessages.sMsgLogSeparateLine
+            strHeader = Polygon3dCharsMessages.sMsgNewLine
+            strMyName = Polygon3dCharsMessages.sMsgLogSeparateLine
             bSuccess = LogFile.ET_WriteLogEntry(strHeader, strMyName, False)
 
         Catch
             ' Exceptions are reported as errors with Err.Description. This path writes no end or
             ' separator entry to the log.
-            message.AddError(2, DisplayName & FenlaNia.GPMessages.sExecError + Err.Description)
+            message.AddError(2, DisplayName & Polygon3dCharsMessages.sExecError + Err.Description)
             Exit Sub
         End Try
     End Sub

@@ -278,7 +278,7 @@ Public Class ETS_GPPolylineZChars
                         fclstr = pVariable.GetAsText()
 
                         If fclstr.Contains(c_ArgNoteChar) Then
-                            pVariable.SetAsText(parseGDBCmd(fclstr))
+                            pVariable.SetAsText(FileTypeResolver.ETG_ConvertPathToETSFormat(fclstr))
                         End If
 
                         ' It is reset before decoding so the filter from an earlier pass cannot
@@ -302,10 +302,10 @@ Public Class ETS_GPPolylineZChars
                         pOutputGDBPath = pVariable.GetAsText()
                         ' Text holding c_ArgNoteChar is passed through parseGDBCmd first, the same
                         ' way as for the input.
-                        If pOutputGDBPath.Contains(c_ArgNoteChar) Then pOutputGDBPath = parseGDBCmd(pOutputGDBPath)
+                        If pOutputGDBPath.Contains(c_ArgNoteChar) Then pOutputGDBPath = FileTypeResolver.ETG_ConvertPathToETSFormat(pOutputGDBPath)
 
                         'get path and feature class
-                        pOutputFC = getPathName(pOutputGDBPath)
+                        pOutputFC = FileTypeResolver.ET_GetFeatureClassNameFromPath(pOutputGDBPath)
                         ' An empty name means no output class has been named yet, so the schema is
                         ' not built.
                         If pOutputFC = String.Empty Then GoTo NextOne

@@ -272,7 +272,7 @@ Public Class ETS_GPRasterCalculator
                             If Testname.Contains(GetTranslation(28454)) Then
                                 ' The corrected path is written back into the value, so later
                                 ' steps and the dialog see the fixed separator.
-                                Testname = ET_SetCorrectSeparator(Testname)
+                                Testname = FileTypeResolver.ETG_ConvertPathToETSFormat(Testname)
                                 pGPVal.SetAsText(Testname)
                             End If
 
@@ -315,7 +315,7 @@ Public Class ETS_GPRasterCalculator
                         If pHelper.Exists(pGPVal) Then
 
                             If Testname.Contains(GetTranslation(28454)) Then
-                                Testname = ET_SetCorrectSeparator(Testname)
+                                Testname = FileTypeResolver.ETG_ConvertPathToETSFormat(Testname)
                                 pGPVal.SetAsText(Testname)
                             End If
 
@@ -351,7 +351,7 @@ Public Class ETS_GPRasterCalculator
                         Dim Testname As String = pGPVal.GetAsText
                         If pHelper.Exists(pGPVal) Then
                             If Testname.Contains(GetTranslation(28454)) Then
-                                Testname = ET_SetCorrectSeparator(Testname)
+                                Testname = FileTypeResolver.ETG_ConvertPathToETSFormat(Testname)
                                 pGPVal.SetAsText(Testname)
                             End If
 
@@ -387,7 +387,7 @@ Public Class ETS_GPRasterCalculator
                         Dim Testname As String = pGPVal.GetAsText
                         If pHelper.Exists(pGPVal) Then
                             If Testname.Contains(GetTranslation(28454)) Then
-                                Testname = ET_SetCorrectSeparator(Testname)
+                                Testname = FileTypeResolver.ETG_ConvertPathToETSFormat(Testname)
                                 pGPVal.SetAsText(Testname)
                             End If
 
@@ -428,7 +428,7 @@ Public Class ETS_GPRasterCalculator
                         strName = pGPVal.GetAsText
 
                         If strName.Contains(GetTranslation(28454)) Then
-                            strName = ET_SetCorrectSeparator(strName)
+                            strName = FileTypeResolver.ETG_ConvertPathToETSFormat(strName)
                             pGPVal.SetAsText(strName)
                         End If
 

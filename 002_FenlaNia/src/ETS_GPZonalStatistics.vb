@@ -381,7 +381,7 @@ Public Class ETS_GPZonalStatistics
 
                                 sTempStr = pInputValue.GetAsText
                                 If sTempStr.Contains(TrimChar) Then
-                                    sTempStr = CheckShapeFileName(sTempStr)
+                                    sTempStr = FileTypeResolver.ETG_ConvertPathToETSFormat(sTempStr)
                                     pMessage = pInputValue.SetAsText(sTempStr)
                                 End If
                                 pGPUtility.DecodeFeatureLayer(pInputValue, pInFeatureClass, Nothing)
@@ -394,7 +394,7 @@ Public Class ETS_GPZonalStatistics
                             If pGPUtility.Exists(pInputValue) Then
 
                                 If sTempStr.Contains(TrimChar) Then
-                                    sTempStr = CheckShapeFileName(sTempStr)
+                                    sTempStr = FileTypeResolver.ETG_ConvertPathToETSFormat(sTempStr)
 
                                     pInputValue.SetAsText(sTempStr)
 
@@ -447,7 +447,7 @@ Public Class ETS_GPZonalStatistics
 
                             sOutputFC = pInputValue.GetAsText()
                             If sOutputFC.Contains(TrimChar) Then
-                                sOutputFC = CheckShapeFileName(sOutputFC)
+                                sOutputFC = FileTypeResolver.ETG_ConvertPathToETSFormat(sOutputFC)
                             End If
 
                             ' An empty result from CheckAndGetFCName leaves the output schema as
@@ -455,7 +455,7 @@ Public Class ETS_GPZonalStatistics
                             ' copied schema. Any other value marks the output parameter as an
                             ' error, and Exit For stops the statistics type from being validated
                             ' in this pass.
-                            sCopy = CheckAndGetFCName(sOutputFC)
+                            sCopy = FileTypeResolver.ET_GetFeatureClassNameFromPath(sOutputFC)
 
                             If sCopy <> String.Empty Then
 
