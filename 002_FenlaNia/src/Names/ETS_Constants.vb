@@ -2,41 +2,41 @@
 Public Module ETS_Constants
 
     ' field, read in ETS_GPSplitPolylineBySlope.vb:328
-    Public Const AssignedArea As String = "ET_Assigne"
+    Public Const AssignedArea As String = "ASSGNDR"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:377
-    Public Const BGT1_MSK1 As String = "ET_BGT1MSK"
+    Public Const BGT1_MSK1 As String = "BGT1MSK1"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:384
-    Public Const BGT2_MSK2 As String = "ET_BGT2MSK"
+    Public Const BGT2_MSK2 As String = "BGT2MSK2"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:361
-    Public Const BGT_MSK0 As String = "ET_BGTMSK0"
+    Public Const BGT_MSK0 As String = "BGTMSK0"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:657
-    Public Const BlankLine As String = "Blank line"
+    Public Const BlankLine As String = ""
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:316
     Public Const CannotBeCreated As String = " cannot be created"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:661
     Public Const Completed_Sub_Execute As String = "Completed sub execute"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:391
-    Public Const DableLineCalc As String = "ET_DableLi"
+    Public Const DableLineCalc As String = "DBLLNCLC"
     ' case, read in ETS_GPSplitPolylineBySlope.vb:313
     Public Const ETErrorPoint As String = "ETErrorPoint"
     ' help, read in ETS_GPSplitPolylineBySlope.vb:56
     Public Const ETS_GPHelpFile As String = "\Help\SplitPolylineBySlope.htm"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:344
-    Public Const ETSoilMSKEnd As String = "ET_ETSoilM"
+    Public Const ETSoilMSKEnd As String = "ETSLMSKND"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:336
-    Public Const ETSoilMSKStart As String = "ET_ETSoilM"
+    Public Const ETSoilMSKStart As String = "ETSLMSKSTR"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:352
-    Public Const ETSoilMSKVbl As String = "ET_ETSoilM"
+    Public Const ETSoilMSKVbl As String = "ETSLMSKVBL"
     ' label, read in ETS_GPSplitPolylineBySlope.vb:147
     Public Const ETStringBySlopeParameter As String = "Etstring by slope parameter"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:431
-    Public Const ET_BasisID As String = "ET_BasisID"
+    Public Const ET_BasisID As String = "BASISID"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:455
-    Public Const ET_FCHasHeadSlopePercent As String = "ET_HeadSlo"
+    Public Const ET_FCHasHeadSlopePercent As String = "HDSLPPRCNT"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:447
-    Public Const ET_FCHasNodeKID As String = "ET_NodeKID"
+    Public Const ET_FCHasNodeKID As String = "NODEKID"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:439
-    Public Const ET_FCHasStartEndID As String = "ET_StartEn"
+    Public Const ET_FCHasStartEndID As String = "STARTENDID"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:643
     Public Const ET_Function As String = "Function"
     ' meta, read in ETS_GPSplitPolylineBySlope.vb:63
@@ -54,9 +54,9 @@ Public Module ETS_Constants
     ' param, read in ETS_GPSplitPolylineBySlope.vb:139
     Public Const ET_OutLine As String = "out_line"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:398
-    Public Const ET_SlopeClassID As String = "ET_SlopeCl"
+    Public Const ET_SlopeClassID As String = "SLPCLSSD"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:405
-    Public Const ET_SlopeSegmentNo As String = "ET_SlopeSe"
+    Public Const ET_SlopeSegmentNo As String = "SLPSGMNTN"
     ' param, read in ETS_GPSplitPolylineBySlope.vb:149
     Public Const ET_StringBySlopeParameter As String = "string_by_slope_parameter"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:666
@@ -64,7 +64,7 @@ Public Module ETS_Constants
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:655
     Public Const FailedMSG_Execute As String = "Failed msg execute: "
     ' label, read in ETS_GPSplitPolylineBySlope.vb:34
-    Public Const GPSplitPolylineBySlopeDisplayName As String = "Gpsplit polyline by slope display name"
+    Public Const GPSplitPolylineBySlopeDisplayName As String = "Gpsplit polyline by slope"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:548
     Public Const GP_FCAlreadyExists As String = " fcalready exists"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:545
@@ -78,11 +78,11 @@ Public Module ETS_Constants
     ' marker, read in ETS_GPSplitPolylineBySlope.vb:274
     Public Const Lft As String = "["
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:657
-    Public Const LogSeparatorLine As String = "Log separator line"
+    Public Const LogSeparatorLine As String = General.LogSeparator
     ' label, read in ETS_GPSplitPolylineBySlope.vb:164
-    Public Const LowSlopeAreaResultShapeFileDisplayName As String = "Low slope area result shape file display name"
+    Public Const LowSlopeAreaResultShapeFileDisplayName As String = "Low slope area result shape file"
     ' field, read in ETS_GPSplitPolylineBySlope.vb:369
-    Public Const MSK_Distance As String = "ET_MSKDist"
+    Public Const MSK_Distance As String = "MSKDSTNC"
     ' label, read in ETS_GPSplitPolylineBySlope.vb:177
     Public Const MinSlopeDistance As String = "Min slope distance"
     ' label, read in ETS_GPSplitPolylineBySlope.vb:195
@@ -92,11 +92,11 @@ Public Module ETS_Constants
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:283
     Public Const NumberIsMandatory As String = " number is mandatory"
     ' label, read in ETS_GPSplitPolylineBySlope.vb:137
-    Public Const OutLineShapeFileDisplayName As String = "Out line shape file display name"
+    Public Const OutLineShapeFileDisplayName As String = "Out line shape file"
     ' param, read in ETS_GPSplitPolylineBySlope.vb:127
     Public Const ParInFCLine As String = "par_in_fcline"
     ' label, read in ETS_GPSplitPolylineBySlope.vb:126
-    Public Const ParInFCLineDisplayName As String = "Par in fcline display name"
+    Public Const ParInFCLineDisplayName As String = "Par in fcline"
     ' msg, read in ETS_GPSplitPolylineBySlope.vb:656
     Public Const WriteLineData As String = "Write line data"
 

@@ -4,6 +4,6 @@
 Public Module ETS_GPContoursFromEsriTIN_Names
 
     ' field, read in ETS_GPContoursFromEsriTIN.vb:217
-    Public Const g_cInt_Level As String = "ET_Level"
+    Public Const g_cInt_Level As String = "LEVEL"
 
 End Module

@@ -10,7 +10,7 @@ Public Module ETS_GPCostDistanceSource_Names
     ' marker, read in ETS_GPCostDistanceSource.vb:233
     Public Const gc_sLayerBackSlash As String = "\"
     ' msg, read in ETS_GPCostDistanceSource.vb:470
-    Public Const gc_sLogEnd As String = "Log end"
+    Public Const gc_sLogEnd As String = General.LogSeparator
     ' msg, read in ETS_GPCostDistanceSource.vb:469
     Public Const gc_sLogFailure As String = "Log failure"
     ' msg, read in ETS_GPCostDistanceSource.vb:460

@@ -22,13 +22,13 @@ Public Module ETS_GPEdgesEsriTIN_Names
     ' dtype, read in ETS_GPEdgesEsriTIN.vb:223
     Public Const g_ETS_GPTypeTinLayer As String = "GPTinLayer"
     ' field, read in ETS_GPEdgesEsriTIN.vb:270
-    Public Const g_ETS_H_FaceIndex As String = "ET_FaceInd"
+    Public Const g_ETS_H_FaceIndex As String = "FACEINDEX"
     ' field, read in ETS_GPEdgesEsriTIN.vb:256
-    Public Const g_ETS_H_IncreaseEdgeFields As String = "ET_Increas"
+    Public Const g_ETS_H_IncreaseEdgeFields As String = "INCRSDGFLD"
     ' field, read in ETS_GPEdgesEsriTIN.vb:263
-    Public Const g_ETS_H_ShapeIndex As String = "ET_ShapeIn"
+    Public Const g_ETS_H_ShapeIndex As String = "SHAPEINDEX"
     ' field, read in ETS_GPEdgesEsriTIN.vb:277
-    Public Const g_ETS_H_Z_Average As String = "ET_ZAverag"
+    Public Const g_ETS_H_Z_Average As String = "ZAVERAGE"
     ' toolname, read in ETS_GPEdgesEsriTIN.vb:69
     Public Const g_FnEsriTINToEdges As String = "EdgesEsriTIN"
     ' help, read in ETS_GPEdgesEsriTIN.vb:57

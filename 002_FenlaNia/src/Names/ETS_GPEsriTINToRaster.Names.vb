@@ -6,7 +6,7 @@ Public Module ETS_GPEsriTINToRaster_Names
     ' msg, read in ETS_GPEsriTINToRaster.vb:389
     Public Const cEnd As String = "End"
     ' msg, read in ETS_GPEsriTINToRaster.vb:389
-    Public Const cEndMark As String = "End mark"
+    Public Const cEndMark As String = General.LogSeparator
     ' msg, read in ETS_GPEsriTINToRaster.vb:388
     Public Const cFailed As String = "Failed"
     ' msg, read in ETS_GPEsriTINToRaster.vb:383

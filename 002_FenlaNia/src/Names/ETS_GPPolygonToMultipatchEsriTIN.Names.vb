@@ -6,15 +6,15 @@ Public Module ETS_GPPolygonToMultipatchEsriTIN_Names
     ' msg, read in ETS_GPPolygonToMultipatchEsriTIN.vb:395
     Public Const ET_ErrExecute As String = " err execute "
     ' field, read in ETS_GPPolygonToMultipatchEsriTIN.vb:266
-    Public Const ET_FieldName_BldHeight As String = "ET_BldHeig"
+    Public Const ET_FieldName_BldHeight As String = "BLDHEIGHT"
     ' field, read in ETS_GPPolygonToMultipatchEsriTIN.vb:258
-    Public Const ET_FieldName_RelHeight As String = "ET_RelHeig"
+    Public Const ET_FieldName_RelHeight As String = "RELHEIGHT"
     ' field, read in ETS_GPPolygonToMultipatchEsriTIN.vb:242
-    Public Const ET_FieldName_Z_Max As String = "ET_ZMax"
+    Public Const ET_FieldName_Z_Max As String = "ZMAX"
     ' field, read in ETS_GPPolygonToMultipatchEsriTIN.vb:274
-    Public Const ET_FieldName_Z_Mean As String = "ET_ZMean"
+    Public Const ET_FieldName_Z_Mean As String = "ZMEAN"
     ' field, read in ETS_GPPolygonToMultipatchEsriTIN.vb:250
-    Public Const ET_FieldName_Z_Min As String = "ET_ZMin"
+    Public Const ET_FieldName_Z_Min As String = "ZMIN"
     ' label, read in ETS_GPPolygonToMultipatchEsriTIN.vb:36
     Public Const ET_Functions As String = "Functions"
     ' msg, read in ETS_GPPolygonToMultipatchEsriTIN.vb:369
@@ -46,15 +46,15 @@ Public Module ETS_GPPolygonToMultipatchEsriTIN_Names
     ' param, read in ETS_GPPolygonToMultipatchEsriTIN.vb:113
     Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_features As String = "functions_polygon_to_multipatch_esri_tin_in_features"
     ' label, read in ETS_GPPolygonToMultipatchEsriTIN.vb:112
-    Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_features_DisplayName As String = "Functions polygon to multipatch esri tin in features display name"
+    Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_features_DisplayName As String = "Functions polygon to multipatch esri tin in features"
     ' param, read in ETS_GPPolygonToMultipatchEsriTIN.vb:125
     Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_tin As String = "functions_polygon_to_multipatch_esri_tin_in_tin"
     ' label, read in ETS_GPPolygonToMultipatchEsriTIN.vb:123
-    Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_tin_DisplayName As String = "Functions polygon to multipatch esri tin in tin display name"
+    Public Const ET_Functions_PolygonToMultipatchEsriTIN_in_tin_DisplayName As String = "Functions polygon to multipatch esri tin in tin"
     ' param, read in ETS_GPPolygonToMultipatchEsriTIN.vb:135
     Public Const ET_Functions_PolygonToMultipatchEsriTIN_out_file As String = "functions_polygon_to_multipatch_esri_tin_out_file"
     ' label, read in ETS_GPPolygonToMultipatchEsriTIN.vb:133
-    Public Const ET_Functions_PolygonToMultipatchEsriTIN_out_file_DisplayName As String = "Functions polygon to multipatch esri tin out file display name"
+    Public Const ET_Functions_PolygonToMultipatchEsriTIN_out_file_DisplayName As String = "Functions polygon to multipatch esri tin out file"
     ' msg, read in ETS_GPPolygonToMultipatchEsriTIN.vb:201
     Public Const ET_Functions_TinTypeMsg As String = " functions tin type msg"
     ' msg, read in ETS_GPPolygonToMultipatchEsriTIN.vb:380

@@ -4,7 +4,7 @@
 Public Module ETS_GPPolylineZChars_Names
 
     ' label, read in ETS_GPPolylineZChars.vb:29
-    Public Const COMPLIANT_CAPTION_01 As String = "Compliant caption"
+    Public Const COMPLIANT_CAPTION_01 As String = "Compliant"
     ' msg, read in ETS_GPPolylineZChars.vb:524
     Public Const ERR_RETURN_ESTRING As String = " err return estring"
     ' msg, read in ETS_GPPolylineZChars.vb:524
@@ -20,15 +20,15 @@ Public Module ETS_GPPolylineZChars_Names
     ' toolname, read in ETS_GPPolylineZChars.vb:69
     Public Const NAME_OF_TOOL_11 As String = "PolylineZChars"
     ' label, read in ETS_GPPolylineZChars.vb:150
-    Public Const PARAM_CAPTION_101 As String = "Param caption"
+    Public Const PARAM_CAPTION_101 As String = "Param"
     ' label, read in ETS_GPPolylineZChars.vb:138
-    Public Const PARAM_CAPTION_291 As String = "Param caption"
+    Public Const PARAM_CAPTION_291 As String = "Param"
     ' label, read in ETS_GPPolylineZChars.vb:161
-    Public Const PARAM_CAPTION_292 As String = "Param caption"
+    Public Const PARAM_CAPTION_292 As String = "Param"
     ' label, read in ETS_GPPolylineZChars.vb:184
-    Public Const PARAM_CAPTION_293 As String = "Param caption"
+    Public Const PARAM_CAPTION_293 As String = "Param"
     ' label, read in ETS_GPPolylineZChars.vb:207
-    Public Const PARAM_CAPTION_294 As String = "Param caption"
+    Public Const PARAM_CAPTION_294 As String = "Param"
     ' param, read in ETS_GPPolylineZChars.vb:152
     Public Const PARAM_NAME_101 As String = "param_name_101"
     ' param, read in ETS_GPPolylineZChars.vb:139
@@ -46,35 +46,35 @@ Public Module ETS_GPPolylineZChars_Names
     ' msg, read in ETS_GPPolylineZChars.vb:353
     Public Const S_ADD_ERROR_1 As String = " s add error"
     ' field, read in ETS_GPPolylineZChars.vb:436
-    Public Const S_FN_BaseZ As String = "ET_BaseZ"
+    Public Const S_FN_BaseZ As String = "BASEZ"
     ' field, read in ETS_GPPolylineZChars.vb:370
-    Public Const S_FN_CNT As String = "ET_CNT"
+    Public Const S_FN_CNT As String = "CNT"
     ' field, read in ETS_GPPolylineZChars.vb:409
-    Public Const S_FN_FID As String = "ET_FID"
+    Public Const S_FN_FID As String = "FID"
     ' field, read in ETS_GPPolylineZChars.vb:400
-    Public Const S_FN_ID As String = "ET_ID"
+    Public Const S_FN_ID As String = "ID"
     ' field, read in ETS_GPPolylineZChars.vb:427
-    Public Const S_FN_MINMAX As String = "ET_MINMAX"
+    Public Const S_FN_MINMAX As String = "MINMAX"
     ' field, read in ETS_GPPolylineZChars.vb:463
-    Public Const S_FN_MaxBoxX As String = "ET_MaxBoxX"
+    Public Const S_FN_MaxBoxX As String = "MAXBOXX"
     ' field, read in ETS_GPPolylineZChars.vb:391
-    Public Const S_FN_MaxX As String = "ET_MaxX"
+    Public Const S_FN_MaxX As String = "MAXX"
     ' field, read in ETS_GPPolylineZChars.vb:418
-    Public Const S_FN_MeanZ As String = "ET_MeanZ"
+    Public Const S_FN_MeanZ As String = "MEANZ"
     ' field, read in ETS_GPPolylineZChars.vb:454
-    Public Const S_FN_MinBoxX As String = "ET_MinBoxX"
+    Public Const S_FN_MinBoxX As String = "MINBOXX"
     ' field, read in ETS_GPPolylineZChars.vb:472
-    Public Const S_FN_MinBoxY As String = "ET_MinBoxY"
+    Public Const S_FN_MinBoxY As String = "MINBOXY"
     ' field, read in ETS_GPPolylineZChars.vb:382
-    Public Const S_FN_MinX As String = "ET_MinX"
+    Public Const S_FN_MinX As String = "MINX"
     ' field, read in ETS_GPPolylineZChars.vb:445
-    Public Const S_FN_SLOPE As String = "ET_SLOPE"
+    Public Const S_FN_SLOPE As String = "SLOPE"
     ' msg, read in ETS_GPPolylineZChars.vb:630
     Public Const TOOLBOXNAME_10 As String = "Toolboxname"
     ' msg, read in ETS_GPPolylineZChars.vb:644
     Public Const TOOLNAME_HEADLINE As String = "Toolname headline"
     ' msg, read in ETS_GPPolylineZChars.vb:644
-    Public Const TOOLNAME_LOGEND As String = "Toolname logend"
+    Public Const TOOLNAME_LOGEND As String = General.LogSeparator
     ' msg, read in ETS_GPPolylineZChars.vb:642
     Public Const TOOLNAME_NOPROCESSED As String = "Toolname noprocessed: "
     ' msg, read in ETS_GPPolylineZChars.vb:643

@@ -14,7 +14,7 @@ Public Module ETS_GPRasterSlope_Names
     ' msg, read in ETS_GPRasterSlope.vb:309
     Public Const ET_ERROR_RASTER_TEMP_NAME As String = "Error raster temp name"
     ' label, read in ETS_GPRasterSlope.vb:35
-    Public Const ET_GPRasterSlope_DisplayName As String = "Gpraster slope display name"
+    Public Const ET_GPRasterSlope_DisplayName As String = "Gpraster slope"
     ' help, read in ETS_GPRasterSlope.vb:61
     Public Const ET_GPRasterSlope_Help As String = "\Help\RasterSlope.htm"
     ' meta, read in ETS_GPRasterSlope.vb:69
@@ -70,7 +70,7 @@ Public Module ETS_GPRasterSlope_Names
     ' msg, read in ETS_GPRasterSlope.vb:344
     Public Const _strMsg_GP_ValidateError2 As String = " validate error2"
     ' msg, read in ETS_GPRasterSlope.vb:498
-    Public Const _strMsg_Generic_LogEnd As String = "Log end"
+    Public Const _strMsg_Generic_LogEnd As String = General.LogSeparator
     ' msg, read in ETS_GPRasterSlope.vb:497
     Public Const _strMsg_Generic_NoOutput As String = "No output"
     ' msg, read in ETS_GPRasterSlope.vb:390

@@ -14,31 +14,31 @@ Public Module ETS_GPWeightedVoronoi_Names
     ' help, read in ETS_GPWeightedVoronoi.vb:49
     Public Const ETS_HELP_FILE As String = "\Help\WeightedVoronoi.htm"
     ' label, read in ETS_GPWeightedVoronoi.vb:119
-    Public Const ETS_INPUT_SURFACE_POINT_DISPLAY As String = "Input surface point display"
+    Public Const ETS_INPUT_SURFACE_POINT_DISPLAY As String = "Input surface point"
     ' param, read in ETS_GPWeightedVoronoi.vb:120
-    Public Const ETS_INPUT_SURFACE_POINT_NAME As String = "input_surface_point_name"
+    Public Const ETS_INPUT_SURFACE_POINT_NAME As String = "input_surface_point"
     ' meta, read in ETS_GPWeightedVoronoi.vb:55
     Public Const ETS_METADATA_WEIGHTEDVORONOI As String = "WeightedVoronoi.xml"
     ' label, read in ETS_GPWeightedVoronoi.vb:181
-    Public Const ETS_OUTPUT_BARRIER_POINT_WEIGHT_FIELD_DISPLAY As String = "Output barrier point weight field display"
+    Public Const ETS_OUTPUT_BARRIER_POINT_WEIGHT_FIELD_DISPLAY As String = "Output barrier point weight field"
     ' param, read in ETS_GPWeightedVoronoi.vb:184
-    Public Const ETS_OUTPUT_BARRIER_POINT_WEIGHT_FIELD_NAME As String = "output_barrier_point_weight_field_name"
+    Public Const ETS_OUTPUT_BARRIER_POINT_WEIGHT_FIELD_NAME As String = "output_barrier_point_weight_field"
     ' label, read in ETS_GPWeightedVoronoi.vb:215
-    Public Const ETS_OUTPUT_CELL_SIZE_DISPLAY As String = "Output cell size display"
+    Public Const ETS_OUTPUT_CELL_SIZE_DISPLAY As String = "Output cell size"
     ' param, read in ETS_GPWeightedVoronoi.vb:217
-    Public Const ETS_OUTPUT_CELL_SIZE_NAME As String = "output_cell_size_name"
+    Public Const ETS_OUTPUT_CELL_SIZE_NAME As String = "output_cell_size"
     ' label, read in ETS_GPWeightedVoronoi.vb:157
-    Public Const ETS_OUTPUT_POINT_WEIGHT_FIELD_DISPLAY As String = "Output point weight field display"
+    Public Const ETS_OUTPUT_POINT_WEIGHT_FIELD_DISPLAY As String = "Output point weight field"
     ' param, read in ETS_GPWeightedVoronoi.vb:162
-    Public Const ETS_OUTPUT_POINT_WEIGHT_FIELD_NAME As String = "output_point_weight_field_name"
+    Public Const ETS_OUTPUT_POINT_WEIGHT_FIELD_NAME As String = "output_point_weight_field"
     ' label, read in ETS_GPWeightedVoronoi.vb:136
-    Public Const ETS_OUTPUT_RASTER_VORONOI_DISPLAY As String = "Output raster voronoi display"
+    Public Const ETS_OUTPUT_RASTER_VORONOI_DISPLAY As String = "Output raster voronoi"
     ' param, read in ETS_GPWeightedVoronoi.vb:138
-    Public Const ETS_OUTPUT_RASTER_VORONOI_NAME As String = "output_raster_voronoi_name"
+    Public Const ETS_OUTPUT_RASTER_VORONOI_NAME As String = "output_raster_voronoi"
     ' label, read in ETS_GPWeightedVoronoi.vb:199
-    Public Const ETS_OUTPUT_WEIGHT_POWER_DISPLAY As String = "Output weight power display"
+    Public Const ETS_OUTPUT_WEIGHT_POWER_DISPLAY As String = "Output weight power"
     ' param, read in ETS_GPWeightedVoronoi.vb:201
-    Public Const ETS_OUTPUT_WEIGHT_POWER_NAME As String = "output_weight_power_name"
+    Public Const ETS_OUTPUT_WEIGHT_POWER_NAME As String = "output_weight_power"
     ' msg, read in ETS_GPWeightedVoronoi.vb:498
     Public Const ETS_SPACE_RCLC_ERROR As String = "Space rclc error: "
     ' msg, read in ETS_GPWeightedVoronoi.vb:426
@@ -50,7 +50,7 @@ Public Module ETS_GPWeightedVoronoi_Names
     ' msg, read in ETS_GPWeightedVoronoi.vb:436
     Public Const ETS_VALID_PATH As String = "Valid path"
     ' label, read in ETS_GPWeightedVoronoi.vb:30
-    Public Const ETS_WEIGHTEDVORONOI_DISPLAY As String = "Weightedvoronoi display"
+    Public Const ETS_WEIGHTEDVORONOI_DISPLAY As String = "Weightedvoronoi"
     ' toolname, read in ETS_GPWeightedVoronoi.vb:61
     Public Const ETS_WEIGHTEDVORONOI_NAME As String = "WeightedVoronoi"
 

@@ -6,7 +6,7 @@ Public Module ETS_GPZonalStatistics_Names
     ' msg, read in ETS_GPZonalStatistics.vb:278
     Public Const CmdEnd As String = "Cmd end"
     ' msg, read in ETS_GPZonalStatistics.vb:279
-    Public Const CmdSep As String = "Cmd sep"
+    Public Const CmdSep As String = General.LogSeparator
     ' msg, read in ETS_GPZonalStatistics.vb:245
     Public Const CmdStart As String = "Cmd start"
     ' msg, read in ETS_GPZonalStatistics.vb:254

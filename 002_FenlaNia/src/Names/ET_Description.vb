@@ -14,7 +14,7 @@ Public Module ET_Description
     ' msg, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:253
     Public Const GP_Common_Polygons As String = "Common polygons"
     ' field, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:211
-    Public Const GP_Common_VertexZ_Field As String = "ET_GPCommo"
+    Public Const GP_Common_VertexZ_Field As String = "GPCMMNVRTX"
     ' msg, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:285
     Public Const GP_Error_FC_Exists As String = " error fc exists"
     ' msg, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:186
@@ -28,7 +28,7 @@ Public Module ET_Description
     ' param, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:138
     Public Const GP_Param_Name_Add_ToMap As String = "gp_param_name_add_to_map"
     ' label, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:31
-    Public Const GP_PeaksAndSinksFromLinesZTIN_DispName As String = "Peaks and sinks from lines ztin disp name"
+    Public Const GP_PeaksAndSinksFromLinesZTIN_DispName As String = "Peaks and sinks from lines ztin"
     ' meta, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:55
     Public Const GP_PeaksAndSinksFromLinesZTIN_MetadataFile As String = "PeaksAndSinksPolygonZTIN.xml"
     ' toolname, read in ETS_GPPeaksAndSinksPolygonZTIN.vb:61

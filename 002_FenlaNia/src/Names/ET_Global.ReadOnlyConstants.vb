@@ -9,15 +9,15 @@ Public Module ReadOnlyConstants
         End Get
     End Property
     ' field, read in ETS_GPAnalyzeTIN.vb:380
-    Public Const cETAnalAdditionalField As String = "ET_ETAnalA"
+    Public Const cETAnalAdditionalField As String = "ETNLDDTNLF"
     ' field, read in ETS_GPAnalyzeTIN.vb:357
-    Public Const cETAnalBackSightField As String = "ET_ETAnalB"
+    Public Const cETAnalBackSightField As String = "ETNLBCKSGH"
     ' field, read in ETS_GPAnalyzeTIN.vb:369
-    Public Const cETAnalFrontSightField As String = "ET_ETAnalF"
+    Public Const cETAnalFrontSightField As String = "ETNLFRNTSG"
     ' field, read in ETS_GPAnalyzeTIN.vb:306
-    Public Const cETAnalIsTinVertex As String = "ET_ETAnalI"
+    Public Const cETAnalIsTinVertex As String = "ETNLSTNVRT"
     ' field, read in ETS_GPAnalyzeTIN.vb:317
-    Public Const cETAnalLeftSideCandidate As String = "ET_ETAnalL"
+    Public Const cETAnalLeftSideCandidate As String = "ETNLLFTSDC"
     ' param, read in ETS_GPAnalyzeTIN.vb:121
     Public Const cETAnalPolygonInputLayer As String = "etanal_polygon_input_layer"
     ' msg, read in ETS_GPAnalyzeTIN.vb:477
@@ -25,11 +25,11 @@ Public Module ReadOnlyConstants
     ' param, read in ETS_GPAnalyzeTIN.vb:133
     Public Const cETAnalPolygonOutputLayer As String = "etanal_polygon_output_layer"
     ' field, read in ETS_GPAnalyzeTIN.vb:328
-    Public Const cETAnalRightSideCandidate As String = "ET_ETAnalR"
+    Public Const cETAnalRightSideCandidate As String = "ETNLRGHTSD"
     ' field, read in ETS_GPAnalyzeTIN.vb:338
-    Public Const cETAnalTriGeomActIdx As String = "ET_ETAnalT"
+    Public Const cETAnalTriGeomActIdx As String = "ETNLTRGMCT"
     ' field, read in ETS_GPAnalyzeTIN.vb:347
-    Public Const cETAnalTriGeomHorIdx As String = "ET_ETAnalT"
+    Public Const cETAnalTriGeomHorIdx As String = "ETNLTRGMHR"
     ' param, read in ETS_GPAnalyzeTIN.vb:144
     Public Const cETAnalazimuthAngle As String = "etanalazimuth_angle"
     ' label, read in ETS_GPAnalyzeTIN.vb:39

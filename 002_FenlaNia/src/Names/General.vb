@@ -2,6 +2,6 @@
 Public Module General
 
     ' msg, read in ETS_GPRasterSlope.vb:498
-    Public Const LogSeparator As String = "Log separator"
+    Public Const LogSeparator As String = "----------------------------------------"
 
 End Module

@@ -39,7 +39,7 @@ Public Module Polygon3dCharsMessages
     Public Const sMsgExecuteStart As String = "Execution started"
     Public Const sMsgExecuteEnd As String = "Execution ended"
     Public Const sMsgNewLine As String = ""
-    Public Const sMsgLogSeparateLine As String = "----------------------------------------"
+    Public Const sMsgLogSeparateLine As String = General.LogSeparator
     Public Const sMsgSuccessOK As String = "Execution succeeded"
     Public Const sMsgGenericErr As String = "Error in "
     Public Const sExecError As String = " failed: "

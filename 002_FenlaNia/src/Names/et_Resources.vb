@@ -6,11 +6,11 @@ Public Module et_Resources
     ' code, read in ETS_GPSlopeFromPolygonZTIN.vb:134
     Public Const Chc_Percent As String = "Chc percent"
     ' field, read in ETS_GPSlopeFromPolygonZTIN.vb:247
-    Public Const DEM_BuildFC_Field_Area3D As String = "ET_DEMBuil"
+    Public Const DEM_BuildFC_Field_Area3D As String = "DMBLDFCFLD"
     ' msg, read in ETS_GPSlopeFromPolygonZTIN.vb:385
-    Public Const Gen_Blank As String = "Gen blank"
+    Public Const Gen_Blank As String = ""
     ' msg, read in ETS_GPSlopeFromPolygonZTIN.vb:385
-    Public Const Gen_LogBoarder As String = "Gen log boarder"
+    Public Const Gen_LogBoarder As String = General.LogSeparator
     ' marker, read in ETS_GPSlopeFromPolygonZTIN.vb:198
     Public ReadOnly Property InsertGDBPath As String
         Get

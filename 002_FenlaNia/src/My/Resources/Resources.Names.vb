@@ -123,7 +123,7 @@ Namespace My.Resources
         ''' <summary>param, read in ETS_GPAspectFromPolygonZTIN.vb:129</summary>
         Friend ReadOnly Property GPAsFrPointN() As String
             Get
-                Return "gpas_fr_point_n"
+                Return "gpas_fr_point"
             End Get
         End Property
         ''' <summary>label, read in ETS_GPAspectFromPolygonZTIN.vb:34</summary>
@@ -323,7 +323,7 @@ Namespace My.Resources
         ''' <summary>msg, read in ETS_GPEsriTINToPolygonZ.vb:452</summary>
         Friend ReadOnly Property LogEndSection() As String
             Get
-                Return "Log end section"
+                Return "----------------------------------------"
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPEsriTINToPolygonZ.vb:451</summary>
@@ -413,7 +413,7 @@ Namespace My.Resources
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:335</summary>
         Friend ReadOnly Property S_08_HLine() As String
             Get
-                Return "S hline"
+                Return "----------------------------------------"
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:334</summary>
@@ -425,7 +425,7 @@ Namespace My.Resources
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:330</summary>
         Friend ReadOnly Property S_13_HLine() As String
             Get
-                Return "S hline"
+                Return "----------------------------------------"
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:329</summary>
@@ -437,7 +437,7 @@ Namespace My.Resources
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:330</summary>
         Friend ReadOnly Property S_15_Blank() As String
             Get
-                Return "S blank"
+                Return ""
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:342</summary>
@@ -641,7 +641,7 @@ Namespace My.Resources
         ''' <summary>param, read in ETS_GPCleanPolylineZSpikes.vb:162</summary>
         Friend ReadOnly Property strFCZSpikeCriterionDepthID() As String
             Get
-                Return "str_fczspike_criterion_depth_id"
+                Return "str_fczspike_criterion_depth"
             End Get
         End Property
         ''' <summary>label, read in ETS_GPCleanPolylineZSpikes.vb:171</summary>
@@ -653,13 +653,13 @@ Namespace My.Resources
         ''' <summary>param, read in ETS_GPCleanPolylineZSpikes.vb:173</summary>
         Friend ReadOnly Property strFCZSpikeCriterionDistanceID() As String
             Get
-                Return "str_fczspike_criterion_distance_id"
+                Return "str_fczspike_criterion_distance"
             End Get
         End Property
         ''' <summary>param, read in ETS_GPCleanPolylineZSpikes.vb:143</summary>
         Friend ReadOnly Property strFCZSpikeCriterionID() As String
             Get
-                Return "str_fczspike_criterion_id"
+                Return "str_fczspike_criterion"
             End Get
         End Property
         ''' <summary>label, read in frmETG_FeaturesToRaster.vb:51</summary>
@@ -713,13 +713,13 @@ Namespace My.Resources
         ''' <summary>param, read in ETS_GPCleanPolylineZSpikes.vb:119</summary>
         Friend ReadOnly Property strInputClipLineID() As String
             Get
-                Return "str_input_clip_line_id"
+                Return "str_input_clip_line"
             End Get
         End Property
         ''' <summary>label, read in frmETG_FeaturesToRaster.vb:73</summary>
         Friend ReadOnly Property strM2RasterMenuCaption() As String
             Get
-                Return "M2raster menu caption"
+                Return "M2raster menu"
             End Get
         End Property
         ''' <summary>msg, read in frmETG_FeaturesToRaster.vb:274</summary>
@@ -785,7 +785,7 @@ Namespace My.Resources
         ''' <summary>param, read in ETS_GPCleanPolylineZSpikes.vb:131</summary>
         Friend ReadOnly Property strOutputFeatureClassID() As String
             Get
-                Return "str_output_feature_class_id"
+                Return "str_output_feature_class"
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPCleanPolylineZSpikes.vb:471</summary>
@@ -953,7 +953,7 @@ Namespace My.Resources
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:309</summary>
         Friend ReadOnly Property Z_EC_TXT_006_Space_String() As String
             Get
-                Return "Z ec txt space string"
+                Return " "
             End Get
         End Property
     End Module
