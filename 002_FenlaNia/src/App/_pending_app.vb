@@ -218,16 +218,3 @@ Public Module LayerFinderConstants_Pending
     ''' <summary>The caller name the raster helpers log under.</summary>
     Public Const sER_TOOLNAME As String = "RasterHelpers"
 End Module
-
-Namespace Global.App
-    ' TEMPORARY (app helper): FileTypeResolver.vb is the names helper's; this is its one function
-    ' that RasterFileUtils calls, with the same rules, until that file is in the build.
-    Partial Module FileTypeResolver
-        Public Function ET_GetWSType(ByVal sPath As String) As String
-            If Right(sPath, 1) = "/" Then Return "Coverage"
-            If UCase(Right(sPath, 4)) = ".MDB" Then Return "Personal GeoDatabase"
-            If UCase(Right(sPath, 4)) = ".GDB" Then Return "File GeoDatabase"
-            Return "Shapefile"
-        End Function
-    End Module
-End Namespace
