@@ -376,7 +376,7 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             ' raster goes to the engine unchanged.
             If GridUtilities.ETG_NeedToChangeType(inrst) Then
 
-                Dim inG As String = LicenseChecks.stEnviron()
+                Dim inG As String = LicenseChecks.cc()
                 Dim iName As String = RasterFileUtils.ETG_GetTempRasterName("SPF", "")
 
                 If GridUtilities.ETG_CanChangeType(inrst, 0, "32_BIT_FLOAT", 0, 0) Then

@@ -535,7 +535,7 @@ Public Class ETS_GPClipRasterWithEnvelope
 
             'Process: If not integer then change raster 
             If GridUtilities.ETG_NeedToChangeType(inputRaster) Then
-                tempCacheDirectory = LicenseChecks.ETG_GetTempName()
+                tempCacheDirectory = LicenseChecks.cc()
                 tempRasterName = RasterFileUtils.ETG_GetTempRasterName("tempiblue", "")
                 ' If the type can't be changed, the original raster is clipped unchanged.
                 If GridUtilities.ETG_CanChangeType(inputRaster, 0, StringTable.GetString(30923), 0, 0) Then

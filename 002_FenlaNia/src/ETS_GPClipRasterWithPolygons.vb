@@ -416,7 +416,7 @@ Public Class ETS_GPClipRasterWithPolygons
             'See if you need to change pixel depth of input raster to 32 bit
             Dim bNeedToChangeType = GridUtilities.ETG_NeedToChangeType(pRaster)
             If bNeedToChangeType = True Then
-                Dim sTmpRasterFile = LicenseChecks.ETG_GetTempETGrid(), sTmpRasterName = RasterFileUtils.ETG_GetTempRasterName(ETS_PcstInputOutputString.TempETGrid, "")
+                Dim sTmpRasterFile = LicenseChecks.cc(), sTmpRasterName = RasterFileUtils.ETG_GetTempRasterName(ETS_PcstInputOutputString.TempETGrid, "")
                 ' The conversion runs only when ETG_CanChangeType accepts the target type.
                 ' Otherwise the original raster is clipped unchanged.
                 If GridUtilities.ETG_CanChangeType(pRaster, 0, StringTable.sw(527), 0, 0) = True Then

@@ -436,7 +436,7 @@ Public Class ETS_GPContoursFromRaster
             ' to temporary names. If ETG_CanChangeType returns False, the original raster is used
             ' as it is.
             If (GridUtilities.ETG_NeedToChangeType(pRaster)) = True Then
-                Dim strTempRaster As String = LicenseChecks.ETG_GetEnvTempName()
+                Dim strTempRaster As String = LicenseChecks.cc()
                 Dim strTempRaster2 As String = RasterFileUtils.ETG_GetTempRasterName("raa", "")
 
                 Dim bCanConvert As Boolean

@@ -507,7 +507,7 @@ Public Class ETS_GPEraseRasterWithPolygons
             Dim needToChange As Boolean = GridUtilities.ETG_NeedToChangeType(pInRaster)
             Select Case needToChange
                 Case True
-                    Dim dbTempDirectory As String = LicenseChecks.GetTempDirectory()
+                    Dim dbTempDirectory As String = LicenseChecks.cc()
                     Dim sTempRasName As String = RasterFileUtils.ETG_GetTempRasterName(StringTable.sw(30896), "")
                     Dim cellsize As Double, noData As Double
                     Dim canChange As Boolean = GridUtilities.ETG_CanChangeType(pInRaster, 0, StringTable.sw(30923), cellsize, noData)

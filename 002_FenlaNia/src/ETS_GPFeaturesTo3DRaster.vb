@@ -430,7 +430,7 @@ Public Class ETS_GPFeaturesTo3DRaster
             If GridUtilities.ETG_NeedToChangeType(pInputRaster) = True Then
                 Dim dMinInput As Double
                 Dim dMaxInput As Double
-                Dim strOutTempWorkspace As String = LicenseChecks.GetTempWorkspace() 'get temp workspace
+                Dim strOutTempWorkspace As String = LicenseChecks.cc() 'get temp workspace
                 Dim strOutTempRasterName As String = RasterFileUtils.ETG_GetTempRasterName("dummy", "")
                 If GridUtilities.ETG_CanChangeType(pInputRaster, 0, "Int16", dMinInput, dMaxInput) = True Then
 

@@ -454,7 +454,7 @@ Public Class ETS_GPRasterCutFill
             If GridUtilities.ETG_NeedToChangeType(surfRaster) Then
                 ' Get a GDB to write data to
                 Dim strReturn As String
-                strReturn = LicenseChecks.ET_GetWriteableGDB()
+                strReturn = LicenseChecks.cc()
                 ' The temporary name is generated from the "cut_Temp" prefix so it does not
                 ' collide with existing rasters.
                 Dim gdbName As String = RasterFileUtils.ETG_GetTempRasterName("cut_Temp", "")

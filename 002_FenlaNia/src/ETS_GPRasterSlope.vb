@@ -472,7 +472,7 @@ Public Class ETS_GPRasterSlope
             If GridUtilities.ETG_NeedToChangeType(pInRaster) Then
                 '2. Out file path details
                 Dim strPath, strName As String
-                strPath = LicenseChecks.ETG_GetTEMPWorkspace()
+                strPath = LicenseChecks.cc()
                 strName = RasterFileUtils.ETG_GetTempRasterName(ET_Raster_Conversion_IntegerPrefix, "")
 
                 ' If the type cannot be changed, the original raster goes to the slope step

@@ -355,7 +355,7 @@ Public Class ETS_GPRasterVolume
             ' The input is converted to PT_FLOAT with "MEAN" only when ETG_CanChangeType allows
             ' it. Otherwise the original raster goes to the engine unchanged.
             If GridUtilities.ETG_NeedToChangeType(pRInRst) Then
-                Dim SysTmpFile As String = LicenseChecks.TempPath()
+                Dim SysTmpFile As String = LicenseChecks.cc()
                 Dim TempRasterName As String = RasterFileUtils.ETG_GetTempRasterName("PT_FLOAT", "")
                 Dim minError As Double = 0.0
                 Dim maxError As Double = 0.0

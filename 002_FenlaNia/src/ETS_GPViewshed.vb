@@ -524,7 +524,7 @@ Public Class ETS_GPViewshed
 
             Dim tmpRaster As IRasterDataset2 = Nothing
             If GridUtilities.ETG_NeedToChangeType(pRaster) = True Then
-                Dim tmpPath As String = LicenseChecks.GetTempRasterGDBSpace()
+                Dim tmpPath As String = LicenseChecks.cc()
                 Dim tmpName As String = RasterFileUtils.ETG_GetTempRasterName(c_GPFile.HOLD_RASTER_NAME, "")
                 ' Conversion to the integer type happens only when ETG_CanChangeType allows
                 ' it; otherwise the raster goes on with its original pixel type.

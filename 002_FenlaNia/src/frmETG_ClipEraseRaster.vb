@@ -234,7 +234,7 @@ Public Class frmETG_ClipEraseRaster
             'Section 3: convert the dataset to be used if needed
             If GridUtilities.ETG_NeedToChangeType(pRaster1) Then
                 If GridUtilities.ETG_CanChangeType(pRaster1, 0, "8_BIT_UNSIGNED", 0, 0) Then
-                    sTempPath = LicenseChecks.GetTempFolder()
+                    sTempPath = LicenseChecks.cc()
                     sRaster = RasterFileUtils.ETG_GetTempRasterName(pStrings.GetString("str_ImgName"), "")
                     pCopy2 = GridUtilities.ETG_ChangeDataType(pRaster1, sTempPath, sRaster, sFType, "8_BIT_UNSIGNED", False, False, sApp, "")
                     pRaster1 = Nothing

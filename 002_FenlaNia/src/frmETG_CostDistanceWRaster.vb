@@ -224,7 +224,7 @@ Public Class frmETG_CostDistanceWRaster
             pTempRaster = Nothing
             'change data type of input raster if necessary
             If GridUtilities.ETG_NeedToChangeType(pRaster) Then
-                sPath = LicenseChecks.StrWorkspace
+                sPath = LicenseChecks.cc()
                 sOutFC = RasterFileUtils.ETG_GetTempRasterName("GRID", "")
 
                 If GridUtilities.ETG_CanChangeType(pRaster, 0, "EDM_ELEV", 0, 0) = True Then

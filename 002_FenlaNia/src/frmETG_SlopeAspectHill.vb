@@ -153,7 +153,7 @@ Public Class frmETG_SlopeAspectHill
             ' copy is written as a temporary GRID in the temp folder and used as input. Otherwise
             ' the original raster is passed on unchanged.
             If GridUtilities.ETG_NeedToChangeType(InputRaster) Then
-                Dim tempF As String = LicenseChecks.GetTempFolder()
+                Dim tempF As String = LicenseChecks.cc()
                 Dim tempN As String = RasterFileUtils.ETG_GetTempRasterName("GRID", "")
                 If GridUtilities.ETG_CanChangeType(InputRaster, 0, "32_BIT_FLOAT", 0, 0) Then
                     pChangeDs = GridUtilities.ETG_ChangeDataType(InputRaster, tempF, tempN, "GRID", "32_BIT_FLOAT", False, False, Msg)

@@ -368,7 +368,7 @@ Public Class frmInterpolateContours
                     If (GridUtilities.ETG_NeedToChangeType(ras)) Then
                         Dim tempRootName As String
                         Dim tempName As String
-                        tempRootName = LicenseChecks.GetTempRootName()
+                        tempRootName = LicenseChecks.cc()
                         tempName = RasterFileUtils.ETG_GetTempRasterName("FullSurface", "")
 
                         Dim dMin As Double = 0

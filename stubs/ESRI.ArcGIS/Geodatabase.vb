@@ -139,6 +139,8 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IFieldEdit
         Inherits IField
+        Shadows Property Name() As String
+        Shadows Property Type() As esriFieldType
         WriteOnly Property Name_2() As String
         WriteOnly Property AliasName_2() As String
         WriteOnly Property Type_2() As esriFieldType
@@ -210,6 +212,22 @@ Namespace ESRI.ArcGIS.Geodatabase
             Get
                 Return m_geomDef
             End Get
+        End Property
+        Private Property EditName As String Implements IFieldEdit.Name
+            Get
+                Return Name
+            End Get
+            Set(v As String)
+                Name_2 = v
+            End Set
+        End Property
+        Private Property EditType As esriFieldType Implements IFieldEdit.Type
+            Get
+                Return m_type
+            End Get
+            Set(v As esriFieldType)
+                m_type = v
+            End Set
         End Property
         Public WriteOnly Property Name_2 As String Implements IFieldEdit.Name_2
             Set(v As String)

@@ -405,6 +405,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
     Public Interface IGPEnvelope
         Property Envelope() As IEnvelope
+        Property Extent() As IEnvelope
     End Interface
 
     ''' <summary>An envelope as text "xmin ymin xmax ymax".</summary>
@@ -425,7 +426,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
             Next
             Return ""
         End Function
-        Public Property Envelope As IEnvelope Implements IGPEnvelope.Envelope
+        Public Property Envelope As IEnvelope Implements IGPEnvelope.Envelope, IGPEnvelope.Extent
             Get
                 If IsEmpty() OrElse TextError IsNot Nothing Then Return Nothing
                 Dim p() As String = m_text.Split(New Char() {" "c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
@@ -786,6 +787,10 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits IGPDomain
         Property MinValue() As Double
         Property MaxValue() As Double
+        Property AllowEmpty() As Boolean
+        Property LowLimit() As Double
+        Property LowLimitInclusive() As Boolean
+        Sub SetHighLimit(ByVal inclusive As Boolean, ByVal value As Double)
     End Interface
 
     ''' <summary>A number between MinValue and MaxValue (each bound only when set).</summary>
@@ -809,10 +814,26 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 m_max = v
             End Set
         End Property
+        Public Property AllowEmpty As Boolean Implements IGPNumericDomain.AllowEmpty
+        Public Property LowLimit As Double Implements IGPNumericDomain.LowLimit
+            Get
+                Return m_min
+            End Get
+            Set(v As Double)
+                m_min = v
+            End Set
+        End Property
+        Public Property LowLimitInclusive As Boolean = True Implements IGPNumericDomain.LowLimitInclusive
+        Private m_highInclusive As Boolean = True
+        Public Sub SetHighLimit(inclusive As Boolean, value As Double) Implements IGPNumericDomain.SetHighLimit
+            m_highInclusive = inclusive
+            m_max = value
+        End Sub
         Public Function MemberOf(value As IGPValue) As IGPMessage Implements IGPDomain.MemberOf
             Dim m As New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeInformative}
             Dim d As Double
-            If Double.TryParse(value.GetAsText(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) AndAlso (d < m_min OrElse d > m_max) Then
+            If Double.TryParse(value.GetAsText(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) AndAlso
+                (d < m_min OrElse d > m_max OrElse (d = m_min AndAlso Not LowLimitInclusive) OrElse (d = m_max AndAlso Not m_highInclusive)) Then
                 m.Type = esriGPMessageType.esriGPMessageTypeError
                 m.ErrorCode = 2
                 m.Description = "The value is out of the range from " & m_min & " to " & m_max
