@@ -328,7 +328,7 @@ Public Class ETS_GPCleanPolylineZSpikes
               ' dialog shows the derived schema.
               pOutValue = pClone.Clone
               pOutDEFeatureClass = pOutValue
-              pOutDEFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon
+              pOutDEFeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline
               pDETable = pOutDEFeatureClass
               pDETable.Fields = pFieldstoFind
               pOutValue = pDETable

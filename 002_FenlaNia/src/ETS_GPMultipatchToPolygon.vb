@@ -61,7 +61,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim idx As Integer = 22
-            FullName = GPFactory_ToolName(idx)
+            FullName = NameFactory.bd(idx)
         End Get
     End Property
 

@@ -38,7 +38,7 @@ Public Class ETS_GPMultiplyZs
 
     ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            Return GetFunctionName(36)
+            Return NameFactory.bd(36)
         End Get
     End Property
 
@@ -281,7 +281,7 @@ Public Class ETS_GPMultiplyZs
 
 
                         pOutClass = CType(pGPValue2, IDEFeatureClass)
-                        pOutClass.ShapeType = esriGeometryType.esriGeometryPolygon
+                        pOutClass.ShapeType = esriGeometryType.esriGeometryPolyline
                         pInDETable = CType(pOutClass, IDETable)
                         pInDETable.Fields = pFieldEdit
                         pGPValue2 = CType(pInDETable, IGPValue)

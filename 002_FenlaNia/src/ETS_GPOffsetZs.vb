@@ -269,7 +269,7 @@ Public Class ETS_GPOffsetZs
                         ' back into the parameter.
                         finGPVal2 = CType(gpClone.Clone, IGPValue)
                         ideFC2 = CType(finGPVal2, IDEFeatureClass)
-                        ideFC2.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon
+                        ideFC2.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline
                         ideTbl = CType(ideFC2, IDETable)
                         ideTbl.Fields = fields
                         finGPVal2 = CType(ideTbl, IGPValue)

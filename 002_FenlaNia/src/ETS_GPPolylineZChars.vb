@@ -93,8 +93,8 @@ Public Class ETS_GPPolylineZChars
         ' The generator form is created on first use and kept in WindowInterop for later calls.
         If WindowInterop.GeneratorForm Is Nothing Then WindowInterop.GeneratorForm = New ETS30_100.STE_GenFR
 
-        Dim pEnvKeys As String
-        Dim pEnvVars As String
+        Dim pEnvKeys As Object
+        Dim pEnvVars As Object
         Dim bNotExpired As Boolean
 
         pEnvKeys = String.Empty

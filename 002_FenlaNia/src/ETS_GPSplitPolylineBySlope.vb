@@ -416,7 +416,7 @@ Public Class ETS_GPSplitPolylineBySlope
                             pClone = pInValue
                             Dim pNewValue As IGPValue = pClone.Clone()
                             pFC = pNewValue
-                            pFC.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon
+                            pFC.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline
                             pDETable = pFC
                             pDETable.Fields = oFields
                             pNewValue = pDETable
