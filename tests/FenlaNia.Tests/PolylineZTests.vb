@@ -1,0 +1,248 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>Job group H (polylines and Z values): each GP tool made as the factory makes it, its
+''' parameters filled as text, Validate then Execute, on small shapefiles written to a temp folder.</summary>
+Public Class PolylineZTests
+
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "PolylineZTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    Private Function P(ByVal name As String) As String
+        Return Path.Combine(m_dir, name)
+    End Function
+
+    ''' <summary>A Z-aware shapefile of the given type; each feature its parts (x, y, z triples)
+    ''' and the value of the double field ELEV.</summary>
+    Private Function MakeShapefile(ByVal name As String, ByVal t As esriGeometryType, ByVal hasZ As Boolean, ByVal ParamArray feats() As (Elev As Double, Parts As Double()())) As String
+        Dim fields As IFieldsEdit = New Fields
+        Dim gd As IGeometryDefEdit = New GeometryDef
+        gd.GeometryType_2 = t : gd.HasZ_2 = hasZ
+        Dim shp As IFieldEdit = New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        fields.AddField(shp)
+        Dim elev As IFieldEdit = New Field
+        elev.Name_2 = "ELEV" : elev.Type_2 = esriFieldType.esriFieldTypeDouble
+        fields.AddField(elev)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim cur As IFeatureCursor = fc.Insert(True)
+        For Each f In feats
+            Dim g As PartsGeometry = If(t = esriGeometryType.esriGeometryPolyline, CType(New Polyline, PartsGeometry), New MultiPatch)
+            For Each part As Double() In f.Parts
+                Dim l As New List(Of IPoint)
+                For i As Integer = 0 To part.Length - 1 Step 3
+                    l.Add(New Point With {.X = part(i), .Y = part(i + 1), .Z = part(i + 2)})
+                Next
+                g.Parts.Add(l)
+            Next
+            Dim buf As IFeatureBuffer = fc.CreateFeatureBuffer()
+            buf.Shape = g
+            buf.Value(fc.FindField("ELEV")) = f.Elev
+            cur.InsertFeature(buf)
+        Next
+        cur.Flush()
+        Return P(name & ".shp")
+    End Function
+
+    Private Function Line(ByVal ParamArray xyz() As Double) As String
+        Return MakeShapefile("in", esriGeometryType.esriGeometryPolyline, True, (0.0, {xyz}))
+    End Function
+
+    ''' <summary>Fills the tool's parameters from text (Nothing leaves one empty), validates and
+    ''' executes; the Execute messages.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByRef pars As IArray, ByVal ParamArray values() As String) As IGPMessages
+        pars = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            If values(i) Is Nothing Then Continue For
+            Dim pe As IGPParameterEdit = CType(pars.Element(i), IGPParameterEdit)
+            pe.Value = CType(pe, IGPParameter).DataType.CreateValue(values(i))
+        Next
+        Dim env As New GPEnvironmentManager
+        tool.Validate(pars, True, env)
+        Dim msgs As IGPMessages = New GPMessages
+        tool.Execute(pars, Nothing, env, msgs)
+        Return msgs
+    End Function
+
+    Private Shared Function Errors(ByVal msgs As IGPMessages) As String
+        Dim s As String = ""
+        For i As Integer = 0 To msgs.Count - 1
+            If msgs.GetMessage(i).IsError() Then s &= msgs.GetMessage(i).Description & ";"
+        Next
+        Return s
+    End Function
+
+    ''' <summary>The output's features: per feature its parts' vertices and its field values by name.</summary>
+    Private Shared Function Read(ByVal path As String) As List(Of (Parts As List(Of List(Of IPoint)), Values As Dictionary(Of String, Object)))
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(path)
+        Assert.NotNull(fc)
+        Dim result As New List(Of (Parts As List(Of List(Of IPoint)), Values As Dictionary(Of String, Object)))
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cur.NextFeature()
+        Do While f IsNot Nothing
+            Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For i As Integer = 0 To fc.Fields.FieldCount - 1
+                d(fc.Fields.Field(i).Name) = f.Value(i)
+            Next
+            Dim pt As IPoint = TryCast(f.Shape, IPoint)
+            result.Add((If(pt IsNot Nothing, New List(Of List(Of IPoint)) From {New List(Of IPoint) From {pt}}, CType(f.Shape, PartsGeometry).Parts), d))
+            f = cur.NextFeature()
+        Loop
+        Return result
+    End Function
+
+    Private Shared Function Zs(ByVal part As List(Of IPoint)) As Double()
+        Return part.Select(Function(q) q.Z).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub OffsetZsRaisesEveryVertex()
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPOffsetZs, pars, Line(0, 0, 10, 10, 0, 20, 20, 5, -3), P("up"), "2.5")
+        Assert.Equal("", Errors(msgs))
+        Dim out = Read(P("up"))
+        Assert.Equal({12.5, 22.5, -0.5}, Zs(out(0).Parts(0)))
+        Assert.Equal(0.0, CDbl(out(0).Values("ELEV")))
+    End Sub
+
+    <Fact>
+    Public Sub MultiplyZsScalesEveryVertexAndDeclaresAPolylineOutput()
+        Dim pars As IArray = Nothing
+        ' The output named as the tool's point-file choice passes Validate's name check.
+        Dim msgs = Run(New FenlaNia.ETS_GPMultiplyZs, pars, Line(0, 0, 100, 10, 0, -10), P("Output point file"), "0.3048")
+        Assert.Equal("", Errors(msgs))
+        Dim outValue As IDEFeatureClass = CType(CType(pars.Element(1), IGPParameter).Value, IDEFeatureClass)
+        Assert.Equal(esriGeometryType.esriGeometryPolyline, outValue.ShapeType)
+        Dim z = Zs(Read(P("Output point file"))(0).Parts(0))
+        Assert.Equal(30.48, z(0), 9)
+        Assert.Equal(-3.048, z(1), 9)
+    End Sub
+
+    <Fact>
+    Public Sub ZToolsRefuseAnInputWithoutZOrAnExistingOutput()
+        Dim flat As String = MakeShapefile("flat", esriGeometryType.esriGeometryPolyline, False, (0.0, {New Double() {0, 0, 0, 1, 1, 0}}))
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPOffsetZs, pars, flat, P("o1"), "1")
+        Assert.Contains("no Z values", Errors(msgs))
+        Assert.False(File.Exists(P("o1.shp")))
+        ' An existing output with overwrite off: the tool reports it and the engine leaves it.
+        Dim src As String = Line(0, 0, 1, 1, 1, 2)
+        Run(New FenlaNia.ETS_GPOffsetZs, pars, src, P("o2"), "1")
+        msgs = Run(New FenlaNia.ETS_GPOffsetZs, pars, src, P("o2"), "5")
+        Assert.Contains("already exists", Errors(msgs))
+        Assert.Equal({2.0, 3.0}, Zs(Read(P("o2"))(0).Parts(0)))
+    End Sub
+
+    <Fact>
+    Public Sub CleanSpikesDropsAVertexStandingOutByMoreThanTheDepth()
+        Dim src As String = Line(0, 0, 0, 1, 0, 1, 2, 0, 50, 3, 0, 3, 4, 0, 4)
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPCleanPolylineZSpikes, pars, src, P("ObjClass"), "Tolerance", "30", "0.5")
+        Assert.Equal("", Errors(msgs))
+        Assert.Equal(esriGeometryType.esriGeometryPolyline, CType(CType(pars.Element(1), IGPParameter).Value, IDEFeatureClass).ShapeType)
+        Assert.Equal({0.0, 1.0, 3.0, 4.0}, Zs(Read(P("ObjClass"))(0).Parts(0)))
+    End Sub
+
+    <Fact>
+    Public Sub CleanSpikesDescriptiveCriterionKeepsSpikesWiderThanTheDistance()
+        Dim src As String = Line(0, 0, 0, 1, 0, 1, 2, 0, 50, 3, 0, 3, 4, 0, 4)
+        Dim pars As IArray = Nothing
+        ' Neighbours 1 away: beyond a limit of 0.5 the spike stays, within 2 it goes.
+        Run(New FenlaNia.ETS_GPCleanPolylineZSpikes, pars, src, P("a"), "Descriptive", "30", "0.5")
+        Assert.Equal(5, Read(P("a"))(0).Parts(0).Count)
+        Run(New FenlaNia.ETS_GPCleanPolylineZSpikes, pars, src, P("b"), "Descriptive", "30", "2")
+        Assert.Equal(4, Read(P("b"))(0).Parts(0).Count)
+        ' A depth below the spike's 48 above its neighbours' line but above the others' keeps it too.
+        Run(New FenlaNia.ETS_GPCleanPolylineZSpikes, pars, src, P("c"), "Tolerance", "48.5", "")
+        Assert.Equal(5, Read(P("c"))(0).Parts(0).Count)
+    End Sub
+
+    <Fact>
+    Public Sub SplitBySlopeCutsWhereTheClassChangesAndWritesTheSplitVertices()
+        ' Slopes 1 %, 10 %, 1 %: with bounds 2 and 8 in percent the classes are 0, 2, 0.
+        Dim src As String = Line(0, 0, 0, 100, 0, 1, 200, 0, 11, 300, 0, 12)
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPSplitPolylineBySlope, pars, src, P("parts"), "LESS", P("cuts"), "2", "8", "")
+        Assert.Equal("", Errors(msgs))
+        Assert.Equal(esriGeometryType.esriGeometryPolyline, CType(CType(pars.Element(1), IGPParameter).Value, IDEFeatureClass).ShapeType)
+        Dim parts = Read(P("parts"))
+        Assert.Equal(3, parts.Count)
+        Assert.Equal({0, 2, 0}, parts.Select(Function(f) CInt(f.Values("SLPCLSSD"))).ToArray())
+        Assert.Equal({1, 2, 3}, parts.Select(Function(f) CInt(f.Values("SLPSGMNTN"))).ToArray())
+        Assert.Equal({1.0, 11.0}, Zs(parts(1).Parts(0)))
+        Dim cuts = Read(P("cuts"))
+        Assert.Equal({100.0, 200.0}, cuts.Select(Function(c) c.Parts(0)(0).X).ToArray())
+        ' In degrees (any choice but LESS) the middle slope, 5.7 degrees, falls in class 1.
+        Run(New FenlaNia.ETS_GPSplitPolylineBySlope, pars, src, P("deg"), "MORE", "", "2", "8", "")
+        Assert.Equal({0, 1, 0}, Read(P("deg")).Select(Function(f) CInt(f.Values("SLPCLSSD"))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PolylineZCharsGivesLengthsZRangeAndSlope()
+        Dim src As String = Line(0, 0, 0, 3, 4, 12, 6, 8, 6)
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPPolylineZChars, pars, src, P("Characteristics"), "2", "3", "")
+        Assert.Equal("", Errors(msgs))
+        Dim v = Read(P("Characteristics"))(0).Values
+        Assert.Equal(3, CInt(v("CNT")))
+        Assert.Equal(10.0, CDbl(v("LEN2D")))
+        Assert.Equal(13.0 + Math.Round(Math.Sqrt(61), 3), CDbl(v("LEN3D")), 9)
+        Assert.Equal({0.0, 12.0, 6.0, 12.0}, {CDbl(v("MINZ")), CDbl(v("MAXZ")), CDbl(v("MEANZ")), CDbl(v("MINMAX"))})
+        ' Overall slope: 6 up over 10 = 30.96 degrees; the steepest segment 12 over 5 = 67.38.
+        Assert.Equal(30.96, CDbl(v("SLOPE")))
+        Assert.Equal(67.38, CDbl(v("MAXSLOPE")))
+    End Sub
+
+    <Fact>
+    Public Sub PolylineZCharsLeavesVerticesAtOrBelowTheThresholdOut()
+        Dim src As String = Line(0, 0, 5, 10, 0, -9999, 20, 0, 7)
+        Dim pars As IArray = Nothing
+        Run(New FenlaNia.ETS_GPPolylineZChars, pars, src, P("MaxZ"), "", "", "-9999")
+        Dim v = Read(P("MaxZ"))(0).Values
+        Assert.Equal({5.0, 7.0, 6.0}, {CDbl(v("MINZ")), CDbl(v("MAXZ")), CDbl(v("MEANZ"))})
+        Assert.Equal(20.0, CDbl(v("LEN3D")))
+    End Sub
+
+    <Fact>
+    Public Sub CleanContourGapsJoinsPiecesOfOneHeightWithinTheTolerance()
+        Dim src As String = MakeShapefile("contours", esriGeometryType.esriGeometryPolyline, True,
+                                          (100.0, {New Double() {0, 0, 100, 10, 0, 100}}),
+                                          (100.0, {New Double() {10.5, 0, 100, 20, 0, 100}}),
+                                          (110.0, {New Double() {11, 0, 110, 30, 0, 110}}))
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPCleanContourGaps, pars, src, P("POINTS"), "1", "ELEV")
+        Assert.Equal("", Errors(msgs))
+        Dim out = Read(P("POINTS"))
+        Assert.Equal(2, out.Count)
+        Dim joined = out.Single(Function(f) CDbl(f.Values("ELEV")) = 100)
+        Assert.Equal({0.0, 10.0, 10.5, 20.0}, joined.Parts(0).Select(Function(q) q.X).ToArray())
+        ' A gap wider than the tolerance stays open.
+        Run(New FenlaNia.ETS_GPCleanContourGaps, pars, src, P("NODES"), "0.4", "ELEV")
+        Assert.Equal(3, Read(P("NODES")).Count)
+    End Sub
+
+    <Fact>
+    Public Sub MultipatchToPolygonGivesTheFootprintWithZ()
+        ' A square roof face rising from Z 0 on its west edge to 10 on its east edge. (The
+        ' stand-in keeps multipatches as polygon shapefiles, whose parts may not share edges.)
+        Dim src As String = MakeShapefile("roof", esriGeometryType.esriGeometryMultiPatch, True,
+                                          (1.0, {New Double() {0, 0, 0, 0, 10, 0, 10, 10, 10, 10, 0, 10}}))
+        Dim pars As IArray = Nothing
+        Dim msgs = Run(New FenlaNia.ETS_GPMultipatchToPolygon, pars, src, P("foot"))
+        Assert.Equal("", Errors(msgs))
+        Dim out = Read(P("foot"))
+        Assert.Single(out)
+        Dim ring = out(0).Parts(0)
+        Assert.Equal(100.0, Math.Abs(CType(StandInData.OpenFeatureClass(P("foot")).GetFeature(0).Shape, IArea).Area))
+        Assert.Equal(5, ring.Count)
+        Assert.All(ring, Sub(q) Assert.Equal(q.X, q.Z))
+        Assert.Equal(1.0, CDbl(out(0).Values("ELEV")))
+    End Sub
+
+End Class
