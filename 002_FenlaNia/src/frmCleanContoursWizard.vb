@@ -33,7 +33,7 @@ Public Class frmCleanContoursWizard
         Call Me.InitializeComponent()
 
         Dim myList As New Collection
-        myList = LayerFinder.ET_GetFeatureLayers(ET_Language.ReadINIString(ETDefaultLang), False)
+        myList = LayerFinder.ET_GetFeatureLayers(gETBreakLineLayerType_CNA, False)
 
 
         If myList Is Nothing Then
@@ -251,7 +251,7 @@ Public Class frmCleanContoursWizard
     Private Sub txtpInt_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         ' A True result marks the key as handled, so it never reaches the box.
-        eventArgs.Handled = SpatialFunctions.ET_HandleKey(txtBox, eventArgs.KeyChar, False) 'get input and only grant numbers
+        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtBox, eventArgs.KeyChar, False) 'get input and only grant numbers
     End Sub
 
 

@@ -19,7 +19,7 @@ Public Class frmCleanSpikes
         Dim lCollection As New Collection
 
         'Fill the combobox with the elevation layers
-        lCollection = LayerFinder.ET_GetZFeatureLayers(StringTable.GetPhrase(41308), False)
+        lCollection = LayerFinder.ET_GetZFeatureLayers(gETBreakLineLayerType_CNA, False)
         ' Nothing and an empty collection get the same message, and the form is closed.
         If lCollection Is Nothing Then
             'No Layers Exist
@@ -182,7 +182,7 @@ Public Class frmCleanSpikes
     End Sub
 
     Private Sub txtNodata_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles _txtNodata2.KeyPress, _txtTol2.KeyPress
-        e.Handled = SpatialFunctions.numericOnly(CType(sender, System.Windows.Forms.TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_CheckDouble(CType(sender, System.Windows.Forms.TextBox), e.KeyChar, False)
     End Sub
 
     ''' <summary>

@@ -278,7 +278,7 @@ Public Class frmETS_PolylineZSlope
 
         Dim pFeatureLayers0 As Collection = New Collection
         ' Only 3D line layers are listed; a Nothing or empty collection aborts the form.
-        pFeatureLayers0 = LayerFinder.ET_GetZFeatureLayers("3D Линии", False)
+        pFeatureLayers0 = LayerFinder.ET_GetZFeatureLayers(gETBreakLineLayerType_CNA, False)
 
         If pFeatureLayers0 Is Nothing Then
             Dim response1 As MsgBoxResult = MsgBox("Не обнаружены линии для обработки!", MsgBoxStyle.OkOnly, "Ошибка")

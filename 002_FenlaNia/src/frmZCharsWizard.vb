@@ -28,7 +28,7 @@ Public Class frmZCharsWizard
         Dim pList As New Collection
         Dim i As Integer
 
-        pList = LayerFinder.ET_GetZFeatureLayers("Z-value Characteristic Layer of a Line Layer", False)
+        pList = LayerFinder.ET_GetZFeatureLayers(gETBreakLineLayerType_CNA, False)
 
         ' Nothing and an empty list both mean no eligible layer, so the form closes.
         If pList Is Nothing Then
@@ -265,7 +265,7 @@ Public Class frmZCharsWizard
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
 
         Keyascii = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions._checkValueString(txtBox, Keyascii, False)
+        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtBox, Keyascii, False)
     End Sub
 
     ''' <summary>

@@ -203,8 +203,8 @@ Partial Friend Class WizardForm
         add(c(7), "TIN Edges", "frmTIN2EdgesNodes", "#108372")
         add(c(7), "TIN Nodes", "frmTIN2EdgesNodes", "#108408")
         add(c(7), "TIN Peaks and Sinks", "frmTIN2EdgesNodes", "#108788")
-        add(c(7), "Offset Zs", "frmMultiplyOffsetZs", "#109615")
-        add(c(7), "Multiply Zs", "frmMultiplyOffsetZs", "#109602")
+        add(c(7), "Offset Zs", "frmMultiplyOffsetZs", "#109602")
+        add(c(7), "Multiply Zs", "frmMultiplyOffsetZs", "#109615")
     End Sub
 
     ''' <summary>Shows button index (1 to 10) as the open category: it and the buttons above it
