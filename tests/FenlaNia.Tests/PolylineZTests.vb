@@ -245,4 +245,136 @@ Public Class PolylineZTests
         Assert.Equal(1.0, CDbl(out(0).Values("ELEV")))
     End Sub
 
+    ' ---- Dialogs: opened as the launcher opens them, with the layers in the map; the output
+    ' ---- location set as its chooser sets it, then Finish; the result window is closed.
+
+    ''' <summary>The map of a stand-in application holding the layers, as the host builds it.</summary>
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each path As String In paths
+            map.AddLayer(StandInData.OpenLayer(path))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim pi = o.GetType().GetProperty(name, Inst)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, Inst).GetValue(o)
+    End Function
+
+    Private Shared Sub SetOutput(ByVal form As Object, ByVal field As String, ByVal path As String)
+        Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = path, .baseName = IO.Path.GetFileNameWithoutExtension(path),
+                                                                 .locationPath = IO.Path.GetDirectoryName(path), .classReplace = False}
+        form.GetType().GetField(field, Inst).SetValue(form, d)
+    End Sub
+
+    ''' <summary>Calls the dialog's Finish handler; the result window it shows is closed at once.</summary>
+    Private Shared Sub Finish(ByVal form As Form, ByVal handler As String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If TypeOf w Is FenlaNia.ResultForm Then w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing)
+        t.Stop()
+    End Sub
+
+    Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As Form
+        Dim f As Form = CType(Activator.CreateInstance(GetType(FenlaNia.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), Form)
+        f.Show()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub OffsetDialogListsZLayersAndAddsTheShiftedLayer()
+        Dim map = MapWith(Line(0, 0, 10, 10, 0, 20))
+        ' The launcher's "Offset Zs" key.
+        Using f As Form = Dialog("frmMultiplyOffsetZs", App.StringTable.sw(109602))
+            Dim lay As ComboBox = CType(Member(f, "cmbLay"), ComboBox)
+            Assert.Equal({"in"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "OffsetTextBox"), TextBox).Text = "-4"
+            SetOutput(f, "m_ClassDetails", P("down.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal({6.0, 16.0}, Zs(Read(P("down.shp"))(0).Parts(0)))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub CleanSpikesDialogSetsSteepSpikesToNoData()
+        Dim map = MapWith(Line(0, 0, 0, 10, 0, 1, 20, 0, 90, 30, 0, 3, 40, 0, 4))
+        Using f As Form = Dialog("frmCleanSpikes")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            ' 45 degrees: the vertex at 20 rises 89 over 10 and falls 87 over 10; its neighbours do not.
+            CType(Member(f, "_txtTol2"), TextBox).Text = "45"
+            CType(Member(f, "_opPercent"), RadioButton).Checked = False
+            CType(Member(f, "_txtNodata2"), TextBox).Text = "-9999"
+            SetOutput(f, "OutFC", P("clean.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal({0.0, 1.0, -9999.0, 3.0, 4.0}, Zs(Read(P("clean.shp"))(0).Parts(0)))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub SlopeDialogSplitsByTheTwoClassBoundsAndAddsBothLayers()
+        Dim map = MapWith(Line(0, 0, 0, 100, 0, 1, 200, 0, 11, 300, 0, 12))
+        Using f As Form = Dialog("frmETS_PolylineZSlope")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            CType(Member(f, "LinearTextBox"), TextBox).Text = "2"
+            CType(Member(f, "AngleTextBox"), TextBox).Text = "8"
+            CType(Member(f, "NoDataTextBox"), TextBox).Text = "-9999"
+            CType(Member(f, "PercentRadio"), RadioButton).Checked = True
+            CType(Member(f, "VCheckBox"), CheckBox).Checked = True
+            SetOutput(f, "pFCResultShape", P("slopes.shp"))
+            SetOutput(f, "pFCV", P("vertices.shp"))
+            Finish(f, "frmETS_PolylineZSlope_FinishButtonClick")
+        End Using
+        Assert.Equal({0, 2, 0}, Read(P("slopes.shp")).Select(Function(x) CInt(x.Values("SLPCLSSD"))).ToArray())
+        Assert.Equal(2, Read(P("vertices.shp")).Count)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub ZCharsDialogWritesANewLayerWithTheCharacteristics()
+        Dim map = MapWith(Line(0, 0, 0, 3, 4, 12))
+        Using f As Form = Dialog("frmZCharsWizard")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            CType(Member(f, "LinearValueBox"), TextBox).Text = "1"
+            CType(Member(f, "AngleValueBox"), TextBox).Text = "1"
+            CType(Member(f, "NewShapeOption"), RadioButton).Checked = True
+            SetOutput(f, "wizFC", P("chars.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Dim v = Read(P("chars.shp"))(0).Values
+        Assert.Equal({5.0, 13.0, 67.4}, {CDbl(v("LEN2D")), CDbl(v("LEN3D")), CDbl(v("SLOPE"))})
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub CleanContoursDialogJoinsByTheChosenHeightField()
+        Dim src As String = MakeShapefile("contours", esriGeometryType.esriGeometryPolyline, True,
+                                          (100.0, {New Double() {0, 0, 100, 10, 0, 100}}),
+                                          (100.0, {New Double() {10.5, 0, 100, 20, 0, 100}}))
+        Dim map = MapWith(src)
+        Using f As Form = Dialog("frmCleanContoursWizard")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            Dim fields As ComboBox = CType(Member(f, "FieldList"), ComboBox)
+            fields.SelectedIndex = fields.Items.IndexOf("ELEV")
+            CType(Member(f, "ToleranceTextBox"), TextBox).Text = "1"
+            SetOutput(f, "m_Fc", P("joined.shp"))
+            Finish(f, "eWizOutF2btL_FinishClick")
+        End Using
+        Assert.Equal(4, Read(P("joined.shp")).Single().Parts(0).Count)
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
 End Class
