@@ -4,6 +4,10 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
+' The GP tools and dialogs write the program's one log file, which CommandTests reads back: the
+' test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Job group H (polylines and Z values): each GP tool made as the factory makes it, its
 ''' parameters filled as text, Validate then Execute, on small shapefiles written to a temp folder.</summary>
 Public Class PolylineZTests
