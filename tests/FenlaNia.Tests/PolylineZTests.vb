@@ -297,6 +297,38 @@ Public Class PolylineZTests
     End Function
 
     <Fact>
+    Public Sub OffsetDialogListsZLayersAndAddsTheShiftedLayer()
+        Dim map = MapWith(Line(0, 0, 10, 10, 0, 20))
+        ' The launcher's "Offset Zs" key.
+        Using f As Form = Dialog("frmMultiplyOffsetZs", App.StringTable.sw(109602))
+            Dim lay As ComboBox = CType(Member(f, "cmbLay"), ComboBox)
+            Assert.Equal({"in"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "OffsetTextBox"), TextBox).Text = "-4"
+            SetOutput(f, "m_ClassDetails", P("down.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal({6.0, 16.0}, Zs(Read(P("down.shp"))(0).Parts(0)))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub CleanSpikesDialogSetsSteepSpikesToNoData()
+        Dim map = MapWith(Line(0, 0, 0, 10, 0, 1, 20, 0, 90, 30, 0, 3, 40, 0, 4))
+        Using f As Form = Dialog("frmCleanSpikes")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            ' 45 degrees: the vertex at 20 rises 89 over 10 and falls 87 over 10; its neighbours do not.
+            CType(Member(f, "_txtTol2"), TextBox).Text = "45"
+            CType(Member(f, "_opPercent"), RadioButton).Checked = False
+            CType(Member(f, "_txtNodata2"), TextBox).Text = "-9999"
+            SetOutput(f, "OutFC", P("clean.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal({0.0, 1.0, -9999.0, 3.0, 4.0}, Zs(Read(P("clean.shp"))(0).Parts(0)))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
     Public Sub SlopeDialogSplitsByTheTwoClassBoundsAndAddsBothLayers()
         Dim map = MapWith(Line(0, 0, 0, 100, 0, 1, 200, 0, 11, 300, 0, 12))
         Using f As Form = Dialog("frmETS_PolylineZSlope")
@@ -328,6 +360,24 @@ Public Class PolylineZTests
         End Using
         Dim v = Read(P("chars.shp"))(0).Values
         Assert.Equal({5.0, 13.0, 67.4}, {CDbl(v("LEN2D")), CDbl(v("LEN3D")), CDbl(v("SLOPE"))})
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub CleanContoursDialogJoinsByTheChosenHeightField()
+        Dim src As String = MakeShapefile("contours", esriGeometryType.esriGeometryPolyline, True,
+                                          (100.0, {New Double() {0, 0, 100, 10, 0, 100}}),
+                                          (100.0, {New Double() {10.5, 0, 100, 20, 0, 100}}))
+        Dim map = MapWith(src)
+        Using f As Form = Dialog("frmCleanContoursWizard")
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            Dim fields As ComboBox = CType(Member(f, "FieldList"), ComboBox)
+            fields.SelectedIndex = fields.Items.IndexOf("ELEV")
+            CType(Member(f, "ToleranceTextBox"), TextBox).Text = "1"
+            SetOutput(f, "m_Fc", P("joined.shp"))
+            Finish(f, "eWizOutF2btL_FinishClick")
+        End Using
+        Assert.Equal(4, Read(P("joined.shp")).Single().Parts(0).Count)
         Assert.Equal(2, map.LayerCount)
     End Sub
 
