@@ -197,7 +197,7 @@ Public Class ETS_GPContoursFromEsriTIN
                         aString = FileTypeResolver.ETG_ConvertPathToETSFormat(aString)
                         Dim pMessage As IGPMessage = pValue.SetAsText(aString)
                     End If
-                    If pValue.DataType.Name.Equals("TinLayer") Or pValue.DataType.Name.Equals("TIN") Then
+                    If pValue.DataType.Name.Equals("GPTinLayer") Or pValue.DataType.Name.Equals("DETin") Then
                     Else
                         pMessages.ReplaceError(pOutputChk, 2, pParam.Name & " must be a Layer or 3D Analyst TIN layer Type.")
 
@@ -226,7 +226,7 @@ Public Class ETS_GPContoursFromEsriTIN
                         ' packed back below.
                         Dim pOutValue As IGPValue = anIClone.Clone
                         Dim pFeatureClassName As IDEFeatureClass = pOutValue
-                        pFeatureClassName.ShapeType = esriGeometryType.esriGeometryPoint
+                        pFeatureClassName.ShapeType = esriGeometryType.esriGeometryPolyline
                         Dim pDEDataset As IDETable = pFeatureClassName
                         pDEDataset.Fields = m_TableEdit
                         pOutValue = pDEDataset
@@ -272,14 +272,14 @@ CONTINUE_Renamed:
             If TypeOf pValue Is IGPVariable Then
                 pValue = m_gpUtilities.UnpackGPValue(pValue)
             End If
-            If pValue.DataType.Name = "TIN" Then
+            If pValue.DataType.Name = "DETin" Then
                 ' When the TIN does not exist, pTinInLayer stays Nothing and is passed to the
                 ' engine as is.
                 If m_gpUtilities.Exists(pValue) Then
 
                     pTinInLayer = m_gpUtilities.OpenDataset(pValue)
                 End If
-            ElseIf pValue.DataType.Name = "TinLayer" Then
+            ElseIf pValue.DataType.Name = "GPTinLayer" Then
                 Dim pTinLayer As ITinLayer = m_gpUtilities.DecodeLayer(pValue)
                 pTinInLayer = pTinLayer.Dataset
             Else

@@ -211,11 +211,11 @@ Public Class ETS_GPEsriTINToRaster
                                     sInTin = FileTypeResolver.ETG_ConvertPathToETSFormat(sInTin)
                                     pInValueArray.SetAsText(sInTin)
                                 End If
-                                If pInValueArray.DataType.Name = "Tin" Then
+                                If pInValueArray.DataType.Name = "DETin" Then
                                     If pGeoProcessor.Exists(pInValueArray) Then
                                         pGeo = pGeoProcessor.OpenDataset(pInValueArray)
                                     End If
-                                ElseIf pInValueArray.DataType.Name = "TinLayer" Then
+                                ElseIf pInValueArray.DataType.Name = "GPTinLayer" Then
                                     Dim pTinLayer As ITinLayer = pGeoProcessor.DecodeLayer(pInValueArray)
                                     pGeo = pTinLayer
                                 Else
@@ -316,11 +316,11 @@ Public Class ETS_GPEsriTINToRaster
                 pInValueArray = pGeoProcessor.UnpackGPValue(pInValueArray)
             End If
 
-            If pInValueArray.DataType.Name = "Tin" Then
+            If pInValueArray.DataType.Name = "DETin" Then
                 If pGeoProcessor.Exists(pInValueArray) Then
                     pTin = pGeoProcessor.OpenDataset(pInValueArray)
                 End If
-            ElseIf pInValueArray.DataType.Name = "TinLayer" Then
+            ElseIf pInValueArray.DataType.Name = "GPTinLayer" Then
                 Dim oTinLayer As ITinLayer = pGeoProcessor.DecodeLayer(pInValueArray)
                 ' For a layer, the conversion runs on the dataset behind the layer.
                 pTin = oTinLayer.Dataset

@@ -192,7 +192,7 @@ Public Class ETS_GPNodesEsriTIN
                                 End If
                                 ' check for TIN or Tin Layer 
 
-                                If pTinIn.DataType.Name = "GPTinLayerType" Or pTinIn.DataType.Name = "DETin" Then
+                                If pTinIn.DataType.Name = "GPTinLayer" Or pTinIn.DataType.Name = "DETin" Then
 
                                 Else
                                     args.ReplaceError(index, 2, param.Name & "Not a Tin or Tin Layer")
@@ -310,7 +310,7 @@ Public Class ETS_GPNodesEsriTIN
                         Dim theDataset As IDataset = gpUtils.OpenDataset(pTinIn)
                         theTin = CType(theDataset, ITin)
                     End If
-                Case "GPTinLayerType"
+                Case "GPTinLayer"
                     Dim theLayer As ITinLayer = CType(gpUtils.DecodeLayer(pTinIn), ITinLayer)
                     theTin = theLayer.Dataset
                 Case Else

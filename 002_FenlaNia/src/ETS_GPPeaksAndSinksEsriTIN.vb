@@ -190,7 +190,7 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 							pTinPath = FileTypeResolver.ETG_ConvertPathToETSFormat(pTinPath)
 							m_inValue.SetAsText(pTinPath)
 						End If
-						If m_inValue.DataType.Name = "GPTinLayerType" Or m_inValue.DataType.Name = "DETinType" Then
+						If m_inValue.DataType.Name = "GPTinLayer" Or m_inValue.DataType.Name = "DETin" Then
 						Else
 							pMsgs.ReplaceError(TIndex, 2, pParam.Name & ": Requires a valid Esri TIN file as input.")
 						End If
@@ -276,14 +276,14 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 
 			' Two inputs are accepted. A TIN dataset is opened from disk, and a TIN layer gives
 			' its dataset directly.
-			If m_inValue.DataType.Name = "DETinType" Then
+			If m_inValue.DataType.Name = "DETin" Then
 				If m_gpUtilities.Exists(m_inValue) Then
 					' Get the TIN
 					Dim TinNname As IDataset = CType(m_gpUtilities.OpenDataset(m_inValue), IDataset)
 					TIN = CType(TinNname, ITin)
 				End If
 			Else
-				If m_inValue.DataType.Name = "GPTinLayerType" Then
+				If m_inValue.DataType.Name = "GPTinLayer" Then
 					' Get the layer
 					aGpTinLayer = CType(m_gpUtilities.DecodeLayer(m_inValue), ITinLayer)
 					TIN = aGpTinLayer.Dataset()

@@ -101,7 +101,7 @@ Public Class ETS_GPSlopeFromEsriTIN
                 With inputEsriTin
                     .DataType = New DETinType
                     ' The later DataType assignment is the one that stays. Validate and Execute
-                    ' still accept both "GPTinLayerType" and "DETin" names.
+                    ' still accept both "GPTinLayer" and "DETin" names.
                     .DataType = New GPTinLayerType
                     .Value = New DETin
                     .Direction = esriGPParameterDirection.esriGPParameterDirectionInput
@@ -216,7 +216,7 @@ Public Class ETS_GPSlopeFromEsriTIN
                         Dim pID As IGPMessage = m_Value.SetAsText(pTheOutputRasterName)
                     End If
                     'Here we will validate the incoming dataset   
-                    If m_Value.DataType.Name = "GPTinLayerType" Or m_Value.DataType.Name = "DETin" Then
+                    If m_Value.DataType.Name = "GPTinLayer" Or m_Value.DataType.Name = "DETin" Then
                         Continue For
                     Else
                         'Checks that the incoming file is valid
@@ -319,7 +319,7 @@ Public Class ETS_GPSlopeFromEsriTIN
                     Dim pdataset As IDataset = m_gpUtilities.OpenDataset(m_Value)
                     pTIN = CType(pdataset, ITin)
                 End If
-            ElseIf m_Value.DataType.Name = "GPTinLayerType" Then
+            ElseIf m_Value.DataType.Name = "GPTinLayer" Then
                 ' get the TIN from the layer
                 Dim pLayer As ITinLayer = m_gpUtilities.DecodeLayer(m_Value)
                 pTIN = pLayer.Dataset
@@ -363,8 +363,8 @@ Public Class ETS_GPSlopeFromEsriTIN
             pAlgorithmChoice = m_Value.GetAsText()
             Dim b As Boolean
             ' The match is exact and case-sensitive. Only "Esri" gives True, while "Horn" or any
-            ' other text gives False. The same flag picks both the class breaks and the algorithm
-            ' in the engine.
+            ' other text gives False. The tool offers no unit choice: slopes and breaks are in degrees,
+            ' so the engine's percent flag is False.
             If pAlgorithmChoice = "Esri" Then
                 b = True
             Else : b = False
@@ -385,13 +385,13 @@ Public Class ETS_GPSlopeFromEsriTIN
             ' also falls back to the defaults, so pClassBreaks is never left unset here.
             If Len(Trim(pPercentRise)) > 0 Then
                 'The user passed us values
-                pClassBreaks = ClassBreaksHelper.ET_GetClassBreaks(pPercentRise, b)
+                pClassBreaks = ClassBreaksHelper.ET_GetClassBreaks(pPercentRise, False)
                 ' ET_GetClassBreaks returns Nothing when the file gives no usable breaks.
                 If pClassBreaks Is Nothing Then
-                    pClassBreaks = ClassBreaksHelper.ET_GetDefaultClassBreaks(b)
+                    pClassBreaks = ClassBreaksHelper.ET_GetDefaultClassBreaks(False)
                 End If
             Else
-                pClassBreaks = ClassBreaksHelper.ET_GetDefaultClassBreaks(b)
+                pClassBreaks = ClassBreaksHelper.ET_GetDefaultClassBreaks(False)
             End If
 
 
@@ -403,7 +403,7 @@ Public Class ETS_GPSlopeFromEsriTIN
             'Execute the request
             Dim pOutputFeatureClass As IFeatureClass
             ' A Nothing result means failure, and pErrorReturn carries the engine's text.
-            pOutputFeatureClass = WindowInterop.CoreEngine.SlopeFromEsriTin(pTIN, pFolderPath, pClassBreaks, b, pErrorReturn)
+            pOutputFeatureClass = WindowInterop.CoreEngine.SlopeFromEsriTin(pTIN, pFolderPath, pClassBreaks, False, pErrorReturn)
 
             ' Both branches log the same pair of entries: the tool name again, then "ET_Exit" with
             ' flag False.

@@ -358,7 +358,7 @@ Public Class ETS_GPVisibilityEsriTIN
 
                             ' These two type names must match the ones Execute tests, or a TIN
                             ' that passes here would be rejected at run time.
-                            If (gpVar.DataType.Name = "Tin Layer Type" Or gpVar.DataType.Name = "DETinType") Then
+                            If (gpVar.DataType.Name = "GPTinLayer" Or gpVar.DataType.Name = "DETin") Then
                                 'OK
                             Else : gpmsgs.ReplaceError(i, 2, pvar.Name & "- DataType is not a Tin or Tin Layer")
                             End If 'datasette type
@@ -511,12 +511,12 @@ Public Class ETS_GPVisibilityEsriTIN
             End If
             ' A TIN dataset is opened from its path, while a TIN layer yields its dataset
             ' directly. Any other type stops the run before the engine is called.
-            If (gpVar.DataType.Name = "DETinType") Then
+            If (gpVar.DataType.Name = "DETin") Then
                 If m_GPUtils.Exists(gpVar) Then
                     Dim pDataset As IDataset = m_GPUtils.OpenDataset(gpVar)
                     pinTin = CType(pDataset, ITin)
                 End If
-            ElseIf (gpVar.DataType.Name = "Tin Layer Type") Then
+            ElseIf (gpVar.DataType.Name = "GPTinLayer") Then
                 Dim pTinLayer As ITinLayer = CType(m_GPUtils.DecodeLayer(gpVar), ITinLayer)
 
                 pinTin = pTinLayer.Dataset 'cast to Tin

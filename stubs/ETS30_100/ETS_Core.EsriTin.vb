@@ -1,6 +1,7 @@
 ' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group EsriTin (JOBS.md),
-' declared with the signatures their GP callers imply. Not written yet: each returns Nothing and
-' says so in its ByRef message.
+' declared with the signatures their GP and dialog callers imply. Each reads the TIN's triangles
+' (EngineData.TinTriangles) and runs the job shared with the ET TIN methods (TinJobs, in
+' EngineData.g.vb), writing a shapefile (or an ASCII grid) at the path the caller names.
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -13,11 +14,12 @@ Partial Public Interface _ETS_Core
     Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass
     Function PeaksAndSinksFromEsriTin(ByVal TIN As ITin, ByVal sTempOut As String, ByVal bMaintainCount As Boolean, ByVal bUTF8Encoding As Boolean, ByRef sLogFile As String) As IFeatureClass
     Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String) As IFeatureClass
-    Function VolumeOfEsriTin(ByVal pTin As ITin, ByVal dSurfaceLevel As Double, ByVal dVolumeFill As Double, ByVal dVolumeCut As Double, ByVal dWallArea As Double, ByVal dArea As Double, ByRef sMssg As String) As Boolean
+    Function VolumeOfEsriTin(ByVal pTin As ITin, ByVal dSurfaceLevel As Double, ByRef dVolumeFill As Double, ByRef dVolumeCut As Double, ByRef dWallArea As Double, ByRef dArea As Double, ByRef sMssg As String) As Boolean
     Function VolumeOfPolygonsEsriTin(ByVal pFeatClass1 As IFeatureClass, ByVal pTin As ITin, ByVal sOutFC As String, ByVal fSrcVal As Double, ByVal sZField As String, ByRef sOutTypeField As String) As IFeatureClass
     Function CutFillEsriTin(ByVal fcInputLayer As IFeatureClass, ByVal tinInput As ITin, ByVal outFeatClass As String, ByVal forceheight As Double, ByVal selDirection As String, ByRef typeOfCut As String) As IFeatureClass
     Function VisibilityEsriTin(ByVal pinTin As ITin, ByVal pInPtsFC As IFeatureClass, ByVal pInTargetFC As IFeatureClass, ByVal outputName As String, ByVal obsFieldName As String, ByVal tarFieldName As String, ByVal outtargP As Boolean, ByVal refractConst As Double, ByVal refractfactor As Double, ByRef srcRef As String) As IFeatureClass
     Function PolygonToMultipatchEsriTin(ByVal pOutputFeat As IFeatureClass, ByVal pInputTin1 As ITin, ByVal strOutputName As String, ByRef ET_Message As String) As IFeatureClass
+    Function Polygon3DCharsEsriTin(ByVal pPolygonFC As IFeatureClass, ByVal pTin As ITin, ByVal sOutName As String, ByRef sMessage As String) As IFeatureClass
     Function FeaturesTo3DEsriTin(ByVal pInputFeatureClass As IFeatureClass, ByVal pTin As ITin, ByVal strOutputTin As String, ByVal bolPreserveShape As Boolean, ByRef strOutputMsgs As String) As IFeatureClass
     Function EsriTIN2TIN(ByVal pinTIN As Object, ByVal sOutfc As String, ByVal sclsStr As String, ByVal value1 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal True6 As Boolean, ByVal azim As Double, ByVal vBound As Double, ByVal True9 As Boolean, ByRef sLight As String) As IFeatureClass
     Function EsriTIN2Raster(ByVal pTin As ITin, ByVal sRasPath As String, ByVal sRasName As String, ByVal sRasterExten As String, ByVal dInCellSize As Double, ByRef sOutRasterExt As String) As IRasterDataset2
@@ -27,86 +29,97 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPSlopeFromEsriTIN.vb.</summary>
     Public Function SlopeFromEsriTin(ByVal pTIN As ITin, ByVal pFolderPath As String, ByVal pClassBreaks As Object, ByVal b As Boolean, ByRef pErrorReturn As String) As IFeatureClass Implements _ETS_Core.SlopeFromEsriTin
-        pErrorReturn = ETS_CoreClass.NotWritten("SlopeFromEsriTin")
-        Return Nothing
+        Return TinJobs.Slope(EngineData.TinTriangles(pTIN), EngineData.SpatialReferenceOf(pTIN), pFolderPath, pClassBreaks, b, pErrorReturn)
     End Function
 
     ''' <summary>Called by ETS_GPAspectFromESRITIN.vb.</summary>
     Public Function AspectFromEsriTin(ByVal tin As ITin, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass Implements _ETS_Core.AspectFromEsriTin
-        errorReport = ETS_CoreClass.NotWritten("AspectFromEsriTin")
-        Return Nothing
+        Return TinJobs.Aspect(EngineData.TinTriangles(tin), EngineData.SpatialReferenceOf(tin), outFeatureCoverName, errorReport)
     End Function
 
     ''' <summary>Called by ETS_GPEdgesEsriTIN.vb.</summary>
     Public Function EdgesFromEsriTin(ByVal pTin As ITin, ByVal output As String, ByVal bSmooth As Boolean, ByVal EdgeValueStr As String, ByRef errMsg As String) As Object Implements _ETS_Core.EdgesFromEsriTin
-        errMsg = ETS_CoreClass.NotWritten("EdgesFromEsriTin")
-        Return Nothing
+        ' The stand-in's TINs hold no breaklines: every edge is a regular edge, none hard or soft,
+        ' so the hard, soft and both types select no edge and the "none" type takes every edge.
+        Dim tris As List(Of P3()) = EngineData.TinTriangles(pTin)
+        Dim all As List(Of TinEdge) = TinKernels.Edges(tris)
+        Return TinJobs.Edges(tris, EngineData.SpatialReferenceOf(pTin), output, bSmooth, If(String.IsNullOrEmpty(EdgeValueStr) OrElse EdgeValueStr.ToLowerInvariant().EndsWith("none"), all, New List(Of TinEdge)), errMsg)
     End Function
 
     ''' <summary>Called by ETS_GPNodesEsriTIN.vb.</summary>
     Public Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass Implements _ETS_Core.NodesFromEsriTin
-        outName = ETS_CoreClass.NotWritten("NodesFromEsriTin")
-        Return Nothing
+        Dim nodes As List(Of P3) = EngineData.TinNodes(theTin)
+        If nodes.Count = 0 Then outName = "the TIN has no nodes" : Return Nothing
+        Return TinJobs.Points(nodes, EngineData.SpatialReferenceOf(theTin), outLocationBase, boolTest)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksEsriTIN.vb.</summary>
     Public Function PeaksAndSinksFromEsriTin(ByVal TIN As ITin, ByVal sTempOut As String, ByVal bMaintainCount As Boolean, ByVal bUTF8Encoding As Boolean, ByRef sLogFile As String) As IFeatureClass Implements _ETS_Core.PeaksAndSinksFromEsriTin
-        sLogFile = ETS_CoreClass.NotWritten("PeaksAndSinksFromEsriTin")
-        Return Nothing
+        Return TinJobs.PeaksAndSinks(EngineData.TinTriangles(TIN), EngineData.SpatialReferenceOf(TIN), sTempOut, bMaintainCount, bUTF8Encoding, sLogFile)
     End Function
 
     ''' <summary>Called by ETS_GPContoursFromEsriTIN.vb.</summary>
     Public Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursEsriTin
-        strMapUnit = ETS_CoreClass.NotWritten("InterpolateContoursEsriTin")
-        Return Nothing
+        Return TinJobs.Contours(EngineData.TinTriangles(pTinInLayer), EngineData.SpatialReferenceOf(pTinInLayer), pTriOutputFC, CDbl(pContourInterval), pBaseZ, value1, bCreateSuperelevations, strMapUnit)
     End Function
 
     ''' <summary>Called by ETS_GPVolumeOfEsriTIN.vb.</summary>
-    Public Function VolumeOfEsriTin(ByVal pTin As ITin, ByVal dSurfaceLevel As Double, ByVal dVolumeFill As Double, ByVal dVolumeCut As Double, ByVal dWallArea As Double, ByVal dArea As Double, ByRef sMssg As String) As Boolean Implements _ETS_Core.VolumeOfEsriTin
-        sMssg = ETS_CoreClass.NotWritten("VolumeOfEsriTin")
-        Return Nothing
+    Public Function VolumeOfEsriTin(ByVal pTin As ITin, ByVal dSurfaceLevel As Double, ByRef dVolumeFill As Double, ByRef dVolumeCut As Double, ByRef dWallArea As Double, ByRef dArea As Double, ByRef sMssg As String) As Boolean Implements _ETS_Core.VolumeOfEsriTin
+        Return TinJobs.Volume(EngineData.TinTriangles(pTin), dSurfaceLevel, dVolumeFill, dVolumeCut, dWallArea, dArea, sMssg)
     End Function
 
     ''' <summary>Called by ETS_GPVolumeOfPolygonsEsriTIN.vb.</summary>
     Public Function VolumeOfPolygonsEsriTin(ByVal pFeatClass1 As IFeatureClass, ByVal pTin As ITin, ByVal sOutFC As String, ByVal fSrcVal As Double, ByVal sZField As String, ByRef sOutTypeField As String) As IFeatureClass Implements _ETS_Core.VolumeOfPolygonsEsriTin
-        sOutTypeField = ETS_CoreClass.NotWritten("VolumeOfPolygonsEsriTin")
-        Return Nothing
+        Return TinJobs.VolumesInPolygons(EngineData.TinTriangles(pTin), pFeatClass1, sOutFC, fSrcVal, sZField, False, sOutTypeField)
     End Function
 
     ''' <summary>Called by ETS_GPCutFillEsriTIN.vb.</summary>
     Public Function CutFillEsriTin(ByVal fcInputLayer As IFeatureClass, ByVal tinInput As ITin, ByVal outFeatClass As String, ByVal forceheight As Double, ByVal selDirection As String, ByRef typeOfCut As String) As IFeatureClass Implements _ETS_Core.CutFillEsriTin
-        typeOfCut = ETS_CoreClass.NotWritten("CutFillEsriTin")
-        Return Nothing
+        Return TinJobs.VolumesInPolygons(EngineData.TinTriangles(tinInput), fcInputLayer, outFeatClass, forceheight, selDirection, True, typeOfCut)
     End Function
 
     ''' <summary>Called by ETS_GPVisibilityEsriTIN.vb.</summary>
     Public Function VisibilityEsriTin(ByVal pinTin As ITin, ByVal pInPtsFC As IFeatureClass, ByVal pInTargetFC As IFeatureClass, ByVal outputName As String, ByVal obsFieldName As String, ByVal tarFieldName As String, ByVal outtargP As Boolean, ByVal refractConst As Double, ByVal refractfactor As Double, ByRef srcRef As String) As IFeatureClass Implements _ETS_Core.VisibilityEsriTin
-        srcRef = ETS_CoreClass.NotWritten("VisibilityEsriTin")
-        Return Nothing
+        Return TinJobs.Visibility(EngineData.TinTriangles(pinTin), EngineData.SpatialReferenceOf(pinTin), pInPtsFC, pInTargetFC, outputName, obsFieldName, tarFieldName, outtargP, refractConst, refractfactor, srcRef)
     End Function
 
     ''' <summary>Called by ETS_GPPolygonToMultipatchEsriTIN.vb.</summary>
     Public Function PolygonToMultipatchEsriTin(ByVal pOutputFeat As IFeatureClass, ByVal pInputTin1 As ITin, ByVal strOutputName As String, ByRef ET_Message As String) As IFeatureClass Implements _ETS_Core.PolygonToMultipatchEsriTin
-        ET_Message = ETS_CoreClass.NotWritten("PolygonToMultipatchEsriTin")
-        Return Nothing
+        Return TinJobs.DrapedPolygons(EngineData.TinTriangles(pInputTin1), pOutputFeat, strOutputName, False, ET_Message)
+    End Function
+
+    ''' <summary>Called by ETS_GPPolygon3dCharsEsriTIN.vb and frmMultipatchToFromPolygon.vb.</summary>
+    Public Function Polygon3DCharsEsriTin(ByVal pPolygonFC As IFeatureClass, ByVal pTin As ITin, ByVal sOutName As String, ByRef sMessage As String) As IFeatureClass Implements _ETS_Core.Polygon3DCharsEsriTin
+        Return TinJobs.DrapedPolygons(EngineData.TinTriangles(pTin), pPolygonFC, sOutName, True, sMessage)
     End Function
 
     ''' <summary>Called by ETS_GPFeaturesTo3DEsriTIN.vb.</summary>
     Public Function FeaturesTo3DEsriTin(ByVal pInputFeatureClass As IFeatureClass, ByVal pTin As ITin, ByVal strOutputTin As String, ByVal bolPreserveShape As Boolean, ByRef strOutputMsgs As String) As IFeatureClass Implements _ETS_Core.FeaturesTo3DEsriTin
-        strOutputMsgs = ETS_CoreClass.NotWritten("FeaturesTo3DEsriTin")
-        Return Nothing
+        Return TinJobs.FeaturesTo3D(EngineData.TinTriangles(pTin), pInputFeatureClass, strOutputTin, bolPreserveShape, strOutputMsgs)
     End Function
 
     ''' <summary>Called by ETS_GPEsriTINToPolygonZ.vb.</summary>
     Public Function EsriTIN2TIN(ByVal pinTIN As Object, ByVal sOutfc As String, ByVal sclsStr As String, ByVal value1 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal True6 As Boolean, ByVal azim As Double, ByVal vBound As Double, ByVal True9 As Boolean, ByRef sLight As String) As IFeatureClass Implements _ETS_Core.EsriTIN2TIN
-        sLight = ETS_CoreClass.NotWritten("EsriTIN2TIN")
-        Return Nothing
+        Dim tin As ITin = TryCast(pinTIN, ITin)
+        If tin Is Nothing Then sLight = "the input is not a TIN" : Return Nothing
+        Return TinJobs.TrianglesAsPolygons(EngineData.TinTriangles(tin), EngineData.SpatialReferenceOf(tin), sOutfc, value1, True4, True5, True6, azim, vBound, True9, sLight)
     End Function
 
     ''' <summary>Called by ETS_GPEsriTINToRaster.vb.</summary>
     Public Function EsriTIN2Raster(ByVal pTin As ITin, ByVal sRasPath As String, ByVal sRasName As String, ByVal sRasterExten As String, ByVal dInCellSize As Double, ByRef sOutRasterExt As String) As IRasterDataset2 Implements _ETS_Core.EsriTIN2Raster
-        sOutRasterExt = ETS_CoreClass.NotWritten("EsriTIN2Raster")
-        Return Nothing
+        Dim tris As List(Of P3()) = EngineData.TinTriangles(pTin)
+        If tris.Count = 0 Then sOutRasterExt = "the TIN has no triangles" : Return Nothing
+        If Not dInCellSize > 0 Then sOutRasterExt = "the cell size must be above 0" : Return Nothing
+        Dim e = TinKernels.Extent(tris)
+        Dim g As New GridData With {.CellSize = dInCellSize, .XLL = e.XMin, .YLL = e.YMin, .NoData = -9999,
+                                    .NCols = Math.Max(1, CInt(Math.Ceiling((e.XMax - e.XMin) / dInCellSize))), .NRows = Math.Max(1, CInt(Math.Ceiling((e.YMax - e.YMin) / dInCellSize))),
+                                    .SpatialReference = EngineData.SpatialReferenceOf(pTin)}
+        g.Cells = TinKernels.TinToGrid(tris, g.XLL, g.YLL + g.NRows * dInCellSize, dInCellSize, g.NCols, g.NRows, g.NoData)
+        Dim file As String = System.IO.Path.Combine(If(sRasPath, ""), sRasName)
+        If System.IO.Path.GetExtension(file) = "" AndAlso Not String.IsNullOrEmpty(sRasterExten) Then file &= If(sRasterExten.StartsWith("."), "", ".") & sRasterExten
+        g.Write(file)
+        sOutRasterExt = file
+        Return AsciiGridDataset.Open(file)
     End Function
 
 End Class
