@@ -1,0 +1,129 @@
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>The Esri TIN jobs (JOBS.md G) through their GP tools, on TIN folders written here: a
+''' plane rising 1 in x (slope 45 degrees, facing west) and a pyramid 5 high over a 10 x 10 square.</summary>
+Public Class EsriTinTests
+
+    Private Shared Function Folder() As String
+        Dim d As String = IO.Path.Combine(IO.Path.GetTempPath(), "esritin_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    Private Shared Function Tin(ByVal dir As String, ByVal ParamArray nodes()() As Double) As String
+        Dim p As String = IO.Path.Combine(dir, "tin")
+        TinFolder.Write(p, nodes)
+        Return p
+    End Function
+
+    Private Shared Function Plane(ByVal dir As String) As String
+        Return Tin(dir, {0, 0, 0}, {10, 0, 10}, {0, 10, 0}, {10, 10, 10})
+    End Function
+
+    Private Shared Function Pyramid(ByVal dir As String) As String
+        Return Tin(dir, {0, 0, 0}, {10, 0, 0}, {0, 10, 0}, {10, 10, 0}, {5, 5, 5})
+    End Function
+
+    ''' <summary>Fills the tool's parameters from texts (Nothing leaves one as it is), then
+    ''' Validate and Execute as the framework calls them; returns Execute's messages.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray texts() As String) As IGPMessages
+        Dim pars As IArray = tool.ParameterInfo
+        For i As Integer = 0 To texts.Length - 1
+            If texts(i) Is Nothing Then Continue For
+            Dim p As IGPParameterEdit = CType(pars.Element(i), IGPParameterEdit)
+            p.Value = p.DataType.CreateValue(texts(i))
+        Next
+        Dim env As New GPEnvironmentManager
+        tool.Validate(pars, True, env)
+        Dim msgs As New GPMessages
+        tool.Execute(pars, Nothing, env, msgs)
+        Return msgs
+    End Function
+
+    Private Shared Function Errors(ByVal m As IGPMessages) As String
+        Dim s As New List(Of String)
+        For i As Integer = 0 To m.Count - 1
+            If m.GetMessage(i).IsError() Then s.Add(m.GetMessage(i).Description)
+        Next
+        Return String.Join(" | ", s)
+    End Function
+
+    Private Shared Function FeaturesAt(ByVal path As String) As List(Of IFeature)
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(path)
+        Assert.NotNull(fc)
+        Dim result As New List(Of IFeature)
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cur.NextFeature()
+        While f IsNot Nothing
+            result.Add(f)
+            f = cur.NextFeature()
+        End While
+        Return result
+    End Function
+
+    Private Shared Function Num(ByVal f As IFeature, ByVal field As String) As Double
+        Return CDbl(f.Value(f.Fields.FindField(field)))
+    End Function
+
+    <Fact>
+    Public Sub SlopeOfAPlaneIs45DegreesInTheDefaultBreakOf45()
+        Dim d As String = Folder()
+        Dim out As String = IO.Path.Combine(d, "slope.shp")
+        Dim m = Run(New FenlaNia.ETS_GPSlopeFromEsriTIN, Plane(d), out, "Horn", "")
+        Assert.Equal("", Errors(m))
+        Dim rows = FeaturesAt(out)
+        Assert.Equal(2, rows.Count)
+        For Each f In rows
+            Assert.Equal(45, Num(f, "SLOPE"), 6)
+            Assert.Equal("45", CStr(f.Value(f.Fields.FindField("Class"))))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AspectOfAPlaneRisingEastIsWest()
+        Dim d As String = Folder()
+        Dim out As String = IO.Path.Combine(d, "aspect.shp")
+        Dim m = Run(New FenlaNia.ETS_GPAspectFromESRITIN, Plane(d), out)
+        Assert.Equal("", Errors(m))
+        Assert.All(FeaturesAt(out), Sub(f) Assert.Equal(270, Num(f, "ASPECT"), 6))
+    End Sub
+
+    <Fact>
+    Public Sub EdgesNodesAndPeaksOfThePyramid()
+        Dim d As String = Folder()
+        Dim t As String = Pyramid(d)
+        Dim edges As String = IO.Path.Combine(d, "edges.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, edges)))
+        Dim e = FeaturesAt(edges)
+        ' Four sides on the boundary (one triangle each), four ridges to the top (two each).
+        Assert.Equal(8, e.Count)
+        Assert.Equal(4, e.Where(Function(f) Num(f, "TRIANGLES") = 1).Count())
+        Dim nodes As String = IO.Path.Combine(d, "nodes.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPNodesEsriTIN, t, nodes)))
+        Assert.Equal({0.0, 0, 0, 0, 5}, FeaturesAt(nodes).Select(Function(f) Num(f, "Z")).OrderBy(Function(z) z).ToArray())
+        Dim peaks As String = IO.Path.Combine(d, "peaks.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPPeaksAndSinksEsriTIN, t, peaks)))
+        Dim p = FeaturesAt(peaks).Single()
+        Assert.Equal("Peak", CStr(p.Value(p.Fields.FindField("TYPE"))))
+        Assert.Equal(5, Num(p, "Z"))
+    End Sub
+
+    <Fact>
+    Public Sub ContoursOfThePyramidAreSquaresAtTheirLevel()
+        Dim d As String = Folder()
+        Dim out As String = IO.Path.Combine(d, "cont.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPContoursFromEsriTIN, Pyramid(d), out, "1", "0.5", "false")))
+        Dim rows = FeaturesAt(out)
+        Assert.Equal({0.5, 1.5, 2.5, 3.5, 4.5}, rows.Select(Function(f) Num(f, "LEVEL")).OrderBy(Function(z) z).ToArray())
+        ' At level 2.5 the section is a square of side 5: length 20, every vertex at Z 2.5.
+        Dim c = rows.Single(Function(f) Num(f, "LEVEL") = 2.5)
+        Assert.Equal(20, CType(c.Shape, IPolyline).Length, 6)
+        Dim pc As IPointCollection = CType(c.Shape, IPointCollection)
+        For i As Integer = 0 To pc.PointCount - 1
+            Assert.Equal(2.5, pc.Point(i).Z, 9)
+        Next
+    End Sub
+End Class
