@@ -326,8 +326,8 @@ Friend Module TinJobs
         Return fc
     End Function
 
-    ''' <summary>Each polygon draped on the TIN: a multipatch of the TIN's triangles cut to it
-    ''' (chars False), or the polygon with the 3D characteristics of that surface (chars True).</summary>
+    ''' <summary>Each polygon draped on the TIN (chars False: a multipatch; chars True: the polygon)
+    ''' with the 3D characteristics of the TIN's triangles cut to it.</summary>
     Public Function DrapedPolygons(ByVal tris As List(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String, ByVal chars As Boolean, ByRef msg As String) As IFeatureClass
         If NoTriangles(tris, msg) Then Return Nothing
         If polygons Is Nothing Then msg = "no polygon feature class" : Return Nothing
@@ -338,16 +338,20 @@ Friend Module TinJobs
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f In EngineData.FeaturesOf(polygons)
             Dim rings = EngineData.PartsOf(f.Shape)
-            Dim draped = TinVolumeKernels.DrapePolygon(index, rings)
+            Dim draped = TinVolumeKernels.DrapePolygon(index, rings).Where(Function(t) Math.Abs(TinKernels.SignedArea2D(t)) > 0).ToList()
             If draped.Count = 0 Then Continue For
             Dim c = TinKernels.SurfaceCharsOf(draped)
             Dim shape As IGeometry
             If chars Then
                 shape = EngineData.MakePolygon(rings, False)
             Else
+                ' A shapefile keeps a multipatch as a PolygonZ, and rings that touch (the draped
+                ' triangles) do not read back from one: the patch keeps the polygon's rings, each
+                ' draped on the TIN with a vertex wherever it crosses a triangle edge.
                 Dim mp As New MultiPatch
-                For Each t In draped
-                    mp.Parts.Add(CType(EngineData.MakePolygon({TinKernels.Clockwise(t)}, True), PartsGeometry).Parts(0))
+                For Each ring In rings
+                    Dim r As P3() = TinKernels.DrapeLine(index, ring, False).Select(Function(q) New P3(q.X, q.Y, If(Double.IsNaN(q.Z), 0, q.Z))).ToArray()
+                    mp.Parts.Add(CType(EngineData.MakePolygon({r}, True), PartsGeometry).Parts(0))
                 Next
                 mp.ZAware = True
                 shape = mp
@@ -359,8 +363,8 @@ Friend Module TinJobs
     End Function
 
     ''' <summary>Features given Z from the TIN: points at the TIN's height, lines and polygon
-    ''' rings draped (with ownVerticesOnly a vertex is added nowhere). Features off the TIN keep
-    ''' NaN heights dropped: a vertex outside gets Z 0.</summary>
+    ''' rings draped (with ownVerticesOnly a vertex is added nowhere). A vertex off the TIN gets
+    ''' Z 0.</summary>
     Public Function FeaturesTo3D(ByVal tris As List(Of P3()), ByVal input As IFeatureClass, ByVal outPath As String, ByVal ownVerticesOnly As Boolean, ByRef msg As String) As IFeatureClass
         If NoTriangles(tris, msg) Then Return Nothing
         If input Is Nothing Then msg = "no input feature class" : Return Nothing

@@ -126,4 +126,73 @@ Public Class EsriTinTests
             Assert.Equal(2.5, pc.Point(i).Z, 9)
         Next
     End Sub
+
+    ''' <summary>A shapefile of features at the given parts (one ring or one point each).</summary>
+    Private Shared Function Shapes(ByVal path As String, ByVal kind As esriGeometryType, ByVal ParamArray parts()() As Double) As String
+        Dim fields As New Fields
+        Dim gd As New GeometryDef
+        gd.GeometryType_2 = kind
+        Dim shp As New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        fields.AddField(shp)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(IO.Path.GetDirectoryName(path)), IFeatureWorkspace).CreateFeatureClass(IO.Path.GetFileName(path), fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        For Each xy In parts
+            Dim f As IFeature = fc.CreateFeature()
+            Dim pts As New List(Of IPoint)
+            For k As Integer = 0 To xy.Length - 1 Step 2
+                Dim q As New ESRI.ArcGIS.Geometry.Point
+                q.PutCoords(xy(k), xy(k + 1))
+                pts.Add(q)
+            Next
+            If kind = esriGeometryType.esriGeometryPoint Then
+                f.Shape = pts(0)
+            Else
+                Dim g As New ESRI.ArcGIS.Geometry.Polygon
+                g.Parts.Add(pts)
+                f.Shape = g
+            End If
+            f.Store()
+        Next
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub VisibilityAcrossThePyramidTopIsHidden()
+        Dim d As String = Folder()
+        Dim obs = Shapes(IO.Path.Combine(d, "obs.shp"), esriGeometryType.esriGeometryPoint, {1, 5})
+        ' One target beyond the top (hidden), one on the near flank (seen).
+        Dim tar = Shapes(IO.Path.Combine(d, "tar.shp"), esriGeometryType.esriGeometryPoint, {9, 5}, {4, 5})
+        Dim out As String = IO.Path.Combine(d, "vis.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPVisibilityEsriTIN, obs, tar, Pyramid(d), out)))
+        Dim rows = FeaturesAt(out)
+        Assert.Equal({0, 1}, rows.Where(Function(f) Num(f, "TAR_ID") = 0).Select(Function(f) CInt(Num(f, "VISIBLE"))).OrderBy(Function(v) v).ToArray())
+        Assert.Equal(0, Num(rows.First(Function(f) Num(f, "TAR_ID") = 0), "TAR_VIS"))
+        Assert.All(rows.Where(Function(f) Num(f, "TAR_ID") = 1), Sub(f) Assert.Equal(1, Num(f, "VISIBLE")))
+    End Sub
+
+    <Fact>
+    Public Sub PolygonDrapedOnThePlaneAsMultipatch()
+        Dim d As String = Folder()
+        Dim poly = Shapes(IO.Path.Combine(d, "poly.shp"), esriGeometryType.esriGeometryPolygon, {2, 2, 2, 8, 8, 8, 8, 2, 2, 2})
+        Dim out As String = IO.Path.Combine(d, "patch.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPPolygonToMultipatchEsriTIN, poly, Plane(d), out)))
+        Dim f = FeaturesAt(out).Single()
+        Assert.Equal(36, Num(f, "AREA2D"), 6)
+        Assert.Equal(36 * Math.Sqrt(2), Num(f, "AREA3D"), 6)
+        Assert.Equal(2, Num(f, "ZMIN"), 6)
+        Assert.Equal(8, Num(f, "ZMAX"), 6)
+    End Sub
+
+    <Fact>
+    Public Sub EsriTinToPolygonZWritesEachTriangleWithItsCharacteristics()
+        Dim d As String = Folder()
+        Dim out As String = IO.Path.Combine(d, "tri.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEsriTINToPolygonZ, Plane(d), out, "315", "45")))
+        Dim rows = FeaturesAt(out)
+        Assert.Equal(2, rows.Count)
+        Assert.All(rows, Sub(f)
+                             Assert.Equal(45, Num(f, "SLOPE"), 6)
+                             Assert.Equal(50, Num(f, "AREA2D"), 6)
+                         End Sub)
+    End Sub
 End Class
