@@ -195,4 +195,26 @@ Public Class EsriTinTests
                              Assert.Equal(50, Num(f, "AREA2D"), 6)
                          End Sub)
     End Sub
+    <Fact>
+    Public Sub ToolsComparingTheTinTypeToHiddenTextStopThere()
+        ' VolumeOf, VolumeOfPolygons, CutFill, FeaturesTo3D and Polygon3dChars compare the input's
+        ' data type name to StringTable markers, which no outside name equals: they stop with an
+        ' input error and write nothing. So does EsriTINToRaster, at its output name.
+        Dim d As String = Folder()
+        Dim t As String = Plane(d)
+        Dim poly = Shapes(IO.Path.Combine(d, "poly.shp"), esriGeometryType.esriGeometryPolygon, {2, 2, 2, 8, 8, 8, 8, 2, 2, 2})
+        Dim report As String = IO.Path.Combine(d, "vol.txt")
+        Assert.NotEqual("", Errors(Run(New FenlaNia.ETS_GPVolumeOfEsriTIN, t, report, "0")))
+        Assert.False(IO.File.Exists(report))
+        For Each tool As IGPFunction In {CType(New FenlaNia.ETS_GPVolumeOfPolygonsEsriTIN, IGPFunction), New FenlaNia.ETS_GPCutFillEsriTIN, New FenlaNia.ETS_GPPolygon3dCharsEsriTIN, New FenlaNia.ETS_GPFeaturesTo3DEsriTIN}
+            Dim out As String = IO.Path.Combine(d, tool.Name & ".shp")
+            Dim m = Run(tool, poly, t, out)
+            Assert.NotEqual("", Errors(m))
+            Assert.False(IO.File.Exists(out), tool.Name)
+        Next
+        ' EsriTINToRaster splits its output path at a hidden separator (ETG_IsValidRasterName).
+        Dim ras As String = IO.Path.Combine(d, "ras.asc")
+        Assert.StartsWith(App.StringTable.sw(86510), Errors(Run(New FenlaNia.ETS_GPEsriTINToRaster, t, ras, "2")))
+        Assert.False(IO.File.Exists(ras))
+    End Sub
 End Class
