@@ -244,14 +244,14 @@ Public Class frmESRITINToPolygonZWizard
         Dim KeyAscii As Char
         Dim Eje As System.Windows.Forms.TextBox = eventSender
         KeyAscii = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.bx(Eje, KeyAscii, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(Eje, KeyAscii, False)
     End Sub
 
     Private Sub txtAzimuth_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles AzimuthBox.KeyPress
         Dim KeyAscii As Char
         Dim Eje As System.Windows.Forms.TextBox = eventSender
         KeyAscii = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.bx(Eje, KeyAscii, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(Eje, KeyAscii, False)
     End Sub
 
     ''' <summary>

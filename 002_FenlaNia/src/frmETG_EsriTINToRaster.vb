@@ -116,13 +116,13 @@ Public Class frmETG_EsriTINToRaster
 
 
         Dim sResult As String
-        ' Returns the literal string "true" on success and otherwise the message to show. It also
+        ' Returns rsValidRasterName on success and otherwise the message to show. It also
         ' fills sPath, sRasterDSName, sInfo and lPcode by reference, and the conversion below uses
         ' those values.
         sResult = RasterFileUtils.ETG_IsValidRasterName(sRasterFilename, sPath, sRasterDSName, sInfo, lPcode, True)
 
         Try
-            If sResult <> "true" Then
+            If sResult <> rsValidRasterName Then
                 Dim msg = MsgBox(sResult)
                 Exit Sub
             End If
@@ -301,7 +301,7 @@ Public Class frmETG_EsriTINToRaster
         Dim txt As Windows.Forms.TextBox = eventSender
         KeyChar = eventArgs.KeyChar
         ' Setting Handled to True drops the typed character.
-        eventArgs.Handled = SpatialFunctions.ET_OnlyAllowDoubleNumbersInTextbox(txt, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(txt, KeyChar, False)
     End Sub
 
     Private Sub txtCellSize_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CellSizeTextBox.TextChanged
