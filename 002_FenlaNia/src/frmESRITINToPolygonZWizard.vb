@@ -27,7 +27,7 @@ Public Class frmESRITINToPolygonZWizard
 
         ' The result is a Visual Basic Collection, which is 1-based, so the loop below runs from 1
         ' to Count.
-        LayerCombo = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(45307), False, 0)
+        LayerCombo = LayerFinder.ET_GfenlaNiaLayers(gETBreakDelineateType, False, 0)
 
         If LayerCombo Is Nothing Then
             Dim response As MsgBoxResult
@@ -238,7 +238,7 @@ Public Class frmESRITINToPolygonZWizard
     End Sub
 
     ''' <summary>
-    ''' Setting Handled to True discards the typed character. The filtering is decided by bx.
+    ''' Setting Handled to True discards the typed character. The filtering is decided by FilterNumericKey.
     ''' </summary>
     Private Sub txtAltitude_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles AltitudeBox.KeyPress
         Dim KeyAscii As Char

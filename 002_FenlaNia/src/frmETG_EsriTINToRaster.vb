@@ -19,7 +19,7 @@ Public Class frmETG_EsriTINToRaster
 
         Dim i As Integer
         Dim colLayers As New Collection
-        colLayers = LayerFinder.ET_GfenlaNiaLayers("TIN", False, 0)
+        colLayers = LayerFinder.ET_GfenlaNiaLayers(gETBreakDelineateType, False, 0)
         ' A missing collection and an empty one both end construction with the same message.
         If colLayers Is Nothing Then
             Dim msg As MsgBoxResult = MsgBox("There are no TIN layers in the current map.", MsgBoxStyle.OkOnly, "No TIN Layers")
