@@ -217,4 +217,41 @@ Public Class EsriTinTests
         Assert.StartsWith(App.StringTable.sw(86510), Errors(Run(New FenlaNia.ETS_GPEsriTINToRaster, t, ras, "2")))
         Assert.False(IO.File.Exists(ras))
     End Sub
+    Private Shared Function Member(ByVal form As Object, ByVal name As String) As Object
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim p = form.GetType().GetProperty(name, flags)
+        If p IsNot Nothing Then Return p.GetValue(form)
+        Return form.GetType().GetField(name, flags).GetValue(form)
+    End Function
+
+    <Fact>
+    Public Sub EsriTinToPolygonZDialogAddsTheTrianglesToTheMap()
+        Dim d As String = Folder()
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        map.AddLayer(StandInData.OpenLayer(Plane(d)))
+        FenlaNia.ETHelperFunctions.m_App = app
+        Dim out As String = IO.Path.Combine(d, "tri.shp")
+        Using f As New FenlaNia.frmESRITINToPolygonZWizard
+            Dim lay As ComboBox = CType(Member(f, "cmbLay"), ComboBox)
+            Assert.Equal({"tin"}, lay.Items.Cast(Of String)().ToArray())
+            lay.SelectedIndex = 0
+            Dim fcOut As FenlaNia.ETHelperFunctions.FCdetails = CType(Member(f, "fcOut"), FenlaNia.ETHelperFunctions.FCdetails)
+            fcOut.fullName = out
+            f.GetType().GetField("fcOut", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, fcOut)
+            CType(Member(f, "SlopeCheckBox"), CheckBox).Checked = True
+            ' The result window is modal: close it as soon as it shows.
+            Using closer As New Timer With {.Interval = 50}
+                AddHandler closer.Tick, Sub()
+                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                If TypeOf w Is FenlaNia.ResultForm Then w.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                f.GetType().GetMethod("Wizard1_FinishClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
+            End Using
+        End Using
+        Assert.Equal(2, map.LayerCount)
+        Assert.All(FeaturesAt(out), Sub(r) Assert.Equal(45, Num(r, "SLOPE"), 6))
+    End Sub
 End Class

@@ -518,7 +518,7 @@ NextLayer:
         Try
             If pMap.LayerCount = 0 Then Return Nothing
             pUID = New ESRI.ArcGIS.esriSystem.UID
-            pUID.Value = "{D02371C7-35F7-11D2-B1F2-00C04F8EDEFF}"
+            pUID.Value = "{34C20002-4D3C-11D0-92D8-00805F7C28B0}"
             pEnumLayer = pMap.Layers(pUID, True)
             pEnumLayer.Reset()
             pLayer = pEnumLayer.Next
@@ -633,7 +633,7 @@ NextLayer:
         Dim iIndex As Integer = 0, iIDIndex As Integer = 0
         Try
             pUID = New ESRI.ArcGIS.esriSystem.UID
-            pUID.Value = "{D02371C7-35F7-11D2-B1F2-00C04F8EDEFF}"
+            pUID.Value = "{34C20002-4D3C-11D0-92D8-00805F7C28B0}"
             pEnumLayer = pMap.Layers(pUID, True)
             pEnumLayer.Reset()
             pLayer = pEnumLayer.Next
@@ -796,7 +796,7 @@ FoundOutFunction:
             pDocument = pApp.Document
             pMap = pDocument.FocusMap
             pUID = New ESRI.ArcGIS.esriSystem.UID
-            pUID.Value = "{D02371C7-35F7-11D2-B1F2-00C04F8EDEFF}"
+            pUID.Value = "{34C20002-4D3C-11D0-92D8-00805F7C28B0}"
             pEnumLayer = pMap.Layers(pUID, True)
             pEnumLayer.Reset()
             pLayer = pEnumLayer.Next
@@ -1157,7 +1157,7 @@ NextLayer:
         Dim pUID As ESRI.ArcGIS.esriSystem.UID = Nothing
         Try
             pUID = New ESRI.ArcGIS.esriSystem.UID
-            pUID.Value = "{D02371C7-35F7-11D2-B1F2-00C04F8EDEFF}"
+            pUID.Value = "{34C20002-4D3C-11D0-92D8-00805F7C28B0}"
             pEnumLayer = pMap.Layers(pUID, True)
             pEnumLayer.Reset()
             pLayer = pEnumLayer.Next
