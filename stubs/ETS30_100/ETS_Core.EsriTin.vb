@@ -40,10 +40,11 @@ Partial Public Class ETS_CoreClass
     ''' <summary>Called by ETS_GPEdgesEsriTIN.vb.</summary>
     Public Function EdgesFromEsriTin(ByVal pTin As ITin, ByVal output As String, ByVal bSmooth As Boolean, ByVal EdgeValueStr As String, ByRef errMsg As String) As Object Implements _ETS_Core.EdgesFromEsriTin
         ' The stand-in's TINs hold no breaklines: every edge is a regular edge, none hard or soft,
-        ' so the hard, soft and both types select no edge and the "none" type takes every edge.
+        ' so a type naming hard, soft or both edges selects no edge; any other type (none) takes
+        ' every edge.
         Dim tris As List(Of P3()) = EngineData.TinTriangles(pTin)
         Dim all As List(Of TinEdge) = TinKernels.Edges(tris)
-        Return TinJobs.Edges(tris, EngineData.SpatialReferenceOf(pTin), output, bSmooth, If(String.IsNullOrEmpty(EdgeValueStr) OrElse EdgeValueStr.ToLowerInvariant().EndsWith("none"), all, New List(Of TinEdge)), errMsg)
+        Return TinJobs.Edges(tris, EngineData.SpatialReferenceOf(pTin), output, bSmooth, If(System.Text.RegularExpressions.Regex.IsMatch(If(EdgeValueStr, ""), "hard|soft|both", System.Text.RegularExpressions.RegexOptions.IgnoreCase), New List(Of TinEdge), all), errMsg)
     End Function
 
     ''' <summary>Called by ETS_GPNodesEsriTIN.vb.</summary>

@@ -101,6 +101,10 @@ Public Class EsriTinTests
         ' Four sides on the boundary (one triangle each), four ridges to the top (two each).
         Assert.Equal(8, e.Count)
         Assert.Equal(4, e.Where(Function(f) Num(f, "TRIANGLES") = 1).Count())
+        ' A TIN folder holds no breaklines, so it has no hard edges.
+        Dim hard As String = IO.Path.Combine(d, "hard.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, hard, Nothing, FenlaNia.ETS_GPEdgesEsriTIN_Names.g_ETS_EdgeMethodHard)))
+        Assert.Empty(FeaturesAt(hard))
         Dim nodes As String = IO.Path.Combine(d, "nodes.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPNodesEsriTIN, t, nodes)))
         Assert.Equal({0.0, 0, 0, 0, 5}, FeaturesAt(nodes).Select(Function(f) Num(f, "Z")).OrderBy(Function(z) z).ToArray())
@@ -253,5 +257,9 @@ Public Class EsriTinTests
         End Using
         Assert.Equal(2, map.LayerCount)
         Assert.All(FeaturesAt(out), Sub(r) Assert.Equal(45, Num(r, "SLOPE"), 6))
+        ' The raster dialog lists the TIN too (its run stops at the raster name's hidden separator).
+        Using f As New FenlaNia.frmETG_EsriTINToRaster
+            Assert.Equal({"tin"}, CType(Member(f, "cmbLay"), ComboBox).Items.Cast(Of String)().ToArray())
+        End Using
     End Sub
 End Class
