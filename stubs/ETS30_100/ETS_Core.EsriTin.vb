@@ -1,7 +1,8 @@
 ' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group EsriTin (JOBS.md),
 ' declared with the signatures their GP and dialog callers imply. Each reads the TIN's triangles
-' (EngineData.TinTriangles) and runs the job shared with the ET TIN methods (TinJobs, in
-' EngineData.g.vb), writing a shapefile (or an ASCII grid) at the path the caller names.
+' (EngineData.TinTriangles) and runs the job shared with the ET TIN methods (EngineDataF, in
+' EngineData.f.vb) or its own (TinJobs, in EngineData.g.vb), writing a shapefile (or an ASCII grid)
+' at the path the caller names. An exception becomes Nothing with its text in the message.
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -29,39 +30,38 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPSlopeFromEsriTIN.vb.</summary>
     Public Function SlopeFromEsriTin(ByVal pTIN As ITin, ByVal pFolderPath As String, ByVal pClassBreaks As Object, ByVal b As Boolean, ByRef pErrorReturn As String) As IFeatureClass Implements _ETS_Core.SlopeFromEsriTin
-        Return TinJobs.Slope(EngineData.TinTriangles(pTIN), EngineData.SpatialReferenceOf(pTIN), pFolderPath, pClassBreaks, b, pErrorReturn)
+        Dim ramp As System.Collections.IEnumerable = TryCast(pClassBreaks, System.Collections.IEnumerable)
+        Dim breaks As List(Of Double) = If(ramp Is Nothing, Nothing, ramp.Cast(Of Object)().Select(Function(o) CDbl(o)).OrderBy(Function(v) v).ToList())
+        Return EsriJob(Function() EngineDataF.SlopeTriangles(EngineData.TinTriangles(pTIN), pFolderPath, EngineData.SpatialReferenceOf(pTIN), breaks, b), pTIN, pErrorReturn)
     End Function
 
     ''' <summary>Called by ETS_GPAspectFromESRITIN.vb.</summary>
     Public Function AspectFromEsriTin(ByVal tin As ITin, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass Implements _ETS_Core.AspectFromEsriTin
-        Return TinJobs.Aspect(EngineData.TinTriangles(tin), EngineData.SpatialReferenceOf(tin), outFeatureCoverName, errorReport)
+        Return EsriJob(Function() EngineDataF.AspectTriangles(EngineData.TinTriangles(tin), outFeatureCoverName, EngineData.SpatialReferenceOf(tin)), tin, errorReport)
     End Function
 
     ''' <summary>Called by ETS_GPEdgesEsriTIN.vb.</summary>
     Public Function EdgesFromEsriTin(ByVal pTin As ITin, ByVal output As String, ByVal bSmooth As Boolean, ByVal EdgeValueStr As String, ByRef errMsg As String) As Object Implements _ETS_Core.EdgesFromEsriTin
         ' The stand-in's TINs hold no breaklines: every edge is a regular edge, none hard or soft,
         ' so a type naming hard, soft or both edges selects no edge; any other type (none) takes
-        ' every edge.
-        Dim tris As List(Of P3()) = EngineData.TinTriangles(pTin)
-        Dim all As List(Of TinEdge) = TinKernels.Edges(tris)
-        Return TinJobs.Edges(tris, EngineData.SpatialReferenceOf(pTin), output, bSmooth, If(System.Text.RegularExpressions.Regex.IsMatch(If(EdgeValueStr, ""), "hard|soft|both", System.Text.RegularExpressions.RegexOptions.IgnoreCase), New List(Of TinEdge), all), errMsg)
+        ' every edge, each once.
+        Dim typed As Boolean = System.Text.RegularExpressions.Regex.IsMatch(If(EdgeValueStr, ""), "hard|soft|both", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Return EsriJob(Function() EngineDataF.EdgeLines(If(typed, New List(Of P3()), EngineData.TinTriangles(pTin)), output, EngineData.SpatialReferenceOf(pTin), True), pTin, errMsg)
     End Function
 
     ''' <summary>Called by ETS_GPNodesEsriTIN.vb.</summary>
     Public Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass Implements _ETS_Core.NodesFromEsriTin
-        Dim nodes As List(Of P3) = EngineData.TinNodes(theTin)
-        If nodes.Count = 0 Then outName = "the TIN has no nodes" : Return Nothing
-        Return TinJobs.Points(nodes, EngineData.SpatialReferenceOf(theTin), outLocationBase, boolTest)
+        Return EsriJob(Function() EngineDataF.NodePoints(EngineData.TinTriangles(theTin), outLocationBase, EngineData.SpatialReferenceOf(theTin), True), theTin, outName)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksEsriTIN.vb.</summary>
     Public Function PeaksAndSinksFromEsriTin(ByVal TIN As ITin, ByVal sTempOut As String, ByVal bMaintainCount As Boolean, ByVal bUTF8Encoding As Boolean, ByRef sLogFile As String) As IFeatureClass Implements _ETS_Core.PeaksAndSinksFromEsriTin
-        Return TinJobs.PeaksAndSinks(EngineData.TinTriangles(TIN), EngineData.SpatialReferenceOf(TIN), sTempOut, bMaintainCount, bUTF8Encoding, sLogFile)
+        Return EsriJob(Function() EngineDataF.PeakSinkPoints(EngineData.TinTriangles(TIN), sTempOut, EngineData.SpatialReferenceOf(TIN), bMaintainCount, bUTF8Encoding), TIN, sLogFile)
     End Function
 
     ''' <summary>Called by ETS_GPContoursFromEsriTIN.vb.</summary>
     Public Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursEsriTin
-        Return TinJobs.Contours(EngineData.TinTriangles(pTinInLayer), EngineData.SpatialReferenceOf(pTinInLayer), pTriOutputFC, CDbl(pContourInterval), pBaseZ, value1, bCreateSuperelevations, strMapUnit)
+        Return EsriJob(Function() EngineDataF.ContourLines(EngineData.TinTriangles(pTinInLayer), pTriOutputFC, EngineData.SpatialReferenceOf(pTinInLayer), CDbl(pContourInterval), pBaseZ, bCreateSuperelevations), pTinInLayer, strMapUnit)
     End Function
 
     ''' <summary>Called by ETS_GPVolumeOfEsriTIN.vb.</summary>
@@ -71,39 +71,50 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPVolumeOfPolygonsEsriTIN.vb.</summary>
     Public Function VolumeOfPolygonsEsriTin(ByVal pFeatClass1 As IFeatureClass, ByVal pTin As ITin, ByVal sOutFC As String, ByVal fSrcVal As Double, ByVal sZField As String, ByRef sOutTypeField As String) As IFeatureClass Implements _ETS_Core.VolumeOfPolygonsEsriTin
-        Return TinJobs.VolumesInPolygons(EngineData.TinTriangles(pTin), pFeatClass1, sOutFC, fSrcVal, sZField, False, sOutTypeField)
+        Return EsriJob(Function() EngineDataF.VolumesInPolygons(EngineData.TinTriangles(pTin), pFeatClass1, sOutFC, fSrcVal, sZField, False), pTin, sOutTypeField)
     End Function
 
     ''' <summary>Called by ETS_GPCutFillEsriTIN.vb.</summary>
     Public Function CutFillEsriTin(ByVal fcInputLayer As IFeatureClass, ByVal tinInput As ITin, ByVal outFeatClass As String, ByVal forceheight As Double, ByVal selDirection As String, ByRef typeOfCut As String) As IFeatureClass Implements _ETS_Core.CutFillEsriTin
-        Return TinJobs.VolumesInPolygons(EngineData.TinTriangles(tinInput), fcInputLayer, outFeatClass, forceheight, selDirection, True, typeOfCut)
+        Return EsriJob(Function() EngineDataF.VolumesInPolygons(EngineData.TinTriangles(tinInput), fcInputLayer, outFeatClass, forceheight, selDirection, True), tinInput, typeOfCut)
     End Function
 
     ''' <summary>Called by ETS_GPVisibilityEsriTIN.vb.</summary>
     Public Function VisibilityEsriTin(ByVal pinTin As ITin, ByVal pInPtsFC As IFeatureClass, ByVal pInTargetFC As IFeatureClass, ByVal outputName As String, ByVal obsFieldName As String, ByVal tarFieldName As String, ByVal outtargP As Boolean, ByVal refractConst As Double, ByVal refractfactor As Double, ByRef srcRef As String) As IFeatureClass Implements _ETS_Core.VisibilityEsriTin
-        Return TinJobs.Visibility(EngineData.TinTriangles(pinTin), EngineData.SpatialReferenceOf(pinTin), pInPtsFC, pInTargetFC, outputName, obsFieldName, tarFieldName, outtargP, refractConst, refractfactor, srcRef)
+        Return EsriJob(Function() EngineDataF.SightLines(EngineData.TinTriangles(pinTin), pInPtsFC, pInTargetFC, outputName, obsFieldName, tarFieldName, outtargP, refractConst, refractfactor), pinTin, srcRef)
     End Function
 
     ''' <summary>Called by ETS_GPPolygonToMultipatchEsriTIN.vb.</summary>
     Public Function PolygonToMultipatchEsriTin(ByVal pOutputFeat As IFeatureClass, ByVal pInputTin1 As ITin, ByVal strOutputName As String, ByRef ET_Message As String) As IFeatureClass Implements _ETS_Core.PolygonToMultipatchEsriTin
-        Return TinJobs.DrapedPolygons(EngineData.TinTriangles(pInputTin1), pOutputFeat, strOutputName, False, ET_Message)
+        Return EsriJob(Function() TinJobs.DrapedMultipatch(EngineData.TinTriangles(pInputTin1), pOutputFeat, strOutputName), pInputTin1, ET_Message)
     End Function
 
     ''' <summary>Called by ETS_GPPolygon3dCharsEsriTIN.vb and frmMultipatchToFromPolygon.vb.</summary>
     Public Function Polygon3DCharsEsriTin(ByVal pPolygonFC As IFeatureClass, ByVal pTin As ITin, ByVal sOutName As String, ByRef sMessage As String) As IFeatureClass Implements _ETS_Core.Polygon3DCharsEsriTin
-        Return TinJobs.DrapedPolygons(EngineData.TinTriangles(pTin), pPolygonFC, sOutName, True, sMessage)
+        Return EsriJob(Function() EngineDataF.Polygon3DChars(EngineData.TinTriangles(pTin), pPolygonFC, sOutName), pTin, sMessage)
     End Function
 
     ''' <summary>Called by ETS_GPFeaturesTo3DEsriTIN.vb.</summary>
     Public Function FeaturesTo3DEsriTin(ByVal pInputFeatureClass As IFeatureClass, ByVal pTin As ITin, ByVal strOutputTin As String, ByVal bolPreserveShape As Boolean, ByRef strOutputMsgs As String) As IFeatureClass Implements _ETS_Core.FeaturesTo3DEsriTin
-        Return TinJobs.FeaturesTo3D(EngineData.TinTriangles(pTin), pInputFeatureClass, strOutputTin, bolPreserveShape, strOutputMsgs)
+        Return EsriJob(Function() EngineDataF.FeaturesTo3D(EngineData.TinTriangles(pTin), pInputFeatureClass, strOutputTin, bolPreserveShape), pTin, strOutputMsgs)
     End Function
 
     ''' <summary>Called by ETS_GPEsriTINToPolygonZ.vb.</summary>
     Public Function EsriTIN2TIN(ByVal pinTIN As Object, ByVal sOutfc As String, ByVal sclsStr As String, ByVal value1 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal True6 As Boolean, ByVal azim As Double, ByVal vBound As Double, ByVal True9 As Boolean, ByRef sLight As String) As IFeatureClass Implements _ETS_Core.EsriTIN2TIN
         Dim tin As ITin = TryCast(pinTIN, ITin)
-        If tin Is Nothing Then sLight = "the input is not a TIN" : Return Nothing
-        Return TinJobs.TrianglesAsPolygons(EngineData.TinTriangles(tin), EngineData.SpatialReferenceOf(tin), sOutfc, value1, True4, True5, True6, azim, vBound, True9, sLight)
+        Return EsriJob(Function() TinJobs.TrianglesAsPolygons(EngineData.TinTriangles(tin), EngineData.SpatialReferenceOf(tin), sOutfc, value1, True4, True5, True6, azim, vBound, True9), tin, sLight)
+    End Function
+
+    ''' <summary>Runs a job on a TIN's triangles: Nothing with the reason in msg when there is no
+    ''' TIN or the job fails.</summary>
+    Private Shared Function EsriJob(ByVal job As Func(Of IFeatureClass), ByVal tin As ITin, ByRef msg As String) As IFeatureClass
+        If tin Is Nothing OrElse tin.IsEmpty Then msg = "no TIN with triangles was given" : Return Nothing
+        Try
+            Return job()
+        Catch ex As Exception
+            msg = ex.Message
+            Return Nothing
+        End Try
     End Function
 
     ''' <summary>Called by ETS_GPEsriTINToRaster.vb.</summary>

@@ -1,11 +1,13 @@
 ' Part of the stand-in for the missing engine ETS30_100: the legend colour ramp that FenlaNia
 ' creates by its ProgId (App/ClassBreaksHelper.vb): class breaks in the order added, each an upper
-' break value with its colour text. SlopeFrom...Tin classes slopes by its values.
+' break value with its colour text. Enumerated, it gives its break values: SlopeFrom...Tin classes
+' slopes by them.
 
 Imports System.Runtime.InteropServices
 
 <ComVisible(True), ProgId("ETS30_100.LegendColorRamp")>
 Public Class LegendColorRamp
+    Implements IEnumerable(Of Double)
     Private ReadOnly m_values As New List(Of Double)
     Private ReadOnly m_colors As New List(Of String)
 
@@ -14,22 +16,11 @@ Public Class LegendColorRamp
         m_colors.Add(color)
     End Sub
 
-    Public ReadOnly Property Count As Integer
-        Get
-            Return m_values.Count
-        End Get
-    End Property
+    Public Function GetEnumerator() As IEnumerator(Of Double) Implements IEnumerable(Of Double).GetEnumerator
+        Return m_values.GetEnumerator()
+    End Function
 
-    ''' <summary>The break values, in the order added.</summary>
-    Public ReadOnly Property Values As List(Of Double)
-        Get
-            Return New List(Of Double)(m_values)
-        End Get
-    End Property
-
-    Public ReadOnly Property Color(ByVal index As Integer) As String
-        Get
-            Return m_colors(index)
-        End Get
-    End Property
+    Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+        Return m_values.GetEnumerator()
+    End Function
 End Class

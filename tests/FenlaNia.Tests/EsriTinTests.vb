@@ -77,8 +77,9 @@ Public Class EsriTinTests
         Dim rows = FeaturesAt(out)
         Assert.Equal(2, rows.Count)
         For Each f In rows
-            Assert.Equal(45, Num(f, "SLOPE"), 6)
-            Assert.Equal("45", CStr(f.Value(f.Fields.FindField("Class"))))
+            Assert.Equal(45, Num(f, "ET_Slope"), 6)
+            ' Default degree breaks 0.5, 1.5, 3, 6, 12, 25, 45, 90: 45 falls in the seventh class.
+            Assert.Equal(6, Num(f, "ET_Class"))
         Next
     End Sub
 
@@ -88,7 +89,7 @@ Public Class EsriTinTests
         Dim out As String = IO.Path.Combine(d, "aspect.shp")
         Dim m = Run(New FenlaNia.ETS_GPAspectFromESRITIN, Plane(d), out)
         Assert.Equal("", Errors(m))
-        Assert.All(FeaturesAt(out), Sub(f) Assert.Equal(270, Num(f, "ASPECT"), 6))
+        Assert.All(FeaturesAt(out), Sub(f) Assert.Equal(270, Num(f, "ET_Aspect"), 6))
     End Sub
 
     <Fact>
@@ -100,19 +101,19 @@ Public Class EsriTinTests
         Dim e = FeaturesAt(edges)
         ' Four sides on the boundary (one triangle each), four ridges to the top (two each).
         Assert.Equal(8, e.Count)
-        Assert.Equal(4, e.Where(Function(f) Num(f, "TRIANGLES") = 1).Count())
+        Assert.Equal(4, e.Where(Function(f) Num(f, "ET_Tris") = 1).Count())
         ' A TIN folder holds no breaklines, so it has no hard edges.
         Dim hard As String = IO.Path.Combine(d, "hard.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, hard, Nothing, FenlaNia.ETS_GPEdgesEsriTIN_Names.g_ETS_EdgeMethodHard)))
         Assert.Empty(FeaturesAt(hard))
         Dim nodes As String = IO.Path.Combine(d, "nodes.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPNodesEsriTIN, t, nodes)))
-        Assert.Equal({0.0, 0, 0, 0, 5}, FeaturesAt(nodes).Select(Function(f) Num(f, "Z")).OrderBy(Function(z) z).ToArray())
+        Assert.Equal({0.0, 0, 0, 0, 5}, FeaturesAt(nodes).Select(Function(f) Num(f, "ET_Z")).OrderBy(Function(z) z).ToArray())
         Dim peaks As String = IO.Path.Combine(d, "peaks.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPPeaksAndSinksEsriTIN, t, peaks)))
         Dim p = FeaturesAt(peaks).Single()
-        Assert.Equal("Peak", CStr(p.Value(p.Fields.FindField("TYPE"))))
-        Assert.Equal(5, Num(p, "Z"))
+        Assert.Equal(1, Num(p, "ET_Type"))
+        Assert.Equal(5, Num(p, "ET_Z"))
     End Sub
 
     <Fact>
@@ -121,9 +122,9 @@ Public Class EsriTinTests
         Dim out As String = IO.Path.Combine(d, "cont.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPContoursFromEsriTIN, Pyramid(d), out, "1", "0.5", "false")))
         Dim rows = FeaturesAt(out)
-        Assert.Equal({0.5, 1.5, 2.5, 3.5, 4.5}, rows.Select(Function(f) Num(f, "LEVEL")).OrderBy(Function(z) z).ToArray())
+        Assert.Equal({0.5, 1.5, 2.5, 3.5, 4.5}, rows.Select(Function(f) Num(f, "ET_Contour")).OrderBy(Function(z) z).ToArray())
         ' At level 2.5 the section is a square of side 5: length 20, every vertex at Z 2.5.
-        Dim c = rows.Single(Function(f) Num(f, "LEVEL") = 2.5)
+        Dim c = rows.Single(Function(f) Num(f, "ET_Contour") = 2.5)
         Assert.Equal(20, CType(c.Shape, IPolyline).Length, 6)
         Dim pc As IPointCollection = CType(c.Shape, IPointCollection)
         For i As Integer = 0 To pc.PointCount - 1
@@ -169,9 +170,9 @@ Public Class EsriTinTests
         Dim out As String = IO.Path.Combine(d, "vis.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPVisibilityEsriTIN, obs, tar, Pyramid(d), out)))
         Dim rows = FeaturesAt(out)
-        Assert.Equal({0, 1}, rows.Where(Function(f) Num(f, "TAR_ID") = 0).Select(Function(f) CInt(Num(f, "VISIBLE"))).OrderBy(Function(v) v).ToArray())
-        Assert.Equal(0, Num(rows.First(Function(f) Num(f, "TAR_ID") = 0), "TAR_VIS"))
-        Assert.All(rows.Where(Function(f) Num(f, "TAR_ID") = 1), Sub(f) Assert.Equal(1, Num(f, "VISIBLE")))
+        Assert.Equal({0, 1}, rows.Where(Function(f) Num(f, "ET_TrgID") = 0).Select(Function(f) CInt(Num(f, "ET_Visible"))).OrderBy(Function(v) v).ToArray())
+        Assert.Equal(0, Num(rows.First(Function(f) Num(f, "ET_TrgID") = 0), "ET_TrgSeen"))
+        Assert.All(rows.Where(Function(f) Num(f, "ET_TrgID") = 1), Sub(f) Assert.Equal(1, Num(f, "ET_Visible")))
     End Sub
 
     <Fact>
@@ -181,10 +182,10 @@ Public Class EsriTinTests
         Dim out As String = IO.Path.Combine(d, "patch.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPPolygonToMultipatchEsriTIN, poly, Plane(d), out)))
         Dim f = FeaturesAt(out).Single()
-        Assert.Equal(36, Num(f, "AREA2D"), 6)
-        Assert.Equal(36 * Math.Sqrt(2), Num(f, "AREA3D"), 6)
-        Assert.Equal(2, Num(f, "ZMIN"), 6)
-        Assert.Equal(8, Num(f, "ZMAX"), 6)
+        Assert.Equal(36, Num(f, "ET_Area2D"), 6)
+        Assert.Equal(36 * Math.Sqrt(2), Num(f, "ET_Area3D"), 6)
+        Assert.Equal(2, Num(f, "ET_MinZ"), 6)
+        Assert.Equal(8, Num(f, "ET_MaxZ"), 6)
     End Sub
 
     <Fact>
@@ -195,8 +196,8 @@ Public Class EsriTinTests
         Dim rows = FeaturesAt(out)
         Assert.Equal(2, rows.Count)
         Assert.All(rows, Sub(f)
-                             Assert.Equal(45, Num(f, "SLOPE"), 6)
-                             Assert.Equal(50, Num(f, "AREA2D"), 6)
+                             Assert.Equal(45, Num(f, "ET_Slope"), 6)
+                             Assert.Equal(50, Num(f, "ET_Area2D"), 6)
                          End Sub)
     End Sub
     <Fact>
@@ -256,7 +257,7 @@ Public Class EsriTinTests
             End Using
         End Using
         Assert.Equal(2, map.LayerCount)
-        Assert.All(FeaturesAt(out), Sub(r) Assert.Equal(45, Num(r, "SLOPE"), 6))
+        Assert.All(FeaturesAt(out), Sub(r) Assert.Equal(45, Num(r, "ET_Slope"), 6))
         ' The raster dialog lists the TIN too (its run stops at the raster name's hidden separator).
         Using f As New FenlaNia.frmETG_EsriTINToRaster
             Assert.Equal({"tin"}, CType(Member(f, "cmbLay"), ComboBox).Items.Cast(Of String)().ToArray())
