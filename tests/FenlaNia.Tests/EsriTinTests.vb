@@ -4,7 +4,9 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
 ''' <summary>The Esri TIN jobs (JOBS.md G) through their GP tools, on TIN folders written here: a
-''' plane rising 1 in x (slope 45 degrees, facing west) and a pyramid 5 high over a 10 x 10 square.</summary>
+''' plane rising 1 in x (slope 45 degrees, facing west) and a pyramid 5 high over a 10 x 10 square.
+''' The tools write the shared log file, so these run apart from the other classes.</summary>
+<Collection("EsriTin")>
 Public Class EsriTinTests
 
     Private Shared Function Folder() As String
@@ -263,4 +265,8 @@ Public Class EsriTinTests
             Assert.Equal({"tin"}, CType(Member(f, "cmbLay"), ComboBox).Items.Cast(Of String)().ToArray())
         End Using
     End Sub
+End Class
+
+<CollectionDefinition("EsriTin", DisableParallelization:=True)>
+Public Class EsriTinCollection
 End Class
