@@ -61,4 +61,25 @@ Public Class ResultForm
         End Get
     End Property
 
+    ''' <summary>The message (frmETG_RasterVolumePg, frmETG_RasterVolume, frmZonalStatistics and others).</summary>
+    Public ReadOnly Property dwf As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_Viewshed).</summary>
+    Public ReadOnly Property txtVSRinfo As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_ReplaceNoData).</summary>
+    Public ReadOnly Property lblMessage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
 End Class

@@ -251,7 +251,7 @@ Public Class frmCleanContoursWizard
     Private Sub txtpInt_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         ' A True result marks the key as handled, so it never reaches the box.
-        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtBox, eventArgs.KeyChar, False) 'get input and only grant numbers
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(txtBox, eventArgs.KeyChar, False) 'get input and only grant numbers
     End Sub
 
 

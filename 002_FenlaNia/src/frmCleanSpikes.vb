@@ -182,7 +182,7 @@ Public Class frmCleanSpikes
     End Sub
 
     Private Sub txtNodata_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles _txtNodata2.KeyPress, _txtTol2.KeyPress
-        e.Handled = SpatialFunctions.ET_CheckDouble(CType(sender, System.Windows.Forms.TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(CType(sender, System.Windows.Forms.TextBox), e.KeyChar, False)
     End Sub
 
     ''' <summary>

@@ -205,7 +205,7 @@ Public Class frmETS_PolylineZSlope
     End Sub
 
     Private Sub txtNodata_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NoDataTextBox.KeyPress
-        e.Handled = SpatialFunctions.ET_CheckDouble(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     ''' <summary>

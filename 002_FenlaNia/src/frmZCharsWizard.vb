@@ -265,7 +265,7 @@ Public Class frmZCharsWizard
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
 
         Keyascii = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtBox, Keyascii, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(txtBox, Keyascii, False)
     End Sub
 
     ''' <summary>

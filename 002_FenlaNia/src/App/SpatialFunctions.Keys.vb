@@ -1,24 +1,17 @@
-' SpatialFunctions, key filter part: the check the dialogs' number boxes run on each key press.
-
 Namespace Global.App
+' The key filter of the dialogs' number boxes (no file held it), written from its callers: it is
+' called from a text box's KeyPress with the key and whether a minus sign may be typed, and its
+' answer goes to e.Handled (True = the key is refused).
 Partial Module SpatialFunctions
 
-    ''' <summary>
-    ''' Key filter of a box holding a real number: True rejects the key (as a KeyPress Handled
-    ''' flag). Digits and the decimal separator pass while the text stays a number, control keys
-    ''' pass, and a minus sign passes at the start of the text unless bPositiveOnly.
-    ''' </summary>
-    Public Function ET_CheckDouble(ByVal tBox As System.Windows.Forms.TextBox, ByVal ch As Char, ByVal bPositiveOnly As Boolean) As Boolean
-        Dim sDecSep As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
-        If Char.IsControl(ch) Then Return False
-        Dim sNew As String = tBox.Text.Remove(tBox.SelectionStart, tBox.SelectionLength).Insert(tBox.SelectionStart, ch)
-        If ch = "-"c Then Return bPositiveOnly OrElse tBox.SelectionStart <> 0 OrElse sNew.IndexOf("-"c, 1) >= 0
-        If Char.IsDigit(ch) OrElse sDecSep.Contains(ch) Then
-            Dim sTest As String = sNew
-            If sTest.StartsWith("-") Then sTest = sTest.Substring(1)
-            If sTest.EndsWith(sDecSep) Then sTest &= "0"
-            Return Not (sTest = "" OrElse IsNumeric(sTest))
-        End If
+    ''' <summary>True (refuse) for a key that would not keep the box a number: digits and control
+    ''' keys pass, the current culture's decimal sign once, a minus sign only at the start and only
+    ''' when bAllowNegative.</summary>
+    Public Function FilterNumericKey(ByVal tBox As System.Windows.Forms.TextBox, ByVal ch As Char, ByVal bAllowNegative As Boolean) As Boolean
+        If Char.IsControl(ch) OrElse Char.IsDigit(ch) Then Return False
+        Dim sDec As String = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+        If ch.ToString() = sDec Then Return tBox.Text.Contains(sDec)
+        If ch = "-"c Then Return Not bAllowNegative OrElse tBox.SelectionStart <> 0 OrElse tBox.Text.Contains("-")
         Return True
     End Function
 
