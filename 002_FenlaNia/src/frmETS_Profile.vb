@@ -109,6 +109,7 @@ Partial Public Class frmETS_Profile
     ''' </summary>
     Public Sub New(ByVal pPolyline As IPolyline, ByVal dType As String)
         InitializeControls()
+        InitializeProfileMenus()
         Try
             'Get the polyline passed from the user definition
             If pPolyline Is Nothing Then
