@@ -138,7 +138,7 @@ Public NotInheritable Class ETS_PointOnSurface
 
     ''' <summary>
     ''' The tool is disabled in layout view (the active view is not a map), when no profile is set,
-    ''' or when the profile's surface type matches string 42688.
+    ''' or when the profile's surface type matches gETNotValid (no surface).
     ''' </summary>
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
@@ -155,7 +155,7 @@ Public NotInheritable Class ETS_PointOnSurface
                         m_en = False
                     Case Else
                         Select Case LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName)
-                            Case StringTable.ET_StrRes(42688)
+                            Case gETNotValid
                                 m_en = False
                             Case Else
                                 m_en = True
@@ -201,17 +201,17 @@ Public NotInheritable Class ETS_PointOnSurface
             ' Only these three surface types are handled; any other type, or a missing layer, ends
             ' the click with no message.
             Select Case LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName)
-                Case StringTable.ET_StrRes(45294)
+                Case gETPointType
                     Dim pRstrLayer As ILayer = LayerFinder.ET_GetRasterLayer(WindowInterop.ProfileName)
                     If pRstrLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pRstrLayer, IGeoDataset)
                     pSpRef = pGeoDS.SpatialReference
-                Case StringTable.ET_StrRes(45307)
+                Case gETBreakDelineateType
                     Dim pTinLayer As ILayer = LayerFinder.ET_GetTinLayer(WindowInterop.ProfileName)
                     If pTinLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pTinLayer, IGeoDataset)
                     pSpRef = pGeoDS.SpatialReference
-                Case StringTable.ET_StrRes(45314)
+                Case gETTINBREAKAREA
                     pFL = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
                     If pFL Is Nothing Then Exit Sub
                     pGeoDS = CType(pFL, IGeoDataset)
@@ -245,7 +245,7 @@ Public NotInheritable Class ETS_PointOnSurface
             pMouseCursor.SetCursor(2)
 
             Dim dz As Double
-            dz = SurfaceLayerHelpers.ET_GetZ(WindowInterop.ProfileName, LastMapMeasurePoint)
+            dz = SurfaceLayerHelpers.ETdirectChargeInfo(WindowInterop.ProfileName, LastMapMeasurePoint)
 
             ' ET_GetZ returns this sentinel when it finds no elevation; the click stops here
             ' before any point is inserted or drawn.

@@ -201,12 +201,12 @@ Public NotInheritable Class ETS_PolygonOnSurface
                     frmSampleDist.lblMeter.Visible = False
                     frmSampleDist.lblStaticVertices.Text = ET_Resources.strETS_MinDistance
                     frmSampleDist.lblStaticVertices.Visible = False
-                    frmSampleDist.txtSampleDist.Text = AppConfig.Settings.SampleDistance.ToString
+                    frmSampleDist.txtSampleDistance.Text = AppConfig.Settings.SampleDistance.ToString
 
                     If frmSampleDist.ShowDialog() = DialogResult.OK Then
                         ' Text that is not a number makes CDbl throw; the catch below logs it and
                         ' the setting stays as it was.
-                        Dim dNewDist As Double = CDbl(frmSampleDist.txtSampleDist.Text)
+                        Dim dNewDist As Double = CDbl(frmSampleDist.txtSampleDistance.Text)
                         ' The setting is written only when the value actually changed.
                         If dNewDist <> AppConfig.Settings.SampleDistance Then
                             AppConfig.Settings.SampleDistance = dNewDist
@@ -384,7 +384,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
                 Dim pMouseC As IMouseCursor = New MouseCursor
                 pMouseC.SetCursor(2)
 
-                pProfile = SurfaceLayerHelpers.ETS_ProfileOnSurface(WindowInterop.ProfileName, pTolPolyline)
+                pProfile = SurfaceLayerHelpers.ET_updateChartVC(WindowInterop.ProfileName, pTolPolyline)
 
             Else
                 Exit Sub
@@ -478,7 +478,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub LichEditCheck()
+    Private Sub LichEditCheck() Handles m_pEditorEvents.OnCurrentLayerChanged
         Try
 
             If boolCheckEditDir = True Then
@@ -488,7 +488,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub LichCheckEditDir()
+    Private Sub LichCheckEditDir() Handles m_pEditorEvents.OnStartEditing
         Try
             boolCheckEditDir = True
             ' Switches checking on and evaluates at once whether results go to the edit layer.
@@ -496,7 +496,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub LichNoCheckEditDir(ByVal bCheck As Boolean)
+    Private Sub LichNoCheckEditDir(ByVal bCheck As Boolean) Handles m_pEditorEvents.OnStopEditing
         Try
             boolCheckEditDir = False
             ' Forces results to be drawn as graphics.

@@ -151,13 +151,13 @@ Imports App
             End If
 
             ' The tool is disabled in layout view, when no profile surface is chosen, and when the
-            ' surface type is id_64066.
+            ' surface type is gETNotValid (no surface).
             Select Case ProfileName
                 Case String.Empty
                     _enabled = False
                 Case Else
                     Select Case ET_SurfaceLayerType(ProfileName)
-                        Case et_msgs.id_64066
+                        Case gETNotValid
                             _enabled = False
                         Case Else
                             _enabled = True
@@ -322,19 +322,19 @@ Imports App
             ' Each supported surface type supplies its own spatial reference. Any other type, or a
             ' layer that cannot be found, ends here without output.
             Select Case sLayerType
-                Case et_msgs.id_64457
+                Case gETPointType
                     pLayer = ET_GetRasterLayer(ProfileName)
                     If pLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pLayer, IGeoDataset)
                     pSpatRef = pGeoDS.SpatialReference
 
-                Case et_msgs.id_64461
+                Case gETBreakDelineateType
                     pLayer = ET_GetTinLayer(ProfileName)
                     If pLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pLayer, IGeoDataset)
                     pSpatRef = pGeoDS.SpatialReference
 
-                Case et_msgs.id_64463
+                Case gETTINBREAKAREA
                     pFLayer = ET_getLayer(ProfileName)
                     If pFLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pFLayer, IGeoDataset)
@@ -363,7 +363,7 @@ Imports App
             pMouseCursor = New MouseCursorClass()
             pMouseCursor.SetCursor(2)
 
-            pProfile = ET_GetProfilePointsFromPolyline(ProfileName, pSelectedPolyline)
+            pProfile = ET_updateChartVC(ProfileName, pSelectedPolyline)
 
             pPolyline = ETS_ProfileAsPolyline(pProfile, pSelectedPolyline)
             ' Sampling was done in the surface's reference, so the result is tagged with it before
@@ -460,7 +460,7 @@ Imports App
         End Try
     End Sub
 
-    Private Sub SetEnabled()
+    Private Sub SetEnabled() Handles m_pEditorEvents.OnCurrentLayerChanged
         Try
             ' Re-evaluates only when suitability was last set through SetSuitability, so a False
             ' set by the parser path is not overwritten here.
@@ -472,7 +472,7 @@ Imports App
         End Try
     End Sub
 
-    Private Sub SetSuitability()
+    Private Sub SetSuitability() Handles m_pEditorEvents.OnStartEditing
         Try
             _invokedfromETS = True
 
@@ -483,7 +483,7 @@ Imports App
 
     End Sub
 
-    Private Sub SetSuitabilityFromParser(ByVal bCurSuit As Boolean)
+    Private Sub SetSuitabilityFromParser(ByVal bCurSuit As Boolean) Handles m_pEditorEvents.OnStopEditing
         Try
             _invokedfromETS = False
             ' The parser path always ends with graphic output rather than an insert into the edit

@@ -11,12 +11,9 @@ Imports App
 #End Region
 
 ''' <summary>
-''' The Guid attribute must stay equal to ClassId, because registration builds its category key from
-''' the type's GUID.
+''' ComClass gives the type ClassId as its GUID, from which registration builds its category key.
 ''' </summary>
 <ComClass(ETS_ProfileFeature.ClassId, ETS_ProfileFeature.InterfaceId, ETS_ProfileFeature.EventsId), _
-Guid("F679F0BD-349B-463c-84EA-490A4129490F"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("FenlaNia.ETS_ProfileFeature")> _
 Public NotInheritable Class ETS_ProfileFeature
     Inherits ESRI.ArcGIS.ADF.BaseClasses.BaseTool

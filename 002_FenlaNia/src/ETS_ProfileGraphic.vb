@@ -18,12 +18,9 @@ Imports App
 
 ''' <summary>
 ''' ArcMap tool that marks one clicked line or polygon graphic as the profile graphic and shows its
-''' outline as a surface profile. The Guid here must stay equal to ClassId below, which the ComClass
-''' attribute uses.
+''' outline as a surface profile.
 ''' </summary>
 <ProgId("FenlaNia.ETS_ProfileGraphic")> _
-<Guid("A4B72F13-A1F9-49be-8414-409523F14EEB")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(ETS_ProfileGraphic.ClassId, ETS_ProfileGraphic.InterfaceId, ETS_ProfileGraphic.EventsId)> _
 Public NotInheritable Class ETS_ProfileGraphic
     Inherits BaseTool

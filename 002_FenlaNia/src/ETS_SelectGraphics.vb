@@ -18,8 +18,6 @@ Imports App
 ''' Command that opens the dialog for choosing graphics; GraphicElementHelpers does the dialog work.
 ''' </summary>
 <ProgId("FenlaNia.ETS_SelectGraphics")> _
-<Guid("6427C3C2-E7A6-4e03-A57B-B2B029A76EBD")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(ETS_SelectGraphics.ClassId, ETS_SelectGraphics.InterfaceId, ETS_SelectGraphics.EventsId)> _
 Public NotInheritable Class ETS_SelectGraphics
     Inherits BaseCommand

@@ -103,11 +103,11 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
                     ' The application is stored before handlers are attached, because the handlers
                     ' (for example ET_RenameLayer) read ETHelperFunctions.m_App.
                     ETHelperFunctions.m_App = CType(hook, IMxApplication)
-                    WindowInterop.Options.pAMxDoc = m_document
+                    WindowInterop.Options.MapDocument = m_document
                     ETS_InitializeDocument()
                     ETS_AddEventHandlers()
 
-                    WindowInterop.Options.pApp = hook
+                    WindowInterop.Options.Application = hook
 
                 Else
                     'disable the command
@@ -132,7 +132,7 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
         Get
 
             Dim hwndLa As Integer = WindowInterop.Options.Handle.ToInt32()
-            hwndLa = WindowInterop.Options.pan.Handle.ToInt32()
+            hwndLa = WindowInterop.Options.LayerComboBox.Handle.ToInt32()
 
             Return hwndLa
 

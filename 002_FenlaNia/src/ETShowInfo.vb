@@ -5,7 +5,7 @@ Imports FenlaNia.FenlaNiaWizard
 ''' <summary>
 ''' The only behaviour this form shows is closing itself when the OK button is clicked.
 ''' </summary>
-Friend Class ETShowInfo
+Partial Friend Class ETShowInfo
 	Inherits System.Windows.Forms.Form
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     ''' PURPOSE: Display Windows and DBMS information

@@ -22,7 +22,8 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
         Protected m_bitmap As System.Drawing.Bitmap
 
         Public MustOverride Sub OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
-        Public MustOverride Sub OnClick() Implements ICommand.OnClick
+        Public Overridable Sub OnClick() Implements ICommand.OnClick
+        End Sub
 
         Public Overridable ReadOnly Property Enabled() As Boolean Implements ICommand.Enabled
             Get

@@ -121,15 +121,17 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>zorder 0 puts the element on top (at the end), as the callers use it.</summary>
         Public Sub AddElement(ByVal Element As IElement, ByVal zorder As Integer) Implements IGraphicsContainer.AddElement
             m_elements.Add(Element)
+            RaiseAdded(Element)
         End Sub
         Public Sub DeleteElement(ByVal Element As IElement) Implements IGraphicsContainer.DeleteElement
-            m_elements.Remove(Element)
+            If m_elements.Remove(Element) Then RaiseDeleted(Element)
         End Sub
         Public Sub DeleteAllElements() Implements IGraphicsContainer.DeleteAllElements
             m_elements.Clear()
         End Sub
         ''' <summary>Elements are kept by reference, so a change is already in place.</summary>
         Public Sub UpdateElement(ByVal Element As IElement) Implements IGraphicsContainer.UpdateElement
+            RaiseUpdated(Element)
         End Sub
         Public Sub Reset() Implements IGraphicsContainer.Reset
             m_pos = 0
@@ -235,9 +237,10 @@ Namespace ESRI.ArcGIS.Carto
                 Dim geo As ESRI.ArcGIS.Geodatabase.IGeoDataset = TryCast(Layer, ESRI.ArcGIS.Geodatabase.IGeoDataset)
                 If geo IsNot Nothing Then m_sref = geo.SpatialReference
             End If
+            RaiseItemAdded(Layer)
         End Sub
         Public Sub DeleteLayer(ByVal Layer As ILayer) Implements IMap.DeleteLayer
-            m_layers.Remove(Layer)
+            If m_layers.Remove(Layer) Then RaiseItemDeleted(Layer)
         End Sub
         Public Sub ClearLayers() Implements IMap.ClearLayers
             m_layers.Clear()

@@ -1,0 +1,211 @@
+' The named texts the polyline and polygon map tools read and no file held, written from their
+' callers (branch map). et_msgs.id_N is StringTable id N under another name; the rest are the ids
+' the other tools use for the same text, or plain names.
+Namespace Global.App
+
+    ''' <summary>StringTable's texts under the names ETS_PolylineOnSurface reads.</summary>
+    Friend Module et_msgs
+        ''' <summary>The tool category, as the other tools give it.</summary>
+        Friend ReadOnly Property ETS_ETS() As String
+            Get
+                Return StringTable.sw(214)
+            End Get
+        End Property
+        ''' <summary>The help file, as the other tools give it.</summary>
+        Friend ReadOnly Property ETS_HelpFileName() As String
+            Get
+                Return StringTable.sw(43613)
+            End Get
+        End Property
+        ''' <summary>Where a cursor that could not be made is logged.</summary>
+        Friend ReadOnly Property ETS_CreateCursor() As String
+            Get
+                Return "ETS_PolylineOnSurface.New"
+            End Get
+        End Property
+        Friend ReadOnly Property id_63957() As String
+            Get
+                Return StringTable.sw(63957)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64066() As String
+            Get
+                Return StringTable.sw(64066)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64111() As String
+            Get
+                Return StringTable.sw(64111)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64204() As String
+            Get
+                Return StringTable.sw(64204)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64205() As String
+            Get
+                Return StringTable.sw(64205)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64206() As String
+            Get
+                Return StringTable.sw(64206)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64207() As String
+            Get
+                Return StringTable.sw(64207)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64208() As String
+            Get
+                Return StringTable.sw(64208)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64209() As String
+            Get
+                Return StringTable.sw(64209)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64211() As String
+            Get
+                Return StringTable.sw(64211)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64213() As String
+            Get
+                Return StringTable.sw(64213)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64214() As String
+            Get
+                Return StringTable.sw(64214)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64216() As String
+            Get
+                Return StringTable.sw(64216)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64219() As String
+            Get
+                Return StringTable.sw(64219)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64420() As String
+            Get
+                Return StringTable.sw(64420)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64457() As String
+            Get
+                Return StringTable.sw(64457)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64461() As String
+            Get
+                Return StringTable.sw(64461)
+            End Get
+        End Property
+        Friend ReadOnly Property id_64463() As String
+            Get
+                Return StringTable.sw(64463)
+            End Get
+        End Property
+    End Module
+
+    ''' <summary>The texts ETS_PolygonOnSurface reads.</summary>
+    Friend Module ET_Resources
+        ''' <summary>The tool category, as the other tools give it.</summary>
+        Friend ReadOnly Property strToolCategory() As String
+            Get
+                Return StringTable.sw(214)
+            End Get
+        End Property
+        ''' <summary>The help file, as the other tools give it.</summary>
+        Friend ReadOnly Property strHelpFile() As String
+            Get
+                Return StringTable.sw(43613)
+            End Get
+        End Property
+        Friend ReadOnly Property strPolyOnSurface() As String
+            Get
+                Return "Polygon On Surface"
+            End Get
+        End Property
+        ''' <summary>The tool's unique name.</summary>
+        Friend ReadOnly Property strETS_PolygonOnSurface() As String
+            Get
+                Return "FenlaNia_PolygonOnSurface"
+            End Get
+        End Property
+        ''' <summary>The name of the graphic the draped polygon becomes.</summary>
+        Friend ReadOnly Property strETS_polyOnSurface_Layer() As String
+            Get
+                Return "PolygonOnSurface"
+            End Get
+        End Property
+        ''' <summary>The edit layer kind GraphicElementHelpers.ETS_IsSuitableAll takes for a polygon layer with Z.</summary>
+        Friend ReadOnly Property strFenlaNiaAsLayer() As String
+            Get
+                Return StringTable.sw(46299)
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_MinDistance() As String
+            Get
+                Return "Sample distance:"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_MsgBoxPrefix() As String
+            Get
+                Return "Error: "
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_PolygonOnSurface_New() As String
+            Get
+                Return "ETS_PolygonOnSurface.New"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_BarrierPtrMethod() As String
+            Get
+                Return "ETS_PolygonOnSurface.Enabled"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_PolygonOnSurface_OnClick() As String
+            Get
+                Return "ETS_PolygonOnSurface.OnClick"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_CurveOnSurface_OnKeyDown2() As String
+            Get
+                Return "ETS_PolygonOnSurface.OnKeyDown"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_PolygonOnSurface_OnMouseDown() As String
+            Get
+                Return "ETS_PolygonOnSurface.OnMouseDown"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_DrainageOnSurface_ClickDbl() As String
+            Get
+                Return "ETS_PolygonOnSurface.OnMouseMove"
+            End Get
+        End Property
+        Friend ReadOnly Property strETS_PolygonOnSurface_OnMDblClk() As String
+            Get
+                Return "ETS_PolygonOnSurface.OnDblClick"
+            End Get
+        End Property
+    End Module
+
+    ''' <summary>The surface layer kinds ETS_PolygonOnSurface compares with
+    ''' LayerFinder.ET_SurfaceLayerType's answer: that function's values.</summary>
+    Friend Module PolygonOnSurfaceLayerKinds
+        Friend Const ET_IRstLayer As String = gETPointType
+        Friend Const ET_ITinLayer As String = gETBreakDelineateType
+        Friend Const ET_IFeatLayer As String = gETTINBREAKAREA
+        Friend Const ET_IRstBandCollection As String = gETNotValid
+    End Module
+
+End Namespace

@@ -1,0 +1,153 @@
+' TEMPORARY (map branch): minimal versions of members other helpers own, that the map tools call
+' before those land: App.LayerFinder's surface lookups (LayerFinder.vb), GraphicElementHelpers'
+' drawing of texts, symbols, draped lines and polygons (GraphicElementHelpers.vb, profile branch),
+' the profile window's chart and removeProfile and the sample distance dialog (profile branch).
+' Only the members the map tools call. The lead replaces each piece with the owner's version at
+' merge, then deletes this file.
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geometry
+
+Namespace Global.App
+
+    Public Module MapLayerConstants_Pending
+        Public Const gETNotValid As String = "NotValid"
+    End Module
+
+    Partial Module LayerFinder
+        ''' <summary>gETPointType for a raster layer named sName, gETBreakDelineateType for a TIN
+        ''' layer, gETTINBREAKAREA for a polygon layer with Z, else gETNotValid.</summary>
+        Public Function ET_SurfaceLayerType(ByVal sName As String) As String
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            For i As Integer = 0 To pMap.LayerCount - 1
+                Dim l As ILayer = pMap.Layer(i)
+                If l.Name <> sName Then Continue For
+                If TypeOf l Is IRasterLayer Then Return gETPointType
+                If TypeOf l Is ITinLayer Then Return gETBreakDelineateType
+                Dim fl As IFeatureLayer = TryCast(l, IFeatureLayer)
+                If fl IsNot Nothing AndAlso fl.FeatureClass IsNot Nothing AndAlso fl.FeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon AndAlso
+                   CType(fl.FeatureClass.Fields.Field(fl.FeatureClass.FindField(fl.FeatureClass.ShapeFieldName)).GeometryDef.HasZ, Boolean) Then Return gETTINBREAKAREA
+            Next
+            Return gETNotValid
+        End Function
+
+        Public Function ET_GetRasterLayer(ByVal sRLName As String) As IRasterLayer
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            For i As Integer = 0 To pMap.LayerCount - 1
+                If TypeOf pMap.Layer(i) Is IRasterLayer AndAlso pMap.Layer(i).Name = sRLName Then Return CType(pMap.Layer(i), IRasterLayer)
+            Next
+            Return Nothing
+        End Function
+
+        Public Function ET_GetTinLayer(ByVal sTLName As String) As ITinLayer
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            For i As Integer = 0 To pMap.LayerCount - 1
+                If TypeOf pMap.Layer(i) Is ITinLayer AndAlso pMap.Layer(i).Name = sTLName Then Return CType(pMap.Layer(i), ITinLayer)
+            Next
+            Return Nothing
+        End Function
+    End Module
+
+    ''' <summary>A graphic as the pending drawing helpers make it: geometry, name, type and, for a
+    ''' text, its text.</summary>
+    Public Class PendingMapElement
+        Implements IElement, IElementProperties
+        Public Property Geometry As IGeometry Implements IElement.Geometry
+        Public Property Name As String Implements IElementProperties.Name
+        Public Property Type As String Implements IElementProperties.Type
+        Public Property CustomProperty As Object Implements IElementProperties.CustomProperty
+        Public Property Text As String
+    End Class
+
+    Partial Module GraphicElementHelpers
+        Private Sub AddPendingElement(ByVal g As IGeometry, ByVal sName As String, ByVal sText As String, ByVal bMap As Boolean)
+            Dim pMxDoc As IMxDocument = FenlaNia.ETHelperFunctions.m_App.Document
+            Dim e As New PendingMapElement With {.Geometry = g, .Name = sName, .Text = sText}
+            Dim gc As IGraphicsContainer = If(bMap, CType(pMxDoc.FocusMap, IGraphicsContainer), CType(pMxDoc.PageLayout, IGraphicsContainer))
+            gc.AddElement(e, 0)
+        End Sub
+
+        Public Sub ETS_DrawText(ByVal pPoint As IPoint, ByVal sText As String, ByVal bMap As Boolean, ByVal sName As String, Optional ByVal lColor As Integer = 255, Optional ByVal sFontName As String = "Arial", Optional ByVal iFontSize As Integer = 8, Optional ByVal bBold As Boolean = False, Optional ByVal bItalic As Boolean = False, Optional ByVal bUnderline As Boolean = False)
+            AddPendingElement(pPoint, sName, sText, bMap)
+        End Sub
+
+        Sub ETS_DrawSymbol(ByVal pPoint As IPoint, Optional ByVal sName As String = "")
+            AddPendingElement(pPoint, sName, Nothing, True)
+        End Sub
+
+        Public Sub ETS_DrawPolylineGraphic(ByVal pPl As IPolyline, Optional ByVal sName As String = "")
+            If pPl IsNot Nothing Then AddPendingElement(pPl, sName, Nothing, True)
+        End Sub
+
+        Public Sub ETS_DrawPolygonGraphic(ByVal pPolygon As IPolygon, Optional ByVal sName As String = "")
+            If pPolygon IsNot Nothing Then AddPendingElement(pPolygon, sName, Nothing, True)
+        End Sub
+
+        ''' <summary>The edit layer is never suitable: the stand-in editor has no edit session.</summary>
+        Function ETS_IsSuitableAll(ByVal sTyp As String) As Boolean
+            Return False
+        End Function
+
+        ''' <summary>The profile laid on the line: at each profile station the line's point with the
+        ''' profile's height as Z.</summary>
+        Function ETS_ProfileAsPolyline(ByRef pProfile As FenlaNia.ZalsaZo.Profile, ByRef pPolyline As IPolyline) As IPolyline
+            Dim pl As New Polyline
+            pl.ZAware = True
+            For Each p As IPoint In PendingStations(pProfile, pPolyline)
+                pl.AddPoint(p)
+            Next
+            Return pl
+        End Function
+
+        Function ETS_ProfileAsPolygon(ByRef pProfile As FenlaNia.ZalsaZo.Profile, ByRef pPolyline As IPolyline) As IPolygon
+            Dim pg As New Polygon
+            pg.ZAware = True
+            For Each p As IPoint In PendingStations(pProfile, pPolyline)
+                pg.AddPoint(p)
+            Next
+            If pg.PointCount = 0 Then Return Nothing
+            Return pg
+        End Function
+
+        Private Function PendingStations(ByVal pProfile As FenlaNia.ZalsaZo.Profile, ByVal pPolyline As IPolyline) As List(Of IPoint)
+            Dim l As New List(Of IPoint)
+            Dim pc As IPointCollection = pPolyline
+            For Each pp As FenlaNia.ZalsaZo.profPoint In pProfile.pointList
+                Dim s As Double = pp.Station, total As Double = 0
+                For i As Integer = 1 To pc.PointCount - 1
+                    Dim a As IPoint = pc.Point(i - 1), b As IPoint = pc.Point(i)
+                    Dim len As Double = Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2)
+                    If s <= total + len + 0.000001 OrElse i = pc.PointCount - 1 Then
+                        Dim f As Double = If(len = 0, 0, Math.Max(0, Math.Min(1, (s - total) / len)))
+                        Dim p As IPoint = New Point
+                        p.PutCoords(a.X + f * (b.X - a.X), a.Y + f * (b.Y - a.Y))
+                        p.Z = pp.Height
+                        l.Add(p)
+                        Exit For
+                    End If
+                    total += len
+                Next
+            Next
+            Return l
+        End Function
+    End Module
+
+End Namespace
+
+' TEMPORARY (map branch): the profile window's members the surface combo calls (profile branch).
+Partial Public Class frmETS_Profile
+    Public WithEvents cControl As ZalsaZo.chartControl
+    Public Function removeProfile(ByVal prName As String, ByVal bMap As Boolean) As Boolean
+        Return False
+    End Function
+End Class
+
+' TEMPORARY (map branch): the sample distance dialog (profile branch) as the map tools fill it.
+Public Class frmETS_SampleDistance
+    Inherits System.Windows.Forms.Form
+    Friend lblETsurfLayer As New System.Windows.Forms.Label
+    Friend lblETSurfPath As New System.Windows.Forms.Label
+    Friend lblStaticVertices As New System.Windows.Forms.Label
+    Friend txtSampleDistance As New System.Windows.Forms.TextBox
+    Friend lblMeter As New System.Windows.Forms.Label
+End Class
