@@ -44,6 +44,10 @@ Module Program
         Dim instance As Object = Activator.CreateInstance(classType)
         Console.WriteLine("created " & classType.FullName)
 
+        For Each arg As String In rest.Where(Function(r) r.StartsWith("surface="))
+            PickSurface(app, arg.Substring(8))
+        Next
+        rest = rest.Where(Function(r) Not r.StartsWith("surface=")).ToArray()
         If TypeOf instance Is ICommand Then Return RunCommand(CType(instance, ICommand), app, rest)
         If TypeOf instance Is IToolBarDef Then
             Dim bar As IToolBarDef = CType(instance, IToolBarDef)
@@ -85,7 +89,10 @@ Module Program
             Console.WriteLine("click")
             cmd.OnClick()
             Dim tool As ITool = TryCast(cmd, ITool)
-            If tool IsNot Nothing Then Mouse(tool, app, clicks)
+            If tool IsNot Nothing Then
+                Mouse(tool, app, clicks)
+                PrintGraphics(app)
+            End If
         Catch ex As Exception
             Console.WriteLine("error " & ex.GetType().Name & ": " & ex.Message)
             WaitForWindows()
@@ -112,13 +119,46 @@ Module Program
             Dim px, py As Integer
             doc.ActiveView.ScreenDisplay.DisplayTransformation.FromMapPoint(p, px, py)
             Console.WriteLine("click at " & arg)
+            tool.OnMouseMove(0, 0, px, py)
             tool.OnMouseDown(1, 0, px, py)
             tool.OnMouseUp(1, 0, px, py)
         Next
     End Sub
 
     ''' <summary>ArcMap hosts a tool control's window (hWnd) on a toolbar: here a small window.</summary>
-    Sub ShowOnToolbar(ByVal toolControl As IToolControl, ByVal caption As String)
+    ''' <summary>What the map shows after the clicks: each graphic's name, text and vertices (x y z).</summary>
+    Sub PrintGraphics(ByVal app As MxApplication)
+        Dim gc As ESRI.ArcGIS.Carto.IGraphicsContainer = CType(CType(app.Document, IMxDocument).FocusMap, ESRI.ArcGIS.Carto.IGraphicsContainer)
+        gc.Reset()
+        Dim e As ESRI.ArcGIS.Carto.IElement = gc.Next()
+        While e IsNot Nothing
+            Dim props As ESRI.ArcGIS.Carto.IElementProperties = TryCast(e, ESRI.ArcGIS.Carto.IElementProperties)
+            Dim textProp As PropertyInfo = e.GetType().GetProperty("Text")
+            Dim text As Object = If(textProp Is Nothing, Nothing, textProp.GetValue(e, Nothing))
+            Console.WriteLine("graphic " & If(props Is Nothing, "", props.Name) & If(text Is Nothing, "", " text " & text.ToString()))
+            Dim pt As ESRI.ArcGIS.Geometry.IPoint = TryCast(e.Geometry, ESRI.ArcGIS.Geometry.IPoint)
+            Dim pc As ESRI.ArcGIS.Geometry.IPointCollection = TryCast(e.Geometry, ESRI.ArcGIS.Geometry.IPointCollection)
+            If pt IsNot Nothing Then Console.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "  {0:0.###} {1:0.###} {2:0.###}", pt.X, pt.Y, pt.Z))
+            If pc IsNot Nothing Then
+                For i As Integer = 0 To pc.PointCount - 1
+                    Console.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "  {0:0.###} {1:0.###} {2:0.###}", pc.Point(i).X, pc.Point(i).Y, pc.Point(i).Z))
+                Next
+            End If
+            e = gc.Next()
+        End While
+    End Sub
+
+    ''' <summary>ARG surface=NAME: the user picks NAME in the surface chooser on the toolbar (the
+    ''' tool control FenlaNia.ETS_SurfaceLayerCombo, created and hooked as ArcMap does).</summary>
+    Sub PickSurface(ByVal app As MxApplication, ByVal name As String)
+        Dim chooser As ICommand = CType(Activator.CreateInstance(FindClass("FenlaNia.ETS_SurfaceLayerCombo")), ICommand)
+        chooser.OnCreate(app)
+        Dim box As ComboBox = CType(Control.FromHandle(New IntPtr(CType(chooser, IToolControl).hWnd)), ComboBox)
+        box.SelectedItem = name
+        Console.WriteLine("surface " & box.Text)
+    End Sub
+
+        Sub ShowOnToolbar(ByVal toolControl As IToolControl, ByVal caption As String)
         Console.WriteLine("drop on toolbar " & toolControl.OnDrop(esriCmdBarType.esriCmdBarTypeToolbar))
         Dim child As Control = Control.FromHandle(New IntPtr(toolControl.hWnd))
         Dim bar As New Form()
