@@ -90,8 +90,14 @@ Namespace ESRI.ArcGIS.ArcMapUI
                 Return "ArcMap"
             End Get
         End Property
-        ''' <summary>No extension is loaded in the stand-in.</summary>
+        Private ReadOnly m_editor As New ESRI.ArcGIS.Editor.Editor()
+        ''' <summary>The one extension loaded here is the editor, named by its ProgId or CLSID.</summary>
         Public Function FindExtensionByCLSID(ByVal extensionCLSID As ESRI.ArcGIS.esriSystem.UID) As IExtension Implements IApplication.FindExtensionByCLSID
+            If extensionCLSID Is Nothing Then Return Nothing
+            Select Case CStr(extensionCLSID.Value)
+                Case "esriEditor.Editor", "{F8842F20-BB23-11D0-802B-0000F8037368}"
+                    Return m_editor
+            End Select
             Return Nothing
         End Function
     End Class

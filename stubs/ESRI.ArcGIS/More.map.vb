@@ -108,8 +108,15 @@ Namespace ESRI.ArcGIS.Editor
     Public Delegate Sub IEditEvents_OnStartEditingEventHandler()
     Public Delegate Sub IEditEvents_OnStopEditingEventHandler(ByVal save As Boolean)
 
-    ''' <summary>The stand-in editor never opens an edit session, so these are never raised.</summary>
+    ''' <summary>The stand-in editor never opens an edit session, so these are never raised. It is
+    ''' the application's editor extension.</summary>
     Partial Public Class Editor
+        Implements ESRI.ArcGIS.Framework.IExtension
+        Public ReadOnly Property Name As String Implements ESRI.ArcGIS.Framework.IExtension.Name
+            Get
+                Return "ESRI Object Editor"
+            End Get
+        End Property
         Public Event OnCurrentLayerChanged As IEditEvents_OnCurrentLayerChangedEventHandler
         Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler
         Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
