@@ -3,6 +3,10 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.SystemUI
 
+' The extension keeps one application (ETHelperFunctions.m_App) and one chosen surface for all its
+' parts, as in ArcMap; test classes that set them must not run at the same time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>The map tools, each driven through its own handlers as ArcMap drives it, on surfaces the
 ''' test writes: a grid and a TIN of the plane z = x + 2y.</summary>
 Public Class MapToolTests
