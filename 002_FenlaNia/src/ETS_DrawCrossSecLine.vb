@@ -277,7 +277,7 @@ Public NotInheritable Class ETS_DrawCrossSecLine
             End While
             ' Called last, after old tags are cleared and the new line carries the map's spatial
             ' reference.
-            Call SurfaceLayerHelpers.es(pPProfileLine, StringTable.sw(43445))
+            Call SurfaceLayerHelpers.newVisibilityProfile(pPProfileLine, StringTable.sw(43445))
 
         Catch ex As Exception
             Dim result As MsgBoxResult = _

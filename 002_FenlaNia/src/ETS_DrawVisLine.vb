@@ -98,7 +98,7 @@ Public NotInheritable Class ETS_DrawVisLine
             If hook Is Nothing Then Exit Sub
 
             If TypeOf hook Is IMxApplication Then
-                m_App = DirectCast(hook, IMxApplication)
+                ETHelperFunctions.m_App = DirectCast(hook, IMxApplication)
                 m_enabled = m_bEnable
             Else
                 m_enabled = False

@@ -88,7 +88,7 @@ Public NotInheritable Class ETS_DrawVisObserver
             If hook Is Nothing Then Exit Sub
 
             If TypeOf hook Is IMxApplication Then
-                m_App = DirectCast(hook, IMxApplication)
+                ETHelperFunctions.m_App = DirectCast(hook, IMxApplication)
                 m_enabled = m_bEnable
             Else
                 m_enabled = False
@@ -164,9 +164,9 @@ Public NotInheritable Class ETS_DrawVisObserver
 
             ' Check the surface resolution at the clicked point
             pPt = m_pActiveView.ScreenDisplay.DisplayTransformation.ToMapPoint(X, Y)
-            ' Resolution is looked up on the surface named by the text of Options.m_comboBox1 at
+            ' Resolution is looked up on the surface named by the text of Options.LayerComboBox at
             ' the clicked point.
-            dXYRes = ET_Get_XY_Resolution(Options.m_comboBox1.Text, pPt)
+            dXYRes = ET_Get_XY_Resolution(Options.LayerComboBox.Text, pPt)
             ' -1000000000.0 is the failure value. Exiting before any deletion keeps the current
             ' observer 1 in place.
             If dXYRes = -1000000000.0 Then

@@ -172,7 +172,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
 
             'Create the profile
             GraphicElementHelpers.ETS_DeleteGraphicElements(StringTable.sw(43355), True, False)
-            SurfaceLayerHelpers.ET_DrawPolyline(pPL, StringTable.sw(43445))
+            SurfaceLayerHelpers.newVisibilityProfile(pPL, StringTable.sw(43445))
         Catch ex As Exception
             Dim j As MsgBoxResult
             j = MsgBox(StringTable.sw(47145) & ex.Message)

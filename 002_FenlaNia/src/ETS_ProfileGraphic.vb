@@ -278,7 +278,7 @@ Public NotInheritable Class ETS_ProfileGraphic
             ' The AddElement handler looks for this marker when redrawing the profile.
             pElementProps = CType(pElement, IElementProperties2)
             pElementProps.CustomProperty = ET_SysStrings.Constants.ceGRAPHIC
-            SurfaceLayerHelpers.ET_DisplayPolyline(pPolyLine, ET_SysStrings.Constants.cePROFILE_GRAPHIC)
+            SurfaceLayerHelpers.newVisibilityProfile(pPolyLine, ET_SysStrings.Constants.cePROFILE_GRAPHIC)
 
 
         Catch ex As Exception
@@ -320,7 +320,7 @@ Public NotInheritable Class ETS_ProfileGraphic
                 pPolyLine.SpatialReference = pGeom.SpatialReference
                 Dim pSpatialReference As ISpatialReference = m_pMap.SpatialReference
                 pPolyLine.Project(pSpatialReference)
-                SurfaceLayerHelpers.ET_DisplayPolyline(pPolyLine, ET_SysStrings.Constants.cePROFILE_GRAPHIC)
+                SurfaceLayerHelpers.newVisibilityProfile(pPolyLine, ET_SysStrings.Constants.cePROFILE_GRAPHIC)
             End If
 
 

@@ -208,4 +208,21 @@ Namespace Global.App
         Friend Const ET_IRstBandCollection As String = gETNotValid
     End Module
 
+    ''' <summary>The log entry kind the sight line tools write.</summary>
+    Friend NotInheritable Class LogTypes
+        Friend Const Error_Log As String = "Error"
+    End Class
+
+    ''' <summary>The surface kind the sight line tools refuse, compared with
+    ''' LayerFinder.ET_SurfaceLayerType's answer: no surface.</summary>
+    Friend NotInheritable Class LayerTypes
+        Friend Const Imagery_Layer As String = gETNotValid
+    End Class
+
+    ''' <summary>The tags (name and custom property) of the two observer symbols of a sight line.</summary>
+    Friend Module SightLineTags
+        Friend Const CUSTPROPERTY_PROFOBSERVER1 As String = "ProfObserver1"
+        Friend Const CUSTPROPERTY_PROFOBSERVER2 As String = "ProfObserver2"
+    End Module
+
 End Namespace

@@ -51,7 +51,7 @@ Namespace Global.App
     ''' <summary>A graphic as the pending drawing helpers make it: geometry, name, type and, for a
     ''' text, its text.</summary>
     Public Class PendingMapElement
-        Implements IElement, IElementProperties
+        Implements IElement, IElementProperties2
         Public Property Geometry As IGeometry Implements IElement.Geometry
         Public Property Name As String Implements IElementProperties.Name
         Public Property Type As String Implements IElementProperties.Type
@@ -69,6 +69,11 @@ Namespace Global.App
 
         Public Sub ETS_DrawText(ByVal pPoint As IPoint, ByVal sText As String, ByVal bMap As Boolean, ByVal sName As String, Optional ByVal lColor As Integer = 255, Optional ByVal sFontName As String = "Arial", Optional ByVal iFontSize As Integer = 8, Optional ByVal bBold As Boolean = False, Optional ByVal bItalic As Boolean = False, Optional ByVal bUnderline As Boolean = False)
             AddPendingElement(pPoint, sName, sText, bMap)
+        End Sub
+
+        Sub ETS_DrawVisibilitySymbol(ByVal pPoint As IPoint, ByVal sName As String)
+            Dim pMxDoc As IMxDocument = FenlaNia.ETHelperFunctions.m_App.Document
+            CType(pMxDoc.FocusMap, IGraphicsContainer).AddElement(New PendingMapElement With {.Geometry = pPoint, .Name = sName, .CustomProperty = sName}, 0)
         End Sub
 
         Sub ETS_DrawSymbol(ByVal pPoint As IPoint, Optional ByVal sName As String = "")
@@ -134,8 +139,23 @@ Namespace Global.App
 
 End Namespace
 
-' TEMPORARY (map branch): the profile window's members the surface combo calls (profile branch).
+' TEMPORARY (map branch): the profile window's members the map tools call (profile branch): it is
+' opened for a line in a display type, and a new line replaces the profile's line.
 Partial Public Class frmETS_Profile
+    Private _mapDisplayType As String
+    Public Sub New(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal dType As String)
+        _pPolyline = pPolyline
+        _mapDisplayType = dType
+        Text = dType
+    End Sub
+    Public ReadOnly Property DisplayType As String
+        Get
+            Return _mapDisplayType
+        End Get
+    End Property
+    Public Sub newVisibilityProfile(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline)
+        _pPolyline = pPolyline
+    End Sub
     Public WithEvents cControl As ZalsaZo.chartControl
     Public Function removeProfile(ByVal prName As String, ByVal bMap As Boolean) As Boolean
         Return False

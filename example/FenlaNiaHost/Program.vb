@@ -92,6 +92,9 @@ Module Program
             If tool IsNot Nothing Then
                 Mouse(tool, app, clicks)
                 PrintGraphics(app)
+                For Each f As Form In Application.OpenForms
+                    If f.Visible Then Console.WriteLine("window " & f.GetType().Name & " " & f.Text)
+                Next
             End If
         Catch ex As Exception
             Console.WriteLine("error " & ex.GetType().Name & ": " & ex.Message)
@@ -112,20 +115,37 @@ Module Program
                 tool.OnDblClick()
                 Continue For
             End If
-            Dim xy() As String = arg.Split(","c)
-            Dim p As New ESRI.ArcGIS.Geometry.Point()
-            p.X = Double.Parse(xy(0), Globalization.CultureInfo.InvariantCulture)
-            p.Y = Double.Parse(xy(1), Globalization.CultureInfo.InvariantCulture)
+            ' x,y: a click there; x1,y1>x2,y2: the button pressed at the first point, the pointer
+            ' dragged to the second and released there.
+            Dim pts As ESRI.ArcGIS.Geometry.IPoint() = arg.Split(">"c).Select(Function(xy) MapPoint(xy)).ToArray()
+            Dim display As ESRI.ArcGIS.Display.IScreenDisplay = doc.ActiveView.ScreenDisplay
             Dim px, py As Integer
-            doc.ActiveView.ScreenDisplay.DisplayTransformation.FromMapPoint(p, px, py)
-            Console.WriteLine("click at " & arg)
+            Dim track As Queue(Of ESRI.ArcGIS.Geometry.IPoint) = CType(display, ESRI.ArcGIS.Display.ScreenDisplay).PointerTrack
+            If pts.Length > 1 Then
+                For Each p As ESRI.ArcGIS.Geometry.IPoint In pts
+                    track.Enqueue(p)
+                Next
+            End If
+            Console.WriteLine(If(pts.Length > 1, "drag ", "click at ") & arg)
+            display.DisplayTransformation.FromMapPoint(pts(0), px, py)
             tool.OnMouseMove(0, 0, px, py)
             tool.OnMouseDown(1, 0, px, py)
+            display.DisplayTransformation.FromMapPoint(pts(pts.Length - 1), px, py)
+            If pts.Length > 1 Then tool.OnMouseMove(1, 0, px, py)
             tool.OnMouseUp(1, 0, px, py)
+            track.Clear()
         Next
     End Sub
 
     ''' <summary>ArcMap hosts a tool control's window (hWnd) on a toolbar: here a small window.</summary>
+    Function MapPoint(ByVal xy As String) As ESRI.ArcGIS.Geometry.IPoint
+        Dim c() As String = xy.Split(","c)
+        Dim p As New ESRI.ArcGIS.Geometry.Point()
+        p.X = Double.Parse(c(0), Globalization.CultureInfo.InvariantCulture)
+        p.Y = Double.Parse(c(1), Globalization.CultureInfo.InvariantCulture)
+        Return p
+    End Function
+
     ''' <summary>What the map shows after the clicks: each graphic's name, text and vertices (x y z).</summary>
     Sub PrintGraphics(ByVal app As MxApplication)
         Dim gc As ESRI.ArcGIS.Carto.IGraphicsContainer = CType(CType(app.Document, IMxDocument).FocusMap, ESRI.ArcGIS.Carto.IGraphicsContainer)

@@ -280,3 +280,83 @@ Namespace ESRI.ArcGIS.Framework
     End Class
 
 End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+
+    ''' <summary>An element's properties with the value its maker hangs on it.</summary>
+    Public Interface IElementProperties2
+        Inherits IElementProperties
+    End Interface
+
+End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+
+    ''' <summary>A polyline's end points can be set: on an empty line the first set starts it, the
+    ''' second adds the other end; otherwise the end point is moved.</summary>
+    Partial Public Interface IPolyline
+        Shadows Property FromPoint() As IPoint
+        Shadows Property ToPoint() As IPoint
+    End Interface
+
+    Partial Public Class Polyline
+        Private Property Line_FromPoint As IPoint Implements IPolyline.FromPoint
+            Get
+                Return FromPoint
+            End Get
+            Set(ByVal value As IPoint)
+                Dim p As IPoint = CType(CType(value, ESRI.ArcGIS.esriSystem.IClone).Clone(), IPoint)
+                If Parts.Count = 0 OrElse Parts(0).Count = 0 Then
+                    AddPoint(p)
+                Else
+                    Parts(0)(0) = p
+                End If
+            End Set
+        End Property
+        Private Property Line_ToPoint As IPoint Implements IPolyline.ToPoint
+            Get
+                Return ToPoint
+            End Get
+            Set(ByVal value As IPoint)
+                Dim p As IPoint = CType(CType(value, ESRI.ArcGIS.esriSystem.IClone).Clone(), IPoint)
+                If PointCount < 2 Then
+                    AddPoint(p)
+                Else
+                    Dim last As List(Of IPoint) = Parts(Parts.Count - 1)
+                    last(last.Count - 1) = p
+                End If
+            End Set
+        End Property
+    End Class
+
+End Namespace
+
+Namespace ESRI.ArcGIS.Display
+
+    ''' <summary>The screen display keeps the points the pointer is dragged through, in map units,
+    ''' for a rubber band tracking it (the host puts a drag's points here as the user makes it).</summary>
+    Partial Public Class ScreenDisplay
+        Public ReadOnly Property PointerTrack As New Queue(Of IPoint)
+    End Class
+
+    ''' <summary>Tracks a new shape with the pointer, returning it when the button is released.</summary>
+    Public Interface IRubberBand
+        Function TrackNew(ByVal ScreenDisplay As IScreenDisplay, ByVal symbol As Object) As IGeometry
+    End Interface
+
+    ''' <summary>A line from where the pointer was pressed to where it was released: the first and last
+    ''' points of the display's pointer track; Nothing when the pointer did not move.</summary>
+    Public Class RubberLine
+        Implements IRubberBand
+        Public Function TrackNew(ByVal ScreenDisplay As IScreenDisplay, ByVal symbol As Object) As IGeometry Implements IRubberBand.TrackNew
+            Dim track As Queue(Of IPoint) = CType(ScreenDisplay, ScreenDisplay).PointerTrack
+            If track.Count < 2 Then track.Clear() : Return Nothing
+            Dim pl As New Polyline
+            pl.AddPoint(track.Peek())
+            pl.AddPoint(track.Last())
+            track.Clear()
+            Return pl
+        End Function
+    End Class
+
+End Namespace
