@@ -49,7 +49,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
                 Return False
             End If
             If WindowInterop.ProfileName <> String.Empty Then
-                If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) = StringTable.sw(47130) Then
+                If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) = gETPolylineType Then
                     Dim pLayer As IFeatureLayer = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
                     Dim lfc As IFeatureClass = pLayer.FeatureClass
                     If SpatialFunctions.ET_FCHasZ(lfc) Then
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
             ' The layer is checked again because the selection can change after Enabled was
             ' evaluated.
             If WindowInterop.ProfileName = "" Then Exit Sub
-            If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) <> StringTable.sw(47130) Then Exit Sub
+            If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) <> gETPolylineType Then Exit Sub
             Dim pFE As IFeatureLayer = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
             If pFE Is Nothing Then Exit Sub
             Dim gds As IGeoDataset = pFE

@@ -225,4 +225,113 @@ Namespace Global.App
         Friend Const CUSTPROPERTY_PROFOBSERVER2 As String = "ProfObserver2"
     End Module
 
+    ''' <summary>The texts the graphic tools (ETS_ProfileGraphic, ETS_SelectGraphics) read.</summary>
+    Friend NotInheritable Class ET_SysStrings
+        Friend NotInheritable Class Constants
+            ''' <summary>The registration key, as the other tools build it.</summary>
+            Friend Shared ReadOnly Property ceREG_ARCGIS_MXTOOLS() As String
+                Get
+                    Return StringTable.sw(1)
+                End Get
+            End Property
+            ''' <summary>The tool category, as the other tools give it.</summary>
+            Friend Shared ReadOnly Property ceET_MxET_OBJ_CATEGORY() As String
+                Get
+                    Return StringTable.sw(214)
+                End Get
+            End Property
+            ''' <summary>The help file, as the other tools give it.</summary>
+            Friend Shared ReadOnly Property ceET_HelpFileName() As String
+                Get
+                    Return StringTable.sw(43613)
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceMI_PROFILE_GRAPHIC_CAPTION() As String
+                Get
+                    Return "Profile Graphic"
+                End Get
+            End Property
+            ''' <summary>The tool's unique name.</summary>
+            Friend Shared ReadOnly Property ceMI_PROFILE_GRAPHIC_NAME() As String
+                Get
+                    Return "FenlaNia_ProfileGraphic"
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceMI_SELECT_GRAPHIC_CAPTION() As String
+                Get
+                    Return "Select Graphics"
+                End Get
+            End Property
+            ''' <summary>The command's unique name.</summary>
+            Friend Shared ReadOnly Property ceMI_SELECT_GRAPHIC_NAME() As String
+                Get
+                    Return "FenlaNia_SelectGraphics"
+                End Get
+            End Property
+            ''' <summary>The layer kind LayerFinder.ET_GfenlaNiaLayers lists surfaces for.</summary>
+            Friend Shared ReadOnly Property ceSURFACE_GRID() As String
+                Get
+                    Return gETISurfaceType
+                End Get
+            End Property
+            ''' <summary>The custom property marking the graphic whose profile is shown.</summary>
+            Friend Shared ReadOnly Property ceGRAPHIC() As String
+                Get
+                    Return "ProfileGraphic"
+                End Get
+            End Property
+            ''' <summary>The profile window's display type for a graphic's profile.</summary>
+            Friend Shared ReadOnly Property cePROFILE_GRAPHIC() As String
+                Get
+                    Return "Profile Graphic"
+                End Get
+            End Property
+            ''' <summary>The same display type, as Enabled compares it.</summary>
+            Friend Shared ReadOnly Property ceProfileGraphic() As String
+                Get
+                    Return cePROFILE_GRAPHIC
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceMSG_NO_HOLES_PROFILE_GRAPHIC() As String
+                Get
+                    Return "Only graphics of one part without holes can be profiled."
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceMSG_ONLY_GRAPHICS_TO_BE_PROFILED() As String
+                Get
+                    Return "Only line and polygon graphics can be profiled."
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceET_MSGBOX_UNEXPECTED_ERROR_NEW() As String
+                Get
+                    Return "Unexpected error: "
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceET_BLANK_STRING() As String
+                Get
+                    Return ""
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceERR_COMMAND_TOOL() As String
+                Get
+                    Return "ETS_ProfileGraphic.OnCreate"
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceERR_PROCESSING_INPUT() As String
+                Get
+                    Return "ETS_ProfileGraphic.OnMouseDown"
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceET_SELECT_GRAPHICS_DIALOG() As String
+                Get
+                    Return "ETS_SelectGraphics.OnClick"
+                End Get
+            End Property
+            Friend Shared ReadOnly Property ceWSAPP_OBJECT_CREATION_FAILED() As String
+                Get
+                    Return "ETS_SelectGraphics.OnCreate"
+                End Get
+            End Property
+        End Class
+    End Class
 End Namespace

@@ -12,6 +12,7 @@ Namespace Global.App
 
     Public Module MapLayerConstants_Pending
         Public Const gETNotValid As String = "NotValid"
+        Public Const gETPolylineType As String = "Polyline"
     End Module
 
     Partial Module LayerFinder
@@ -27,6 +28,21 @@ Namespace Global.App
                 Dim fl As IFeatureLayer = TryCast(l, IFeatureLayer)
                 If fl IsNot Nothing AndAlso fl.FeatureClass IsNot Nothing AndAlso fl.FeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon AndAlso
                    CType(fl.FeatureClass.Fields.Field(fl.FeatureClass.FindField(fl.FeatureClass.ShapeFieldName)).GeometryDef.HasZ, Boolean) Then Return gETTINBREAKAREA
+            Next
+            Return gETNotValid
+        End Function
+
+        ''' <summary>gETPointType for a raster named sName, gETBreakDelineateType for a TIN; else
+        ''' gETPolylineType when the map holds a feature layer, gETNotValid when not.</summary>
+        Public Function ET_GetLayerType(ByVal sName As String) As String
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            For i As Integer = 0 To pMap.LayerCount - 1
+                If pMap.Layer(i).Name <> sName Then Continue For
+                If TypeOf pMap.Layer(i) Is IRasterLayer Then Return gETPointType
+                If TypeOf pMap.Layer(i) Is ITinLayer Then Return gETBreakDelineateType
+            Next
+            For i As Integer = 0 To pMap.LayerCount - 1
+                If TypeOf pMap.Layer(i) Is IFeatureLayer Then Return gETPolylineType
             Next
             Return gETNotValid
         End Function

@@ -360,3 +360,67 @@ Namespace ESRI.ArcGIS.Display
     End Class
 
 End Namespace
+
+Namespace ESRI.ArcGIS.ArcMapUI
+
+    ''' <summary>How near a click must be to a feature or graphic to hit it, in map units.</summary>
+    Partial Public Interface IMxDocument
+        ReadOnly Property SearchTolerance() As Double
+    End Interface
+
+    ''' <summary>The search tolerance is 3 pixels, as ArcMap's default; one pixel is one map unit on
+    ''' the stand-in's display.</summary>
+    Partial Public Class MxDocument
+        Public ReadOnly Property SearchTolerance As Double Implements IMxDocument.SearchTolerance
+            Get
+                Return 3
+            End Get
+        End Property
+    End Class
+
+End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+
+    ''' <summary>The selected graphics of a container.</summary>
+    Public Interface IGraphicsContainerSelect
+        Sub SelectElement(ByVal Element As IElement)
+        Sub UnselectAllElements()
+        ReadOnly Property ElementSelectionCount() As Integer
+        ReadOnly Property SelectedElements() As IEnumElement
+    End Interface
+
+    Partial Public Class GraphicsList
+        Implements IGraphicsContainerSelect
+        Private ReadOnly m_selected As New List(Of IElement)
+        Public Sub SelectElement(ByVal Element As IElement) Implements IGraphicsContainerSelect.SelectElement
+            If Not m_selected.Contains(Element) Then m_selected.Add(Element)
+        End Sub
+        Public Sub UnselectAllElements() Implements IGraphicsContainerSelect.UnselectAllElements
+            m_selected.Clear()
+        End Sub
+        Public ReadOnly Property ElementSelectionCount As Integer Implements IGraphicsContainerSelect.ElementSelectionCount
+            Get
+                Return m_selected.Count
+            End Get
+        End Property
+        Public ReadOnly Property SelectedElements As IEnumElement Implements IGraphicsContainerSelect.SelectedElements
+            Get
+                Return New ListEnum(m_selected.ToList())
+            End Get
+        End Property
+    End Class
+
+End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+
+    Public Interface ITopologicalOperator3
+        Inherits ITopologicalOperator2
+    End Interface
+
+    Partial Public Class Polygon
+        Implements ITopologicalOperator3
+    End Class
+
+End Namespace
