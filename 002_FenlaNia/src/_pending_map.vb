@@ -73,12 +73,15 @@ Namespace Global.App
         Public Property Type As String Implements IElementProperties.Type
         Public Property CustomProperty As Object Implements IElementProperties.CustomProperty
         Public Property Text As String
+        ''' <summary>A group's members.</summary>
+        Public Property Members As New List(Of IElement)
     End Class
 
     Partial Module GraphicElementHelpers
         Private Sub AddPendingElement(ByVal g As IGeometry, ByVal sName As String, ByVal sText As String, ByVal bMap As Boolean)
             Dim pMxDoc As IMxDocument = FenlaNia.ETHelperFunctions.m_App.Document
-            Dim e As New PendingMapElement With {.Geometry = g, .Name = sName, .Text = sText}
+            Dim kind As String = If(sText IsNot Nothing, "Text", If(TypeOf g Is IPoint, "Marker", If(TypeOf g Is IPolygon, "Polygon", "Line")))
+            Dim e As New PendingMapElement With {.Geometry = g, .Name = sName, .Text = sText, .Type = kind}
             Dim gc As IGraphicsContainer = If(bMap, CType(pMxDoc.FocusMap, IGraphicsContainer), CType(pMxDoc.PageLayout, IGraphicsContainer))
             gc.AddElement(e, 0)
         End Sub
@@ -89,7 +92,7 @@ Namespace Global.App
 
         Sub ETS_DrawVisibilitySymbol(ByVal pPoint As IPoint, ByVal sName As String)
             Dim pMxDoc As IMxDocument = FenlaNia.ETHelperFunctions.m_App.Document
-            CType(pMxDoc.FocusMap, IGraphicsContainer).AddElement(New PendingMapElement With {.Geometry = pPoint, .Name = sName, .CustomProperty = sName}, 0)
+            CType(pMxDoc.FocusMap, IGraphicsContainer).AddElement(New PendingMapElement With {.Geometry = pPoint, .Name = sName, .CustomProperty = sName, .Type = "Marker"}, 0)
         End Sub
 
         Sub ETS_DrawSymbol(ByVal pPoint As IPoint, Optional ByVal sName As String = "")
@@ -103,6 +106,48 @@ Namespace Global.App
         Public Sub ETS_DrawPolygonGraphic(ByVal pPolygon As IPolygon, Optional ByVal sName As String = "")
             If pPolygon IsNot Nothing Then AddPendingElement(pPolygon, sName, Nothing, True)
         End Sub
+
+        ''' <summary>The selected graphics of the focus map made one group graphic.</summary>
+        Function ET_GroupSelectedGraphics() As Boolean
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            Dim sel As IGraphicsContainerSelect = pMap
+            If sel.ElementSelectionCount = 0 Then Return False
+            Dim grp As New PendingMapElement With {.Type = "Group"}
+            Dim en As IEnumElement = sel.SelectedElements
+            Dim e As IElement = en.Next()
+            While e IsNot Nothing
+                grp.Members.Add(e)
+                e = en.Next()
+            End While
+            Dim env As IEnvelope = Nothing
+            For Each m As IElement In grp.Members
+                CType(pMap, IGraphicsContainer).DeleteElement(m)
+                If env Is Nothing Then env = m.Geometry.Envelope Else env.Union(m.Geometry.Envelope)
+            Next
+            grp.Geometry = env
+            sel.UnselectAllElements()
+            CType(pMap, IGraphicsContainer).AddElement(grp, 0)
+            sel.SelectElement(grp)
+            Return True
+        End Function
+
+        Function ET_DeleteSelectedGraphics() As Boolean
+            Dim pMap As IMap = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap
+            Dim sel As IGraphicsContainerSelect = pMap
+            If sel.ElementSelectionCount = 0 Then Return False
+            Dim en As IEnumElement = sel.SelectedElements
+            Dim e As IElement = en.Next()
+            While e IsNot Nothing
+                CType(pMap, IGraphicsContainer).DeleteElement(e)
+                e = en.Next()
+            End While
+            sel.UnselectAllElements()
+            Return True
+        End Function
+
+        Function ET_CountSelectedGraphics() As Long
+            Return CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IGraphicsContainerSelect).ElementSelectionCount
+        End Function
 
         ''' <summary>The edit layer is never suitable: the stand-in editor has no edit session.</summary>
         Function ETS_IsSuitableAll(ByVal sTyp As String) As Boolean
