@@ -150,4 +150,150 @@ Public Class MapToolTests
         Assert.Empty(Graphics(map))
     End Sub
 
+
+    ''' <summary>Presses at (x1, y1), drags to (x2, y2) and releases, as the host does.</summary>
+    Private Sub Drag(ByVal tool As ITool, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
+        Dim display As ESRI.ArcGIS.Display.ScreenDisplay = CType(CType(m_app.Document, IMxDocument).ActiveView.ScreenDisplay, ESRI.ArcGIS.Display.ScreenDisplay)
+        For Each xy As Integer() In {New Integer() {x1, y1}, New Integer() {x2, y2}}
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(xy(0), xy(1))
+            display.PointerTrack.Enqueue(p)
+        Next
+        tool.OnMouseMove(0, 0, x1, y1)
+        tool.OnMouseDown(1, 0, x1, y1)
+        tool.OnMouseMove(1, 0, x2, y2)
+        tool.OnMouseUp(1, 0, x2, y2)
+        display.PointerTrack.Clear()
+    End Sub
+
+    Private Shared Sub AssertOpenFor(ByVal mode As String, ByVal ParamArray xy() As Double)
+        Dim f As FenlaNia.frmETS_Profile = App.WindowInterop.ProfileForm
+        Assert.NotNull(f)
+        Assert.True(f.Visible)
+        Assert.Equal(mode, f.DisplayType)
+        Dim pc As IPointCollection = CType(f.pPolyline, IPointCollection)
+        Assert.Equal(xy.Length \ 2, pc.PointCount)
+        For i As Integer = 0 To pc.PointCount - 1
+            Assert.Equal(xy(2 * i), pc.Point(i).X)
+            Assert.Equal(xy(2 * i + 1), pc.Point(i).Y)
+        Next
+    End Sub
+
+    Private Shared Sub CloseProfile()
+        If App.WindowInterop.ProfileForm IsNot Nothing Then App.WindowInterop.ProfileForm.Close()
+        App.WindowInterop.ProfileForm = Nothing
+        App.WindowInterop.StartPoint = Nothing
+        App.WindowInterop.EndPoint = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub ASightLineDrawnOnTheSurfaceOpensTheProfileWindowForIt()
+        Dim map As IMap = MapWithPlane()
+        CloseProfile()
+        Chooser().SelectedItem = "plane"
+        Dim tool As New FenlaNia.ETS_DrawVisLine()
+        tool.OnCreate(m_app)
+        Assert.True(tool.Enabled)
+        tool.OnClick()
+        Drag(tool, 10, 10, 70, 50)
+        AssertOpenFor("VisLine", 10, 10, 70, 50)
+        ' Its two observers are on the map; a new observer 1 redraws the line from there.
+        Assert.Equal({"ProfObserver1", "ProfObserver2"}, Graphics(map).Select(Function(g) CType(g, IElementProperties).Name).ToArray())
+        Dim observer As New FenlaNia.ETS_DrawVisObserver()
+        observer.OnCreate(m_app)
+        Assert.True(observer.Enabled)
+        observer.OnClick()
+        Click(observer, 20, 80)
+        AssertOpenFor("VisLine", 20, 80, 70, 50)
+        CloseProfile()
+    End Sub
+
+    <Fact>
+    Public Sub AnObserverAndATargetOpenTheProfileOfTheRayBetweenThem()
+        MapWithPlane()
+        CloseProfile()
+        Chooser().SelectedItem = "tin"
+        Dim observer As New FenlaNia.ETS_DrawVisObserver()
+        observer.OnCreate(m_app)
+        observer.OnClick()
+        Click(observer, 30, 30)
+        ' Without a target only the observer is set.
+        Assert.Null(App.WindowInterop.ProfileForm)
+        Dim target As New FenlaNia.ETS_DrawVisTarget()
+        target.OnCreate(m_app)
+        Assert.True(target.Enabled)
+        target.OnClick()
+        Click(target, 80, 40)
+        AssertOpenFor(App.StringTable.sw(42539), 30, 30, 80, 40)
+        CloseProfile()
+    End Sub
+
+    <Fact>
+    Public Sub ACrossSectionLineOpensItsProfileAndAClickOffTheSurfaceIsRefused()
+        MapWithPlane()
+        CloseProfile()
+        Chooser().SelectedItem = "plane"
+        Dim tool As New FenlaNia.ETS_DrawCrossSecLine()
+        tool.OnCreate(m_app)
+        Assert.True(tool.Enabled)
+        tool.OnClick()
+        ' A click without a drag tracks no line.
+        Click(tool, 5, 5)
+        Assert.Null(App.WindowInterop.ProfileForm)
+        Drag(tool, 5, 50, 95, 50)
+        AssertOpenFor(App.StringTable.sw(43445), 5, 50, 95, 50)
+        CloseProfile()
+        ' The observer needs the surface under the click: outside the grid nothing is set.
+        Assert.Equal(-1000000000.0, App.SurfaceLayerHelpers.ET_Get_XY_Resolution("plane", New ESRI.ArcGIS.Geometry.Point With {.X = 150, .Y = 50}))
+        Assert.Equal(10.0, App.SurfaceLayerHelpers.ET_Get_XY_Resolution("plane", New ESRI.ArcGIS.Geometry.Point With {.X = 50, .Y = 50}))
+    End Sub
+
+    <Fact>
+    Public Sub AClickedGraphicsOutlineIsProfiledAndGraphicsAreSelectedGroupedAndDeletedByName()
+        Dim map As IMap = MapWithPlane()
+        CloseProfile()
+        Chooser().SelectedItem = "plane"
+        App.AppConfig.Settings.SampleDistance = 1000
+        Dim poly As New FenlaNia.ETS_PolygonOnSurface()
+        poly.OnCreate(m_app)
+        poly.OnClick()
+        Click(poly, 20, 20)
+        Click(poly, 60, 20)
+        Click(poly, 60, 50)
+        poly.OnDblClick()
+        Dim pt As New FenlaNia.ETS_PointOnSurface()
+        pt.OnCreate(m_app)
+        pt.OnClick()
+        Click(pt, 80, 80)
+        ' The profile of the polygon graphic clicked on its edge: its outline.
+        Dim tool As New FenlaNia.ETS_ProfileGraphic()
+        tool.OnCreate(m_app)
+        Assert.True(tool.Enabled)
+        tool.OnClick()
+        Click(tool, 40, 21)
+        AssertOpenFor("Profile Graphic", 20, 20, 60, 20, 60, 50, 20, 20)
+        Assert.False(tool.Enabled)
+        CloseProfile()
+        ' The selection dialog selects the point's two graphics by name, groups them, deletes the group.
+        Dim cmd As New FenlaNia.ETS_SelectGraphics()
+        cmd.OnCreate(m_app)
+        cmd.OnClick()
+        Dim dlg As App.ElementSelectionForm = Application.OpenForms.OfType(Of App.ElementSelectionForm)().Single()
+        Dim names As String() = dlg.NamesComboBox.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray()
+        Assert.Equal(4, names.Length)
+        dlg.NamesComboBox.SelectedItem = App.StringTable.ET_StrRes(45465)
+        dlg.SelectButton.PerformClick()
+        Assert.Equal("1", dlg.SelectedLabel.Text)
+        dlg.NamesComboBox.SelectedItem = App.StringTable.ET_StrRes(45498)
+        dlg.HowComboBox.SelectedIndex = 1
+        dlg.SelectButton.PerformClick()
+        Assert.Equal("2", dlg.SelectedLabel.Text)
+        dlg.GroupElementsButton.PerformClick()
+        Assert.Equal(2, Graphics(map).Count)
+        dlg.DeleteButton.PerformClick()
+        Assert.Equal("0", dlg.SelectedLabel.Text)
+        Assert.Equal(ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon, Graphics(map).Single().Geometry.GeometryType)
+        dlg.Close()
+    End Sub
+
 End Class
