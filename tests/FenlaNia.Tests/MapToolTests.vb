@@ -296,4 +296,55 @@ Public Class MapToolTests
         dlg.Close()
     End Sub
 
+
+    ''' <summary>A shapefile of one polyline (no Z) through the given x, y pairs, with an ID field.</summary>
+    Private Function LineShapefile(ByVal name As String, ByVal ParamArray xy() As Double) As String
+        Dim n As Integer = xy.Length \ 2
+        Dim xs = Enumerable.Range(0, n).Select(Function(i) xy(2 * i)), ys = Enumerable.Range(0, n).Select(Function(i) xy(2 * i + 1))
+        Dim box() As Double = {xs.Min(), ys.Min(), xs.Max(), ys.Max()}
+        Dim rec As New IO.MemoryStream
+        Dim w As New IO.BinaryWriter(rec)
+        w.Write(3) : Array.ForEach(box, Sub(v) w.Write(v)) : w.Write(1) : w.Write(n) : w.Write(0)
+        Array.ForEach(xy, Sub(v) w.Write(v))
+        Dim content() As Byte = rec.ToArray()
+        Dim big As Func(Of Integer, Byte()) = Function(v) BitConverter.GetBytes(v).Reverse().ToArray()
+        Dim header As Func(Of Integer, Byte()) =
+            Function(words)
+                Dim h As New IO.MemoryStream
+                Dim hw As New IO.BinaryWriter(h)
+                hw.Write(big(9994)) : hw.Write(New Byte(19) {}) : hw.Write(big(words)) : hw.Write(1000) : hw.Write(3)
+                Array.ForEach(box, Sub(v) hw.Write(v)) : hw.Write(New Byte(31) {})
+                Return h.ToArray()
+            End Function
+        Dim basePath As String = IO.Path.Combine(m_dir, name)
+        IO.File.WriteAllBytes(basePath & ".shp", header(50 + 4 + content.Length \ 2).Concat(big(1)).Concat(big(content.Length \ 2)).Concat(content).ToArray())
+        IO.File.WriteAllBytes(basePath & ".shx", header(54).Concat(big(50)).Concat(big(content.Length \ 2)).ToArray())
+        Dim dbf As New IO.MemoryStream
+        Dim d As New IO.BinaryWriter(dbf)
+        d.Write(New Byte() {3, 126, 1, 1}) : d.Write(1) : d.Write(CShort(65)) : d.Write(CShort(11)) : d.Write(New Byte(19) {})
+        d.Write(Text.Encoding.ASCII.GetBytes("ID".PadRight(11, ChrW(0)))) : d.Write(CByte(AscW("N"c))) : d.Write(New Byte(3) {}) : d.Write(New Byte() {10, 0}) : d.Write(New Byte(13) {})
+        d.Write(CByte(13)) : d.Write(Text.Encoding.ASCII.GetBytes(" " & "1".PadLeft(10))) : d.Write(CByte(26))
+        IO.File.WriteAllBytes(basePath & ".dbf", dbf.ToArray())
+        Return basePath & ".shp"
+    End Function
+
+    <Fact>
+    Public Sub AClickedFeatureOfTheChosenLineLayerIsProfiledAndAClickBesideItIsNot()
+        Dim map As IMap = MapWithPlane()
+        CloseProfile()
+        Dim roads As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(LineShapefile("roads", 10, 10, 35, 10, 60, 10))
+        roads.Name = "roads"
+        map.AddLayer(roads)
+        Chooser().SelectedItem = "roads"
+        Dim tool As New FenlaNia.ETS_ProfileFeature()
+        tool.OnCreate(m_app)
+        Assert.True(tool.Enabled)
+        tool.OnClick()
+        Click(tool, 30, 30)
+        Assert.Null(App.WindowInterop.ProfileForm)
+        Click(tool, 30, 12)
+        AssertOpenFor(App.StringTable.sw(43445), 10, 10, 35, 10, 60, 10)
+        CloseProfile()
+    End Sub
+
 End Class
