@@ -92,6 +92,9 @@ Public Class MapToolTests
         map.DeleteLayer(dem)
         Assert.DoesNotContain("dem", box.Items.Cast(Of Object).Select(Function(o) o.ToString()))
         Assert.Equal("tin", box.Text)
+        ' A surface renamed in the table of contents is offered under its new name.
+        CType(map, ESRI.ArcGIS.Carto.Map).RenameLayer(map.Layer(0), "tin2")
+        Assert.Equal({"plane", "tin2"}, box.Items.Cast(Of Object).Select(Function(o) o.ToString()).OrderBy(Function(s) s).ToArray())
     End Sub
 
     <Fact>
