@@ -44,6 +44,10 @@ Module Program
         Dim instance As Object = Activator.CreateInstance(classType)
         Console.WriteLine("created " & classType.FullName)
 
+        For Each arg As String In rest.Where(Function(r) r.StartsWith("surface="))
+            PickSurface(app, arg.Substring(8))
+        Next
+        rest = rest.Where(Function(r) Not r.StartsWith("surface=")).ToArray()
         If TypeOf instance Is ICommand Then Return RunCommand(CType(instance, ICommand), app, rest)
         If TypeOf instance Is IToolBarDef Then
             Dim bar As IToolBarDef = CType(instance, IToolBarDef)
@@ -85,7 +89,13 @@ Module Program
             Console.WriteLine("click")
             cmd.OnClick()
             Dim tool As ITool = TryCast(cmd, ITool)
-            If tool IsNot Nothing Then Mouse(tool, app, clicks)
+            If tool IsNot Nothing Then
+                Mouse(tool, app, clicks)
+                PrintGraphics(app)
+                For Each f As Form In Application.OpenForms
+                    If f.Visible Then Console.WriteLine("window " & f.GetType().Name & " " & f.Text)
+                Next
+            End If
         Catch ex As Exception
             Console.WriteLine("error " & ex.GetType().Name & ": " & ex.Message)
             WaitForWindows()
@@ -105,20 +115,70 @@ Module Program
                 tool.OnDblClick()
                 Continue For
             End If
-            Dim xy() As String = arg.Split(","c)
-            Dim p As New ESRI.ArcGIS.Geometry.Point()
-            p.X = Double.Parse(xy(0), Globalization.CultureInfo.InvariantCulture)
-            p.Y = Double.Parse(xy(1), Globalization.CultureInfo.InvariantCulture)
+            ' x,y: a click there; x1,y1>x2,y2: the button pressed at the first point, the pointer
+            ' dragged to the second and released there.
+            Dim pts As ESRI.ArcGIS.Geometry.IPoint() = arg.Split(">"c).Select(Function(xy) MapPoint(xy)).ToArray()
+            Dim display As ESRI.ArcGIS.Display.IScreenDisplay = doc.ActiveView.ScreenDisplay
             Dim px, py As Integer
-            doc.ActiveView.ScreenDisplay.DisplayTransformation.FromMapPoint(p, px, py)
-            Console.WriteLine("click at " & arg)
+            Dim track As Queue(Of ESRI.ArcGIS.Geometry.IPoint) = CType(display, ESRI.ArcGIS.Display.ScreenDisplay).PointerTrack
+            If pts.Length > 1 Then
+                For Each p As ESRI.ArcGIS.Geometry.IPoint In pts
+                    track.Enqueue(p)
+                Next
+            End If
+            Console.WriteLine(If(pts.Length > 1, "drag ", "click at ") & arg)
+            display.DisplayTransformation.FromMapPoint(pts(0), px, py)
+            tool.OnMouseMove(0, 0, px, py)
             tool.OnMouseDown(1, 0, px, py)
+            display.DisplayTransformation.FromMapPoint(pts(pts.Length - 1), px, py)
+            If pts.Length > 1 Then tool.OnMouseMove(1, 0, px, py)
             tool.OnMouseUp(1, 0, px, py)
+            track.Clear()
         Next
     End Sub
 
     ''' <summary>ArcMap hosts a tool control's window (hWnd) on a toolbar: here a small window.</summary>
-    Sub ShowOnToolbar(ByVal toolControl As IToolControl, ByVal caption As String)
+    Function MapPoint(ByVal xy As String) As ESRI.ArcGIS.Geometry.IPoint
+        Dim c() As String = xy.Split(","c)
+        Dim p As New ESRI.ArcGIS.Geometry.Point()
+        p.X = Double.Parse(c(0), Globalization.CultureInfo.InvariantCulture)
+        p.Y = Double.Parse(c(1), Globalization.CultureInfo.InvariantCulture)
+        Return p
+    End Function
+
+    ''' <summary>What the map shows after the clicks: each graphic's name, text and vertices (x y z).</summary>
+    Sub PrintGraphics(ByVal app As MxApplication)
+        Dim gc As ESRI.ArcGIS.Carto.IGraphicsContainer = CType(CType(app.Document, IMxDocument).FocusMap, ESRI.ArcGIS.Carto.IGraphicsContainer)
+        gc.Reset()
+        Dim e As ESRI.ArcGIS.Carto.IElement = gc.Next()
+        While e IsNot Nothing
+            Dim props As ESRI.ArcGIS.Carto.IElementProperties = TryCast(e, ESRI.ArcGIS.Carto.IElementProperties)
+            Dim textProp As PropertyInfo = e.GetType().GetProperty("Text")
+            Dim text As Object = If(textProp Is Nothing, Nothing, textProp.GetValue(e, Nothing))
+            Console.WriteLine("graphic " & If(props Is Nothing, "", props.Name) & If(text Is Nothing, "", " text " & text.ToString()))
+            Dim pt As ESRI.ArcGIS.Geometry.IPoint = TryCast(e.Geometry, ESRI.ArcGIS.Geometry.IPoint)
+            Dim pc As ESRI.ArcGIS.Geometry.IPointCollection = TryCast(e.Geometry, ESRI.ArcGIS.Geometry.IPointCollection)
+            If pt IsNot Nothing Then Console.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "  {0:0.###} {1:0.###} {2:0.###}", pt.X, pt.Y, pt.Z))
+            If pc IsNot Nothing Then
+                For i As Integer = 0 To pc.PointCount - 1
+                    Console.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "  {0:0.###} {1:0.###} {2:0.###}", pc.Point(i).X, pc.Point(i).Y, pc.Point(i).Z))
+                Next
+            End If
+            e = gc.Next()
+        End While
+    End Sub
+
+    ''' <summary>ARG surface=NAME: the user picks NAME in the surface chooser on the toolbar (the
+    ''' tool control FenlaNia.ETS_SurfaceLayerCombo, created and hooked as ArcMap does).</summary>
+    Sub PickSurface(ByVal app As MxApplication, ByVal name As String)
+        Dim chooser As ICommand = CType(Activator.CreateInstance(FindClass("FenlaNia.ETS_SurfaceLayerCombo")), ICommand)
+        chooser.OnCreate(app)
+        Dim box As ComboBox = CType(Control.FromHandle(New IntPtr(CType(chooser, IToolControl).hWnd)), ComboBox)
+        box.SelectedItem = name
+        Console.WriteLine("surface " & box.Text)
+    End Sub
+
+        Sub ShowOnToolbar(ByVal toolControl As IToolControl, ByVal caption As String)
         Console.WriteLine("drop on toolbar " & toolControl.OnDrop(esriCmdBarType.esriCmdBarTypeToolbar))
         Dim child As Control = Control.FromHandle(New IntPtr(toolControl.hWnd))
         Dim bar As New Form()

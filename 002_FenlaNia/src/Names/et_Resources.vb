@@ -1,5 +1,5 @@
 ' The constant set et_Resources, written from its callers (read in ETS_GPSlopeFromPolygonZTIN.vb).
-Public Module et_Resources
+Partial Public Module et_Resources
 
     ' code, read in ETS_GPSlopeFromPolygonZTIN.vb:133
     Public Const Chc_Degree As String = "Chc degree"
@@ -50,4 +50,88 @@ Public Module et_Resources
     ' ETS_GPSlopeFromPolygonZTIN.vb:27)
     Public ReadOnly et_GPFunctions() As String = {"Aspect From Polygon Z TIN", "Edges From Polygon Z TIN", _
         "Nodes From Polygon Z TIN", "Peaks And Sinks From Polygon Z TIN", "Slope From Polygon Z TIN"}
+End Module
+
+''' <summary>The texts ETS_PolygonOnSurface reads.</summary>
+Partial Public Module et_Resources
+    ''' <summary>The tool category, as the other tools give it.</summary>
+    Friend ReadOnly Property strToolCategory() As String
+        Get
+            Return StringTable.sw(214)
+        End Get
+    End Property
+    ''' <summary>The help file, as the other tools give it.</summary>
+    Friend ReadOnly Property strHelpFile() As String
+        Get
+            Return StringTable.sw(43613)
+        End Get
+    End Property
+    Friend ReadOnly Property strPolyOnSurface() As String
+        Get
+            Return "Polygon On Surface"
+        End Get
+    End Property
+    ''' <summary>The tool's unique name.</summary>
+    Friend ReadOnly Property strETS_PolygonOnSurface() As String
+        Get
+            Return "FenlaNia_PolygonOnSurface"
+        End Get
+    End Property
+    ''' <summary>The name of the graphic the draped polygon becomes.</summary>
+    Friend ReadOnly Property strETS_polyOnSurface_Layer() As String
+        Get
+            Return "PolygonOnSurface"
+        End Get
+    End Property
+    ''' <summary>The edit layer kind GraphicElementHelpers.ETS_IsSuitableAll takes for a polygon layer with Z.</summary>
+    Friend ReadOnly Property strFenlaNiaAsLayer() As String
+        Get
+            Return StringTable.sw(46299)
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_MinDistance() As String
+        Get
+            Return "Sample distance:"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_MsgBoxPrefix() As String
+        Get
+            Return "Error: "
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_PolygonOnSurface_New() As String
+        Get
+            Return "ETS_PolygonOnSurface.New"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_BarrierPtrMethod() As String
+        Get
+            Return "ETS_PolygonOnSurface.Enabled"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_PolygonOnSurface_OnClick() As String
+        Get
+            Return "ETS_PolygonOnSurface.OnClick"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_CurveOnSurface_OnKeyDown2() As String
+        Get
+            Return "ETS_PolygonOnSurface.OnKeyDown"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_PolygonOnSurface_OnMouseDown() As String
+        Get
+            Return "ETS_PolygonOnSurface.OnMouseDown"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_DrainageOnSurface_ClickDbl() As String
+        Get
+            Return "ETS_PolygonOnSurface.OnMouseMove"
+        End Get
+    End Property
+    Friend ReadOnly Property strETS_PolygonOnSurface_OnMDblClk() As String
+        Get
+            Return "ETS_PolygonOnSurface.OnDblClick"
+        End Get
+    End Property
 End Module
