@@ -149,7 +149,7 @@ Partial Public Class frmETS_Profile
                     Else
                         ' Total Curve profiles are rebuilt from the line alone, with no layer
                         ' name.
-                        profPoints = SurfaceLayerHelpers.ET_updateChartTC(pPolyline)
+                        profPoints = SurfaceLayerHelpers.setProfile(pPolyline)
                         If profPoints Is Nothing Then
                             pProfPointList = New List(Of profPoint)
                             p0.Station = 0
@@ -197,7 +197,7 @@ nextIteration:
                     ' The surface named by the point layer must be a key in ColProfiles, otherwise
                     ' this lookup fails and the rest of the refresh is abandoned.
                     altProfile = cControl.ColProfiles.Item(surfback.Surface)
-                    SurfaceLayerHelpers.ET_updatePointSurfaceNestedHeight(surfback, altProfile)
+                    SurfaceLayerHelpers.InterpolateProfile(surfback, altProfile)
                 ElseIf TypeOf pItem Is FenlaNia.ZalsaZo.pPoint Then
                     'search in the collection of profiles the data for the current column name.
                     pPointBuffer = pItem

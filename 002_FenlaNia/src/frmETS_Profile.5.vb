@@ -212,7 +212,7 @@ Partial Public Class frmETS_Profile
         Try
 
             'collection of the list of surface layer names
-            pSfLayers = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(43214), False, 0)
+            pSfLayers = LayerFinder.ET_GfenlaNiaLayers(gETISurfaceType, False, 0)
 
             surfList = New List(Of String)
 
@@ -285,16 +285,16 @@ Partial Public Class frmETS_Profile
 
             If pForm.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-                surfName = pForm.ekz.Text
+                surfName = pForm.SurfaceComboBox.Text
 
                 ' The special entry is not a surface layer, so a different helper is called and it
                 ' receives no surface name.
                 If surfName <> StringTable.sw(66778) Then
 
-                    pNewProfile = SurfaceLayerHelpers.ek(surfName, _profilePolyline)
+                    pNewProfile = SurfaceLayerHelpers.ET_updateChartVC(surfName, _profilePolyline)
 
                 Else
-                    pNewProfile = SurfaceLayerHelpers.el(_profilePolyline)
+                    pNewProfile = SurfaceLayerHelpers.setProfile(_profilePolyline)
 
                 End If
 
@@ -400,14 +400,14 @@ Partial Public Class frmETS_Profile
                 'get or set the fields
                 sname = pAddLayer.cmbLay.Text
                 surface = pAddLayer.cmbSurface.Text
-                gfield = pAddLayer.eks.Text
+                gfield = pAddLayer.FieldListCombo.Text
                 dtype = pAddLayer.displayType
 
-                elevation = pAddLayer.ekg.Text
+                elevation = pAddLayer.RecordTypeCombo.Text
                 ' CSng parses with the current culture. Non-numeric text throws, which the Catch
                 ' logs, and no profile is added.
-                height = CSng(pAddLayer.ekv.Text)
-                stacked = pAddLayer.ekt.Checked
+                height = CSng(pAddLayer.BufferTextBox.Text)
+                stacked = pAddLayer.StackedCheck.Checked
                 def = pAddLayer.defList
 
                 pFeatureLayer = LayerFinder.ET_getLayer(sname)
@@ -422,7 +422,7 @@ Partial Public Class frmETS_Profile
                 ' other than polygon, polyline and point add no profile.
                 If pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon _
                         Or pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
-                    Dim pTiInterProfiles As List(Of ZalsaZo.sInter) = SurfaceLayerHelpers.em(_profilePolyline, sname, gfield)
+                    Dim pTiInterProfiles As List(Of ZalsaZo.sInter) = SurfaceLayerHelpers.ET_fillSurfaceProfile(_profilePolyline, sname, gfield)
                     Dim pInterProfile As New ZalsaZo.pInter(sname)
 
                     pInterProfile.NameField = gfield
@@ -438,7 +438,7 @@ Partial Public Class frmETS_Profile
 
                 ElseIf pFeatureClass.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint Then
                     'add point feature
-                    Dim pTiVectorProfiles As List(Of ZalsaZo.sPoint) = SurfaceLayerHelpers.en(_profilePolyline, sname, surface, gfield, height, dtype, elevation, stacked, def)
+                    Dim pTiVectorProfiles As List(Of ZalsaZo.sPoint) = SurfaceLayerHelpers.ET_fillPointProfile(_profilePolyline, sname, surface, gfield, height, dtype, elevation, stacked, def)
                     Dim pVecProfile As New ZalsaZo.pPoint(sname)
 
                     'set definitions and heights
@@ -522,12 +522,12 @@ Partial Public Class frmETS_Profile
             geomTypes.Add(ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint)
             geomTypes.Add(ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline)
 
-            pPoly = SurfaceLayerHelpers.ew(geomTypes, True, False)
+            pPoly = SurfaceLayerHelpers.ETS_GetFirstFeatureLayer(geomTypes, True, False)
 
             If pPoly IsNot Nothing Then
                 form = New frmETS_SaveInLayer(Me)
 
-                form.fdd.Text = pPoly.Name
+                form.LayerLabel.Text = pPoly.Name
 
                 'load the layer names
                 For Each player In Me.cControl.colNames
@@ -535,7 +535,7 @@ Partial Public Class frmETS_Profile
                     ' Only profiles of this one type are offered for saving. The same filter is
                     ' used by the other save and statistics actions.
                     If player.pType = StringTable.sw(41447) Then
-                        form.fdf.Items.Add(player.pName)
+                        form.SurfaceComboBox.Items.Add(player.pName)
                     End If
 
                 Next player
@@ -570,7 +570,7 @@ Partial Public Class frmETS_Profile
 
                 If player.pType = StringTable.sw(41447) Then
 
-                    form.fdo.Items.Add(player.pName)
+                    form.SurfaceComboBox.Items.Add(player.pName)
                 End If
 
             Next player
@@ -631,7 +631,7 @@ Partial Public Class frmETS_Profile
             For Each player In Me.cControl.colNames
 
                 If player.pType = StringTable.sw(41447) Then
-                    form.feb.Items.Add(player.pName)
+                    form.SurfaceComboBox.Items.Add(player.pName)
                 End If
 
             Next player

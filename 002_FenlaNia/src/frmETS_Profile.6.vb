@@ -145,9 +145,9 @@ Partial Public Class frmETS_Profile
             ' Only "surface" and "visibility" rebuild here. Any other mode keeps the old chart
             ' with the new setting.
             Select Case _profileMode
-                Case "surface"
+                Case StringTable.GetString(43445)
                     Call newProfile(_profilePolyline)
-                Case "visibility"
+                Case StringTable.GetString(42539)
                     Call newVisibilityProfile(_profilePolyline)
             End Select
         Catch ex As Exception
@@ -480,7 +480,7 @@ Partial Public Class frmETS_Profile
             pTransform2D.Rotate(pFromPoint, RotationAngle)
             _profilePolyline = pTransform2D
             ' The profile is rebuilt on the rotated line.
-            Call RefreshVisibilityProfile()
+            Call updateProfileCreation()
         Catch ex As Exception
             Call ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString, Me.Name & "btnAnimateBack_Click()", False)
         End Try
@@ -495,7 +495,7 @@ Partial Public Class frmETS_Profile
             Dim pTransform2D As ITransform2D = _profilePolyline
             pTransform2D.Rotate(pFromPoint, RotationAngle)
             _profilePolyline = pTransform2D
-            Call RefreshVisibilityProfile()
+            Call updateProfileCreation()
         Catch ex As Exception
             Call ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString, Me.Name & "_btnAnimate_Click()", False)
         End Try

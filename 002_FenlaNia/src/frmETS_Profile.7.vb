@@ -38,7 +38,7 @@ Partial Public Class frmETS_Profile
                 Dim pTransform As ITransform2D = CType(_profilePolyline, ITransform2D)
                 pTransform.Rotate(pPointM, dAngle)
                 _profilePolyline = CType(pTransform, IPolyline)
-                UpdateRotation()
+                updateProfileCreation()
                 System.Windows.Forms.Application.DoEvents()
             Next
 
@@ -64,7 +64,7 @@ Partial Public Class frmETS_Profile
                 Dim pTransform As ITransform2D = CType(_profilePolyline, ITransform2D)
                 pTransform.Rotate(pPointM, dAngle)
                 _profilePolyline = CType(pTransform, IPolyline)
-                UpdateRotation()
+                updateProfileCreation()
                 System.Windows.Forms.Application.DoEvents()
             Next
 

@@ -60,7 +60,10 @@ Partial Public Class frmETS_Profile
         Me.SaveImageButton = NewItem("SaveImageMenuItem", "Save Chart &Image...")
         Me.eym = NewItem("ExportProfileMenuItem", "&Export Profile Data...")
         Me.ezf = NewItem("ExportStatisticsMenuItem", "Export S&tatistics...")
-        Me.FileMenuItem.DropDownItems.InsertRange(0, New System.Windows.Forms.ToolStripItem() {Me.ewp, Me.ews, Me.eys, New System.Windows.Forms.ToolStripSeparator, Me.SaveImageButton, Me.eym, Me.ezf, New System.Windows.Forms.ToolStripSeparator})
+        Dim fileItems() As System.Windows.Forms.ToolStripItem = {Me.ewp, Me.ews, Me.eys, New System.Windows.Forms.ToolStripSeparator, Me.SaveImageButton, Me.eym, Me.ezf, New System.Windows.Forms.ToolStripSeparator}
+        For i As Integer = 0 To fileItems.Length - 1
+            Me.FileMenuItem.DropDownItems.Insert(i, fileItems(i))
+        Next
 
         Me.DataMenuItem = NewItem("DataMenuItem", "&Data")
         Me.SaveDataButton = NewItem("ViewProfileDataMenuItem", "View Profile &Data...")
@@ -105,6 +108,43 @@ Partial Public Class frmETS_Profile
         Me.UpdateVisibilityButton = Me.ExportButton
         Me.ResetProfileButton = Me.ProfileToolButton
         Me.HeightExtentButton = Me.CopyButton2
+        Me.LosOptionsButton.Enabled = False
     End Sub
+
+    ''' <summary>Line-of-sight mode: its options on; adding surfaces, layers and cross sections, which
+    ''' only a surface profile has, off.</summary>
+    Private Sub setLOSEnabled()
+        Me.LosOptionsButton.Enabled = True
+        Me.eya.Enabled = False
+        Me.exr.Enabled = False
+        Me.CrossSectionButton.Enabled = False
+    End Sub
+
+    ''' <summary>The tree's rows under a layer: one legend row (no type) per point definition of a
+    ''' point layer, else one with the layer's own legend image.</summary>
+    Private Function GetChildren(ByVal model As Object) As IEnumerable
+        Dim rows As New List(Of ZalsaZo.layerDef)
+        Dim lDef As ZalsaZo.layerDef = CType(model, ZalsaZo.layerDef)
+        If lDef.pType = String.Empty OrElse Not cControl.ColProfiles.Contains(lDef.pName) Then Return rows
+        Dim pt As ZalsaZo.pPoint = TryCast(cControl.ColProfiles(lDef.pName), ZalsaZo.pPoint)
+        If pt IsNot Nothing AndAlso pt.definitionList.Count > 0 Then
+            For Each d As ZalsaZo.graphDefinition In pt.definitionList
+                rows.Add(New ZalsaZo.layerDef(d.pLabel, String.Empty, d.pImage))
+            Next
+        Else
+            rows.Add(New ZalsaZo.layerDef(lDef.pName, String.Empty, lDef.pImage))
+        End If
+        Return rows
+    End Function
+
+    ''' <summary>The first cross section of the segment pLine: WindowInterop.MeasuredLength long,
+    ''' square to it and centred on its start.</summary>
+    Private Function UnitLine(ByVal pLine As ESRI.ArcGIS.Geometry.ILine) As ESRI.ArcGIS.Geometry.IPolyline
+        Dim pSeg As New ESRI.ArcGIS.Geometry.Polyline
+        Dim pc As ESRI.ArcGIS.Geometry.IPointCollection = pSeg
+        pc.AddPoint(pLine.FromPoint)
+        pc.AddPoint(pLine.ToPoint)
+        Return App.SurfaceLayerHelpers.CrossSectionAt(pSeg, 0, App.WindowInterop.MeasuredLength)
+    End Function
 
 End Class

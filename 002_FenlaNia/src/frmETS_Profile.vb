@@ -103,7 +103,7 @@ Partial Public Class frmETS_Profile
 #End Region
 
     ''' <summary>
-    ''' dType selects the mode. "Great Circle" builds the line-of-sight view and string 43445 builds
+    ''' dType selects the mode. String 42539 builds the line-of-sight view and string 43445 builds
     ''' the elevation profile. Any other value matches neither branch, so the chart is added without
     ''' configChart and the menus are set as in profile mode.
     ''' </summary>
@@ -133,7 +133,7 @@ Partial Public Class frmETS_Profile
             cControl.ColProfiles = New Collection
 
             'Create profile object
-            If Me._profileMode = "Great Circle" Then
+            If Me._profileMode = App.StringTable.GetString(42539) Then
                 setLOSEnabled()
                 Me.RedoMenuItem.Enabled = False
                 Me.PrintMenuItem.Enabled = False
@@ -195,7 +195,7 @@ Partial Public Class frmETS_Profile
 
             ' This mode check runs after the chart setup and sets the final menu and toolbar
             ' state. Redo is set again here to the same value the earlier branch gave it.
-            If Me._profileMode = "Great Circle" Then
+            If Me._profileMode = App.StringTable.GetString(42539) Then
                 Me.RedoMenuItem.Enabled = False
                 Me.GroupMenuItem.Enabled = False
                 Me.SecondaryToolStrip.Visible = True

@@ -173,7 +173,7 @@ Public Class frmETS_SaveData
                             ' In this mode heights are looked up at each merged point, not read
                             ' from the profile points. A surface can then get a value at a station
                             ' it never sampled.
-                            currentRow.Cells(pColumnName).Value = SurfaceLayerHelpers.ETdirectChargeInfo(pColumnName, _
+                            currentRow.Cells(pColumnName).Value = ETdirectChargeInfo(pColumnName, _
                                         pStationPoint)
                         End If
                     Next
@@ -224,7 +224,7 @@ Public Class frmETS_SaveData
         Dim rowInd As Integer
         Dim colInd As Integer
         Dim valueToEx As String
-        Dim cvsSeparator As String = ",,"
+        Dim cvsSeparator As String = ","
 
         Try
             'Write the titles

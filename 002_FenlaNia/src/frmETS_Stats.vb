@@ -145,8 +145,8 @@ Public Class frmETS_Stats
                         dMinZ = previousPoint.Height
                         dMaxZ = previousPoint.Height
                     Else
-                        dMinZ = -999999
-                        dMaxZ = 999999
+                        dMinZ = 999999
+                        dMaxZ = -999999
                     End If
 
                     ' The first point only seeds previousPoint and the range; the jump still
@@ -200,8 +200,8 @@ Public Class frmETS_Stats
                     End If
 
                     ' see if we have a new max/min elevation
-                    If currentPoint.Height > dMinZ Then dMinZ = currentPoint.Height
-                    If currentPoint.Height < dMaxZ Then dMaxZ = currentPoint.Height
+                    If currentPoint.Height < dMinZ Then dMinZ = currentPoint.Height
+                    If currentPoint.Height > dMaxZ Then dMaxZ = currentPoint.Height
                 Else
                     dGripDistance += st
                 End If

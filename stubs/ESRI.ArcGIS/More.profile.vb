@@ -97,3 +97,126 @@ Namespace ESRI.ArcGIS.Carto
         Implements ITinLayer2
     End Class
 End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+
+    ''' <summary>Moves and turns a geometry in place.</summary>
+    Public Interface ITransform2D
+        Sub Rotate(ByVal Origin As IPoint, ByVal rotationAngle As Double)
+    End Interface
+
+    ''' <summary>Turns every vertex about Origin by rotationAngle radians, counter-clockwise.</summary>
+    Partial Public MustInherit Class PartsGeometry
+        Implements ITransform2D
+        Public Sub Rotate(Origin As IPoint, rotationAngle As Double) Implements ITransform2D.Rotate
+            Dim ox As Double = Origin.X, oy As Double = Origin.Y
+            Dim c As Double = Math.Cos(rotationAngle), s As Double = Math.Sin(rotationAngle)
+            For Each part In Parts
+                For i As Integer = 0 To part.Count - 1
+                    Dim p As IPoint = part(i)
+                    Dim dx As Double = p.X - ox, dy As Double = p.Y - oy
+                    Dim q As IPoint = CType(CType(p, esriSystem.IClone).Clone(), IPoint)
+                    q.PutCoords(ox + dx * c - dy * s, oy + dx * s + dy * c)
+                    part(i) = q
+                Next
+            Next
+        End Sub
+    End Class
+
+    ''' <summary>A straight segment between two points.</summary>
+    Public Interface ILine
+        ReadOnly Property FromPoint() As IPoint
+        ReadOnly Property ToPoint() As IPoint
+        ReadOnly Property Length() As Double
+        Sub PutCoords(ByVal from As IPoint, ByVal [to] As IPoint)
+    End Interface
+
+    Public Class Line
+        Implements ILine
+        Private m_from, m_to As IPoint
+        Public ReadOnly Property FromPoint As IPoint Implements ILine.FromPoint
+            Get
+                Return m_from
+            End Get
+        End Property
+        Public ReadOnly Property ToPoint As IPoint Implements ILine.ToPoint
+            Get
+                Return m_to
+            End Get
+        End Property
+        Public ReadOnly Property Length As Double Implements ILine.Length
+            Get
+                Return Math.Sqrt((m_to.X - m_from.X) ^ 2 + (m_to.Y - m_from.Y) ^ 2)
+            End Get
+        End Property
+        Public Sub PutCoords(from As IPoint, [to] As IPoint) Implements ILine.PutCoords
+            m_from = from : m_to = [to]
+        End Sub
+    End Class
+
+    Public Class LineClass
+        Inherits Line
+    End Class
+
+End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+    Public Interface IElementProperties2
+        Inherits IElementProperties
+    End Interface
+End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+
+    Public Enum esriSegmentExtension
+        esriNoExtension = 0
+        esriExtendTangentAtFrom = 1
+        esriExtendTangentAtTo = 4
+        esriExtendTangents = 5
+    End Enum
+
+    Partial Public Interface ICurve
+        Sub QueryPoint(ByVal extension As esriSegmentExtension, ByVal distanceAlongCurve As Double, ByVal asRatio As Boolean, ByVal outPoint As IPoint)
+    End Interface
+
+    Partial Public MustInherit Class PartsGeometry
+        ''' <summary>The point at a distance (or ratio of the length) along the parts, in the XY
+        ''' plane; Z interpolated. Without extension the point stays on the curve's ends.</summary>
+        Protected Sub QueryPointAlong(ByVal distanceAlongCurve As Double, ByVal asRatio As Boolean, ByVal outPoint As IPoint)
+            Dim d As Double = If(asRatio, distanceAlongCurve * PartsLength(), distanceAlongCurve)
+            Dim total As Double = 0
+            Dim last As IPoint = Nothing
+            For Each part In Parts
+                For i As Integer = 1 To part.Count - 1
+                    Dim a As IPoint = part(i - 1), b As IPoint = part(i)
+                    Dim len As Double = Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2)
+                    If d <= total + len AndAlso len > 0 Then
+                        Dim f As Double = Math.Max(0, (d - total) / len)
+                        outPoint.PutCoords(a.X + f * (b.X - a.X), a.Y + f * (b.Y - a.Y))
+                        outPoint.Z = a.Z + f * (b.Z - a.Z)
+                        Return
+                    End If
+                    total += len
+                    last = b
+                Next
+            Next
+            If last IsNot Nothing Then
+                outPoint.PutCoords(last.X, last.Y)
+                outPoint.Z = last.Z
+            End If
+        End Sub
+    End Class
+
+    Partial Public Class Polyline
+        Public Sub QueryPoint(extension As esriSegmentExtension, distanceAlongCurve As Double, asRatio As Boolean, outPoint As IPoint) Implements ICurve.QueryPoint
+            QueryPointAlong(distanceAlongCurve, asRatio, outPoint)
+        End Sub
+    End Class
+
+    Partial Public Class Polygon
+        Public Sub QueryPoint(extension As esriSegmentExtension, distanceAlongCurve As Double, asRatio As Boolean, outPoint As IPoint) Implements ICurve.QueryPoint
+            QueryPointAlong(distanceAlongCurve, asRatio, outPoint)
+        End Sub
+    End Class
+
+End Namespace

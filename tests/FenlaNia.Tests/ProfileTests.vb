@@ -2,6 +2,11 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.ArcMapUI
 Imports FenlaNia.ZalsaZo
+Imports System.Windows.Forms
+
+' The extension keeps its application, settings and profile window in shared fields, so tests that
+' set them must not run at the same time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class ProfileTests
     Implements IDisposable
@@ -82,6 +87,70 @@ Public Class ProfileTests
         Dim p As Profile = App.SurfaceLayerHelpers.ET_updateChartVC("plane", Line(80, 50, 120, 50))
         Assert.Equal(-1000000000.0F, p.pointList.Last().Height)
         Assert.Equal(180.0, p.MinHeight, 3)
+    End Sub
+
+    ''' <summary>The profile window opened as the map tools open it, over the plane.</summary>
+    Private Function OpenWindow(ByVal line As IPolyline) As FenlaNia.frmETS_Profile
+        MapWithPlane()
+        App.AppConfig.Settings.SampleDistance = 10
+        Dim f As New FenlaNia.frmETS_Profile(line, App.StringTable.GetString(43445))
+        App.WindowInterop.ProfileForm = f
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub WindowOpensWithAProfileOfEverySurfaceUnderTheLine()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30))
+            Assert.Equal(2, f.cControl.ColProfiles.Count)
+            Assert.Equal(2, f.cControl.colNames.Count)
+            Dim p As Profile = CType(f.cControl.ColProfiles("tin"), Profile)
+            Assert.Equal(110.0F, p.pointList(3).Height, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StatisticsGiveTheLowestAndHighestHeight()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30)), st As New FenlaNia.frmETS_Stats(f)
+            st.SurfaceComboBox.Items.Add("plane")
+            st.SurfaceComboBox.Text = "plane"
+            ' The grid fills when the chosen surface's text changes (Mono's list box raises no
+            ' TextChanged on a pick, so the dialog's handler is called as Windows calls it).
+            GetType(FenlaNia.frmETS_Stats).GetMethod("SurfaceComboBox_TextChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(st, {st.SurfaceComboBox, EventArgs.Empty})
+            Dim rows = st.StatsGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).ToDictionary(Function(r) CStr(r.Cells("colHeader").Value), Function(r) CStr(r.Cells("colValue").Value))
+            Assert.Equal(80.0.ToString(App.ET_NumFormat), rows(App.ET_STF_MINZ_TXT))
+            Assert.Equal(140.0.ToString(App.ET_NumFormat), rows(App.ET_STF_MAXZ_TXT))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CsvExportWritesOneRowPerPointWithSingleSeparators()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30))
+            Dim csv As String = IO.Path.Combine(m_dir, "all.csv")
+            Assert.True(App.SurfaceLayerHelpers.ET_SaveAllProfilesToCSV(csv, App.StringTable.GetString(43445), f.cControl))
+            Dim lines() As String = IO.File.ReadAllLines(csv)
+            Assert.Equal(1 + 14, lines.Length)
+            Assert.Contains("plane,Raster,30,110,,", lines)
+            Assert.DoesNotContain(",,,,,,", String.Join(vbLf, lines))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavedProjectReopensWithItsLayersAndSymbology()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30))
+            Dim prj As String = IO.Path.Combine(m_dir, "p.edt")
+            CType(f.cControl.ColSymbology("tin"), profileSymbology).line.width = 7
+            Assert.True(App.LayerFieldNames.lf(prj, App.StringTable.GetString(43445), f.cControl))
+            Dim c As New chartControl
+            Assert.True(App.LayerFieldNames.lh(prj, c, f.pPolyline))
+            Assert.Equal({"plane", "tin"}, c.colNames.Select(Function(l) l.pName).OrderBy(Function(n) n).ToArray)
+            Assert.Equal(7.0F, CType(c.ColSymbology("tin"), profileSymbology).line.width)
+            Assert.Equal(7, CType(c.ColProfiles("plane"), Profile).pointList.Count)
+            Dim layers As Collection = Nothing
+            Dim typ As String = Nothing, msg As String = Nothing
+            Assert.True(App.LayerFieldNames.ET_loadObjectDefinitions(prj, layers, typ, msg))
+            Assert.Equal(App.StringTable.GetString(43445), typ)
+            Assert.Equal(FenlaNia.ETG.STAT_IMPORTED_OK, CType(layers(1), importDef).pStatus)
+        End Using
     End Sub
 
 End Class

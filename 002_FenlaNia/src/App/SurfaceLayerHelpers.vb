@@ -435,17 +435,7 @@ Module SurfaceLayerHelpers
     ''' </summary>
     Public Sub AnimateProfile()
         Try
-            Dim at() As Double = PointAt(Vertices(WindowInterop.CurrentPolyline), WindowInterop.RunningTotal)
-            Dim half As Double = WindowInterop.MeasuredLength / 2
-            ' at(2), at(3): the direction of the segment holding the station; its normal is (-dy, dx).
-            Dim nx As Double = -at(3), ny As Double = at(2)
-            Dim pSection As IPolyline = New Polyline
-            Dim pc As IPointCollection = pSection
-            Dim p0 As IPoint = New Point, p1 As IPoint = New Point
-            p0.PutCoords(at(0) - nx * half, at(1) - ny * half)
-            p1.PutCoords(at(0) + nx * half, at(1) + ny * half)
-            pc.AddPoint(p0)
-            pc.AddPoint(p1)
+            Dim pSection As IPolyline = CrossSectionAt(WindowInterop.CurrentPolyline, WindowInterop.RunningTotal, WindowInterop.MeasuredLength)
             GraphicElementHelpers.ETS_DeleteGraphicElements(StringTable.sw(66797), True, False)
             GraphicElementHelpers.ETS_DrawPolyline(pSection, True, StringTable.sw(66797), 255, 2, 0)
             If WindowInterop.ProfileForm IsNot Nothing Then WindowInterop.ProfileForm.newProfile(pSection)
@@ -453,6 +443,23 @@ Module SurfaceLayerHelpers
             LogFile.ET_WriteLogEntry("Error: " & ex.Message & SpatialFunctions.ET_GetVerString(), "SurfaceLayerHelpers.AnimateProfile", False)
         End Try
     End Sub
+
+    ''' <summary>A line sectionLength long, square to the polyline at station and centred on it,
+    ''' from its left to its right side.</summary>
+    Public Function CrossSectionAt(ByVal pPolyline As IPolyline, ByVal station As Double, ByVal sectionLength As Double) As IPolyline
+        Dim at() As Double = PointAt(Vertices(pPolyline), station)
+        Dim half As Double = sectionLength / 2
+        ' at(2), at(3): the direction of the segment holding the station; its left normal is (-dy, dx).
+        Dim nx As Double = -at(3), ny As Double = at(2)
+        Dim pSection As IPolyline = New Polyline
+        Dim pc As IPointCollection = pSection
+        Dim p0 As IPoint = New Point, p1 As IPoint = New Point
+        p0.PutCoords(at(0) + nx * half, at(1) + ny * half)
+        p1.PutCoords(at(0) - nx * half, at(1) - ny * half)
+        pc.AddPoint(p0)
+        pc.AddPoint(p1)
+        Return pSection
+    End Function
 
     ''' <summary>
     ''' A line dHeight long standing square on the segment pFrom-pTo at pFrom, to the left of the

@@ -346,11 +346,11 @@ Partial Public Class chartControl
                     ls = CType(ColSymbology.Item(nProfile), profileSymbology)
                     ' Types other than Points, Lines and Bars draw nothing.
                     Select Case lp.Type
-                        Case "Points"
+                        Case StringTable.sw(41281)
                             ls.DrawPoints(e.Graphics, lp.pointList, lp.definitionList, matrix, chartPane.chartBase)
-                        Case "Lines"
+                        Case StringTable.sw(41292)
                             ls.DrawLines(e.Graphics, lp.pointList, lp.definitionList, matrix, chartPane.chartBase)
-                        Case "Bars"
+                        Case StringTable.sw(41301)
                             ls.DrawBars(e.Graphics, lp.pointList, lp.definitionList, matrix, chartPane.chartBase)
                     End Select
 
@@ -359,12 +359,12 @@ Partial Public Class chartControl
                     inter = CType(ColProfiles.Item(nProfile), pInter)
 
                     Select Case inter.Type
-                        Case "Points"
+                        Case StringTable.sw(41281)
                             psInter = CType(ColSymbology.Item(nProfile), profileSymbology)
                             For Each pInterPt In inter.pointList
                                 psInter.DrawPointInter(e.Graphics, pInterPt, matrix, chartPane.chartBase)
                             Next
-                        Case "Lines"
+                        Case StringTable.sw(41308)
                             'pintar el path
                             pInterG = New Drawing2D.GraphicsPath
                             plProf = CType(ColSymbology.Item(nProfile), profileSymbology)
@@ -702,7 +702,7 @@ Partial Public Class chartControl
                 profileImage = createProfileImage(lname)
 
                 'If the image already exists don't add a new one
-                lprofile = New layerDef(lname, "Free", profileImage)
+                lprofile = New layerDef(lname, StringTable.sw(41447), profileImage)
                 alreadyExists = False
                 ' Matched by pName. New entries are appended here, unlike addProfile, so they are
                 ' painted under existing layers.
@@ -1075,7 +1075,7 @@ Partial Public Class chartControl
                     profileImage = createProfileImage(prof.Name)
 
                     'If the image already exists don't add a new one
-                    ldef = New layerDef(prof.Name, "Free", profileImage)
+                    ldef = New layerDef(prof.Name, StringTable.sw(41447), profileImage)
                     If m_colNames.Contains(ldef) = False Then
                         'insert in first position
                         m_colNames.Insert(0, ldef)
@@ -1095,7 +1095,7 @@ Partial Public Class chartControl
                         ' Other pPoint types store Nothing as symbology; OnPaint draws nothing for
                         ' them.
                         Select Case lp.Type
-                            Case "Points"
+                            Case StringTable.sw(41281)
                                 Dim definePoint As Symbol
                                 Dim interLine As BaseLine
                                 Dim interFill As Fill
@@ -1124,7 +1124,7 @@ Partial Public Class chartControl
                                 ps.visible = True
                                 ps.labelPoints = False
 
-                            Case "Lines"
+                            Case StringTable.sw(41292)
                                 Dim definePoint As Symbol
                                 Dim interLine As BaseLine
                                 Dim interFill As Fill
@@ -1153,7 +1153,7 @@ Partial Public Class chartControl
                                 ps.visible = True
                                 ps.labelPoints = False
 
-                            Case "Bars"
+                            Case StringTable.sw(41301)
                                 Dim interLine As BaseLine
                                 Dim interFill As Fill
                                 interLine = New BaseLine(DrawingStyleParser.GetRandomColor(), 1.0F, True)
@@ -1187,7 +1187,7 @@ Partial Public Class chartControl
                     profileImage = createProfileImage(lp.Name)
 
                     'If the image already exists don't add a new one
-                    ldef = New layerDef(lp.Name, "Points", profileImage)
+                    ldef = New layerDef(lp.Name, StringTable.sw(41281), profileImage)
                     ' The layer type is "Points" whatever lp.Type is.
                     If m_colNames.Contains(ldef) = False Then
                         'insert in first position
@@ -1245,7 +1245,7 @@ Partial Public Class chartControl
                     pInterImage = createProfileImage(inter.Name)
 
                     'If the image already exists don't add a new one
-                    pInterLayer = New layerDef(inter.Name, "Inter", pInterImage)
+                    pInterLayer = New layerDef(inter.Name, StringTable.sw(41589), pInterImage)
                     If m_colNames.Contains(pInterLayer) = False Then
                         'insert in first position
                         m_colNames.Insert(0, pInterLayer)
@@ -1318,12 +1318,12 @@ Partial Public Class chartControl
                         If ls.fill IsNot Nothing Then ls.fill.Draw(g, path)
                         If ls.line IsNot Nothing Then ls.line.Draw(g, path)
                     End Using
-                ElseIf kind = "Points" AndAlso ls.symbol IsNot Nothing Then
+                ElseIf kind = StringTable.sw(41281) AndAlso ls.symbol IsNot Nothing Then
                     Dim size As Single = ls.symbol.Size
                     ls.symbol.Size = Math.Min(size, 6.0F)
                     ls.symbol.Draw(g, New Point(8, 8))
                     ls.symbol.Size = size
-                ElseIf kind = "Bars" Then
+                ElseIf kind = StringTable.sw(41301) Then
                     Dim r As New RectangleF(4, 1, 8, 14)
                     If ls.fill IsNot Nothing Then ls.fill.Draw(g, r)
                     If ls.line IsNot Nothing Then ls.line.Draw(g, r)
