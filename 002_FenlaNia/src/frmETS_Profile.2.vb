@@ -665,8 +665,8 @@ Partial Class frmETS_Profile
         '
         'ProfileColumn
         '
-        Me.ProfileColumn.AspectName = "LayerTitle"
-        ' AspectName "LayerTitle" is looked up by name at run time on each model object, so
+        Me.ProfileColumn.AspectName = "pName"
+        ' AspectName "pName" is looked up by name at run time on each model object, so
         ' renaming that member leaves the column blank without any compile error.
         Me.ProfileColumn.FillsFreeSpace = True
         Me.ProfileColumn.IsEditable = False
