@@ -151,36 +151,3 @@ Namespace Global.App
     End Module
 
 End Namespace
-
-' TEMPORARY (map branch): the profile window's members the map tools call (profile branch): it is
-' opened for a line in a display type, and a new line replaces the profile's line.
-Partial Public Class frmETS_Profile
-    Private _mapDisplayType As String
-    Public Sub New(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal dType As String)
-        _pPolyline = pPolyline
-        _mapDisplayType = dType
-        Text = dType
-    End Sub
-    Public ReadOnly Property DisplayType As String
-        Get
-            Return _mapDisplayType
-        End Get
-    End Property
-    Public Sub newVisibilityProfile(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline)
-        _pPolyline = pPolyline
-    End Sub
-    Public WithEvents cControl As ZalsaZo.chartControl
-    Public Function removeProfile(ByVal prName As String, ByVal bMap As Boolean) As Boolean
-        Return False
-    End Function
-End Class
-
-' TEMPORARY (map branch): the sample distance dialog (profile branch) as the map tools fill it.
-Public Class frmETS_SampleDistance
-    Inherits System.Windows.Forms.Form
-    Friend lblETsurfLayer As New System.Windows.Forms.Label
-    Friend lblETSurfPath As New System.Windows.Forms.Label
-    Friend lblStaticVertices As New System.Windows.Forms.Label
-    Friend txtSampleDistance As New System.Windows.Forms.TextBox
-    Friend lblMeter As New System.Windows.Forms.Label
-End Class
