@@ -1,0 +1,125 @@
+' Stand-in engine internals (not part of the original product): moves data between the
+' ArcObjects stand-in (rasters as ASCII grids, feature classes as shapefiles) and the plain arrays
+' the kernels work on. Used by the engine methods of ETS_Core.Analysis.vb.
+
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.DataSourcesRaster
+
+Friend Module EngineDataD2
+
+    ''' <summary>The cells of a raster (band 1) as a KGrid; Nothing when there is no raster.</summary>
+    Public Function GridOfRaster(ByVal r As IRaster) As KGrid
+        Dim props As IRasterProps = TryCast(r, IRasterProps)
+        If props Is Nothing Then Return Nothing
+        Dim w As Integer = props.Width, h As Integer = props.Height
+        Dim ext As IEnvelope = props.Extent
+        Dim nd As Double = If(props.NoDataValue Is Nothing, -9999.0, CDbl(props.NoDataValue))
+        Dim g As New KGrid(w, h, ext.XMin, ext.YMin, (ext.XMax - ext.XMin) / w, nd)
+        Dim size As IPnt = New Pnt
+        size.SetCoords(w, h)
+        Dim block As IPixelBlock = r.CreatePixelBlock(size)
+        Dim tlc As IPnt = New Pnt
+        tlc.SetCoords(0, 0)
+        r.Read(tlc, block)
+        For row As Integer = 0 To h - 1
+            For col As Integer = 0 To w - 1
+                g.Values(row, col) = CDbl(block.GetVal(0, col, row))
+            Next
+        Next
+        Return g
+    End Function
+
+    ''' <summary>Writes a grid as an ASCII grid at folder\name (".asc" added when the name has no
+    ''' extension) and opens it.</summary>
+    Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean) As IRasterDataset2
+        If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
+        If System.IO.Path.GetExtension(name) = "" Then name &= ".asc"
+        Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,
+                                    .NoData = g.NoData, .Cells = g.Values,
+                                    .PixelType = If(whole, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT)}
+        Dim p As String = System.IO.Path.Combine(folder, name)
+        d.Write(p)
+        Return AsciiGridDataset.Open(p)
+    End Function
+
+    ''' <summary>The features of a class as shapes; Value is the number in field valueField (0 when
+    ''' no such field or no number).</summary>
+    Public Function ShapesOf(ByVal fc As IFeatureClass, ByVal valueField As String) As List(Of KShape)
+        Dim res As New List(Of KShape)
+        Dim idx As Integer = If(String.IsNullOrEmpty(valueField), -1, fc.FindField(valueField))
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cur.NextFeature()
+        While f IsNot Nothing
+            Dim v As Double = 0
+            If idx >= 0 AndAlso IsNumeric(f.Value(idx)) Then v = CDbl(f.Value(idx))
+            res.Add(ShapeOf(f.Shape, v))
+            f = cur.NextFeature()
+        End While
+        Return res
+    End Function
+
+    Public Function ShapeOf(ByVal g As IGeometry, ByVal value As Double) As KShape
+        If TypeOf g Is IPoint Then
+            Dim p As IPoint = CType(g, IPoint)
+            Return New KShape(KShapeKind.Point, value, New KXY() {New KXY(p.X, p.Y)})
+        End If
+        Dim kind As KShapeKind = If(g.GeometryType = esriGeometryType.esriGeometryPolygon, KShapeKind.Polygon,
+                                    If(g.GeometryType = esriGeometryType.esriGeometryPolyline, KShapeKind.Polyline, KShapeKind.Point))
+        Dim s As New KShape(kind, value)
+        Dim pg As PartsGeometry = TryCast(g, PartsGeometry)
+        If pg IsNot Nothing Then
+            For Each part As List(Of IPoint) In pg.Parts
+                s.Parts.Add(part.Select(Function(q) New KXY(q.X, q.Y)).ToArray())
+            Next
+        End If
+        Return s
+    End Function
+
+    ''' <summary>A new shapefile feature class at a full path (".shp" added when missing): shape
+    ''' field of the given type, then the extra fields (name, type); an existing one is replaced.</summary>
+    Public Function NewFeatureClass(ByVal fullPath As String, ByVal geomType As esriGeometryType, ByVal hasZ As Boolean,
+                                    ByVal sr As ISpatialReference, ByVal extra As IList(Of IField)) As IFeatureClass
+        If String.IsNullOrEmpty(fullPath) Then Throw New ArgumentException("no output feature class path given")
+        Dim folder As String = System.IO.Path.GetDirectoryName(fullPath)
+        Dim name As String = System.IO.Path.GetFileName(fullPath)
+        If Not name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name &= ".shp"
+        If System.IO.File.Exists(System.IO.Path.Combine(folder, name)) Then StandInData.DeletePath(System.IO.Path.Combine(folder, name))
+        Dim flds As IFieldsEdit = New Fields
+        Dim oid As IFieldEdit = New Field
+        oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID
+        flds.AddField(oid)
+        Dim gd As IGeometryDefEdit = New GeometryDef
+        gd.GeometryType_2 = geomType : gd.HasZ_2 = hasZ : gd.SpatialReference_2 = sr
+        Dim shp As IFieldEdit = New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        flds.AddField(shp)
+        For Each f As IField In extra
+            flds.AddField(f)
+        Next
+        Return CType(New FolderWorkspace(folder), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+    End Function
+
+    Public Function NewField(ByVal name As String, ByVal t As esriFieldType) As IField
+        Dim f As IFieldEdit = New Field
+        f.Name_2 = name : f.Type_2 = t
+        If t = esriFieldType.esriFieldTypeString Then f.Length_2 = 50
+        Return f
+    End Function
+
+    ''' <summary>A polyline through the points of one path, Z = z on every vertex when hasZ.</summary>
+    Public Function PolylineOf(ByVal path As KXY(), ByVal z As Double, ByVal hasZ As Boolean) As IGeometry
+        Dim pl As New Polyline
+        Dim pts As New List(Of IPoint)
+        For Each v As KXY In path
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.X = v.X : p.Y = v.Y
+            If hasZ Then p.Z = z
+            pts.Add(p)
+        Next
+        pl.Parts.Add(pts)
+        pl.ZAware = hasZ
+        Return pl
+    End Function
+
+End Module
