@@ -34,10 +34,9 @@ Public Class ETS_GPRasterCalculator
     Private pParameterInfo As IArray
     Private pHelper As GPUtilities = New GPUtilitiesClass
     ''' <summary>
-    ''' Only IsLicensed assigns this in this class, so the expression check in Validate needs
-    ''' IsLicensed to have run first.
+    ''' Built with the tool, with the current decimal sign; IsLicensed builds it again.
     ''' </summary>
-    Private myParser As muWrapper.Parser
+    Private myParser As muWrapper.Parser = App.ExpressionEvaluator.ETG_InitParser(ET_GetDecimalSign())
 
 #End Region
 

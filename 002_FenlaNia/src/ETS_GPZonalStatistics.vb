@@ -251,7 +251,7 @@ Public Class ETS_GPZonalStatistics
             ' the original raster is used unchanged.
             If ETG_NeedToChangeType(pRaster) Then
 
-                pOutputRaster = ETG_GetOutRasterDataObject()
+                pOutputRaster = LicenseChecks.cc()
                 sTempRasterName = ETG_GetTempRasterName("", "")
 
                 If ETG_CanChangeType(pRaster, 0, "", 0, 0) Then

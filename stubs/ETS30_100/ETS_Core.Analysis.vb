@@ -80,15 +80,17 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPZonalStatistics.vb.</summary>
     Public Function ZonalStatistics(ByVal pInFeatureClass As IFeatureClass, ByVal pRaster As IRaster, ByVal sOutputFC As String, ByVal sParam As String, ByRef sParam2 As String) As IFeatureClass Implements _ETS_Core.ZonalStatistics
-        ' sOutputFC: full path of the output polygons; sParam: prefix of the statistics fields
-        ' (shortened so each name fits a shapefile's ten characters). The zones' own fields are
-        ' copied. sParam2 receives the reason on failure.
+        ' sOutputFC: full path of the output polygons; sParam: the statistics type (tool) or prefix
+        ' (dialog), named into the fields as the tool's Validate declares them: its first three
+        ' characters and "_RS", then _MIN _MAX _RNG _AVG _SUM _VAR _STD _MED _PRC (percent of the
+        ' zone's cells holding data) _MAJ _MNT. The zones' own fields are copied. sParam2
+        ' receives the reason on failure.
         Try
             If pInFeatureClass Is Nothing OrElse pRaster Is Nothing Then sParam2 = "ZonalStatistics: no zones or no value raster" : Return Nothing
             Dim values As KGrid = EngineDataD2.GridOfRaster(pRaster)
             Dim zones As List(Of KShape) = EngineDataD2.ShapesOf(pInFeatureClass, Nothing)
             Dim stats As List(Of RasterKernelsSurface.KZoneStats) = RasterKernelsSurface.ZonalStats(values, zones)
-            Dim names() As String = {"COUNT", "MIN", "MAX", "RANGE", "MEAN", "STD", "SUM", "MEDIAN", "MAJORITY", "MINORITY"}
+            Dim names() As String = {"_MIN", "_MAX", "_RNG", "_AVG", "_SUM", "_VAR", "_STD", "_MED", "_PRC", "_MAJ", "_MNT"}
             Dim extra As New List(Of IField)
             Dim copied As New List(Of Integer)
             For i As Integer = 0 To pInFeatureClass.Fields.FieldCount - 1
@@ -97,8 +99,9 @@ Partial Public Class ETS_CoreClass
                 extra.Add(f) : copied.Add(i)
             Next
             Dim prefix As String = If(sParam, "")
+            If Len(prefix) > 3 Then prefix = Left(prefix, 3) & "_RS" Else If Len(prefix) <> 0 Then prefix &= "_RS"
             For Each n As String In names
-                extra.Add(EngineDataD2.NewField(Left(prefix, Math.Max(0, 10 - n.Length)) & n, If(n = "COUNT", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)))
+                extra.Add(EngineDataD2.NewField(prefix & n, If(n = "_MIN", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)))
             Next
             Dim out As IFeatureClass = EngineDataD2.NewFeatureClass(sOutputFC, esriGeometryType.esriGeometryPolygon, False, CType(pInFeatureClass, IGeoDataset).SpatialReference, extra)
             Dim cur As IFeatureCursor = pInFeatureClass.Search(Nothing, False)
@@ -112,7 +115,8 @@ Partial Public Class ETS_CoreClass
                     buf.Value(2 + j) = src.Value(copied(j))
                 Next
                 Dim st As RasterKernelsSurface.KZoneStats = stats(k)
-                Dim vals() As Double = {st.Count, st.Min, st.Max, st.Range, st.Mean, st.Std, st.Sum, st.Median, st.Majority, st.Minority}
+                Dim prc As Double = If(st.CellCount = 0, Double.NaN, 100.0 * st.Count / st.CellCount)
+                Dim vals() As Double = {st.Min, st.Max, st.Range, st.Mean, st.Sum, st.Variance, st.Std, st.Median, prc, st.Majority, st.Minority}
                 For j As Integer = 0 To vals.Length - 1
                     buf.Value(2 + copied.Count + j) = If(Double.IsNaN(vals(j)), CObj(DBNull.Value), CObj(vals(j)))
                 Next

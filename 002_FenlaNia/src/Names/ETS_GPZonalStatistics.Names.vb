@@ -9,8 +9,6 @@ Public Module ETS_GPZonalStatistics_Names
     Public Const CmdSep As String = General.LogSeparator
     ' msg, read in ETS_GPZonalStatistics.vb:245
     Public Const CmdStart As String = "Cmd start"
-    ' msg, read in ETS_GPZonalStatistics.vb:254
-    Public Const ETG_GetOutRasterDataObject As String = "Get out raster data object"
     ' marker, read in ETS_GPZonalStatistics.vb:383
     Public Const TrimChar As String = """"
     ' msg, read in ETS_GPZonalStatistics.vb:427
