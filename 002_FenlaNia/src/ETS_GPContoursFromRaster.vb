@@ -240,13 +240,13 @@ Public Class ETS_GPContoursFromRaster
                                 Dim junk As IGPMessage = m_value.SetAsText(strInput)
                             End If
 
-                            ' A raster is opened only for the "File" and "Dataset" type names.
+                            ' A raster is opened only for the "GPRasterLayer" and "DERasterDataset" type names.
                             Select Case m_value.DataType.Name
-                                Case "File"
+                                Case "GPRasterLayer"
                                     pRLayer = m_gpUtilities.OpenDataset(m_value)
                                     pRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRLayer)
 
-                                Case "Dataset"
+                                Case "DERasterDataset"
                                     pRasterDataset = m_gpUtilities.OpenDataset(m_value)
                                     pRaster = pRasterDataset.CreateFullRaster
 
@@ -327,11 +327,11 @@ Public Class ETS_GPContoursFromRaster
                             m_gpUtilities.PackGPValue(CType(pBasicVal, IGPValue), pEditVar)
                         End If
 
-                    Case 2
-                        'contour interval
-
                     Case 3
                         'base contour
+
+                    Case 2
+                        'contour interval
                         Dim dvalue As Double = CDbl(m_value.GetAsText)
                         ' A value of zero or less on this parameter is reported as an error.
                         If dvalue <= 0 Then
@@ -373,10 +373,10 @@ Public Class ETS_GPContoursFromRaster
             'Initialize the variable
             If TypeOf (m_value) Is IGPVariable Then m_value = m_gpUtilities.UnpackGPValue(m_value)
 
-            If m_value.DataType.Name = "File" Then
+            If m_value.DataType.Name = "GPRasterLayer" Then
                 pRLayer = m_gpUtilities.OpenDataset(m_value)
                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRLayer)
-            ElseIf m_value.DataType.Name = "Dataset" Then
+            ElseIf m_value.DataType.Name = "DERasterDataset" Then
                 pRasterDataset = m_gpUtilities.OpenDataset(m_value)
                 pRaster = pRasterDataset.CreateFullRaster()
 

@@ -253,11 +253,11 @@ Public Class ETS_GPRasterCutFill
                             inRasterName = FileTypeResolver.ETG_ConvertPathToETSFormat(inRasterName)
                             gpMessage = InputPtValue.SetAsText(inRasterName)
                         End If
-                        If InputPtValue.DataType.Name = "Raster Layer" Then
+                        If InputPtValue.DataType.Name = "GPRasterLayer" Then
                             pRastLayer = m_gpUtilities.OpenDataset(InputPtValue)
                             'Open up raster from raster layer
                             inputSurfRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRastLayer)
-                        ElseIf InputPtValue.DataType.Name = "Raster Dataset" Then
+                        ElseIf InputPtValue.DataType.Name = "DERasterDataset" Then
                             rastDataset = m_gpUtilities.OpenDataset(InputPtValue)
                             ' This works for Computed Raster Datasets as well
                             inputSurfRaster = rastDataset.CreateFullRaster
@@ -372,14 +372,14 @@ Public Class ETS_GPRasterCutFill
             If TypeOf InputPtValue Is IGPVariable Then
                 InputPtValue = m_gpUtilities.UnpackGPValue(InputPtValue)
             End If
-            If InputPtValue.DataType.Name = "Raster Layer" Then
+            If InputPtValue.DataType.Name = "GPRasterLayer" Then
                 'Open up a raster layer
                 pFunFL = m_gpUtilities.OpenDataset(InputPtValue)
 
                 'Open up raster from raster layer
                 surfRaster = RasterHelpers.ETG_OpenRasterFromLayer(pFunFL)
 
-            ElseIf InputPtValue.DataType.Name = "Raster Dataset" Then
+            ElseIf InputPtValue.DataType.Name = "DERasterDataset" Then
                 surfRasterDataset = m_gpUtilities.OpenDataset(InputPtValue)
 
                 ' This works for Computed Raster Datasets as well

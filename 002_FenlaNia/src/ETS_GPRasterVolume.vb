@@ -188,10 +188,10 @@ Public Class ETS_GPRasterVolume
                                     Dim pDummyMsg As ESRI.ArcGIS.Geodatabase.IGPMessage = pGpValue.SetAsText(strDataPath)
                                 End If
                                 Select Case pGpValue.DataType.Name
-                                    Case "RasterLayer"
+                                    Case "GPRasterLayer"
                                         pRasterLayer = CType(GPUtil.OpenDataset(pGpValue), IRasterLayer)
                                         pRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayer)
-                                    Case "RasterDataset"
+                                    Case "DERasterDataset"
                                         pRasterDS2 = CType(GPUtil.OpenDataset(pGpValue), IRasterDataset2)
                                         pRaster = pRasterDS2.CreateFullRaster
                                 End Select
@@ -278,10 +278,10 @@ Public Class ETS_GPRasterVolume
                 pGpValue = GPUtil.UnpackGPValue(pGpValue)
             End If
             Select Case pGpValue.DataType.Name
-                Case "RasterLayer"
+                Case "GPRasterLayer"
                     pRasterLayer = CType(GPUtil.OpenDataset(pGpValue), IRasterLayer)
                     pRInRst = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayer)
-                Case "RasterDataset"
+                Case "DERasterDataset"
                     pRasterDS = CType(GPUtil.OpenDataset(pGpValue), IRasterDataset2)
                     pRInRst = pRasterDS.CreateFullRaster
                 Case Else

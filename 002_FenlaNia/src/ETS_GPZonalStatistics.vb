@@ -198,11 +198,11 @@ Public Class ETS_GPZonalStatistics
             ' leaves pRaster as Nothing. Validate tests the same names.
             Select Case pInputValue.DataType.Name
 
-                Case ("Raster Layer")
+                Case ("GPRasterLayer")
                     pLayer = pGPUtility.OpenDataset(pInputValue)
                     pRaster = ETG_OpenRasterFromLayer(pLayer)
 
-                Case ("Raster Dataset")
+                Case ("DERasterDataset")
                     pRasterDataset = pGPUtility.OpenDataset(pInputValue)
 
                     pRaster = pRasterDataset.CreateFullRaster()
@@ -400,12 +400,12 @@ Public Class ETS_GPZonalStatistics
 
                                 End If
 
-                                If pInputValue.DataType.Name = "Raster Layer" Then
+                                If pInputValue.DataType.Name = "GPRasterLayer" Then
                                     pLayer = DirectCast(pGPUtility.OpenDataset(pInputValue), IRasterLayer)
 
                                     pOutRaster = ETG_OpenRasterFromLayer(pLayer)
 
-                                ElseIf pInputValue.DataType.Name = "Raster Dataset" Then
+                                ElseIf pInputValue.DataType.Name = "DERasterDataset" Then
 
 
                                     pOutRasterDS = pGPUtility.OpenDataset(pInputValue)

@@ -1,0 +1,176 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>Raster analysis jobs (D2) through their GP tools, made as the factory makes them, behind
+''' IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder.</summary>
+Public Class RasterAnalysisTests
+
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RasterAnalysisTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
+    Private Function Grid(ByVal name As String, ByVal rows As String) As String
+        Dim lines() As String = rows.Split(ControlChars.Lf)
+        Dim p As String = Path.Combine(m_dir, name)
+        File.WriteAllText(p, "ncols " & lines(0).Split(" "c).Length & vbLf & "nrows " & lines.Length & vbLf &
+                          "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
+        Return p
+    End Function
+
+    ''' <summary>A polygon shapefile, one rectangle (x0, y0, x1, y1) a feature, field LEVEL its value.</summary>
+    Private Function Rectangles(ByVal name As String, ByVal ParamArray rects()() As Double) As String
+        Dim flds As IFieldsEdit = New Fields
+        Dim gd As IGeometryDefEdit = New GeometryDef
+        gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
+        Dim shp As IFieldEdit = New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        flds.AddField(shp)
+        Dim lvl As IFieldEdit = New Field
+        lvl.Name_2 = "LEVEL" : lvl.Type_2 = esriFieldType.esriFieldTypeDouble
+        flds.AddField(lvl)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        For Each r As Double() In rects
+            Dim pg As New Polygon
+            Dim ring As New List(Of IPoint)
+            For Each xy As Double() In {New Double() {r(0), r(1)}, New Double() {r(0), r(3)}, New Double() {r(2), r(3)}, New Double() {r(2), r(1)}, New Double() {r(0), r(1)}}
+                Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+                p.PutCoords(xy(0), xy(1))
+                ring.Add(p)
+            Next
+            pg.Parts.Add(ring)
+            Dim f As IFeature = fc.CreateFeature()
+            f.Shape = pg
+            f.Value(fc.FindField("LEVEL")) = r(4)
+            f.Store()
+        Next
+        Return Path.Combine(m_dir, name & ".shp")
+    End Function
+
+    ''' <summary>A raster given by its path, as a raster dataset value (a raster opened through a map
+    ''' layer stops at the hidden separator of the raster-name check).</summary>
+    Private Shared Function RasterValue(ByVal path As String) As IGPValue
+        Return New DERasterDatasetType().CreateValue(path)
+    End Function
+
+    ''' <summary>Fills the tool's parameters (text, or a value as it is), then Validate and Execute;
+    ''' the error messages of both.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray values() As Object) As List(Of String)
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
+            If TypeOf values(i) Is IGPValue Then
+                p.Value = CType(values(i), IGPValue)
+            ElseIf values(i) IsNot Nothing Then
+                p.Value = p.DataType.CreateValue(CStr(values(i)))
+            End If
+        Next
+        Dim env As New GPEnvironmentManager
+        Dim res As New List(Of String)
+        Dim v As IGPMessages = tool.Validate(params, True, env)
+        Dim ex As New GPMessages
+        tool.Execute(params, Nothing, env, ex)
+        For Each m As IGPMessages In {v, CType(ex, IGPMessages)}
+            For i As Integer = 0 To m.Count - 1
+                Console.Error.WriteLine("MSG " & m.GetMessage(i).Type.ToString() & " " & m.GetMessage(i).Description)
+                If m.GetMessage(i).Type = esriGPMessageType.esriGPMessageTypeError Then res.Add(m.GetMessage(i).Description)
+            Next
+        Next
+        Return res
+    End Function
+
+    Private Shared Function Rows(ByVal fc As IFeatureClass, ByVal field As String) As List(Of Object)
+        Dim res As New List(Of Object)
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cur.NextFeature()
+        While f IsNot Nothing
+            res.Add(f.Value(fc.FindField(field)))
+            f = cur.NextFeature()
+        End While
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub ContoursFromRasterFollowTheIntervalFromTheBase()
+        ' Heights rise 1 per map unit eastwards (cell centres x = 5 ... 35): contours at 10, 20, 30
+        ' run north-south at x = 10, 20, 30.
+        Dim g As String = Grid("plane.asc", "5 15 25 35" & vbLf & "5 15 25 35" & vbLf & "5 15 25 35")
+        Dim outFc As String = Path.Combine(m_dir, "cont.shp")
+        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), outFc, "10", "0", "false")
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(outFc)
+        Assert.NotNull(fc)
+        Dim heights As List(Of Object) = Rows(fc, "CONTOURHEI")
+        heights.Sort()
+        Assert.Equal({10.0, 20.0, 30.0}, heights.Select(Function(h) CDbl(h)).ToArray())
+        Dim line As IPointCollection = CType(fc.GetFeature(0).Shape, IPointCollection)
+        Dim z As Double = CDbl(fc.GetFeature(0).Value(fc.FindField("CONTOURHEI")))
+        For i As Integer = 0 To line.PointCount - 1
+            Assert.Equal(z, line.Point(i).X, 9)
+            Assert.Equal(z, line.Point(i).Z, 9)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ContoursFromRasterAcceptBaseZeroAndRefuseANoughtInterval()
+        Dim g As String = Grid("p2.asc", "5 15" & vbLf & "5 15")
+        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), Path.Combine(m_dir, "c0.shp"), "0", "0", "false")
+        Assert.Contains(errs, Function(e) e.Contains("Contour Interval must be greater than 0"))
+        Assert.DoesNotContain(errs, Function(e) e.Contains("Base Contour"))
+        Assert.Contains(errs, Function(e) e.Contains("the interval must be greater than 0"))
+        Assert.False(File.Exists(Path.Combine(m_dir, "c0.shp")))
+    End Sub
+
+    <Fact>
+    Public Sub ZonalStatisticsWritesEachZonesStatisticsUnderTheTypePrefix()
+        Dim g As String = Grid("v.asc", "1 2" & vbLf & "3 4")
+        ' Zone 1 covers all four cells, zone 2 the western column (1 and 3).
+        Dim zones As String = Rectangles("zones", New Double() {0, 0, 20, 20, 0}, New Double() {0, 0, 10, 20, 0})
+        Dim outFc As String = Path.Combine(m_dir, "MIN.shp")
+        Run(New FenlaNia.ETS_GPZonalStatistics, zones, RasterValue(g), outFc, "DEM")
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(outFc)
+        Assert.NotNull(fc)
+        Assert.Equal({1.0, 1.0}, Rows(fc, "DEM_RS_MIN").Select(Function(v) CDbl(v)).ToArray())
+        Assert.Equal({4.0, 3.0}, Rows(fc, "DEM_RS_MAX").Select(Function(v) CDbl(v)).ToArray())
+        Assert.Equal({2.5, 2.0}, Rows(fc, "DEM_RS_AVG").Select(Function(v) CDbl(v)).ToArray())
+        Assert.Equal({10.0, 4.0}, Rows(fc, "DEM_RS_SUM").Select(Function(v) CDbl(v)).ToArray())
+        Assert.Equal({1.25, 1.0}, Rows(fc, "DEM_RS_VAR").Select(Function(v) CDbl(v)).ToArray())
+    End Sub
+
+    ''' <summary>The tools writing a raster check the output name with RasterFileUtils.ETG_IsValidRasterName,
+    ''' which splits at a hidden separator no path holds: each run stops there with the invalid-name
+    ''' message and writes nothing (see the report).</summary>
+    <Fact>
+    Public Sub RasterOutputToolsStopAtTheHiddenNameSeparator()
+        Dim surf As String = Grid("s.asc", "10 12" & vbLf & "14 16")
+        Dim pads As String = Rectangles("pads", New Double() {0, 0, 20, 20, 11})
+        Dim outR As String = Path.Combine(m_dir, "out.asc")
+        Dim invalid As String = App.StringTable.GetString(86510) & outR
+        Assert.Contains(invalid, Run(New FenlaNia.ETS_GPRasterCutFill, pads, RasterValue(surf), outR, "LEVEL"))
+        Assert.Contains(invalid, Run(New FenlaNia.ETS_GPRasterVolume, RasterValue(surf), outR, "11", "greater"))
+        Assert.False(File.Exists(outR))
+    End Sub
+
+    <Fact>
+    Public Sub RasterCalculatorRefusesAnExpressionNamingARasterNotGiven()
+        Dim a As String = Grid("a.asc", "1 2" & vbLf & "3 4")
+        Dim nameA As String = App.StringTable.GetString(78301), nameB As String = App.StringTable.GetString(78565)
+        Dim tool As IGPFunction = New FenlaNia.ETS_GPRasterCalculator
+        Dim params As IArray = tool.ParameterInfo
+        Dim exprIndex As Integer = params.Count - 1
+        Dim p0 As IGPParameterEdit = CType(params.Element(0), IGPParameterEdit)
+        p0.Value = RasterValue(a)
+        Dim pe As IGPParameterEdit = CType(params.Element(exprIndex), IGPParameterEdit)
+        pe.Value = pe.DataType.CreateValue(nameA & " * 2 + 1")
+        Dim m As IGPMessages = tool.Validate(params, True, New GPEnvironmentManager)
+        Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, m.GetMessage(exprIndex).Type)
+        pe.Value = pe.DataType.CreateValue(nameA & " + " & nameB)
+        m = tool.Validate(params, True, New GPEnvironmentManager)
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeError, m.GetMessage(exprIndex).Type)
+    End Sub
+
+End Class
