@@ -77,7 +77,6 @@ Public Class RasterAnalysisTests
         tool.Execute(params, Nothing, env, ex)
         For Each m As IGPMessages In {v, CType(ex, IGPMessages)}
             For i As Integer = 0 To m.Count - 1
-                Console.Error.WriteLine("MSG " & m.GetMessage(i).Type.ToString() & " " & m.GetMessage(i).Description)
                 If m.GetMessage(i).Type = esriGPMessageType.esriGPMessageTypeError Then res.Add(m.GetMessage(i).Description)
             Next
         Next
@@ -155,9 +154,11 @@ Public Class RasterAnalysisTests
         Assert.False(File.Exists(outR))
     End Sub
 
+    ''' <summary>Raster A is a model's intermediate (not written yet): an existing raster is opened only
+    ''' under a hidden data-type name, so Validate stops there before the expression check.</summary>
     <Fact>
     Public Sub RasterCalculatorRefusesAnExpressionNamingARasterNotGiven()
-        Dim a As String = Grid("a.asc", "1 2" & vbLf & "3 4")
+        Dim a As String = Path.Combine(m_dir, "later.asc")
         Dim nameA As String = App.StringTable.GetString(78301), nameB As String = App.StringTable.GetString(78565)
         Dim tool As IGPFunction = New FenlaNia.ETS_GPRasterCalculator
         Dim params As IArray = tool.ParameterInfo
