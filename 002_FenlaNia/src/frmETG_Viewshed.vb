@@ -191,8 +191,8 @@ Public Class frmETG_Viewshed
             Else
                 mdRaster = Nothing
             End If
-            If IsNumeric(OffsetTextBox.Text) = False Then Cutoff = 0
-            If IsNumeric(OffsetTextBox.Text) = False Then OffB = 0
+            If IsNumeric(OffsetTextBox.Text) = False Then Cutoff = 0 Else Cutoff = CDbl(OffsetTextBox.Text)
+            If IsNumeric(CutoffTextBox.Text) = False Then OffB = 0 Else OffB = CDbl(CutoffTextBox.Text)
 
             CurvCorrect = CurvCheckBox.Checked
             ' Refraction is used only when curvature correction is on, and the radio-wave
@@ -253,9 +253,9 @@ Public Class frmETG_Viewshed
 
             If rDataSet Is Nothing Then
                 If outErr = String.Empty Then
-                    fViewshedRaster.txtVSRinfo.Text = StringTable.sw(85285)
+                    fViewshedRaster.dwf.Text = StringTable.sw(85285)
                 Else
-                    fViewshedRaster.txtVSRinfo.Text = outErr
+                    fViewshedRaster.dwf.Text = outErr
                 End If
                 LogFile.ET_WriteLogEntry(StringTable.sw(84143), LogID, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
@@ -263,7 +263,7 @@ Public Class frmETG_Viewshed
                 ' The viewshed layer is added to the focus map under the name part derived from
                 ' the output path.
                 RasterFileUtils.ET_AddRasterLayerToMap(PRW, CType(rDataSet, IRasterDataset2), pMap)
-                fViewshedRaster.txtVSRinfo.Text = StringTable.sw(83838)
+                fViewshedRaster.dwf.Text = StringTable.sw(83838)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83907), LogID, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
             End If
