@@ -64,12 +64,12 @@ Public Class frmETG_RasterVolume
         ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F1
-                ET_ShowHelp(Me.Handle.ToInt32, "Learn_DataGra.htm#45")
+                HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, "Learn_DataGra.htm#45")
         End Select
     End Sub
 
     Private Sub Wizard1_HelpClick() Handles HelpWizard.HelpClick
-        ET_ShowHelp(Me.Handle.ToInt32, "Learn_DataGra.htm#45")
+        HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, "Learn_DataGra.htm#45")
     End Sub
 
 #Region "Wizard1_CancelClick"
@@ -112,11 +112,11 @@ Public Class frmETG_RasterVolume
         sTest = ETG_IsValidRasterName(sResult, sLocation, sName, sExt, bExt, True)
         Try
             Select Case sTest
-                Case Is <> ET_Success
+                Case Is <> StringTable.sw(30084)
                     'MsgBox if InValid
                     MsgBox(sTest)
                     Exit Sub
-                Case Is = ET_Success
+                Case Is = StringTable.sw(30084)
                     Dim sSurfaceType As String
                     Dim dInput As Double
                     Dim sFactor As String = String.Empty
@@ -243,7 +243,7 @@ Public Class frmETG_RasterVolume
         End If
         sFullPath = ETG_GetUserRasterName(sMessage, sFileName, sPathName, sExt, bIsOverwrite, sStatus, Me)
         If sFullPath = String.Empty Then Exit Sub
-        If sStatus <> ET_Success Then
+        If sStatus <> StringTable.sw(30084) Then
             txtResult.Text = String.Empty
         Else
             ' The last four characters decide whether an extension was typed. For example,
@@ -285,7 +285,7 @@ Public Class frmETG_RasterVolume
     Private Sub txtBox_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim txt As TextBox
         txt = CType(sender, TextBox)
-        e.Handled = SpatialFunctions.bx(txt, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(txt, e.KeyChar, False)
     End Sub
     Private Sub cmbFormat_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbFormat.KeyPress
         ' Typing is blocked, so the format changes only by picking from the list. Each pick
@@ -302,7 +302,7 @@ Public Class frmETG_RasterVolume
     Private Sub txtLevel_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LevelTextBox.KeyPress
         Dim txt As TextBox
         txt = CType(sender, TextBox)
-        e.Handled = SpatialFunctions.bx(txt, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(txt, e.KeyChar, False)
     End Sub
 
     Private Sub txtLevel_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LevelTextBox.TextChanged

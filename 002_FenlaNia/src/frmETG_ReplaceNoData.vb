@@ -321,7 +321,7 @@ Public Class frmETG_ReplaceNoData
     End Sub
     Private Sub ETG_txtResult_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
 
-        e.Handled = SpatialFunctions.ET_AppendFilenameKeyPress(DirectCast(sender, TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(DirectCast(sender, TextBox), e.KeyChar, False)
 
     End Sub
 
@@ -341,7 +341,7 @@ Public Class frmETG_ReplaceNoData
     End Sub
 
     Private Sub txtValue_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtValue.KeyPress
-        e.Handled = SpatialFunctions.ET_AppendFilenameKeyPress(DirectCast(sender, TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(DirectCast(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub txtValue_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtValue.TextChanged

@@ -253,9 +253,9 @@ Public Class frmETG_Viewshed
 
             If rDataSet Is Nothing Then
                 If outErr = String.Empty Then
-                    fViewshedRaster.dwf.Text = StringTable.sw(85285)
+                    fViewshedRaster.txtVSRinfo.Text = StringTable.sw(85285)
                 Else
-                    fViewshedRaster.dwf.Text = outErr
+                    fViewshedRaster.txtVSRinfo.Text = outErr
                 End If
                 LogFile.ET_WriteLogEntry(StringTable.sw(84143), LogID, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
@@ -263,7 +263,7 @@ Public Class frmETG_Viewshed
                 ' The viewshed layer is added to the focus map under the name part derived from
                 ' the output path.
                 RasterFileUtils.ET_AddRasterLayerToMap(PRW, CType(rDataSet, IRasterDataset2), pMap)
-                fViewshedRaster.dwf.Text = StringTable.sw(83838)
+                fViewshedRaster.txtVSRinfo.Text = StringTable.sw(83838)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83907), LogID, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
             End If
