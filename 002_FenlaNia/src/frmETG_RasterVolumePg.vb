@@ -86,11 +86,11 @@ Public Class frmETG_RasterVolumePg
     Private Sub FrmVol_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Windows.Forms.Keys.F1
-                ET_ShowHelp(Me.Handle.ToInt32, KeyFrameWork)
+                HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, KeyFrameWork)
         End Select
     End Sub
     Private Sub Wizard_HelpClick() Handles Wizard.HelpClick
-        ET_ShowHelp(Me.Handle.ToInt32, KeyFrameWork)
+        HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, KeyFrameWork)
     End Sub
     Private Sub Wizard_CancelClick() Handles Wizard.CancelClick
         Dim Response As MsgBoxResult
