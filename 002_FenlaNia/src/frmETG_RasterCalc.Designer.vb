@@ -293,8 +293,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdMultiply.Name = "cmdMultiply"
         Me.CmdMultiply.Size = New System.Drawing.Size(40, 25)
         Me.CmdMultiply.TabIndex = 42
-        Me.CmdMultiply.Tag = "SQR"
-        Me.CmdMultiply.Text = "SQR"
+        Me.CmdMultiply.Tag = "*"
+        Me.CmdMultiply.Text = "*"
         Me.CmdMultiply.UseVisualStyleBackColor = True
         '
         'CmdDivide
@@ -304,8 +304,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdDivide.Name = "cmdDivide"
         Me.CmdDivide.Size = New System.Drawing.Size(40, 25)
         Me.CmdDivide.TabIndex = 44
-        Me.CmdDivide.Tag = "PI"
-        Me.CmdDivide.Text = "PI"
+        Me.CmdDivide.Tag = "/"
+        Me.CmdDivide.Text = "/"
         Me.CmdDivide.UseVisualStyleBackColor = True
         '
         'CmdDecimal
@@ -326,8 +326,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdMinus.Name = "cmdMinus"
         Me.CmdMinus.Size = New System.Drawing.Size(40, 25)
         Me.CmdMinus.TabIndex = 47
-        Me.CmdMinus.Tag = "("
-        Me.CmdMinus.Text = "("
+        Me.CmdMinus.Tag = "-"
+        Me.CmdMinus.Text = "-"
         Me.CmdMinus.UseVisualStyleBackColor = True
         '
         'CmdPlus
@@ -337,8 +337,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdPlus.Name = "cmdPlus"
         Me.CmdPlus.Size = New System.Drawing.Size(40, 25)
         Me.CmdPlus.TabIndex = 48
-        Me.CmdPlus.Tag = ")"
-        Me.CmdPlus.Text = ")"
+        Me.CmdPlus.Tag = "+"
+        Me.CmdPlus.Text = "+"
         Me.CmdPlus.UseVisualStyleBackColor = True
         '
         'CmdTan
@@ -348,7 +348,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdTan.Name = "cmdTan"
         Me.CmdTan.Size = New System.Drawing.Size(40, 25)
         Me.CmdTan.TabIndex = 49
-        Me.CmdTan.Text = "Cos"
+        Me.CmdTan.Text = "Tan"
         Me.CmdTan.UseVisualStyleBackColor = True
         '
         'CmdCos
@@ -358,7 +358,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdCos.Name = "cmdCos"
         Me.CmdCos.Size = New System.Drawing.Size(40, 25)
         Me.CmdCos.TabIndex = 50
-        Me.CmdCos.Text = "Sin"
+        Me.CmdCos.Text = "Cos"
         Me.CmdCos.UseVisualStyleBackColor = True
         '
         'CmdSin
@@ -368,7 +368,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdSin.Name = "cmdSin"
         Me.CmdSin.Size = New System.Drawing.Size(40, 25)
         Me.CmdSin.TabIndex = 51
-        Me.CmdSin.Text = "Tangent"
+        Me.CmdSin.Text = "Sin"
         Me.CmdSin.UseVisualStyleBackColor = True
         '
         'CmdPower
@@ -378,8 +378,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdPower.Name = "cmdPower"
         Me.CmdPower.Size = New System.Drawing.Size(40, 25)
         Me.CmdPower.TabIndex = 52
-        Me.CmdPower.Tag = "SQRT"
-        Me.CmdPower.Text = "SQRT"
+        Me.CmdPower.Tag = "^"
+        Me.CmdPower.Text = "^"
         Me.CmdPower.UseVisualStyleBackColor = True
         '
         'CmdG
@@ -433,8 +433,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdL.Name = "cmdL"
         Me.CmdL.Size = New System.Drawing.Size(40, 25)
         Me.CmdL.TabIndex = 57
-        Me.CmdL.Tag = "OR"
-        Me.CmdL.Text = "OR"
+        Me.CmdL.Tag = "<"
+        Me.CmdL.Text = "<"
         Me.CmdL.UseVisualStyleBackColor = True
         '
         'CmdNOT
@@ -444,8 +444,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdNOT.Name = "cmdNOT"
         Me.CmdNOT.Size = New System.Drawing.Size(40, 25)
         Me.CmdNOT.TabIndex = 58
-        Me.CmdNOT.Tag = "XOR"
-        Me.CmdNOT.Text = "XOR"
+        Me.CmdNOT.Tag = "Not"
+        Me.CmdNOT.Text = "Not"
         Me.CmdNOT.UseVisualStyleBackColor = True
         '
         'CmdXOR
@@ -455,8 +455,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdXOR.Name = "cmdXOR"
         Me.CmdXOR.Size = New System.Drawing.Size(40, 25)
         Me.CmdXOR.TabIndex = 59
-        Me.CmdXOR.Tag = "NOT"
-        Me.CmdXOR.Text = "NOT"
+        Me.CmdXOR.Tag = "XOR"
+        Me.CmdXOR.Text = "XOR"
         Me.CmdXOR.UseVisualStyleBackColor = True
         '
         'CmdOR
@@ -466,8 +466,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdOR.Name = "cmdOR"
         Me.CmdOR.Size = New System.Drawing.Size(40, 25)
         Me.CmdOR.TabIndex = 60
-        Me.CmdOR.Tag = "!"
-        Me.CmdOR.Text = "!"
+        Me.CmdOR.Tag = "OR"
+        Me.CmdOR.Text = "OR"
         Me.CmdOR.UseVisualStyleBackColor = True
         '
         'CmdAND
@@ -477,8 +477,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdAND.Name = "cmdAND"
         Me.CmdAND.Size = New System.Drawing.Size(40, 25)
         Me.CmdAND.TabIndex = 61
-        Me.CmdAND.Tag = "-"
-        Me.CmdAND.Text = "-"
+        Me.CmdAND.Tag = "AND"
+        Me.CmdAND.Text = "AND"
         Me.CmdAND.UseVisualStyleBackColor = True
         '
         'CmdIF
@@ -488,8 +488,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdIF.Name = "cmdIF"
         Me.CmdIF.Size = New System.Drawing.Size(40, 25)
         Me.CmdIF.TabIndex = 62
-        Me.CmdIF.Tag = "+"
-        Me.CmdIF.Text = "+"
+        Me.CmdIF.Tag = "If"
+        Me.CmdIF.Text = "If"
         Me.CmdIF.UseVisualStyleBackColor = True
         '
         'CmdA
@@ -499,7 +499,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdA.Name = "cmdA"
         Me.CmdA.Size = New System.Drawing.Size(56, 25)
         Me.CmdA.TabIndex = 63
-        Me.CmdA.Text = "/"
+        Me.CmdA.Text = "A"
         Me.CmdA.UseVisualStyleBackColor = True
         '
         'CmdD
@@ -509,7 +509,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdD.Name = "cmdD"
         Me.CmdD.Size = New System.Drawing.Size(56, 25)
         Me.CmdD.TabIndex = 64
-        Me.CmdD.Text = "*"
+        Me.CmdD.Text = "D"
         Me.CmdD.UseVisualStyleBackColor = True
         '
         'CmdC
@@ -519,7 +519,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdC.Name = "cmdC"
         Me.CmdC.Size = New System.Drawing.Size(56, 25)
         Me.CmdC.TabIndex = 65
-        Me.CmdC.Text = "^"
+        Me.CmdC.Text = "C"
         Me.CmdC.UseVisualStyleBackColor = True
         '
         'CmdB
@@ -529,7 +529,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdB.Name = "cmdB"
         Me.CmdB.Size = New System.Drawing.Size(56, 25)
         Me.CmdB.TabIndex = 66
-        Me.CmdB.Text = "ASin"
+        Me.CmdB.Text = "B"
         Me.CmdB.UseVisualStyleBackColor = True
         '
         'CmdASIN
@@ -539,7 +539,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdASIN.Name = "cmdASIN"
         Me.CmdASIN.Size = New System.Drawing.Size(40, 25)
         Me.CmdASIN.TabIndex = 69
-        Me.CmdASIN.Text = "ACos"
+        Me.CmdASIN.Text = "ASin"
         Me.CmdASIN.UseVisualStyleBackColor = True
         '
         'CmdACOS
@@ -549,7 +549,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdACOS.Name = "cmdACOS"
         Me.CmdACOS.Size = New System.Drawing.Size(40, 25)
         Me.CmdACOS.TabIndex = 68
-        Me.CmdACOS.Text = "ATan"
+        Me.CmdACOS.Text = "ACos"
         Me.CmdACOS.UseVisualStyleBackColor = True
         '
         'CmdATAN
@@ -559,7 +559,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdATAN.Name = "cmdATAN"
         Me.CmdATAN.Size = New System.Drawing.Size(40, 25)
         Me.CmdATAN.TabIndex = 67
-        Me.CmdATAN.Text = "Tan"
+        Me.CmdATAN.Text = "ATan"
         Me.CmdATAN.UseVisualStyleBackColor = True
         '
         'CmdLeft
@@ -569,8 +569,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdLeft.Name = "cmdLeft"
         Me.CmdLeft.Size = New System.Drawing.Size(40, 25)
         Me.CmdLeft.TabIndex = 70
-        Me.CmdLeft.Tag = "Cosine"
-        Me.CmdLeft.Text = "Cosine"
+        Me.CmdLeft.Tag = "("
+        Me.CmdLeft.Text = "("
         Me.CmdLeft.UseVisualStyleBackColor = True
         '
         'CmdRight
@@ -580,8 +580,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdRight.Name = "cmdRight"
         Me.CmdRight.Size = New System.Drawing.Size(40, 25)
         Me.CmdRight.TabIndex = 71
-        Me.CmdRight.Tag = "Log"
-        Me.CmdRight.Text = "Log"
+        Me.CmdRight.Tag = ")"
+        Me.CmdRight.Text = ")"
         Me.CmdRight.UseVisualStyleBackColor = True
         '
         'CmdNE
@@ -593,8 +593,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdNE.Name = "cmdNE"
         Me.CmdNE.Size = New System.Drawing.Size(40, 25)
         Me.CmdNE.TabIndex = 72
-        Me.CmdNE.Tag = "<"
-        Me.CmdNE.Text = "<"
+        Me.CmdNE.Tag = "<>"
+        Me.CmdNE.Text = "<>"
         Me.CmdNE.UseVisualStyleBackColor = True
         '
         'CmdFloor
@@ -616,7 +616,7 @@ Partial Class frmETG_RasterCalc
         Me.CmdRound.Size = New System.Drawing.Size(52, 25)
         Me.CmdRound.TabIndex = 74
         Me.CmdRound.Tag = "Round"
-        Me.CmdRound.Text = "RoundUp"
+        Me.CmdRound.Text = "Round"
         Me.CmdRound.UseVisualStyleBackColor = True
         '
         'CmdCeiling
@@ -756,8 +756,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdPi.Name = "cmdPi"
         Me.CmdPi.Size = New System.Drawing.Size(40, 25)
         Me.CmdPi.TabIndex = 71
-        Me.CmdPi.Tag = "SQR(A2)"
-        Me.CmdPi.Text = "SQR(A2)"
+        Me.CmdPi.Tag = "PI"
+        Me.CmdPi.Text = "PI"
         Me.CmdPi.UseVisualStyleBackColor = True
         '
         'CmdRad
@@ -767,8 +767,8 @@ Partial Class frmETG_RasterCalc
         Me.CmdRad.Name = "cmdRad"
         Me.CmdRad.Size = New System.Drawing.Size(40, 25)
         Me.CmdRad.TabIndex = 70
-        Me.CmdRad.Tag = "SQt(A3)"
-        Me.CmdRad.Text = "SQt(A3)"
+        Me.CmdRad.Tag = "Rad"
+        Me.CmdRad.Text = "Rad"
         Me.CmdRad.UseVisualStyleBackColor = True
         '
         'Panel2

@@ -211,8 +211,9 @@ Public Class frmETG_RasterCalc
             sRes = ETUW_CheckRasterFunctionExpression(m_pParser, pRasterA, pRasterB, pRasterC, pRasterD, dTargetNoData, Expression, sExpression, sWarning, sErrorMessage, sInfo)
 
             ' A numeric result means the expression passed. That value is shown as the layer count
-            ' in the status text. Any other result shows the warning from the checker.
-            If Not IsNumeric(sRes) Then
+            ' in the status text. The empty and invalid codes are told apart below; any other
+            ' result shows the warning from the checker.
+            If Not IsNumeric(sRes) AndAlso sRes <> ds.sEmpty AndAlso sRes <> ds.sCancel Then
                 CmdGo.Enabled = False
                 LabResult.Text = sWarning
                 LabResult.ForeColor = Color.Red
@@ -286,7 +287,7 @@ Public Class frmETG_RasterCalc
 
             ' The output goes to the temporary workspace under a name from ETG_GetCalcRasterName,
             ' and the dataset is then added to the focus map.
-            sTargetWS = ETG_GetTempWorkspace()
+            sTargetWS = LicenseChecks.cc()
             sOutputRaster = ETG_GetCalcRasterName(ds.sRaster, "")
 
             'proceed opening the other rasters:
@@ -354,25 +355,25 @@ Public Class frmETG_RasterCalc
         Try
             'a raster can only be inserted if a layer is selected for it
             Select Case sInsert
-                Case ")"
+                Case "A"
                     If ET_GetRasterLayer(CmbA.Text) Is Nothing Then
                         Dim lAnswer As MsgBoxResult = MsgBox("At least one Raster is needed for calculation.", MsgBoxStyle.OkOnly)
                         Exit Sub
                     End If
 
-                Case ","
+                Case "B"
                     If ET_GetRasterLayer(CmbB.Text) Is Nothing Then
                         Dim lAnswer As MsgBoxResult = MsgBox("If you add a raster you must select a valid layer.", MsgBoxStyle.OkOnly)
                         Exit Sub
                     End If
 
-                Case "EV"
+                Case "C"
                     If ET_GetRasterLayer(CmbC.Text) Is Nothing Then
                         Dim lAnswer As MsgBoxResult = MsgBox("If you add a raster you must select a valid layer.", MsgBoxStyle.OkOnly)
                         Exit Sub
                     End If
 
-                Case "AND"
+                Case "D"
                     If ET_GetRasterLayer(CmbD.Text) Is Nothing Then
                         Dim lAnswer As MsgBoxResult = MsgBox("If you add a raster you must select a valid layer.", MsgBoxStyle.OkOnly)
                         Exit Sub
@@ -696,7 +697,7 @@ Public Class frmETG_RasterCalc
     End Sub
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdHelp.Click
 
-        ET_ShowHelp(0, "/idh_kp_raster_calculator.htm")
+        HelpInvoker.ET_ShowHelp(0, "/idh_kp_raster_calculator.htm")
 
     End Sub
 End Class
