@@ -293,10 +293,10 @@ Public Class ETS_GPRasterCutFill
 
                     'Check if the input is a valid raster name
                     strOut = RasterFileUtils.ETG_IsValidRasterName(strRasterOut, strPathOut, strNameOut, strFileOut, bCheckOut, True)
-                    ' "Null" means a valid name and adds no message.
+                    ' The success text of the name check adds no message.
                     Select Case strOut
-                        Case "Null"
-                        Case "Invalid"
+                        Case StringTable.sw(30084)
+                        Case StringTable.sw(30089)
                             gpMessages.ReplaceError(intParameterCount, 2, "Bad raster dataset name")
                         Case Else
                             gpMessages.ReplaceError(intParameterCount, 2, gpParam.Name & " invalid file path" & strOut)
@@ -406,12 +406,12 @@ Public Class ETS_GPRasterCutFill
             strRasterPath = "" : strRasterFile = "" : strName = "" : bDeleteFlag = False
             strcheck = RasterFileUtils.ETG_IsValidRasterName(strRasterName, strRasterPath, strRasterFile, strName, bDeleteFlag, True)
 
-            ' "Null" means the name is usable with nothing to remove. "Invalid" means an existing
-            ' raster is opened and deleted, and strcheck is reset to "Null" on success. Any other
+            ' Success means the name is usable with nothing to remove. "Exists" means an existing
+            ' raster is opened and deleted, and strcheck is reset to success on success. Any other
             ' result is itself the error text.
             Select Case strcheck
-                Case "Null" ' all null so nothing to delete
-                Case "Invalid"
+                Case StringTable.sw(30084) ' all null so nothing to delete
+                Case StringTable.sw(30089)
                     Dim pRD As IRasterDataset
                     pRD = RasterHelpers.ETG_OpenRasterDataset(strRasterPath, strRasterFile)
                     If pRD Is Nothing Then
@@ -423,7 +423,7 @@ Public Class ETS_GPRasterCutFill
                             strcheck = "Could not open raster dataset - " & strRasterName
                             message.AddError(2, strcheck)
                         Else
-                            strcheck = "Null"
+                            strcheck = StringTable.sw(30084)
                         End If
                     End If
                 Case Else

@@ -222,13 +222,13 @@ Public Class ETS_GPRasterVolume
                                 pGpValue.SetAsText(strVal)
                             End If
 
-                            ' Only "GRID" is accepted. "RASTER" gets a fixed path message, and any
+                            ' Only the success text is accepted. "Exists" gets a fixed path message, and any
                             ' other return value is itself error text added after the parameter
                             ' name.
                             Dim RasterValidate As String = RasterFileUtils.ETG_IsValidRasterName(strVal, RDSName, RDSDir, RasterExt, exists, True)
                             Select Case RasterValidate
-                                Case "GRID"
-                                Case "RASTER"
+                                Case StringTable.sw(30084)
+                                Case StringTable.sw(30089)
                                     messages.ReplaceError(i, 2, "Out Raster NAME cannot contain path: ")
                                 Case Else
                                     messages.ReplaceError(i, 2, ThisParam.Name & RasterValidate)
@@ -304,11 +304,11 @@ Public Class ETS_GPRasterVolume
             ' engine.
             Dim RasterValidate As String = RasterFileUtils.ETG_IsValidRasterName(out_rstValue, RDSName, RDSDir, RasterExt, exists, True)
             Select Case RasterValidate
-                Case "GRID"
-                Case "RASTER"
-                    ' A "RASTER" result means a dataset with this name already exists. It is
+                Case StringTable.sw(30084)
+                Case StringTable.sw(30089)
+                    ' The "exists" result means a dataset with this name already exists. It is
                     ' deleted before the new one is written, and the result is then treated as
-                    ' "GRID".
+                    ' success.
                     Dim pOldRasterDS As IRasterDataset = RasterHelpers.ETG_OpenRasterDataset(RDSName, RDSDir)
                     If pOldRasterDS Is Nothing Then
                         RasterValidate = "Error setting new raster " & out_rstValue
@@ -319,7 +319,7 @@ Public Class ETS_GPRasterVolume
                             RasterValidate = "Error setting new raster " & out_rstValue
                             message.AddError(2, RasterValidate)
                         Else
-                            RasterValidate = "GRID"
+                            RasterValidate = StringTable.sw(30084)
                         End If
                     End If
                 Case Else

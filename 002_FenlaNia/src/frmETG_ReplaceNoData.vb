@@ -121,7 +121,7 @@ Public Class frmETG_ReplaceNoData
         Try
 
             'Test for valid raster name
-            If Not ErrCode = "True" Then
+            If Not ErrCode = StringTable.sw(30084) Then
                 MsgBox(ErrCode)
                 Exit Sub
             End If
