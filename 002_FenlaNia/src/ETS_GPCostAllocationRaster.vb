@@ -285,10 +285,10 @@ Public Class ETS_GPCostAllocationRaster
                                 pOutValue.SetAsText(sPath)
                             End If
 
-                            If pOutValue.DataType.Name = "RasterLayer" Then
+                            If pOutValue.DataType.Name = "GPRasterLayer" Then
                                 pRasterLayer = pGPUtilities.OpenDataset(pOutValue)
                                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayer)
-                            ElseIf pOutValue.DataType.Name = "RasterDataset" Then
+                            ElseIf pOutValue.DataType.Name = "DERasterDataset" Then
                                 pRasterDS = pGPUtilities.OpenDataset(pOutValue)
                                 pRaster = pRasterDS.CreateFullRaster
                             End If
@@ -298,7 +298,7 @@ Public Class ETS_GPCostAllocationRaster
                             pOutSR = pInGeoDataset.SpatialReference
                             Dim sError As String = RasterHelpers.ETG_GetPixelType(pRaster, pPixelType)
                             'Error if there is a problem with the bands
-                            If pPixelType <= 9 Or pPixelType = 99 Then
+                            If pPixelType > 9 Or pPixelType = 99 Then
                                 pParamMessages.ReplaceError(intIndex, 2, pParam.Name & " does not have all integer bands.")
                                 Continue For
                             End If
@@ -406,10 +406,10 @@ Public Class ETS_GPCostAllocationRaster
             If Not pVar Is Nothing Then pOutValue = pGPUtilities.UnpackGPValue(pOutValue)
             ' The cell value raster can arrive as a layer or as a dataset. Both end up as an
             ' IRaster.
-            If pOutValue.DataType.Name = "RasterLayer" Then
+            If pOutValue.DataType.Name = "GPRasterLayer" Then
                 pValuesRasterLayer = pGPUtilities.OpenDataset(pOutValue)
                 pValuesRaster = RasterHelpers.ETG_OpenRasterFromLayer(pValuesRasterLayer)
-            ElseIf pOutValue.DataType.Name = "RasterDataset" Then
+            ElseIf pOutValue.DataType.Name = "DERasterDataset" Then
                 pInRasterDS = pGPUtilities.OpenDataset(pOutValue)
                 pValuesRaster = pInRasterDS.CreateFullRaster
             Else

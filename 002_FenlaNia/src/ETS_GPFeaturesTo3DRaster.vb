@@ -229,10 +229,10 @@ Public Class ETS_GPFeaturesTo3DRaster
                                 m_ParamValues.SetAsText(strRasterText)
                             End If
 
-                            If m_ParamValues.DataType.Name = "Raster Layer" Then
+                            If m_ParamValues.DataType.Name = "GPRasterLayer" Then
                                 pRasterLayerOld = m_Utilities.OpenDataset(m_ParamValues)
                                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayerOld)
-                            ElseIf m_ParamValues.DataType.Name = "Raster Dataset" Then
+                            ElseIf m_ParamValues.DataType.Name = "DERasterDataset" Then
                                 pRasterDS = m_Utilities.OpenDataset(m_ParamValues)
                                 pRaster = pRasterDS.CreateFullRaster
                             End If
@@ -362,10 +362,10 @@ Public Class ETS_GPFeaturesTo3DRaster
             End If
 
             ' Opens the raster the same way Validate does, branching on the data type name.
-            If m_ParamValues.DataType.Name = "Raster Layer" Then
+            If m_ParamValues.DataType.Name = "GPRasterLayer" Then
                 pInputRasterLayer = m_Utilities.OpenDataset(m_ParamValues)
                 pInputRaster = RasterHelpers.ETG_OpenRasterFromLayer(pInputRasterLayer)
-            ElseIf m_ParamValues.DataType.Name = "Raster Dataset" Then
+            ElseIf m_ParamValues.DataType.Name = "DERasterDataset" Then
                 pInputRasterDS = m_Utilities.OpenDataset(m_ParamValues)
                 pInputRaster = pInputRasterDS.CreateFullRaster
             Else

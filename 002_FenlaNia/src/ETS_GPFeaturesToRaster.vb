@@ -470,11 +470,11 @@ Public Class ETS_GPFeaturesToRaster
                 ' How the snap raster is opened depends on the data type name, a raster layer or a
                 ' raster dataset. pOutRaster temporarily holds the snap dataset until it is
                 ' overwritten by the result below.
-                If m_value.DataType.Name = "IRasterLayer" Then
+                If m_value.DataType.Name = "GPRasterLayer" Then
                     pRasterLayer = Me.gpUtil.OpenDataset(m_value)
                     pInputrasterdataset = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayer)
                 Else
-                    If m_value.DataType.Name = "RasterDataset" Then
+                    If m_value.DataType.Name = "DERasterDataset" Then
                         pOutRaster = Me.gpUtil.OpenDataset(m_value)
                         pInputrasterdataset = pOutRaster.CreateFullRaster
                     Else
