@@ -94,7 +94,9 @@ Friend Module EngineDataE
         If props Is Nothing Then Return Nothing
         Dim w As Integer = props.Width, h As Integer = props.Height
         Dim ext As IEnvelope = props.Extent
-        Dim nd As Double = If(props.NoDataValue Is Nothing, -9999.0, CDbl(props.NoDataValue))
+        Dim ndv As Object = props.NoDataValue
+        If TypeOf ndv Is Array Then ndv = CType(ndv, Array).GetValue(0)   ' one value per band
+        Dim nd As Double = If(ndv Is Nothing, -9999.0, CDbl(ndv))
         Dim g As New KGrid(w, h, ext.XMin, ext.YMin, (ext.XMax - ext.XMin) / w, nd)
         Dim size As IPnt = New Pnt
         size.SetCoords(w, h)
