@@ -123,14 +123,14 @@ Public Class frmETG_ContoursToRaster
             ' otherwise the generic ET_Msg47.
             If Not pRDS Is Nothing Then
                 RasterFileUtils.ET_AddRasterLayerToMap(pName, pRDS, pActiveView)
-                pFrm.lblStatus.Text = ET_Msg19
+                pFrm.txtReturnData.Text = ET_Msg19
                 LogFile.ET_WriteLogEntry(ET_Msg42, pTitle, True)
                 LogFile.ET_WriteLogEntry(ET_Line01, "", False)
             Else
                 If pErrStr <> System.String.Empty Then
-                    pFrm.lblStatus.Text = pErrStr
+                    pFrm.txtReturnData.Text = pErrStr
                 Else
-                    pFrm.lblStatus.Text = ET_Msg47
+                    pFrm.txtReturnData.Text = ET_Msg47
                 End If
                 LogFile.ET_WriteLogEntry(ET_Msg43, pTitle, True)
                 LogFile.ET_WriteLogEntry(ET_Line01, "", False)
@@ -266,7 +266,7 @@ Public Class frmETG_ContoursToRaster
         Dim pTextBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         Dim KeyChar As Char = eventArgs.KeyChar
         ' A True result sets Handled, so the key is dropped from the box.
-        eventArgs.Handled = SpatialFunctions.IsValidFCNKeyPress(pTextBox, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.ET_Validate_Key_TextBox(pTextBox, KeyChar, False)
     End Sub
 
 

@@ -254,9 +254,9 @@ Public Class frmETG_CostDistanceWRaster
                 ' This relies on CheckFinish keeping Finish disabled while no field is selected in
                 ' this mode.
                 sElevField = _cmbElf.Items(_cmbElf.SelectedIndex).ToString
-                pOutRaster = WindowInterop.CoreEngine.CostAllocationRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, sElevField, tD, strMessage)
+                pOutRaster = WindowInterop.CoreEngine.CostDistanceRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, sElevField, tD, strMessage)
             ElseIf fun = "ET_ApportionCostSurface" Then
-                pOutRaster = WindowInterop.CoreEngine.CostDistanceRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, tD, strMessage)
+                pOutRaster = WindowInterop.CoreEngine.CostAllocationRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, tD, strMessage)
             End If
 
             Dim fName As New ResultForm
@@ -275,14 +275,14 @@ Public Class frmETG_CostDistanceWRaster
                     End If
                 End If
 
-                fName.labResult.Text = "Created new surface"
+                fName.txtReturnData.Text = "Created new surface"
                 newBoo = LogFile.ET_WriteLogEntry("Success :", msg, True)
                 newBoo = LogFile.ET_WriteLogEntry("=============", "", False)
             Else
                 If strMessage = String.Empty Then
-                    fName.labResult.Text = "Did not create new surface"
+                    fName.txtReturnData.Text = "Did not create new surface"
                 Else
-                    fName.labResult.Text = strMessage
+                    fName.txtReturnData.Text = strMessage
                 End If
 
                 newBoo = LogFile.ET_WriteLogEntry("Failure:", msg, True)
@@ -409,7 +409,7 @@ Public Class frmETG_CostDistanceWRaster
 
     Private Sub txtCutoff_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _txtCutoff.KeyPress
         Dim txt As TextBox = DirectCast(sender, TextBox)
-        e.Handled = SpatialFunctions.ValidUserNameEntry(txt, e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_Validate_Key_TextBox(txt, e.KeyChar, False)
     End Sub
 
     Private Sub cmbElf_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmbElf.SelectedIndexChanged

@@ -322,7 +322,7 @@ Public Class frmETG_CostDistanceWSource
 
                     ' Needs a selected source field. checkWizard enforces one only for this tag.
                     myInRas = ElfComboBox.Items(ElfComboBox.SelectedIndex).ToString
-                    pDEMraster = WindowInterop.CoreEngine.WeightedVoronoi(pFc, myPath, myRas, myExt, myInRas, sVF, myMD, myMinAll, myOgText)
+                    pDEMraster = WindowInterop.CoreEngine.CostDistanceSource(pFc, myPath, myRas, myExt, myInRas, sVF, myMD, myMinAll, myOgText)
 
                 Case ET_TagCostAllocationSource
 
@@ -334,7 +334,7 @@ Public Class frmETG_CostDistanceWSource
 
                 Case ET_TagWeightedVoronoiDiagram
 
-                    pDEMraster = WindowInterop.CoreEngine.CostDistanceSource(pFc, myPath, myRas, myExt, sVF, myMD, myMinAll, myOgText)
+                    pDEMraster = WindowInterop.CoreEngine.WeightedVoronoi(pFc, myPath, myRas, myExt, sVF, myMD, myMinAll, myOgText)
 
             End Select
 
@@ -365,7 +365,7 @@ Public Class frmETG_CostDistanceWSource
 
                 End If
 
-                mypFrm.lbResults.Text = ET_MsgSuccess
+                mypFrm.txtReturnData.Text = ET_MsgSuccess
 
                 sResult = LogFile.ET_WriteLogEntry(ET_LogLine, sFuncName, True)
 
@@ -377,11 +377,11 @@ Public Class frmETG_CostDistanceWSource
 
                 If myOgText = String.Empty Then
 
-                    mypFrm.lbResults.Text = ET_MsgFalse
+                    mypFrm.txtReturnData.Text = ET_MsgFalse
 
                 Else
 
-                    mypFrm.lbResults.Text = myOgText
+                    mypFrm.txtReturnData.Text = myOgText
 
                 End If
 
@@ -542,7 +542,7 @@ Public Class frmETG_CostDistanceWSource
         eventArgKeyChar = eventArgs.KeyChar
 
         ' ET_DoNotAllowReals decides which keys pass. Handled = True drops the key.
-        eventArgs.Handled = SpatialFunctions.ET_DoNotAllowReals(Tmp, eventArgKeyChar, False)
+        eventArgs.Handled = SpatialFunctions.ET_Validate_Key_TextBox(Tmp, eventArgKeyChar, False)
 
     End Sub
 

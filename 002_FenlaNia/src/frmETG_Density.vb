@@ -136,12 +136,12 @@ Public Class frmETG_Density
         Dim sOutputRaster As String = String.Empty
         Dim bValid As Boolean = False
         ' This splits sResult into folder, workspace and raster name through the ByRef arguments.
-        ' Only the exact return "Success" lets the run proceed.
+        ' Only the name check's success text lets the run proceed.
         Dim sMsg As String = App.RasterFileUtils.ETG_IsValidRasterName(sResult, sFolderPath, sWorkspace, sOutputRaster, bValid, True)
         Try
 
             'the output name is not valid, tell the user why
-            If sMsg <> "Success" Then
+            If sMsg <> LocalData.STE_RasterOK Then
                 Dim iRtn As MsgBoxResult = MsgBox(sMsg, MsgBoxStyle.OkOnly)
                 Exit Sub
             End If
@@ -192,7 +192,7 @@ Public Class frmETG_Density
                 'add the result to the map
                 Call App.RasterFileUtils.ET_AddRasterLayerToMap(sWorkspace, pOutputRaster, pMap)
                 'set the result message
-                pSuccessForm.TextBox1.Text = My.Resources.str10198
+                pSuccessForm.txtReturnData.Text = My.Resources.str10198
 
                 'add log file entry
                 Call App.LogFile.ET_WriteLogEntry(My.Resources.str10199, sTitle, True)
@@ -201,10 +201,10 @@ Public Class frmETG_Density
                 'check message
                 If sResult = String.Empty Then
                     'set the result message
-                    pSuccessForm.TextBox1.Text = My.Resources.str10200
+                    pSuccessForm.txtReturnData.Text = My.Resources.str10200
                 Else
                     ' The engine's own message is preferred over the generic failure text.
-                    pSuccessForm.TextBox1.Text = sResult
+                    pSuccessForm.txtReturnData.Text = sResult
                 End If
 
                 'add log file entry
@@ -313,7 +313,7 @@ Public Class frmETG_Density
     '-----------------------------------------------------
     Private Sub txtName_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CellSize.KeyPress, Cutoff.KeyPress
         Dim tb As TextBox = CType(sender, TextBox)
-        e.Handled = App.SpatialFunctions.ETF_ValidateKey(tb, e.KeyChar, False)
+        e.Handled = App.SpatialFunctions.ET_Validate_Key_TextBox(tb, e.KeyChar, False)
 
     End Sub
 

@@ -197,16 +197,16 @@ Public Class frmETG_FeaturesToRaster
             ' the map.
             If Not outputRaster2 Is Nothing Then
                 Call RasterFileUtils.ET_AddRasterLayerToMap(nameOfRaster, outputRaster2, pMap)
-                newForm.dwf.Text = My.Resources.strFileTravererStatusComplete
+                newForm.txtReturnData.Text = My.Resources.strFileTravererStatusComplete
 
                 'write the output raster name
                 LogFile.ET_WriteLogEntry(My.Resources.strRasterName, OperationString, True)
                 LogFile.ET_WriteLogEntry(My.Resources.strTextSpace, "", False)
             Else
                 If product = String.Empty Then
-                    newForm.dwf.Text = My.Resources.strFileTravererStatusFailed
+                    newForm.txtReturnData.Text = My.Resources.strFileTravererStatusFailed
                 Else
-                    newForm.dwf.Text = product
+                    newForm.txtReturnData.Text = product
                 End If
                 'write the result
                 LogFile.ET_WriteLogEntry(My.Resources.strResult, OperationString, True)
@@ -333,7 +333,7 @@ Public Class frmETG_FeaturesToRaster
     Private Sub CellSizeTextBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles CellSizeTextBox.KeyPress
         Dim cellSizeBox As TextBox = CType(eventSender, TextBox)
         Dim KeyChar As Char = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.bx(cellSizeBox, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.ET_Validate_Key_TextBox(cellSizeBox, KeyChar, False)
 
     End Sub
 

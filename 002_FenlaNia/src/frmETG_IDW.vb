@@ -182,7 +182,7 @@ Public Class frmETG_IDW
             End If
 
             'Call the IDW function
-            pOutRasterdataset = WindowInterop.CoreEngine.IDW(ResultFC, UserResultsPath, UserResultsName, NewName, InFld, CellSize, Pow, nbrPoints, CutDist, OutputData)
+            pOutRasterdataset = WindowInterop.CoreEngine.IDW(ResultFC, UserResultsPath, UserResultsName, NewName, InFld, CellSize, CutDist, nbrPoints, Pow, OutputData)
 
             Dim res As New ResultForm
             res.Text = Src

@@ -228,14 +228,14 @@ Public Class frmETG_RasterDistance
                     End If
 
                 End If
-                newform.rtb_weights.Text = StringTable.sw(83838)
+                newform.txtReturnData.Text = StringTable.sw(83838)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83907), sMethodNme, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
             Else
                 If strResult <> String.Empty Then
-                    newform.rtb_weights.Text = strResult
+                    newform.txtReturnData.Text = strResult
                 Else
-                    newform.rtb_weights.Text = StringTable.sw(85285)
+                    newform.txtReturnData.Text = StringTable.sw(85285)
                 End If
                 LogFile.ET_WriteLogEntry(StringTable.sw(84143), sMethodNme, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
@@ -336,7 +336,7 @@ Public Class frmETG_RasterDistance
         thisTextBox = CType(sender, System.Windows.Forms.TextBox)
 
         ' When KeyAscii0 returns True, the keystroke is discarded.
-        e.Handled = SpatialFunctions.KeyAscii0(thisTextBox, e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_Validate_Key_TextBox(thisTextBox, e.KeyChar, False)
     End Sub
 
     Private Sub CellSizeBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CellSizeBox.TextChanged
