@@ -24,9 +24,9 @@ Public Class frmETG_CostDistanceWRaster
         Dim bOK As Boolean
 
         'Add code that is required after the InitializeComponent() call.
-        pcol = LayerFinder.ET_GetProjectedFL("Open Feature Layer", bOK)
-        ' A false bOK only warns. The form still opens if the collection has layers.
-        If bOK = False Then
+        pcol = LayerFinder.ET_GetProjectedFL(LayerFinderConstants.gETEventLayerType_CNA, bOK)
+        ' A true bOK (a layer failed the coordinate system test) only warns. The form still opens if the collection has layers.
+        If bOK = True Then
             MsgBox("No feature layers with projected coordinate systems found. Please add a projected feature layer to your map.", MsgBoxStyle.OkOnly)
         End If
 

@@ -29,8 +29,8 @@ Public Class frmETG_CostDistanceWSource
         'get projected feature layers
 
         pFl = LayerFinder.ET_GetProjectedFL(ET_MsgSourcePoints, bShowMsg)
-        ' A notice is shown when bShowMsg is False, but loading carries on.
-        If bShowMsg = False Then
+        ' A notice is shown when a layer failed the coordinate system test, but loading carries on.
+        If bShowMsg = True Then
 
             Dim myDummy As MsgBoxResult = MsgBox(ET_MsgNoLayerProj, MsgBoxStyle.OkOnly)
 

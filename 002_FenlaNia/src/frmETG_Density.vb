@@ -15,7 +15,7 @@ Public Class frmETG_Density
         ' bProjected reports whether the layers are projected. When it is False the user is
         ' warned, but the tool still continues.
         colLayers = App.LayerFinder.ET_GetProjectedFL(App.StringTable.sw(94257), bProjected)
-        If Not bProjected Then
+        If bProjected Then
             Dim iWarn As MsgBoxResult = MsgBox(App.StringTable.sw(119114), MsgBoxStyle.OkOnly)
         End If
 

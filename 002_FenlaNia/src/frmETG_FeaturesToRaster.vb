@@ -22,10 +22,10 @@ Public Class frmETG_FeaturesToRaster
         Dim lngStatus As Boolean
         Dim listOfLayers As New Collection
         'make sure there are feature layers in the map
-        listOfLayers = LayerFinder.ET_GetProjectedFL(My.Resources.ETGeoWizardsCaption, lngStatus)
+        listOfLayers = LayerFinder.ET_GetProjectedFL(LayerFinderConstants.gETEventLayerType_CNA, lngStatus)
         ' A failed read only shows a message. The form still goes on and uses whatever list came
         ' back.
-        If Not lngStatus Then
+        If lngStatus Then
             Dim msg = MsgBox(My.Resources.strMsgBoxErrorReadingLayers, MsgBoxStyle.OkOnly)
         End If
         ' With no feature layers there is nothing to convert, so the user is told and construction

@@ -40,7 +40,7 @@ Public Class frmETG_RasterDistance
         col = LayerFinder.ET_GetProjectedFL(StringTable.sw(28743), bPro)
         ' A layer set that is not fully projected only raises a warning, and the wizard still goes
         ' on.
-        If Not bPro Then
+        If bPro Then
             Dim result As MsgBoxResult = MsgBox(StringTable.sw(119114), MsgBoxStyle.OkOnly)
         End If
         If col Is Nothing Then

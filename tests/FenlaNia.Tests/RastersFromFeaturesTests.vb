@@ -3,6 +3,7 @@ Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
+Imports System.Windows.Forms
 
 ''' <summary>Rasters from features (JOBS.md E). The GP tools run to their raster-name check, which
 ''' splits paths at a hidden separator and so refuses every real path (the job stops there from
@@ -218,6 +219,35 @@ Public Class RastersFromFeaturesTests
         ' a cell centre, the mean of four cells, off the surface the default
         Assert.Equal({10.0, 25.0, -1.0}, zs.ToArray())
         Assert.Equal({1.0, 2.0, 3.0}, hs.ToArray())
+    End Sub
+
+    ''' <summary>The dialogs as App.WizardForm opens them (class by name, mode key), with a point, a
+    ''' line layer in the map: each lists the layers its job takes. (Density and RasterDistance ask
+    ''' for their layers under a hidden layer type, and CostDistanceWRaster needs a raster layer,
+    ''' which is read through the hidden separator, so they are left out.)</summary>
+    <Fact>
+    Public Sub DialogsListTheLayersTheirJobTakes()
+        TwoPoints()
+        Dim l1 As New Polyline
+        l1.Parts.Add(New List(Of IPoint) From {Pt(0, 0), Pt(20, 0)})
+        Shapes("cont.shp", esriGeometryType.esriGeometryPolyline, {l1, 0.0, 1.0})
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each f As String In {"pts.shp", "cont.shp"}
+            map.AddLayer(StandInData.OpenLayer(Path.Combine(m_dir, f)))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Dim cases(,) As String = {{"frmETG_IDW", Nothing, "cmbLay", "cont|pts"}, {"frmETG_FeaturesToRaster", Nothing, "LayerCombo", "cont|pts"},
+                                  {"frmETG_ContoursToRaster", Nothing, "cmbLay", "cont"},
+                                  {"frmETG_CostDistanceWSource", "CostDistanceSource", "cmbLay", "pts"}}
+        For i As Integer = 0 To cases.GetLength(0) - 1
+            Dim t As Type = GetType(FenlaNia.ETS_GPIDW).Assembly.GetType("FenlaNia." & cases(i, 0), True)
+            Dim args() As Object = If(cases(i, 1) Is Nothing, New Object() {}, New Object() {cases(i, 1)})
+            Using dlg As Form = CType(Activator.CreateInstance(t, args), Form)
+                Dim combo As ComboBox = CType(t.GetProperty(cases(i, 2), Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg), ComboBox)
+                Assert.Equal(cases(i, 3), String.Join("|", combo.Items.Cast(Of Object)()))
+            End Using
+        Next
     End Sub
 
 End Class
