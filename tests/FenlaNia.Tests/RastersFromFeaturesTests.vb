@@ -236,7 +236,9 @@ Public Class RastersFromFeaturesTests
         For Each f As String In {"pts.shp", "cont.shp"}
             map.AddLayer(StandInData.OpenLayer(Path.Combine(m_dir, f)))
         Next
+        Dim before As ESRI.ArcGIS.ArcMapUI.IMxApplication = FenlaNia.ETHelperFunctions.m_App
         FenlaNia.ETHelperFunctions.m_App = app
+        Try
         Dim cases(,) As String = {{"frmETG_IDW", Nothing, "cmbLay", "cont|pts"}, {"frmETG_FeaturesToRaster", Nothing, "LayerCombo", "cont|pts"},
                                   {"frmETG_ContoursToRaster", Nothing, "cmbLay", "cont"},
                                   {"frmETG_CostDistanceWSource", "CostDistanceSource", "cmbLay", "pts"}}
@@ -248,6 +250,9 @@ Public Class RastersFromFeaturesTests
                 Assert.Equal(cases(i, 3), String.Join("|", combo.Items.Cast(Of Object)()))
             End Using
         Next
+        Finally
+            FenlaNia.ETHelperFunctions.m_App = before
+        End Try
     End Sub
 
 End Class
