@@ -169,10 +169,10 @@ Public Class frmETG_CostDistanceWRaster
         outCostFullname = RasterFileUtils.ETG_IsValidRasterName(sResult, sRasterPath, sRasterName, sRasterLayerName, bHasSA, True)
         Try
 
-            ' Only the exact string "OK" continues. Any other return is the message shown to the
+            ' Only the name check's success text continues. Any other return is the message shown to the
             ' user.
             Select Case outCostFullname
-                Case "OK"
+                Case LocalData.STE_RasterOK
                 Case Else
                     Dim id As MsgBoxResult = MsgBox(outCostFullname)
                     Exit Sub

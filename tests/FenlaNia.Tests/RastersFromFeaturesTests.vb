@@ -255,4 +255,46 @@ Public Class RastersFromFeaturesTests
         End Try
     End Sub
 
+    ''' <summary>Each tool's Validate on good inputs reads every parameter at its own index: only the
+    ''' output name is refused (the hidden separator), a non-numeric number is reported, and a field
+    ''' outside the tool's field domain.</summary>
+    <Fact>
+    Public Sub ToolsRefuseOnlyTheOutputNameAndNonNumericNumbers()
+        TwoPoints()
+        Dim l1 As New Polyline
+        l1.Parts.Add(New List(Of IPoint) From {Pt(0, 0), Pt(20, 0)})
+        Shapes("cont.shp", esriGeometryType.esriGeometryPolyline, {l1, 0.0, 1.0})
+        Dim pts As String = Path.Combine(m_dir, "pts.shp"), outR As String = Path.Combine(m_dir, "out.asc")
+        Dim cases As New List(Of Tuple(Of IGPFunction, String(), String)) From {
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPFeaturesToRaster, {pts, outR, "@H", "x", "@W"}, "1 3"),
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPContourToRaster, {Path.Combine(m_dir, "cont.shp"), outR, "@H", "x"}, "1 3"),
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPEUCDistance, {pts, outR, "x"}, "1 2"),
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPEUCDirection, {pts, outR, "x"}, "1 2"),
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPVoronoi, {pts, outR, "@H", "x"}, "1 2 3"),   ' its zones take whole-number fields only
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPCostDistanceSource, {pts, outR, "@H", "x", "10"}, "1 3"),
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPWeightedVoronoi, {pts, outR, "#W", "#H", "x", "10"}, "1 4")}
+        For Each c In cases
+            Dim validation As IGPMessages = Nothing
+            Dim parameters As IArray = c.Item1.ParameterInfo
+            For i As Integer = 0 To c.Item2.Length - 1
+                Dim p As IGPParameterEdit = CType(parameters.Element(i), IGPParameterEdit)
+                If c.Item2(i).StartsWith("@") OrElse c.Item2(i).StartsWith("#") Then
+                    ' a field of the input as the field list offers it: @ a double, # a whole-number field
+                    Dim f As IFieldEdit = New Field
+                    f.Name_2 = c.Item2(i).Substring(1)
+                    f.Type_2 = If(c.Item2(i).StartsWith("@"), esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeInteger)
+                    p.Value = CType(f, IGPValue)
+                Else
+                    p.Value = CType(p, IGPParameter).DataType.CreateValue(c.Item2(i))
+                End If
+            Next
+            validation = c.Item1.Validate(parameters, False, New GPEnvironmentManager)
+            Dim errs As New List(Of String)
+            For i As Integer = 0 To c.Item2.Length - 1
+                If validation.GetMessage(i).IsError() Then errs.Add(i.ToString())
+            Next
+            Assert.Equal(c.Item1.GetType().Name & " " & c.Item3, c.Item1.GetType().Name & " " & String.Join(" ", errs))
+        Next
+    End Sub
+
 End Class

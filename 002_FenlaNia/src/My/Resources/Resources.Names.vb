@@ -821,7 +821,8 @@ Namespace My.Resources
         ''' <summary>msg, read in frmETG_FeaturesToRaster.vb:146</summary>
         Friend ReadOnly Property strStatIsValid() As String
             Get
-                Return "Stat is valid"
+                ' the success text of RasterFileUtils.ETG_IsValidRasterName, which callers compare with it
+                Return Global.FenlaNia.LocalData.STE_RasterOK
             End Get
         End Property
         ''' <summary>msg, read in frmETG_FeaturesToRaster.vb:204</summary>
