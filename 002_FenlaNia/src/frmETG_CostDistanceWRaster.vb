@@ -24,9 +24,9 @@ Public Class frmETG_CostDistanceWRaster
         Dim bOK As Boolean
 
         'Add code that is required after the InitializeComponent() call.
-        pcol = LayerFinder.ET_GetProjectedFL("Open Feature Layer", bOK)
-        ' A false bOK only warns. The form still opens if the collection has layers.
-        If bOK = False Then
+        pcol = LayerFinder.ET_GetProjectedFL(LayerFinderConstants.gETEventLayerType_CNA, bOK)
+        ' A true bOK (a layer failed the coordinate system test) only warns. The form still opens if the collection has layers.
+        If bOK = True Then
             MsgBox("No feature layers with projected coordinate systems found. Please add a projected feature layer to your map.", MsgBoxStyle.OkOnly)
         End If
 
@@ -169,10 +169,10 @@ Public Class frmETG_CostDistanceWRaster
         outCostFullname = RasterFileUtils.ETG_IsValidRasterName(sResult, sRasterPath, sRasterName, sRasterLayerName, bHasSA, True)
         Try
 
-            ' Only the exact string "OK" continues. Any other return is the message shown to the
+            ' Only the name check's success text continues. Any other return is the message shown to the
             ' user.
             Select Case outCostFullname
-                Case "OK"
+                Case LocalData.STE_RasterOK
                 Case Else
                     Dim id As MsgBoxResult = MsgBox(outCostFullname)
                     Exit Sub
@@ -254,9 +254,9 @@ Public Class frmETG_CostDistanceWRaster
                 ' This relies on CheckFinish keeping Finish disabled while no field is selected in
                 ' this mode.
                 sElevField = _cmbElf.Items(_cmbElf.SelectedIndex).ToString
-                pOutRaster = WindowInterop.CoreEngine.CostAllocationRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, sElevField, tD, strMessage)
+                pOutRaster = WindowInterop.CoreEngine.CostDistanceRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, sElevField, tD, strMessage)
             ElseIf fun = "ET_ApportionCostSurface" Then
-                pOutRaster = WindowInterop.CoreEngine.CostDistanceRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, tD, strMessage)
+                pOutRaster = WindowInterop.CoreEngine.CostAllocationRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, tD, strMessage)
             End If
 
             Dim fName As New ResultForm
@@ -275,14 +275,14 @@ Public Class frmETG_CostDistanceWRaster
                     End If
                 End If
 
-                fName.labResult.Text = "Created new surface"
+                fName.txtReturnData.Text = "Created new surface"
                 newBoo = LogFile.ET_WriteLogEntry("Success :", msg, True)
                 newBoo = LogFile.ET_WriteLogEntry("=============", "", False)
             Else
                 If strMessage = String.Empty Then
-                    fName.labResult.Text = "Did not create new surface"
+                    fName.txtReturnData.Text = "Did not create new surface"
                 Else
-                    fName.labResult.Text = strMessage
+                    fName.txtReturnData.Text = strMessage
                 End If
 
                 newBoo = LogFile.ET_WriteLogEntry("Failure:", msg, True)
@@ -409,7 +409,7 @@ Public Class frmETG_CostDistanceWRaster
 
     Private Sub txtCutoff_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles _txtCutoff.KeyPress
         Dim txt As TextBox = DirectCast(sender, TextBox)
-        e.Handled = SpatialFunctions.ValidUserNameEntry(txt, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(txt, e.KeyChar, False)
     End Sub
 
     Private Sub cmbElf_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cmbElf.SelectedIndexChanged

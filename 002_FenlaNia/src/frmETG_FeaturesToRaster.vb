@@ -22,10 +22,10 @@ Public Class frmETG_FeaturesToRaster
         Dim lngStatus As Boolean
         Dim listOfLayers As New Collection
         'make sure there are feature layers in the map
-        listOfLayers = LayerFinder.ET_GetProjectedFL(My.Resources.ETGeoWizardsCaption, lngStatus)
+        listOfLayers = LayerFinder.ET_GetProjectedFL(LayerFinderConstants.gETEventLayerType_CNA, lngStatus)
         ' A failed read only shows a message. The form still goes on and uses whatever list came
         ' back.
-        If Not lngStatus Then
+        If lngStatus Then
             Dim msg = MsgBox(My.Resources.strMsgBoxErrorReadingLayers, MsgBoxStyle.OkOnly)
         End If
         ' With no feature layers there is nothing to convert, so the user is told and construction
@@ -197,16 +197,16 @@ Public Class frmETG_FeaturesToRaster
             ' the map.
             If Not outputRaster2 Is Nothing Then
                 Call RasterFileUtils.ET_AddRasterLayerToMap(nameOfRaster, outputRaster2, pMap)
-                newForm.dwf.Text = My.Resources.strFileTravererStatusComplete
+                newForm.txtReturnData.Text = My.Resources.strFileTravererStatusComplete
 
                 'write the output raster name
                 LogFile.ET_WriteLogEntry(My.Resources.strRasterName, OperationString, True)
                 LogFile.ET_WriteLogEntry(My.Resources.strTextSpace, "", False)
             Else
                 If product = String.Empty Then
-                    newForm.dwf.Text = My.Resources.strFileTravererStatusFailed
+                    newForm.txtReturnData.Text = My.Resources.strFileTravererStatusFailed
                 Else
-                    newForm.dwf.Text = product
+                    newForm.txtReturnData.Text = product
                 End If
                 'write the result
                 LogFile.ET_WriteLogEntry(My.Resources.strResult, OperationString, True)
@@ -333,7 +333,7 @@ Public Class frmETG_FeaturesToRaster
     Private Sub CellSizeTextBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles CellSizeTextBox.KeyPress
         Dim cellSizeBox As TextBox = CType(eventSender, TextBox)
         Dim KeyChar As Char = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.bx(cellSizeBox, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(cellSizeBox, KeyChar, False)
 
     End Sub
 

@@ -40,7 +40,7 @@ Public Class frmETG_RasterDistance
         col = LayerFinder.ET_GetProjectedFL(StringTable.sw(28743), bPro)
         ' A layer set that is not fully projected only raises a warning, and the wizard still goes
         ' on.
-        If Not bPro Then
+        If bPro Then
             Dim result As MsgBoxResult = MsgBox(StringTable.sw(119114), MsgBoxStyle.OkOnly)
         End If
         If col Is Nothing Then
@@ -228,14 +228,14 @@ Public Class frmETG_RasterDistance
                     End If
 
                 End If
-                newform.rtb_weights.Text = StringTable.sw(83838)
+                newform.txtReturnData.Text = StringTable.sw(83838)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83907), sMethodNme, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
             Else
                 If strResult <> String.Empty Then
-                    newform.rtb_weights.Text = strResult
+                    newform.txtReturnData.Text = strResult
                 Else
-                    newform.rtb_weights.Text = StringTable.sw(85285)
+                    newform.txtReturnData.Text = StringTable.sw(85285)
                 End If
                 LogFile.ET_WriteLogEntry(StringTable.sw(84143), sMethodNme, True)
                 LogFile.ET_WriteLogEntry(StringTable.sw(83943), "", False)
@@ -336,7 +336,7 @@ Public Class frmETG_RasterDistance
         thisTextBox = CType(sender, System.Windows.Forms.TextBox)
 
         ' When KeyAscii0 returns True, the keystroke is discarded.
-        e.Handled = SpatialFunctions.KeyAscii0(thisTextBox, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(thisTextBox, e.KeyChar, False)
     End Sub
 
     Private Sub CellSizeBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CellSizeBox.TextChanged
