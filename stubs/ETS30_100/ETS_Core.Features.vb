@@ -88,7 +88,7 @@ Partial Public Class ETS_CoreClass
             If fc Is Nothing Then
                 msg = "no source feature class" : Return Nothing
             End If
-            cost = EngineDataE.GridOf(costRaster)
+            cost = EngineDataD2.GridOfRaster(costRaster)
             shapes = EngineDataE.ShapesOf(fc, valueField, "", priorityField)
         End If
         Dim alloc As KGrid = Nothing
@@ -111,7 +111,7 @@ Partial Public Class ETS_CoreClass
     ''' one with the higher Z-value field wins. A snap raster sets the cell origin and clips the extent.</summary>
     Public Function FeaturesToRaster(ByVal pFeatureClass As IFeatureClass, ByVal strdatadesc As String, ByVal strargdir As String, ByVal strrasterdesc As String, ByVal strValueField As String, ByVal dblCellSize As Double, ByVal strzValueField As String, ByVal pInputrasterdataset As IRaster, ByRef strOutput As String) As IRasterDataset2 Implements _ETS_Core.FeaturesToRaster
         Dim shapes As List(Of KShape) = Nothing
-        Dim snap As KGrid = If(pInputrasterdataset Is Nothing, Nothing, EngineDataE.GridOf(pInputrasterdataset))
+        Dim snap As KGrid = If(pInputrasterdataset Is Nothing, Nothing, EngineDataD2.GridOfRaster(pInputrasterdataset))
         Dim t As KGrid = ShapesAndGridE(pFeatureClass, strValueField, dblCellSize, shapes, strOutput, "", strzValueField, snap)
         If t Is Nothing Then Return Nothing
         Return SaveGridE(RasterKernelsFeatures.FeaturesToGrid(t, shapes), strdatadesc, strargdir, pFeatureClass, strOutput)
@@ -236,7 +236,7 @@ Partial Public Class ETS_CoreClass
             strOutRasterUsed = "no output feature class given" : Return Nothing
         End If
         Try
-            Dim surface As KGrid = EngineDataE.GridOf(pInputRaster)
+            Dim surface As KGrid = EngineDataD2.GridOfRaster(pInputRaster)
             Dim extra As New List(Of IField), srcIdx As New List(Of Integer)
             For i As Integer = 0 To pInputFeatures.Fields.FieldCount - 1
                 Dim f As IField = pInputFeatures.Fields.Field(i)

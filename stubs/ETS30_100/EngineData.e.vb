@@ -88,30 +88,6 @@ Friend Module EngineDataE
         Return g
     End Function
 
-    ''' <summary>The cells of a raster (band 1) as a KGrid; Nothing when there is no raster.</summary>
-    Public Function GridOf(ByVal r As IRaster) As KGrid
-        Dim props As IRasterProps = TryCast(r, IRasterProps)
-        If props Is Nothing Then Return Nothing
-        Dim w As Integer = props.Width, h As Integer = props.Height
-        Dim ext As IEnvelope = props.Extent
-        Dim ndv As Object = props.NoDataValue
-        If TypeOf ndv Is Array Then ndv = CType(ndv, Array).GetValue(0)   ' one value per band
-        Dim nd As Double = If(ndv Is Nothing, -9999.0, CDbl(ndv))
-        Dim g As New KGrid(w, h, ext.XMin, ext.YMin, (ext.XMax - ext.XMin) / w, nd)
-        Dim size As IPnt = New Pnt
-        size.SetCoords(w, h)
-        Dim block As IPixelBlock = r.CreatePixelBlock(size)
-        Dim tlc As IPnt = New Pnt
-        tlc.SetCoords(0, 0)
-        r.Read(tlc, block)
-        For row As Integer = 0 To h - 1
-            For col As Integer = 0 To w - 1
-                g.Values(row, col) = CDbl(block.GetVal(0, col, row))
-            Next
-        Next
-        Return g
-    End Function
-
     ''' <summary>Writes a grid as an ASCII grid at folder\name and opens it; whole numbers are kept
     ''' as an integer raster.</summary>
     Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
