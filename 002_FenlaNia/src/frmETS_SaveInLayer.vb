@@ -148,7 +148,7 @@ Public Class frmETS_SaveInLayer
 
             ' A polyline layer gets one line through all rows in grid order; any other shape type
             ' gets one point feature per row.
-            If layerShapeType = "PolyLine" Then
+            If layerShapeType = "line" Then
                 pCollection = New Polyline
             End If
 
@@ -159,7 +159,7 @@ Public Class frmETS_SaveInLayer
                 pPoint.PutCoords(pRow.Cells(ColumnX.Name).Value, pRow.Cells(ColumnY.Name).Value)
                 pPoint.Z = pRow.Cells(ColumnHeight.Name).Value
 
-                If layerShapeType = "PolyLine" Then
+                If layerShapeType = "line" Then
                     pCollection.AddPoint(pPoint)
                 Else
                     pZAware = pPoint
@@ -179,7 +179,7 @@ Public Class frmETS_SaveInLayer
                 End If
             Next
 
-            If layerShapeType = "PolyLine" Then
+            If layerShapeType = "line" Then
                 pPolylineEdit = pCollection
                 pZAware = pPolylineEdit
                 pZAware.ZAware = True
@@ -192,12 +192,12 @@ Public Class frmETS_SaveInLayer
             ' Redraw after the operation so the new features show.
             pInvalidEnv.Invalidate(esriScreenCache.esriAllScreenCaches)
 
-            If layerShapeType = "PolyLine" Then
+            If layerShapeType = "line" Then
                 errMes = "Дуги"
             Else
                 errMes = layerShapeType
             End If
-            MsgBox("В текущем слое - " & layerShapeType & " отсутствует таблица с полями для создания" & pFLayer.Name)
+            If pField = -1 Then MsgBox("В текущем слое - " & errMes & " отсутствует таблица с полями для создания" & pFLayer.Name)
 
         Catch ex As Exception
             LogFile.ET_WriteLogEntry("ошибка при проверке на наличия объекта в таблице атрибутов - " & ex.Message & SpatialFunctions.ET_GetVerString, Name & ".frmETS_AddAddressLine", False)

@@ -29,21 +29,6 @@ Public Class frmETS_AddLayer
     Friend BufferTextBox As New System.Windows.Forms.TextBox
     Friend StackedCheck As New System.Windows.Forms.CheckBox
 End Class
-Public Class frmETS_SaveInLayer
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend LayerLabel As New System.Windows.Forms.Label
-    Friend SurfaceComboBox As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_SaveNewLayer
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend SurfaceComboBox As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
 Public Class frmETS_InterLineOptions
     Inherits System.Windows.Forms.Form
     Public Sub New(ByRef mainForm As frmETS_Profile)
@@ -66,12 +51,6 @@ End Class
 Public Class frmETS_ProfileOnLayout
     Inherits System.Windows.Forms.Form
     Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_OpenProject
-    Inherits System.Windows.Forms.Form
-    Friend FileNameTextBox As New System.Windows.Forms.TextBox
     Public Sub New(ByRef mainForm As frmETS_Profile)
     End Sub
 End Class
@@ -171,4 +150,22 @@ Public Module ETG
     Public Const STAT_IMPORTED_OK As String = "Imported"
     Public Const STAT_IMPORTED_ERROR As String = "Not found"
     Public Const PROJECT_TYPE_NEW As String = "New"
+End Module
+
+Namespace Global.App
+    ' PENDING (profile dialogs): written from frmETS_OpenProject, its one caller.
+    Partial Module SurfaceLayerHelpers
+        ''' <summary>The numeric profile ID a new project's database ID (its first layer's name)
+        ''' stands for; -1000000000.0 when the name is no number, so no ID can be made from it.</summary>
+        Public Function ET_ConvertToID(ByVal dbID As String, ByVal startPoint As ESRI.ArcGIS.Geometry.IPoint) As Double
+            Dim d As Double
+            If Double.TryParse(dbID, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then Return d
+            Return -1000000000.0
+        End Function
+    End Module
+End Namespace
+
+' PENDING (names): the save dialog title of the profile's "save to a new layer".
+Partial Public Module ETHelperFunctions
+    Public Const ability_createfeature As String = "Save profile points as feature class"
 End Module
