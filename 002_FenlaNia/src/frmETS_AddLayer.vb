@@ -212,7 +212,7 @@ Public Class frmETS_AddLayer
     Private Sub KeepOnlyNumeric(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim txtBox As TextBox
         txtBox = CType(sender, TextBox)
-        e.Handled = SpatialFunctions.Allow_A_ND(txtBox, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(txtBox, e.KeyChar, False)
     End Sub
 
     ''' <summary>

@@ -133,8 +133,8 @@ Public Class frmETS_InterLineOptions
             'look at all layers and list the names of the profile layers in the combo box
             For Each apLayer In Me.pMainForm.cControl.colNames
 
-                ' Only layers of type "Profile" can be chosen as the intersected surface.
-                If apLayer.pType = "Profile" Then
+                ' Only surface profiles can be chosen as the intersected surface.
+                If apLayer.pType = StringTable.sw(41447) Then
                     Dim z As Integer = Me.SurfaceCombo.Items.Add(apLayer.pName)
                 End If
             Next
@@ -314,7 +314,7 @@ Public Class frmETS_InterLineOptions
             If pInter.Surface <> Me.SurfaceCombo.Text Then
                 pInter.Surface = Me.SurfaceCombo.Text
                 Dim aProfile As ZalsaZo.Profile = Me.pMainForm.cControl.ColProfiles.Item(pInter.Surface)
-                Call SurfaceLayerHelpers.updateInter(pInter, aProfile)
+                Call SurfaceLayerHelpers.InterpolateProfile(pInter, aProfile)
             End If
 
             'update the line on map
@@ -334,8 +334,8 @@ Public Class frmETS_InterLineOptions
         Try
             Me.LineTypeCombo.Items.Add("Solid")
             Dim x As Integer = Me.LineTypeCombo.Items.Add("Dash")
-            Dim y As Integer = Me.LineTypeCombo.Items.Add("Dash Dot")
-            Dim z As Integer = Me.LineTypeCombo.Items.Add("Dash Dot Dot")
+            Dim y As Integer = Me.LineTypeCombo.Items.Add("DashDot")
+            Dim z As Integer = Me.LineTypeCombo.Items.Add("DashDotDot")
             Me.LineTypeCombo.Items.Add("Dot")
 
             Me.LocationOnLineCombo.Items.Add("Above Line")

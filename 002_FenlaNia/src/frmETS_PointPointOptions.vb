@@ -344,7 +344,7 @@ Public Class frmETS_PointPointOptions
             End If
             ' Runs after definitionList, Buffer, Type and bStacked are updated, because it reads
             ' them from tmpProfile.
-            Dim tmplist = SurfaceLayerHelpers.computeETProfileLinez(pPlugin.pPolyline, tmpProfile.Name, tmpProfile.Surface, tmpProfile.NameField, tmpProfile.Buffer, tmpProfile.Type, tmpProfile.elevationType, tmpProfile.bStacked, tmpProfile.definitionList)
+            Dim tmplist = SurfaceLayerHelpers.ET_fillPointProfile(pPlugin.pPolyline, tmpProfile.Name, tmpProfile.Surface, tmpProfile.NameField, tmpProfile.Buffer, tmpProfile.Type, tmpProfile.elevationType, tmpProfile.bStacked, tmpProfile.definitionList)
             tmpProfile.pointList = tmplist
             If (computeDef = True) Then
                 ' The start values lie inside the -1000000000 "no height" value. If no point has
@@ -404,7 +404,7 @@ Public Class frmETS_PointPointOptions
             DefinitionListView.DropSink = sDrop
             DefinitionListView.DragSource = New BrightIdeasSoftware.SimpleDragSource()
             DefinitionListView.SmallImageList = SymbolImages
-            DefinitionListView.ModelFilter = New pointFilter
+            DefinitionListView.ModelFilter = New ZalsaZo.pointFilter
             DefinitionListView.SetObjects(defList)
         Catch ex As Exception
         End Try
@@ -654,13 +654,13 @@ Public Class frmETS_PointPointOptions
     End Sub
 
     ''' <summary>
-    ''' SpatialFunctions.checkNumericKey decides which keys to reject. Setting Handled to True drops
+    ''' SpatialFunctions.FilterNumericKey decides which keys to reject. Setting Handled to True drops
     ''' the key.
     ''' </summary>
     Private Sub checkNumeric(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles BufferBox.KeyPress
         Try
             Dim pText As TextBox = sender
-            e.Handled = SpatialFunctions.checkNumericKey(pText, e.KeyChar, False)
+            e.Handled = SpatialFunctions.FilterNumericKey(pText, e.KeyChar, False)
         Catch ex As Exception
 
         End Try

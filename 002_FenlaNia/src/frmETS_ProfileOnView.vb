@@ -75,7 +75,7 @@ Public Class frmETS_ProfileOnView
             Dim box As TextBox = CType(sender, TextBox)
             Dim ch As Char = e.KeyChar
             ' A True result marks the key as handled, so it never reaches the text box.
-            e.Handled = SpatialFunctions.ET_CheckForNumericKey(box, ch, False)
+            e.Handled = SpatialFunctions.FilterNumericKey(box, ch, False)
         Catch ex As Exception
         End Try
     End Sub
@@ -91,7 +91,7 @@ Public Class frmETS_ProfileOnView
         Try
             Dim box As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
             Dim ch As Char = e.KeyChar
-            e.Handled = SpatialFunctions.ET_CheckForNumericKey(box, ch, False)
+            e.Handled = SpatialFunctions.FilterNumericKey(box, ch, False)
         Catch ex As Exception
         End Try
     End Sub

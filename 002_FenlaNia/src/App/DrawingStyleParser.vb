@@ -21,12 +21,12 @@ Module DrawingStyleParser
                 Exit Function
             End If
 
-            If dashString = "Dashed" Then
+            If dashString = "Dashed" Or dashString = "Dash" Then
                 getDashStyle = DashStyle.Dash
                 Exit Function
             End If
 
-            If dashString = "Dotted" Then
+            If dashString = "Dotted" Or dashString = "Dot" Then
                 getDashStyle = DashStyle.Dot
                 Exit Function
             End If
@@ -36,7 +36,7 @@ Module DrawingStyleParser
                 Exit Function
             End If
 
-            If dashString = "DashDot2" Then
+            If dashString = "DashDot2" Or dashString = "DashDotDot" Then
                 getDashStyle = DashStyle.DashDotDot
                 Exit Function
             End If

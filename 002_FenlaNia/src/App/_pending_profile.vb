@@ -19,28 +19,7 @@ End Namespace
 
 ' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
 ' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
-Public Class frmETS_AddLayer
-    Inherits System.Windows.Forms.Form
-    Public profNames As List(Of String)
-    Public layerNames As List(Of String)
-    Public displayType As String
-    Public defList As New List(Of FenlaNia.ZalsaZo.graphDefinition)
-    Friend cmbLay, cmbSurface, FieldListCombo, RecordTypeCombo As New System.Windows.Forms.ComboBox
-    Friend BufferTextBox As New System.Windows.Forms.TextBox
-    Friend StackedCheck As New System.Windows.Forms.CheckBox
-End Class
-Public Class frmETS_InterLineOptions
-    Inherits System.Windows.Forms.Form
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-    Public Sub initInterLineProperties(ByRef pProfileSym As FenlaNia.ZalsaZo.profileSymbology)
-    End Sub
-End Class
-Public Class frmETS_PointPointOptions
-    Inherits System.Windows.Forms.Form
-    Public Sub New(ByRef mainForm As frmETS_Profile, ByVal profName As String)
-    End Sub
-End Class
+
 Public Class frmETS_ProfileOnView
     Inherits System.Windows.Forms.Form
     Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
