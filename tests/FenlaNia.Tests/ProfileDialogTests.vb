@@ -1,0 +1,107 @@
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.ArcMapUI
+Imports FenlaNia.ZalsaZo
+
+' The profile window's dialogs, opened over a plane z = x + 2y (an ASCII grid "plane" and a TIN
+' "tin") as the window opens them. No test reaches a message box.
+Public Class ProfileDialogTests
+    Implements IDisposable
+
+    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdlg_" & Guid.NewGuid().ToString("N"))
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            IO.Directory.Delete(m_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>The profile window over a 10 x 10 grid of cell size 10 with z = x + 2y at the cell
+    ''' centres, and a TIN of the same plane, for the line y = 30 from x = 20 to x = 80.</summary>
+    Private Function OpenWindow() As FenlaNia.frmETS_Profile
+        Dim sb As New Text.StringBuilder("ncols 10" & vbLf & "nrows 10" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
+        For r As Integer = 0 To 9
+            Dim y As Double = 95 - r * 10
+            sb.AppendLine(String.Join(" ", Enumerable.Range(0, 10).Select(Function(c) (5 + c * 10 + 2 * y).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
+        Next
+        Dim grid As String = IO.Path.Combine(m_dir, "plane.asc")
+        IO.File.WriteAllText(grid, sb.ToString())
+        Dim tin As String = IO.Path.Combine(m_dir, "tin")
+        ESRI.ArcGIS.Geodatabase.TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
+        Dim mx As New MxApplication()
+        Dim map As IMap = CType(mx.Document, IMxDocument).FocusMap
+        Dim lg As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(grid)
+        lg.Name = "plane"
+        map.AddLayer(lg)
+        Dim lt As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(tin)
+        lt.Name = "tin"
+        map.AddLayer(lt)
+        FenlaNia.ETHelperFunctions.m_App = mx
+        App.AppConfig.Settings.SampleDistance = 10
+        Dim f As New FenlaNia.frmETS_Profile(Line(), App.StringTable.GetString(43445))
+        App.WindowInterop.ProfileForm = f
+        Return f
+    End Function
+
+    Private Shared Function Line() As IPolyline
+        Dim pl As New Polyline
+        Dim pc As IPointCollection = pl
+        For Each x As Double In {20.0, 80.0}
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(x, 30)
+            pc.AddPoint(p)
+        Next
+        Return pl
+    End Function
+
+    Private Shared Sub Raise(ByVal o As Object, ByVal handler As String)
+        o.GetType().GetMethod(handler, Inst).Invoke(o, {o, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub SaveToANewLayerListsTheProfilesPointsAtTheirMapPlaces()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(), d As New FenlaNia.frmETS_SaveNewLayer(f)
+            d.pPolyline = Line()
+            d.SurfaceComboBox.Items.Add("plane")
+            d.SurfaceComboBox.Text = "plane"
+            ' Mono's combo raises no TextChanged on a pick: the handler is called as Windows calls it.
+            Raise(d, "cmbSurface_TextChanged")
+            Dim grid As DataGridView = d.PointsGrid
+            Assert.Equal(7, grid.Rows.Count)
+            Dim r As DataGridViewRow = grid.Rows(3)
+            Assert.Equal(50.0, CDbl(r.Cells("colX").Value), 3)
+            Assert.Equal(30.0, CDbl(r.Cells("colY").Value), 3)
+            Assert.Equal(110.0, CDbl(r.Cells("colHeight").Value), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IntersectionLineOptionsOfferTheSurfacesAndMoveTheLineOntoTheChosenOne()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim inter As New pInter("roads") With {.Surface = "tin", .Type = App.StringTable.sw(41308)}
+            Dim s As New sInter With {.grPath = New System.Drawing.Drawing2D.GraphicsPath}
+            s.grPath.AddLine(10.0F, 0.0F, 30.0F, 0.0F)
+            inter.pointList.Add(s)
+            f.cControl.addProfile(inter)
+            Dim sym As profileSymbology = CType(f.cControl.ColSymbology("roads"), profileSymbology)
+            Using o As New FenlaNia.frmETS_InterLineOptions(f)
+                o.initInterLineProperties(sym)
+                Assert.Equal({"plane", "tin"}, o.SurfaceCombo.Items.Cast(Of String)().OrderBy(Function(n) n).ToArray())
+                o.SurfaceCombo.Text = "plane"
+                o.LineTypeCombo.Text = "DashDot"
+                Raise(o, "ApplyButton_Click")
+            End Using
+            Assert.Equal("plane", inter.Surface)
+            Assert.Equal(System.Drawing.Drawing2D.DashStyle.DashDot, sym.line.style)
+            ' Station 10 of the line lies at x = 30, y = 30: z = 90.
+            Assert.Equal(90.0F, inter.pointList(0).grPath.PathPoints(0).Y, 3)
+        End Using
+    End Sub
+
+End Class
