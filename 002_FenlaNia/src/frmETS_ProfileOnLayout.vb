@@ -344,7 +344,7 @@ Public Class frmETS_ProfileOnLayout
             Next
             ' Visibility lines are added after all profiles, and only when the parent shows the
             ' visibility display.
-            If m_Parent.DisplayType = "Visibility" Then
+            If m_Parent.DisplayType = StringTable.sw(42539) Then
                 DrawViewshed(m_Parent.cControl.visCollection, m_Parent.cControl.visSymbology)
             End If
 
@@ -1566,8 +1566,8 @@ Public Class frmETS_ProfileOnLayout
         End Try
     End Sub
     ''' <summary>
-    ''' Draws each visibility interval as a polyline. "Visible" and "Obstructed" get their
-    ''' configured colors and width, and "Nodata" intervals draw nothing. With VisDrawBreaklines
+    ''' Draws each visibility interval as a polyline. "Visible" and "Hidden" get their
+    ''' configured colors and width, and "NoData" intervals draw nothing. With VisDrawBreaklines
     ''' set, each interval's vList is drawn as a second line of width 1.
     ''' </summary>
     Private Sub DrawViewshed(ByVal icollection As Microsoft.VisualBasic.Collection, ByVal pSymbol As profileSymbology)
@@ -1635,9 +1635,9 @@ Public Class frmETS_ProfileOnLayout
                 Select Case pVisIntervals.Description
                     Case "Visible"
                         ETS_DrawPolyline1(pPointColl, False, pcsETS_GraphLayer, testLineSym, pGroupElement)
-                    Case "Obstructed"
+                    Case "Hidden"
                         ETS_DrawPolyline1(pPointColl, False, pcsETS_GraphLayer, obstLineSym, pGroupElement)
-                    Case "Nodata"
+                    Case "NoData"
 
                 End Select
                 If AppConfig.Settings.VisDrawBreaklines Then
@@ -1665,7 +1665,7 @@ Public Class frmETS_ProfileOnLayout
                         Select Case pVisIntervals.Description
                             Case "Visible"
                                 ETS_DrawPolyline1(pPointCollPar, False, pcsETS_GraphLayer, testLineSym, pGroupElement)
-                            Case "Obstructed"
+                            Case "Hidden"
                                 ETS_DrawPolyline1(pPointCollPar, False, pcsETS_GraphLayer, obstLineSym, pGroupElement)
                         End Select
                     End If
