@@ -36,6 +36,7 @@ Public Class frmETS_ProfileOnView
     Private Const ProfileBaseLineLayerName As String = "ETSProfile_ProfileBase"
     Private Const ProfileVertexLayerName As String = "ETSProfile_ProfileVertex"
     Private Const ProfilePointsLayerName As String = "ETSProfile_ProfileDataPoint"
+    Private Const ProfileGroupLayerName As String = "ETSProfile_Profile"
 #End Region
 
 #Region "Object constructor"
@@ -136,25 +137,24 @@ Public Class frmETS_ProfileOnView
         Try
 
             Dim fSaveAsLayer As New frmETS_SaveGraphicsAsLayer
-            fSaveAsLayer.txtNewGrLayerName.Text = cmbSurface.Text
-            ' The checkbox names do not match what they export. chkExportVertex writes the base
-            ' line, chkExportPoints the vertex cross lines, and chkExportBaseLine the data-point
-            ' lines. Each box is pre-checked from the style combo that draws the same geometry,
-            ' unless that combo is set to the ETS_OP_000 entry.
-            fSaveAsLayer.chkExportLine.Checked = Not (Me.cmbLineStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
+            fSaveAsLayer.ProfileBox.Text = cmbSurface.Text
+            ' BaseCheck writes the base line, VertCheck the vertex cross lines, and DataCheck the
+            ' data-point lines. Each box is pre-checked from the style combo that draws the same
+            ' geometry, unless that combo is set to the ETS_OP_000 entry.
+            fSaveAsLayer.ProfileCheck.Checked = Not (Me.cmbLineStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
 
-            fSaveAsLayer.chkExportVertex.Checked = Not (Me.cmbCrossStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
+            fSaveAsLayer.BaseCheck.Checked = Not (Me.cmbCrossStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
 
-            fSaveAsLayer.chkExportPoints.Checked = Not (Me.cmbVertStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
-            fSaveAsLayer.chkExportBaseLine.Checked = Not (Me.cmbDataStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
+            fSaveAsLayer.VertCheck.Checked = Not (Me.cmbVertStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
+            fSaveAsLayer.DataCheck.Checked = Not (Me.cmbDataStyle.Text = m_RM_Options.GetString("ETS_OP_000"))
 
             If fSaveAsLayer.ShowDialog = Windows.Forms.DialogResult.OK Then
 
                 sProfileName = fSaveAsLayer.txtResult.Text
-                bExport_Line = fSaveAsLayer.chkExportLine.Checked
-                bExport_Vertex = fSaveAsLayer.chkExportVertex.Checked
-                bExport_Points = fSaveAsLayer.chkExportPoints.Checked
-                bExport_Base = fSaveAsLayer.chkExportBaseLine.Checked
+                bExport_Line = fSaveAsLayer.ProfileCheck.Checked
+                bExport_Vertex = fSaveAsLayer.BaseCheck.Checked
+                bExport_Points = fSaveAsLayer.VertCheck.Checked
+                bExport_Base = fSaveAsLayer.DataCheck.Checked
 
                 ' Geometry is rebuilt from the current inputs so the export matches the dialog
                 ' even if Preview was never pressed. Graphics and saved settings are not touched

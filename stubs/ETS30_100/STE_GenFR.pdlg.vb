@@ -26,3 +26,19 @@ Partial Public Class STE_GenFRClass
         Return EngineDataD2.NewFeatureClass(sFullName, gt, True, sr, extra)
     End Function
 End Class
+
+Partial Public Interface _STE_GenFR
+    Function PE_CreateProfileFClass(ByVal sFullName As String, ByVal sFolderCode As String, ByVal pApp As ESRI.ArcGIS.Framework.AppRef) As IFeatureClass
+End Interface
+
+Partial Public Class STE_GenFRClass
+    ''' <summary>A new polyline shapefile at sFullName for the profile graphics drawn on the map,
+    ''' with a text field GrLayer naming the graphics layer of each line, in the focus map's
+    ''' spatial reference. The folder code is not used here.</summary>
+    Public Function PE_CreateProfileFClass(ByVal sFullName As String, ByVal sFolderCode As String, ByVal pApp As ESRI.ArcGIS.Framework.AppRef) As IFeatureClass Implements _STE_GenFR.PE_CreateProfileFClass
+        Dim sr As ISpatialReference = Nothing
+        Dim doc As ESRI.ArcGIS.ArcMapUI.IMxDocument = TryCast(If(pApp Is Nothing, Nothing, pApp.Document), ESRI.ArcGIS.ArcMapUI.IMxDocument)
+        If doc IsNot Nothing Then sr = doc.FocusMap.SpatialReference
+        Return EngineDataD2.NewFeatureClass(sFullName, esriGeometryType.esriGeometryPolyline, False, sr, New List(Of IField) From {EngineDataD2.NewField("GrLayer", esriFieldType.esriFieldTypeString)})
+    End Function
+End Class

@@ -20,13 +20,6 @@ End Namespace
 ' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
 ' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
 
-Public Class frmETS_ProfileOnView
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend cmbSurface As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
 Public Class frmETS_ProfileOnLayout
     Inherits System.Windows.Forms.Form
     Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
@@ -43,6 +36,8 @@ Namespace Global.App
         Public Sub ETS_DrawPolyline(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal lColor As Integer, ByVal dWidth As Double, ByVal iStyle As Integer)
         End Sub
         Public Sub ETS_DrawPoint(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal iStyle As Integer, ByVal lColor As Integer, ByVal dSize As Double)
+        End Sub
+        Public Sub ETS_GroupGraphicsByName(ByVal sElName As String, ByVal grNames As List(Of String), ByVal bMap As Boolean)
         End Sub
         Public Sub ETS_DrawVisibilityOnMap(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal visCollection As Collection)
         End Sub
@@ -147,4 +142,39 @@ End Namespace
 ' PENDING (names): the save dialog title of the profile's "save to a new layer".
 Partial Public Module ETHelperFunctions
     Public Const ability_createfeature As String = "Save profile points as feature class"
+End Module
+
+' PENDING (names): the texts the profile-on-map dialog reads by key (line styles in the order of
+' the map's line styles, its messages, the tag field of exported graphics), the culture its
+' numbers are shown in, and the folder code of the last export.
+Partial Public Module ETHelperFunctions
+    Public ReadOnly m_RM_Options As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_OP_005", "Solid"}, {"ETS_OP_006", "Dash"}, {"ETS_OP_007", "Dot"},
+        {"ETS_OP_034", "Dash Dot"}, {"ETS_OP_035", "Dash Dot Dot"}, {"ETS_OP_000", "None"}})
+    Public ReadOnly m_RM_Controls As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_MSG_505", "Graphics saved to layer: "}, {"ETS_MSG_512", "Error: "}})
+    Public ReadOnly m_FieldNames As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_FN_001", "GrLayer"}})
+    Public ReadOnly g_oc As New NumberCulture
+    Public m_LastExportFolderCode As String = String.Empty
+
+    ''' <summary>Texts by key; the key itself where none is written.</summary>
+    Public Class KeyedTexts
+        Private ReadOnly m_texts As Dictionary(Of String, String)
+        Public Sub New(ByVal texts As Dictionary(Of String, String))
+            m_texts = texts
+        End Sub
+        Public Function GetString(ByVal key As String) As String
+            Dim s As String = Nothing
+            If m_texts.TryGetValue(key, s) Then Return s
+            Return key
+        End Function
+    End Class
+
+    ''' <summary>The culture numbers are shown and read in: the user's.</summary>
+    Public Class NumberCulture
+        Public Function GetCulture() As Globalization.CultureInfo
+            Return Globalization.CultureInfo.CurrentCulture
+        End Function
+    End Class
 End Module
