@@ -271,7 +271,7 @@ Namespace ESRI.ArcGIS.Geometry
         Public ReadOnly Property Point(i As Integer) As IPoint Implements IPointCollection.Point
             Get
                 For Each part In Parts
-                    If i < part.Count Then Return part(i)
+                    If i < part.Count Then Return CType(CType(part(i), IClone).Clone(), IPoint)
                     i -= part.Count
                 Next
                 Throw New ArgumentOutOfRangeException(NameOf(i))

@@ -104,4 +104,22 @@ Public Class ProfileDialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ProfileOnTheMapStandsEachHeightOffTheLineAtItsStation()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(), v As New FenlaNia.frmETS_ProfileOnView(f)
+            v.pPolyline = Line()
+            v.cmbSurface.Text = "plane"
+            v.txtBase.Text = "0"
+            v.txtZScale.Text = "1"
+            v.GetType().GetMethod("Main_CalcVertices", Inst).Invoke(v, Nothing)
+            Dim data = CType(v.GetType().GetField("pDataSegments", Inst).GetValue(v), List(Of IPolyline))
+            ' Stations 10 ... 50 lie between the line's ends: one line each, as long as the
+            ' height (z = x + 60) times the scale, square to the line.
+            Assert.Equal(5, data.Count)
+            Assert.Equal(90.0, data(0).Length, 3)
+            Assert.Equal(30.0, data(0).FromPoint.X, 3)
+            Assert.Equal(30.0, data(0).ToPoint.X, 3)
+        End Using
+    End Sub
+
 End Class
