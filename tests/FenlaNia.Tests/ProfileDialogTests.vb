@@ -122,4 +122,34 @@ Public Class ProfileDialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AddingAPointLayerListsItsFieldsAndProposesAPointDisplay()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
+            Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
+            gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
+            For Each fd In {("Shape", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry), ("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}
+                Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
+                fe.Name_2 = fd.Item1 : fe.Type_2 = fd.Item2
+                If fd.Item1 = "Shape" Then fe.GeometryDef_2 = gd
+                flds.AddField(fe)
+            Next
+            CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass("wells", flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
+            Dim lw As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "wells.shp"))
+            lw.Name = "wells"
+            CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(lw)
+            Using a As New FenlaNia.frmETS_AddLayer()
+                a.profNames = New List(Of String) From {"plane", "tin"}
+                a.layerNames = New List(Of String) From {"wells"}
+                Raise(a, "frmETS_AddLayer_Load")
+                a.cmbLay.Text = "wells"
+                Raise(a, "cmbLay_SelectedIndexChanged")
+                Assert.Equal({"NAME", "DEPTH"}, a.FieldListCombo.Items.Cast(Of String)().ToArray())
+                Assert.Equal({"DEPTH"}, a.FieldsCombo.Items.Cast(Of String)().ToArray())
+                Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
+                Assert.Single(a.defList)
+            End Using
+        End Using
+    End Sub
+
 End Class
