@@ -60,6 +60,30 @@ Public Class ProfileDialogTests
         Return pl
     End Function
 
+    ''' <summary>A point layer "wells" (fields NAME, DEPTH) in the window's map, one well at (50, 35).</summary>
+    Private Sub AddWells()
+        Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
+        Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
+        gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
+        For Each fd In {("Shape", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry), ("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}
+            Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
+            fe.Name_2 = fd.Item1 : fe.Type_2 = fd.Item2
+            If fd.Item1 = "Shape" Then fe.GeometryDef_2 = gd
+            flds.AddField(fe)
+        Next
+        Dim fc = CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass("wells", flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
+        Dim buf = fc.CreateFeatureBuffer()
+        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+        p.PutCoords(50, 35)
+        buf.Shape = p
+        Dim cur = fc.Insert(True)
+        cur.InsertFeature(buf)
+        cur.Flush()
+        Dim lw As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "wells.shp"))
+        lw.Name = "wells"
+        CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(lw)
+    End Sub
+
     Private Shared Sub Raise(ByVal o As Object, ByVal handler As String)
         o.GetType().GetMethod(handler, Inst).Invoke(o, {o, EventArgs.Empty})
     End Sub
@@ -125,19 +149,7 @@ Public Class ProfileDialogTests
     <Fact>
     Public Sub AddingAPointLayerListsItsFieldsAndProposesAPointDisplay()
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
-            Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
-            Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
-            gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
-            For Each fd In {("Shape", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry), ("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}
-                Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-                fe.Name_2 = fd.Item1 : fe.Type_2 = fd.Item2
-                If fd.Item1 = "Shape" Then fe.GeometryDef_2 = gd
-                flds.AddField(fe)
-            Next
-            CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass("wells", flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
-            Dim lw As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "wells.shp"))
-            lw.Name = "wells"
-            CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(lw)
+            AddWells()
             Using a As New FenlaNia.frmETS_AddLayer()
                 a.profNames = New List(Of String) From {"plane", "tin"}
                 a.layerNames = New List(Of String) From {"wells"}
@@ -149,6 +161,26 @@ Public Class ProfileDialogTests
                 Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
                 Assert.Single(a.defList)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PointOptionsWithAWiderBufferTakeInTheWellBesideTheLine()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            AddWells()
+            Dim pp As New pPoint("wells") With {.Type = App.StringTable.sw(41281), .Surface = "plane", .Buffer = 1}
+            f.cControl.addProfile(pp)
+            Using o As New FenlaNia.frmETS_PointPointOptions(f, "wells")
+                o.BufferBox.Text = "10"
+                o.SurfaceCombo.Text = "tin"
+                Raise(o, "applySymbology")
+            End Using
+            ' The well lies 5 off the line at station 30; the surface there is z = 50 + 2 * 35.
+            Assert.Equal("tin", pp.Surface)
+            Dim sp As sPoint = Assert.Single(pp.pointList)
+            Assert.Equal(30.0F, sp.Station, 3)
+            Assert.Equal(120.0F, sp.bHeight, 3)
+            Assert.Equal(120.0, pp.MaxHeight, 3)
         End Using
     End Sub
 
