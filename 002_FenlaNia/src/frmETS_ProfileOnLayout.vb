@@ -125,7 +125,7 @@ Public Class frmETS_ProfileOnLayout
             Dim txtSender As TextBox = CType(eventSender, TextBox)
             KeyChar = eventArgs.KeyChar
             '   Call general ET numeric keypress handler
-            eventArgs.Handled = ET_TextBoxNumberKeyPress(txtSender, KeyChar, False)
+            eventArgs.Handled = SpatialFunctions.FilterNumericKey(txtSender, KeyChar, False)
         Catch ex As Exception
         End Try
     End Sub
@@ -143,7 +143,7 @@ Public Class frmETS_ProfileOnLayout
             Dim txtSender As TextBox = CType(eventSender, TextBox)
             KeyChar = eventArgs.KeyChar
             '   Call general ET numeric keypress handler
-            eventArgs.Handled = ET_TextBoxNumberKeyPress(txtSender, KeyChar, False)
+            eventArgs.Handled = SpatialFunctions.FilterNumericKey(txtSender, KeyChar, False)
         Catch ex As Exception
         End Try
     End Sub

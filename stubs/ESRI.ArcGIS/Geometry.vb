@@ -55,8 +55,8 @@ Namespace ESRI.ArcGIS.Geometry
         Property YMax() As Double
         Property ZMin() As Double
         Property ZMax() As Double
-        ReadOnly Property Width() As Double
-        ReadOnly Property Height() As Double
+        Property Width() As Double
+        Property Height() As Double
         Sub PutCoords(ByVal XMin As Double, ByVal YMin As Double, ByVal XMax As Double, ByVal YMax As Double)
         Sub Union(ByVal other As IEnvelope)
         Sub Expand(ByVal dx As Double, ByVal dy As Double, ByVal asRatio As Boolean)
@@ -160,15 +160,23 @@ Namespace ESRI.ArcGIS.Geometry
         Public Property YMax As Double Implements IEnvelope.YMax
         Public Property ZMin As Double Implements IEnvelope.ZMin
         Public Property ZMax As Double Implements IEnvelope.ZMax
-        Public ReadOnly Property Width As Double Implements IEnvelope.Width
+        ''' <summary>Setting it keeps the left side and moves the right one.</summary>
+        Public Property Width As Double Implements IEnvelope.Width
             Get
                 Return XMax - XMin
             End Get
+            Set(value As Double)
+                XMax = XMin + value
+            End Set
         End Property
-        Public ReadOnly Property Height As Double Implements IEnvelope.Height
+        ''' <summary>Setting it keeps the lower side and moves the upper one.</summary>
+        Public Property Height As Double Implements IEnvelope.Height
             Get
                 Return YMax - YMin
             End Get
+            Set(value As Double)
+                YMax = YMin + value
+            End Set
         End Property
         Public Sub PutCoords(XMin As Double, YMin As Double, XMax As Double, YMax As Double) Implements IEnvelope.PutCoords
             Me.XMin = Math.Min(XMin, XMax) : Me.XMax = Math.Max(XMin, XMax)

@@ -13,3 +13,370 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Implements ESRI.ArcGIS.Framework.AppRef
     End Class
 End Namespace
+
+' ---- The profile on the page layout: units, symbols, group elements, rings, the page and its map
+' frame (only the members frmETS_ProfileOnLayout calls).
+
+Namespace ESRI.ArcGIS.esriSystem
+    Public Enum esriUnits
+        esriUnknownUnits = 0
+        esriInches = 1
+        esriPoints = 2
+        esriFeet = 3
+        esriYards = 4
+        esriMiles = 5
+        esriNauticalMiles = 6
+        esriMillimeters = 7
+        esriCentimeters = 8
+        esriMeters = 9
+        esriKilometers = 10
+        esriDecimalDegrees = 11
+        esriDecimeters = 12
+    End Enum
+
+    Partial Public Interface IUnitConverter
+        Function ConvertUnits(ByVal dValue As Double, ByVal inUnits As esriUnits, ByVal outUnits As esriUnits) As Double
+    End Interface
+
+    ''' <summary>Converts between linear units through their length in metres; degrees and unknown
+    ''' units have no fixed length: NaN.</summary>
+    Public Class UnitConverter
+        Implements IUnitConverter
+        Private Shared Function Metres(ByVal u As esriUnits) As Double
+            Select Case u
+                Case esriUnits.esriInches : Return 0.0254
+                Case esriUnits.esriPoints : Return 0.0254 / 72
+                Case esriUnits.esriFeet : Return 0.3048
+                Case esriUnits.esriYards : Return 0.9144
+                Case esriUnits.esriMiles : Return 1609.344
+                Case esriUnits.esriNauticalMiles : Return 1852
+                Case esriUnits.esriMillimeters : Return 0.001
+                Case esriUnits.esriCentimeters : Return 0.01
+                Case esriUnits.esriMeters : Return 1
+                Case esriUnits.esriKilometers : Return 1000
+                Case esriUnits.esriDecimeters : Return 0.1
+                Case Else : Return Double.NaN
+            End Select
+        End Function
+        Public Function ConvertUnits(dValue As Double, inUnits As esriUnits, outUnits As esriUnits) As Double Implements IUnitConverter.ConvertUnits
+            If inUnits = outUnits Then Return dValue
+            Return dValue * Metres(inUnits) / Metres(outUnits)
+        End Function
+    End Class
+End Namespace
+
+Namespace stdole
+    ''' <summary>A font as the symbols take it: name, size and style.</summary>
+    Public Interface IFontDisp
+        Property Name() As String
+        Property Size() As Decimal
+        Property Bold() As Boolean
+        Property Italic() As Boolean
+        Property Underline() As Boolean
+    End Interface
+    Public Class StdFont
+        Implements IFontDisp
+        Public Property Name As String = "Arial" Implements IFontDisp.Name
+        Public Property Size As Decimal = 8 Implements IFontDisp.Size
+        Public Property Bold As Boolean Implements IFontDisp.Bold
+        Public Property Italic As Boolean Implements IFontDisp.Italic
+        Public Property Underline As Boolean Implements IFontDisp.Underline
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.Display
+    Public Enum esriSimpleLineStyle
+        esriSLSSolid = 0
+        esriSLSDash = 1
+        esriSLSDot = 2
+        esriSLSDashDot = 3
+        esriSLSDashDotDot = 4
+        esriSLSNull = 5
+        esriSLSInsideFrame = 6
+    End Enum
+    Public Enum esriSimpleMarkerStyle
+        esriSMSCircle = 0
+        esriSMSSquare = 1
+        esriSMSCross = 2
+        esriSMSX = 3
+        esriSMSDiamond = 4
+    End Enum
+    Public Enum esriSimpleFillStyle
+        esriSFSSolid = 0
+        esriSFSNull = 1
+        esriSFSHorizontal = 2
+        esriSFSVertical = 3
+        esriSFSForwardDiagonal = 4
+        esriSFSBackwardDiagonal = 5
+        esriSFSCross = 6
+        esriSFSDiagonalCross = 7
+    End Enum
+    Public Enum esriGradientFillStyle
+        esriGFSLinear = 0
+        esriGFSRectangular = 1
+        esriGFSCircular = 2
+        esriGFSBuffered = 3
+    End Enum
+    Public Enum esriColorRampAlgorithm
+        esriHSVAlgorithm = 0
+        esriCIELabAlgorithm = 1
+        esriLabLChAlgorithm = 2
+    End Enum
+    Public Enum esriTextHorizontalAlignment
+        esriTHALeft = 0
+        esriTHACenter = 1
+        esriTHARight = 2
+        esriTHAFull = 3
+    End Enum
+    Public Enum esriTextVerticalAlignment
+        esriTVATop = 0
+        esriTVACenter = 1
+        esriTVABaseline = 2
+        esriTVABottom = 3
+    End Enum
+
+    Partial Public Interface IRgbColor
+        Property Transparency() As Byte
+    End Interface
+    Partial Public Class RgbColor
+        Public Property Transparency As Byte = 255 Implements IRgbColor.Transparency
+    End Class
+
+    Partial Public Interface IAlgorithmicColorRamp
+        Property Algorithm() As esriColorRampAlgorithm
+    End Interface
+    Partial Public Class AlgorithmicColorRamp
+        Public Property Algorithm As esriColorRampAlgorithm Implements IAlgorithmicColorRamp.Algorithm
+    End Class
+
+    Partial Public Interface ILineSymbol
+        Property Color() As IColor
+        Property Width() As Double
+    End Interface
+    Public Interface ISimpleLineSymbol
+        Inherits ILineSymbol
+        Property Style() As esriSimpleLineStyle
+    End Interface
+    Public Class SimpleLineSymbol
+        Implements ISimpleLineSymbol
+        Public Property Color As IColor Implements ILineSymbol.Color
+        Public Property Width As Double = 1 Implements ILineSymbol.Width
+        Public Property Style As esriSimpleLineStyle Implements ISimpleLineSymbol.Style
+    End Class
+
+    Partial Public Interface IMarkerSymbol
+        Property Color() As IColor
+        Property Size() As Double
+    End Interface
+    Public Interface ISimpleMarkerSymbol
+        Inherits IMarkerSymbol
+        Property Style() As esriSimpleMarkerStyle
+        Property Outline() As Boolean
+        Property OutlineColor() As IColor
+        Property OutlineSize() As Double
+    End Interface
+    Public Class SimpleMarkerSymbol
+        Implements ISimpleMarkerSymbol
+        Public Property Color As IColor Implements IMarkerSymbol.Color
+        Public Property Size As Double = 8 Implements IMarkerSymbol.Size
+        Public Property Style As esriSimpleMarkerStyle Implements ISimpleMarkerSymbol.Style
+        Public Property Outline As Boolean Implements ISimpleMarkerSymbol.Outline
+        Public Property OutlineColor As IColor Implements ISimpleMarkerSymbol.OutlineColor
+        Public Property OutlineSize As Double Implements ISimpleMarkerSymbol.OutlineSize
+    End Class
+
+    Partial Public Interface IFillSymbol
+        Property Outline() As ILineSymbol
+    End Interface
+    Partial Public Interface ISimpleFillSymbol
+        Property Style() As esriSimpleFillStyle
+    End Interface
+    Partial Public Class SimpleFillSymbol
+        Public Property Outline As ILineSymbol Implements IFillSymbol.Outline
+        Public Property Style As esriSimpleFillStyle Implements ISimpleFillSymbol.Style
+    End Class
+    Public Interface IGradientFillSymbol
+        Inherits IFillSymbol
+        Property ColorRamp() As IAlgorithmicColorRamp
+        Property GradientAngle() As Double
+        Property GradientPercentage() As Double
+        Property IntervalCount() As Integer
+        Property Style() As esriGradientFillStyle
+    End Interface
+    Public Class GradientFillSymbol
+        Implements IGradientFillSymbol
+        Public Property Color As IColor Implements IFillSymbol.Color
+        Public Property Outline As ILineSymbol Implements IFillSymbol.Outline
+        Public Property ColorRamp As IAlgorithmicColorRamp Implements IGradientFillSymbol.ColorRamp
+        Public Property GradientAngle As Double Implements IGradientFillSymbol.GradientAngle
+        Public Property GradientPercentage As Double Implements IGradientFillSymbol.GradientPercentage
+        Public Property IntervalCount As Integer Implements IGradientFillSymbol.IntervalCount
+        Public Property Style As esriGradientFillStyle Implements IGradientFillSymbol.Style
+    End Class
+
+    Partial Public Interface ITextSymbol
+        Property Font() As stdole.IFontDisp
+        Property Size() As Double
+        Property Color() As IColor
+        Property HorizontalAlignment() As esriTextHorizontalAlignment
+        Property VerticalAlignment() As esriTextVerticalAlignment
+        Sub GetTextSize(ByVal hDC As Integer, ByVal transformation As ITransformation, ByVal text As String, ByRef xSize As Double, ByRef ySize As Double)
+    End Interface
+    ''' <summary>The display's transformation, as the text size asks it.</summary>
+    Public Interface ITransformation
+    End Interface
+    Public Class TextSymbol
+        Implements ITextSymbol
+        Public Property Font As stdole.IFontDisp = New stdole.StdFont Implements ITextSymbol.Font
+        Public Property Size As Double = 8 Implements ITextSymbol.Size
+        Public Property Color As IColor Implements ITextSymbol.Color
+        Public Property HorizontalAlignment As esriTextHorizontalAlignment Implements ITextSymbol.HorizontalAlignment
+        Public Property VerticalAlignment As esriTextVerticalAlignment Implements ITextSymbol.VerticalAlignment
+        ''' <summary>The text's width and height in points, set in the symbol's font and size.</summary>
+        Public Sub GetTextSize(hDC As Integer, transformation As ITransformation, text As String, ByRef xSize As Double, ByRef ySize As Double) Implements ITextSymbol.GetTextSize
+            Dim st As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular
+            If Font.Bold Then st = st Or System.Drawing.FontStyle.Bold
+            If Font.Italic Then st = st Or System.Drawing.FontStyle.Italic
+            If Font.Underline Then st = st Or System.Drawing.FontStyle.Underline
+            Using f As New System.Drawing.Font(Font.Name, CSng(Size), st, System.Drawing.GraphicsUnit.Point), bmp As New System.Drawing.Bitmap(1, 1)
+                bmp.SetResolution(72, 72)
+                Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
+                    Dim sz As System.Drawing.SizeF = g.MeasureString(text, f)
+                    xSize = sz.Width
+                    ySize = sz.Height
+                End Using
+            End Using
+        End Sub
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.Carto
+    ''' <summary>Elements held together under one name on a view.</summary>
+    Public Class GroupElement
+        Implements IGroupElement, IElement, IElementProperties
+        Public Property Geometry As ESRI.ArcGIS.Geometry.IGeometry Implements IElement.Geometry
+        Public Property Name As String Implements IElementProperties.Name
+        Public Property Type As String = "Group" Implements IElementProperties.Type
+        Public Property CustomProperty As Object Implements IElementProperties.CustomProperty
+    End Class
+
+    ''' <summary>The sheet of a page layout: its size in its units (a letter page in inches at
+    ''' first).</summary>
+    Public Interface IPage
+        Property Units() As ESRI.ArcGIS.esriSystem.esriUnits
+        ReadOnly Property Width() As Double
+        ReadOnly Property Height() As Double
+    End Interface
+    Public Class Page
+        Implements IPage
+        Public Property Units As ESRI.ArcGIS.esriSystem.esriUnits = ESRI.ArcGIS.esriSystem.esriUnits.esriInches Implements IPage.Units
+        Public ReadOnly Property Width As Double = 8.5 Implements IPage.Width
+        Public ReadOnly Property Height As Double = 11 Implements IPage.Height
+    End Class
+
+    Partial Public Interface IPageLayout
+        ReadOnly Property Page() As IPage
+    End Interface
+    Partial Public Class PageLayout
+        Private ReadOnly m_page As New Page
+        Public ReadOnly Property Page As IPage Implements IPageLayout.Page
+            Get
+                Return m_page
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The frame a map is shown in on the page.</summary>
+    Public Interface IMapFrame
+        ReadOnly Property Map() As IMap
+        ReadOnly Property MapScale() As Double
+    End Interface
+    ''' <summary>A frame as large as the page: its scale is the width of the map's extent over the
+    ''' page's width, both in metres (map units of a geographic or unknown system count as metres).</summary>
+    Public Class MapFrame
+        Implements IMapFrame
+        Private ReadOnly m_page As IPage
+        Public Sub New(ByVal map As IMap, ByVal page As IPage)
+            Me.Map = map
+            m_page = page
+        End Sub
+        Public ReadOnly Property Map As IMap Implements IMapFrame.Map
+        Public ReadOnly Property MapScale As Double Implements IMapFrame.MapScale
+            Get
+                Dim ext As ESRI.ArcGIS.Geometry.IEnvelope = CType(Map, IActiveView).Extent
+                If ext Is Nothing Then Return 0
+                Dim mpu As Double = 1
+                Dim pcs As ESRI.ArcGIS.Geometry.IProjectedCoordinateSystem = TryCast(Map.SpatialReference, ESRI.ArcGIS.Geometry.IProjectedCoordinateSystem)
+                If pcs IsNot Nothing Then mpu = pcs.CoordinateUnit.MetersPerUnit
+                Dim pageMetres As Double = New ESRI.ArcGIS.esriSystem.UnitConverter().ConvertUnits(m_page.Width, m_page.Units, ESRI.ArcGIS.esriSystem.esriUnits.esriMeters)
+                Return ext.Width * mpu / pageMetres
+            End Get
+        End Property
+    End Class
+
+    Partial Public Interface IGraphicsContainer
+        Function FindFrame(ByVal frameObject As Object) As Object
+    End Interface
+    Partial Public Class GraphicsList
+        ''' <summary>The frame showing the given map: on a page layout, the frame of the map it shows;
+        ''' none elsewhere.</summary>
+        Public Function FindFrame(ByVal frameObject As Object) As Object Implements IGraphicsContainer.FindFrame
+            Dim layout As PageLayout = TryCast(Me, PageLayout)
+            If layout Is Nothing OrElse frameObject Is Nothing OrElse Not frameObject Is layout.ShownMap Then Return Nothing
+            Return New MapFrame(layout.ShownMap, layout.Page)
+        End Function
+    End Class
+End Namespace
+
+Namespace ESRI.ArcGIS.Geometry
+    ''' <summary>A closed path.</summary>
+    Public Interface IRing
+        Inherits IGeometry
+        Sub Close()
+    End Interface
+    Public Class Ring
+        Inherits PartsGeometry
+        Implements IRing
+        Public Overrides ReadOnly Property GeometryType As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryRing
+            End Get
+        End Property
+        ''' <summary>Repeats the first point at the end when the ring is open.</summary>
+        Public Sub Close() Implements IRing.Close
+            If Parts.Count = 0 OrElse Parts(0).Count = 0 Then Return
+            Dim a As IPoint = Parts(0)(0), b As IPoint = Parts(0)(Parts(0).Count - 1)
+            If a.X <> b.X OrElse a.Y <> b.Y Then Parts(0).Add(CType(CType(a, ESRI.ArcGIS.esriSystem.IClone).Clone(), IPoint))
+        End Sub
+    End Class
+
+    Partial Public Interface IGeometryCollection
+        Sub AddGeometry(ByVal inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing)
+    End Interface
+    Partial Public MustInherit Class PartsGeometry
+        ''' <summary>Adds the parts (paths, rings) of the given geometry as parts of this one.</summary>
+        Public Sub AddGeometry(inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IGeometryCollection.AddGeometry
+            Dim g As PartsGeometry = CType(CType(inGeometry, ESRI.ArcGIS.esriSystem.IClone).Clone(), PartsGeometry)
+            Parts.AddRange(g.Parts)
+        End Sub
+    End Class
+
+    ''' <summary>The segments of a polygon: set to a rectangle.</summary>
+    Public Interface ISegmentCollection
+        Sub SetRectangle(ByVal inEnvelope As IEnvelope)
+    End Interface
+    Partial Public Class Polygon
+        Implements ISegmentCollection
+        ''' <summary>One closed ring round the envelope, clockwise from its lower left corner.</summary>
+        Public Sub SetRectangle(inEnvelope As IEnvelope) Implements ISegmentCollection.SetRectangle
+            Parts.Clear()
+            Dim ring As New List(Of IPoint)
+            For Each xy In {(inEnvelope.XMin, inEnvelope.YMin), (inEnvelope.XMin, inEnvelope.YMax), (inEnvelope.XMax, inEnvelope.YMax), (inEnvelope.XMax, inEnvelope.YMin), (inEnvelope.XMin, inEnvelope.YMin)}
+                Dim p As New Point
+                p.PutCoords(xy.Item1, xy.Item2)
+                ring.Add(p)
+            Next
+            Parts.Add(ring)
+        End Sub
+    End Class
+End Namespace

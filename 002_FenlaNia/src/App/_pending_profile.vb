@@ -20,12 +20,6 @@ End Namespace
 ' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
 ' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
 
-Public Class frmETS_ProfileOnLayout
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
 
 Namespace Global.App
     Module GraphicElementHelpers
@@ -38,6 +32,14 @@ Namespace Global.App
         Public Sub ETS_DrawPoint(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal iStyle As Integer, ByVal lColor As Integer, ByVal dSize As Double)
         End Sub
         Public Sub ETS_GroupGraphicsByName(ByVal sElName As String, ByVal grNames As List(Of String), ByVal bMap As Boolean)
+        End Sub
+        Public Sub ETS_DrawPoint1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal pSimpleMarker As ESRI.ArcGIS.Display.IMarkerSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawPolyline1(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal pLineSymbol As ESRI.ArcGIS.Display.ILineSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawPolygon1(ByVal pPolygon As ESRI.ArcGIS.Geometry.IPolygon, ByVal bMap As Boolean, ByVal sName As String, ByVal pFillSymbol As ESRI.ArcGIS.Display.IFillSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawText1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal sText As String, ByVal bMap As Boolean, ByVal sName As String, ByVal pTextSymbol As ESRI.ArcGIS.Display.ITextSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
         End Sub
         Public Sub ETS_DrawVisibilityOnMap(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal visCollection As Collection)
         End Sub
@@ -178,3 +180,39 @@ Partial Public Module ETHelperFunctions
         End Function
     End Class
 End Module
+
+Namespace Global.App
+    ' PENDING (names): what the profile-on-layout dialog reads: its log texts (": " and the method
+    ' the entry comes from), its label brackets, the number format of distances, and the profile
+    ' and intersection types it draws, which are the chart's own type names.
+    Public Module ProfileLayoutNames_Pending
+        Public Const gcsError1 As String = "Error: "
+        Public Const gcsOpenBr As String = "("
+        Public Const gcsCloseBr As String = ")"
+        Public Const gcsNoData As String = "No Data"
+        Public Const gcsAbove As String = "Above"
+        Public Const gcsFormatDists As String = "F"
+        Public ReadOnly gcsPoints As String = StringTable.sw(41281)
+        Public ReadOnly gcsLines As String = StringTable.sw(41292)
+        Public ReadOnly gcsBars As String = StringTable.sw(41301)
+        Public ReadOnly gcsPolylines As String = StringTable.sw(41308)
+        Public Const gcsMsg14 As String = ": New"
+        Public Const gcsMsg15 As String = ": cmdPreview_Click"
+        Public Const gcsMsg16 As String = ": Draw_Profile_Line"
+        Public Const gcsMsg17 As String = ": DrawHGrids"
+        Public Const gcsMsg18 As String = ": DrawVGrids"
+        Public Const gcsMsg19 As String = ": DrawProfile"
+        Public Const gcsMsg20 As String = ": DrawInterProfile"
+        Public Const gcsMsg21 As String = ": DrawPPProfile"
+        Public Const gcsMsg22 As String = ": DrawViewshed"
+        Public Const gcsMsg23 As String = ": fillSymToFillSymbol"
+        Public Const gcsMsg24 As String = ": fillSymToFillSymbol"
+        Public Const gcsMsg25 As String = ": lineSymToLineSymbol"
+        Public Const gcsMsg26 As String = ": lineSymToLineSymbol"
+        Public Const gcsMsg27 As String = ": PointSymToPointSym"
+        Public Const gcsMsg28 As String = ": PointSymToPointSym"
+        Public Const gcsMsg29 As String = ": LabelFillSym"
+        Public Const gcsMsg30 As String = ": TextSymToTextSym"
+        Public Const gcsMsg31 As String = ": getDataframeScale"
+    End Module
+End Namespace
