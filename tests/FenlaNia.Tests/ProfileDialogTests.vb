@@ -184,4 +184,31 @@ Public Class ProfileDialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ProfileOnTheLayoutTakesTheFramesScaleAndANameOfItsOwn()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim doc As IMxDocument = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument)
+            doc.FocusMap.SpatialReference = New ProjectedCoordinateSystem With {.WktText = "PROJCS[""plane"",UNIT[""Meter"",1.0]]"}
+            ' 215.9 m of map across a letter page (8.5 in = 0.2159 m) is 1:1000.
+            Dim env As IEnvelope = New Envelope
+            env.PutCoords(0, 0, 215.9, 100)
+            CType(doc.FocusMap, IActiveView).Extent = env
+            Dim layout As IGraphicsContainer = CType(doc.PageLayout, IGraphicsContainer)
+            layout.AddElement(New GroupElement With {.Name = "ETSProfile_LayoutGraphics"}, 0)
+            Using l As New FenlaNia.frmETS_ProfileOnLayout(f)
+                l.pPolyline = Line()
+                Assert.Equal("1000", l.txtScale.Text)
+                Raise(l, "cmdPreview_Click")
+            End Using
+            Dim names As New List(Of String)
+            layout.Reset()
+            Dim el As IElement = layout.Next()
+            Do Until el Is Nothing
+                names.Add(CType(el, IElementProperties).Name)
+                el = layout.Next()
+            Loop
+            Assert.Equal({"ETSProfile_LayoutGraphics", "ETSProfile_LayoutGraphics1"}, names.OrderBy(Function(n) n).ToArray())
+        End Using
+    End Sub
+
 End Class
