@@ -225,6 +225,9 @@ Namespace ESRI.ArcGIS.Display
     ''' <summary>The display's transformation, as the text size asks it.</summary>
     Public Interface ITransformation
     End Interface
+    Partial Public Interface IDisplayTransformation
+        Inherits ITransformation
+    End Interface
     Public Class TextSymbol
         Implements ITextSymbol
         Public Property Font As stdole.IFontDisp = New stdole.StdFont Implements ITextSymbol.Font
