@@ -19,62 +19,7 @@ End Namespace
 
 ' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
 ' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
-Public Class frmETS_AddLayer
-    Inherits System.Windows.Forms.Form
-    Public profNames As List(Of String)
-    Public layerNames As List(Of String)
-    Public displayType As String
-    Public defList As New List(Of FenlaNia.ZalsaZo.graphDefinition)
-    Friend cmbLay, cmbSurface, FieldListCombo, RecordTypeCombo As New System.Windows.Forms.ComboBox
-    Friend BufferTextBox As New System.Windows.Forms.TextBox
-    Friend StackedCheck As New System.Windows.Forms.CheckBox
-End Class
-Public Class frmETS_SaveInLayer
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend LayerLabel As New System.Windows.Forms.Label
-    Friend SurfaceComboBox As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_SaveNewLayer
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend SurfaceComboBox As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_InterLineOptions
-    Inherits System.Windows.Forms.Form
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-    Public Sub initInterLineProperties(ByRef pProfileSym As FenlaNia.ZalsaZo.profileSymbology)
-    End Sub
-End Class
-Public Class frmETS_PointPointOptions
-    Inherits System.Windows.Forms.Form
-    Public Sub New(ByRef mainForm As frmETS_Profile, ByVal profName As String)
-    End Sub
-End Class
-Public Class frmETS_ProfileOnView
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Friend cmbSurface As New System.Windows.Forms.ComboBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_ProfileOnLayout
-    Inherits System.Windows.Forms.Form
-    Public pPolyline As ESRI.ArcGIS.Geometry.IPolyline
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
-Public Class frmETS_OpenProject
-    Inherits System.Windows.Forms.Form
-    Friend FileNameTextBox As New System.Windows.Forms.TextBox
-    Public Sub New(ByRef mainForm As frmETS_Profile)
-    End Sub
-End Class
+
 
 Namespace Global.App
     Module GraphicElementHelpers
@@ -85,6 +30,16 @@ Namespace Global.App
         Public Sub ETS_DrawPolyline(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal lColor As Integer, ByVal dWidth As Double, ByVal iStyle As Integer)
         End Sub
         Public Sub ETS_DrawPoint(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal iStyle As Integer, ByVal lColor As Integer, ByVal dSize As Double)
+        End Sub
+        Public Sub ETS_GroupGraphicsByName(ByVal sElName As String, ByVal grNames As List(Of String), ByVal bMap As Boolean)
+        End Sub
+        Public Sub ETS_DrawPoint1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal pSimpleMarker As ESRI.ArcGIS.Display.IMarkerSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawPolyline1(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal pLineSymbol As ESRI.ArcGIS.Display.ILineSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawPolygon1(ByVal pPolygon As ESRI.ArcGIS.Geometry.IPolygon, ByVal bMap As Boolean, ByVal sName As String, ByVal pFillSymbol As ESRI.ArcGIS.Display.IFillSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
+        End Sub
+        Public Sub ETS_DrawText1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal sText As String, ByVal bMap As Boolean, ByVal sName As String, ByVal pTextSymbol As ESRI.ArcGIS.Display.ITextSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
         End Sub
         Public Sub ETS_DrawVisibilityOnMap(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal visCollection As Collection)
         End Sub
@@ -172,3 +127,92 @@ Public Module ETG
     Public Const STAT_IMPORTED_ERROR As String = "Not found"
     Public Const PROJECT_TYPE_NEW As String = "New"
 End Module
+
+Namespace Global.App
+    ' PENDING (profile dialogs): written from frmETS_OpenProject, its one caller.
+    Partial Module SurfaceLayerHelpers
+        ''' <summary>The numeric profile ID a new project's database ID (its first layer's name)
+        ''' stands for; -1000000000.0 when the name is no number, so no ID can be made from it.</summary>
+        Public Function ET_ConvertToID(ByVal dbID As String, ByVal startPoint As ESRI.ArcGIS.Geometry.IPoint) As Double
+            Dim d As Double
+            If Double.TryParse(dbID, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then Return d
+            Return -1000000000.0
+        End Function
+    End Module
+End Namespace
+
+' PENDING (names): the save dialog title of the profile's "save to a new layer".
+Partial Public Module ETHelperFunctions
+    Public Const ability_createfeature As String = "Save profile points as feature class"
+End Module
+
+' PENDING (names): the texts the profile-on-map dialog reads by key (line styles in the order of
+' the map's line styles, its messages, the tag field of exported graphics), the culture its
+' numbers are shown in, and the folder code of the last export.
+Partial Public Module ETHelperFunctions
+    Public ReadOnly m_RM_Options As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_OP_005", "Solid"}, {"ETS_OP_006", "Dash"}, {"ETS_OP_007", "Dot"},
+        {"ETS_OP_034", "Dash Dot"}, {"ETS_OP_035", "Dash Dot Dot"}, {"ETS_OP_000", "None"}})
+    Public ReadOnly m_RM_Controls As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_MSG_505", "Graphics saved to layer: "}, {"ETS_MSG_512", "Error: "}})
+    Public ReadOnly m_FieldNames As New KeyedTexts(New Dictionary(Of String, String) From {
+        {"ETS_FN_001", "GrLayer"}})
+    Public ReadOnly g_oc As New NumberCulture
+    Public m_LastExportFolderCode As String = String.Empty
+
+    ''' <summary>Texts by key; the key itself where none is written.</summary>
+    Public Class KeyedTexts
+        Private ReadOnly m_texts As Dictionary(Of String, String)
+        Public Sub New(ByVal texts As Dictionary(Of String, String))
+            m_texts = texts
+        End Sub
+        Public Function GetString(ByVal key As String) As String
+            Dim s As String = Nothing
+            If m_texts.TryGetValue(key, s) Then Return s
+            Return key
+        End Function
+    End Class
+
+    ''' <summary>The culture numbers are shown and read in: the user's.</summary>
+    Public Class NumberCulture
+        Public Function GetCulture() As Globalization.CultureInfo
+            Return Globalization.CultureInfo.CurrentCulture
+        End Function
+    End Class
+End Module
+
+Namespace Global.App
+    ' PENDING (names): what the profile-on-layout dialog reads: its log texts (": " and the method
+    ' the entry comes from), its label brackets, the number format of distances, and the profile
+    ' and intersection types it draws, which are the chart's own type names.
+    Public Module ProfileLayoutNames_Pending
+        Public Const gcsError1 As String = "Error: "
+        Public Const gcsOpenBr As String = "("
+        Public Const gcsCloseBr As String = ")"
+        Public Const gcsNoData As String = "No Data"
+        Public Const gcsAbove As String = "Above"
+        Public Const gcsFormatDists As String = "F"
+        Public ReadOnly gcsPoints As String = StringTable.sw(41281)
+        Public ReadOnly gcsLines As String = StringTable.sw(41292)
+        Public ReadOnly gcsBars As String = StringTable.sw(41301)
+        Public ReadOnly gcsPolylines As String = StringTable.sw(41308)
+        Public Const gcsMsg14 As String = ": New"
+        Public Const gcsMsg15 As String = ": cmdPreview_Click"
+        Public Const gcsMsg16 As String = ": Draw_Profile_Line"
+        Public Const gcsMsg17 As String = ": DrawHGrids"
+        Public Const gcsMsg18 As String = ": DrawVGrids"
+        Public Const gcsMsg19 As String = ": DrawProfile"
+        Public Const gcsMsg20 As String = ": DrawInterProfile"
+        Public Const gcsMsg21 As String = ": DrawPPProfile"
+        Public Const gcsMsg22 As String = ": DrawViewshed"
+        Public Const gcsMsg23 As String = ": fillSymToFillSymbol"
+        Public Const gcsMsg24 As String = ": fillSymToFillSymbol"
+        Public Const gcsMsg25 As String = ": lineSymToLineSymbol"
+        Public Const gcsMsg26 As String = ": lineSymToLineSymbol"
+        Public Const gcsMsg27 As String = ": PointSymToPointSym"
+        Public Const gcsMsg28 As String = ": PointSymToPointSym"
+        Public Const gcsMsg29 As String = ": LabelFillSym"
+        Public Const gcsMsg30 As String = ": TextSymToTextSym"
+        Public Const gcsMsg31 As String = ": getDataframeScale"
+    End Module
+End Namespace

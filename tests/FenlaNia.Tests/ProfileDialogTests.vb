@@ -1,0 +1,214 @@
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.ArcMapUI
+Imports FenlaNia.ZalsaZo
+
+' The profile window's dialogs, opened over a plane z = x + 2y (an ASCII grid "plane" and a TIN
+' "tin") as the window opens them. No test reaches a message box.
+Public Class ProfileDialogTests
+    Implements IDisposable
+
+    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdlg_" & Guid.NewGuid().ToString("N"))
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            IO.Directory.Delete(m_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>The profile window over a 10 x 10 grid of cell size 10 with z = x + 2y at the cell
+    ''' centres, and a TIN of the same plane, for the line y = 30 from x = 20 to x = 80.</summary>
+    Private Function OpenWindow() As FenlaNia.frmETS_Profile
+        Dim sb As New Text.StringBuilder("ncols 10" & vbLf & "nrows 10" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
+        For r As Integer = 0 To 9
+            Dim y As Double = 95 - r * 10
+            sb.AppendLine(String.Join(" ", Enumerable.Range(0, 10).Select(Function(c) (5 + c * 10 + 2 * y).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
+        Next
+        Dim grid As String = IO.Path.Combine(m_dir, "plane.asc")
+        IO.File.WriteAllText(grid, sb.ToString())
+        Dim tin As String = IO.Path.Combine(m_dir, "tin")
+        ESRI.ArcGIS.Geodatabase.TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
+        Dim mx As New MxApplication()
+        Dim map As IMap = CType(mx.Document, IMxDocument).FocusMap
+        Dim lg As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(grid)
+        lg.Name = "plane"
+        map.AddLayer(lg)
+        Dim lt As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(tin)
+        lt.Name = "tin"
+        map.AddLayer(lt)
+        FenlaNia.ETHelperFunctions.m_App = mx
+        App.AppConfig.Settings.SampleDistance = 10
+        Dim f As New FenlaNia.frmETS_Profile(Line(), App.StringTable.GetString(43445))
+        App.WindowInterop.ProfileForm = f
+        Return f
+    End Function
+
+    Private Shared Function Line() As IPolyline
+        Dim pl As New Polyline
+        Dim pc As IPointCollection = pl
+        For Each x As Double In {20.0, 80.0}
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(x, 30)
+            pc.AddPoint(p)
+        Next
+        Return pl
+    End Function
+
+    ''' <summary>A point layer "wells" (fields NAME, DEPTH) in the window's map, one well at (50, 35).</summary>
+    Private Sub AddWells()
+        Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
+        Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
+        gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
+        For Each fd In {("Shape", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry), ("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}
+            Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
+            fe.Name_2 = fd.Item1 : fe.Type_2 = fd.Item2
+            If fd.Item1 = "Shape" Then fe.GeometryDef_2 = gd
+            flds.AddField(fe)
+        Next
+        Dim fc = CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass("wells", flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
+        Dim buf = fc.CreateFeatureBuffer()
+        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+        p.PutCoords(50, 35)
+        buf.Shape = p
+        Dim cur = fc.Insert(True)
+        cur.InsertFeature(buf)
+        cur.Flush()
+        Dim lw As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "wells.shp"))
+        lw.Name = "wells"
+        CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(lw)
+    End Sub
+
+    Private Shared Sub Raise(ByVal o As Object, ByVal handler As String)
+        o.GetType().GetMethod(handler, Inst).Invoke(o, {o, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub SaveToANewLayerListsTheProfilesPointsAtTheirMapPlaces()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(), d As New FenlaNia.frmETS_SaveNewLayer(f)
+            d.pPolyline = Line()
+            d.SurfaceComboBox.Items.Add("plane")
+            d.SurfaceComboBox.Text = "plane"
+            ' Mono's combo raises no TextChanged on a pick: the handler is called as Windows calls it.
+            Raise(d, "cmbSurface_TextChanged")
+            Dim grid As DataGridView = d.PointsGrid
+            Assert.Equal(7, grid.Rows.Count)
+            Dim r As DataGridViewRow = grid.Rows(3)
+            Assert.Equal(50.0, CDbl(r.Cells("colX").Value), 3)
+            Assert.Equal(30.0, CDbl(r.Cells("colY").Value), 3)
+            Assert.Equal(110.0, CDbl(r.Cells("colHeight").Value), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IntersectionLineOptionsOfferTheSurfacesAndMoveTheLineOntoTheChosenOne()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim inter As New pInter("roads") With {.Surface = "tin", .Type = App.StringTable.sw(41308)}
+            Dim s As New sInter With {.grPath = New System.Drawing.Drawing2D.GraphicsPath}
+            s.grPath.AddLine(10.0F, 0.0F, 30.0F, 0.0F)
+            inter.pointList.Add(s)
+            f.cControl.addProfile(inter)
+            Dim sym As profileSymbology = CType(f.cControl.ColSymbology("roads"), profileSymbology)
+            Using o As New FenlaNia.frmETS_InterLineOptions(f)
+                o.initInterLineProperties(sym)
+                Assert.Equal({"plane", "tin"}, o.SurfaceCombo.Items.Cast(Of String)().OrderBy(Function(n) n).ToArray())
+                o.SurfaceCombo.Text = "plane"
+                o.LineTypeCombo.Text = "DashDot"
+                Raise(o, "ApplyButton_Click")
+            End Using
+            Assert.Equal("plane", inter.Surface)
+            Assert.Equal(System.Drawing.Drawing2D.DashStyle.DashDot, sym.line.style)
+            ' Station 10 of the line lies at x = 30, y = 30: z = 90.
+            Assert.Equal(90.0F, inter.pointList(0).grPath.PathPoints(0).Y, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProfileOnTheMapStandsEachHeightOffTheLineAtItsStation()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(), v As New FenlaNia.frmETS_ProfileOnView(f)
+            v.pPolyline = Line()
+            v.cmbSurface.Text = "plane"
+            v.txtBase.Text = "0"
+            v.txtZScale.Text = "1"
+            v.GetType().GetMethod("Main_CalcVertices", Inst).Invoke(v, Nothing)
+            Dim data = CType(v.GetType().GetField("pDataSegments", Inst).GetValue(v), List(Of IPolyline))
+            ' Stations 10 ... 50 lie between the line's ends: one line each, as long as the
+            ' height (z = x + 60) times the scale, square to the line.
+            Assert.Equal(5, data.Count)
+            Assert.Equal(90.0, data(0).Length, 3)
+            Assert.Equal(30.0, data(0).FromPoint.X, 3)
+            Assert.Equal(30.0, data(0).ToPoint.X, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddingAPointLayerListsItsFieldsAndProposesAPointDisplay()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            AddWells()
+            Using a As New FenlaNia.frmETS_AddLayer()
+                a.profNames = New List(Of String) From {"plane", "tin"}
+                a.layerNames = New List(Of String) From {"wells"}
+                Raise(a, "frmETS_AddLayer_Load")
+                a.cmbLay.Text = "wells"
+                Raise(a, "cmbLay_SelectedIndexChanged")
+                Assert.Equal({"NAME", "DEPTH"}, a.FieldListCombo.Items.Cast(Of String)().ToArray())
+                Assert.Equal({"DEPTH"}, a.FieldsCombo.Items.Cast(Of String)().ToArray())
+                Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
+                Assert.Single(a.defList)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PointOptionsWithAWiderBufferTakeInTheWellBesideTheLine()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            AddWells()
+            Dim pp As New pPoint("wells") With {.Type = App.StringTable.sw(41281), .Surface = "plane", .Buffer = 1}
+            f.cControl.addProfile(pp)
+            Using o As New FenlaNia.frmETS_PointPointOptions(f, "wells")
+                o.BufferBox.Text = "10"
+                o.SurfaceCombo.Text = "tin"
+                Raise(o, "applySymbology")
+            End Using
+            ' The well lies 5 off the line at station 30; the surface there is z = 50 + 2 * 35.
+            Assert.Equal("tin", pp.Surface)
+            Dim sp As sPoint = Assert.Single(pp.pointList)
+            Assert.Equal(30.0F, sp.Station, 3)
+            Assert.Equal(120.0F, sp.bHeight, 3)
+            Assert.Equal(120.0, pp.MaxHeight, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProfileOnTheLayoutTakesTheFramesScaleAndANameOfItsOwn()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim doc As IMxDocument = CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument)
+            doc.FocusMap.SpatialReference = New ProjectedCoordinateSystem With {.WktText = "PROJCS[""plane"",UNIT[""Meter"",1.0]]"}
+            ' 215.9 m of map across a letter page (8.5 in = 0.2159 m) is 1:1000.
+            Dim env As IEnvelope = New Envelope
+            env.PutCoords(0, 0, 215.9, 100)
+            CType(doc.FocusMap, IActiveView).Extent = env
+            Dim layout As IGraphicsContainer = CType(doc.PageLayout, IGraphicsContainer)
+            layout.AddElement(New GroupElement With {.Name = "ETSProfile_LayoutGraphics"}, 0)
+            Using l As New FenlaNia.frmETS_ProfileOnLayout(f)
+                l.pPolyline = Line()
+                Assert.Equal("1000", l.txtScale.Text)
+                Raise(l, "cmdPreview_Click")
+            End Using
+            Dim names As New List(Of String)
+            layout.Reset()
+            Dim el As IElement = layout.Next()
+            Do Until el Is Nothing
+                names.Add(CType(el, IElementProperties).Name)
+                el = layout.Next()
+            Loop
+            Assert.Equal({"ETSProfile_LayoutGraphics", "ETSProfile_LayoutGraphics1"}, names.OrderBy(Function(n) n).ToArray())
+        End Using
+    End Sub
+
+End Class
