@@ -294,7 +294,7 @@ Public Class ETS_GPContoursFromPolygonZTIN
                             ' The result is then packed back into the output parameter.
                             Dim FCDescription As IGPValue = pClone.Clone()
                             Dim deFeatureClass As IDEFeatureClass = FCDescription
-                            deFeatureClass.ShapeType = esriGeometryType.esriGeometryPoint
+                            deFeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline
                             Dim deTable As IDETable = deFeatureClass
                             deTable.Fields = fieldsEdit
                             FCDescription = deTable

@@ -402,7 +402,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 ipGPValue = mipUtils.UnpackGPValue(ipGPValue)
             End If
 
-            Call mipUtils.DecodeFeatureLayer(ipGPValue, KDAAS_Features, ipQueryFilter)
+            Call mipUtils.DecodeFeatureLayer(ipGPValue, ET_Flächen_ZTIN, ipQueryFilter)
 
             ipGpParam = mipParams.Element(1)
             ipGPValue = ipGpParam.Value
@@ -412,7 +412,7 @@ Public Class ETS_GPCutFillPolygonZTIN
 
             ' The filter is reset so the second layer is decoded without the first layer's filter.
             ipQueryFilter = Nothing
-            Call mipUtils.DecodeFeatureLayer(ipGPValue, ET_Flächen_ZTIN, ipQueryFilter)
+            Call mipUtils.DecodeFeatureLayer(ipGPValue, KDAAS_Features, ipQueryFilter)
 
             ipGpParam = mipParams.Element(2)
             ipGPValue = ipGpParam.Value

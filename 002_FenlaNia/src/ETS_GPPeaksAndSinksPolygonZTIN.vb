@@ -300,7 +300,7 @@ Public Class ETS_GPPeaksAndSinksPolygonZTIN
                 pEnumGPValue = pGPUtilities.UnpackGPValue(pEnumGPValue)
             End If
             userCancelled = pEnumGPValue
-            ' The fourth parameter's value is passed to the engine as addXY.
+            ' The fourth parameter is the add-to-map option; the engine's add-XY flag stays off.
             addXY = userCancelled.Value
 
             ' Receives the engine's message text; it is shown only when the engine returns no
@@ -308,7 +308,7 @@ Public Class ETS_GPPeaksAndSinksPolygonZTIN
             Dim message_not_used As String = String.Empty
 
             LogFile.ET_WriteLogEntry(ET_Description.DebugMode_RunningProcess, DisplayName, True)
-            outFCPoint = WindowInterop.CoreEngine.PeaksAndSinksFromETTin(inputFCPoint, outFCName, treatFlatAsAPeak, addXY, message_not_used)
+            outFCPoint = WindowInterop.CoreEngine.PeaksAndSinksFromETTin(inputFCPoint, outFCName, treatFlatAsAPeak, False, message_not_used)
 
             ' No output class means the engine failed; the error is reported and logged before
             ' leaving.

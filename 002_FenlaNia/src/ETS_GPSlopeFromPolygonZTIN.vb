@@ -337,9 +337,9 @@ Public Class ETS_GPSlopeFromPolygonZTIN
             strSlopeMode = v_Value.GetAsText
             Dim blnSlopePercent As Boolean
             If strSlopeMode = et_Resources.Chc_Degree Then
-                blnSlopePercent = True
-            Else
                 blnSlopePercent = False
+            Else
+                blnSlopePercent = True
             End If
 
 

@@ -1,7 +1,11 @@
 ' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group ETTin (JOBS.md),
-' declared with the signatures their GP callers imply. Not written yet: each returns Nothing and
-' says so in its ByRef message.
+' declared with the signatures their GP callers imply. An ET TIN is a PolygonZ feature class, one
+' triangle a polygon; each method reads its triangles and hands them to the shared triangle-list
+' work in EngineData.f.vb (which the Esri TIN methods can use too). On failure: Nothing, with the
+' reason in the ByRef message.
 
+Imports System.Collections.Generic
+Imports System.Linq
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
@@ -11,81 +15,167 @@ Partial Public Interface _ETS_Core
     Function AnalyzeETTin(ByVal tinLayer As IFeatureClass, ByVal sPolygonName As String, ByVal value1 As Boolean, ByVal True3 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal domAngle As Double, ByVal zenithAngle As Double, ByVal True8 As Boolean, ByRef strResultMsg As String) As IFeatureClass
     Function SlopeFromETTin(ByVal ipFClass As IFeatureClass, ByVal strOutFClass As String, ByVal vClassbreaks As Object, ByVal blnSlopePercent As Boolean, ByRef strPath As String) As IFeatureClass
     Function AspectFromETTin(ByVal fcInTin As IFeatureClass, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass
+    Function EdgesFromETTin(ByVal pInputLayer As IFeatureClass, ByVal strWorkname As String, ByVal bOptimize As Boolean, ByRef strError As String) As IFeatureClass
     Function NodesFromETTin(ByVal pInputFClass As IFeatureClass, ByVal sOutNodesFCLass As String, ByVal bStandAlone As Boolean, ByRef sLogFile As String) As IFeatureClass
     Function PeaksAndSinksFromETTin(ByVal inputFCPoint As IFeatureClass, ByVal outFCName As String, ByVal treatFlatAsAPeak As Boolean, ByVal addXY As Boolean, ByRef message_not_used As String) As IFeatureClass
     Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String) As IFeatureClass
+    Function VolumeOfETTin(ByVal opFeatArea As IFeatureClass, ByVal dZvalue As Double, ByRef dAreaAbove As Double, ByRef dVolumeAbove As Double, ByRef dAreaBelow As Double, ByRef dVolumeBelow As Double, ByRef sInfo As String) As Boolean
     Function VolumeOfPolygonsETTin(ByVal pFeatureClassBase As IFeatureClass, ByVal pFeatureClassSheet As IFeatureClass, ByVal resultLayer As String, ByVal plVertical As Double, ByVal sHc As String, ByRef sOut As String) As IFeatureClass
+    Function CutFillETTin(ByVal polygons As IFeatureClass, ByVal tinFC As IFeatureClass, ByVal strOutFeatClass As String, ByVal dLayerHeight As Double, ByVal heightField As String, ByRef strMsg As String) As IFeatureClass
     Function VisibilityETTin(ByVal pfcBuffer As IFeatureClass, ByVal pToPointFC As IFeatureClass, ByVal pFromPointFC As IFeatureClass, ByVal lyrOutput As String, ByVal ToBasefieldName As String, ByVal FromBasefieldName As String, ByVal bo1 As Boolean, ByVal ds As Double, ByVal dsFactor As Double, ByRef oname As String) As IFeatureClass
     Function PolygonToMultipatchETTin(ByVal inFeatureClass As IFeatureClass, ByVal surfaceFeatureClass As IFeatureClass, ByVal outPutPath As String, ByRef message2 As String) As IFeatureClass
     Function Polygon3DCharsETTin(ByVal pPolygonFC As IFeatureClass, ByVal pInFeatureClass As IFeatureClass, ByVal strOutTinFC As String, ByRef strMsgBreak As String) As IFeatureClass
+    Function FeaturesTo3DETTin(ByVal fcInput As IFeatureClass, ByVal tinFC As IFeatureClass, ByVal outName As String, ByVal ownVerticesOnly As Boolean, ByRef message As String) As IFeatureClass
 End Interface
 
 Partial Public Class ETS_CoreClass
 
-    ''' <summary>Called by ETS_GPBuildTIN.vb.</summary>
+    ''' <summary>Runs a job, turning an exception into Nothing and its message.</summary>
+    Private Shared Function Guard(Of T)(ByVal job As Func(Of T), ByVal name As String, ByRef msg As String) As T
+        Try
+            msg = String.Empty
+            Return job()
+        Catch ex As Exception
+            msg = name & ": " & ex.Message
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>The triangles of an ET TIN; throws when it holds none.</summary>
+    Private Shared Function ETTriangles(ByVal tin As IFeatureClass) As List(Of P3())
+        If tin Is Nothing Then Throw New ArgumentException("no TIN feature class given")
+        Dim tris As List(Of P3()) = EngineDataF.TrianglesOfETTin(tin)
+        If tris.Count = 0 Then Throw New ArgumentException("the TIN feature class holds no triangles")
+        Return tris
+    End Function
+
+    ''' <summary>Called by ETS_GPBuildTIN.vb: Delaunay triangulation of every vertex of the input
+    ''' features, Z from the field named sPath when the class has it, else the vertex Z.</summary>
     Public Function BuildETTin(ByVal inputFeatureLayer As IFeatureClass, ByVal sName As String, ByVal sPath As String, ByRef outString As String) As IFeatureClass Implements _ETS_Core.BuildETTin
-        outString = ETS_CoreClass.NotWritten("BuildETTin")
-        Return Nothing
+        Return Guard(Function()
+                         If inputFeatureLayer Is Nothing Then Throw New ArgumentException("no input features given")
+                         Dim zField As Integer = If(String.IsNullOrEmpty(sPath), -1, inputFeatureLayer.FindField(sPath))
+                         Dim pts As New List(Of P3)
+                         For Each f As IFeature In EngineDataF.FeaturesOf(inputFeatureLayer)
+                             Dim z As Double = If(zField >= 0, EngineDataF.NumberOf(f, sPath, Double.NaN), Double.NaN)
+                             For Each part As P3() In EngineDataF.PartsOf(f.Shape)
+                                 For Each v As P3 In part
+                                     pts.Add(If(zField >= 0, New P3(v.X, v.Y, z), v))
+                                 Next
+                             Next
+                         Next
+                         Dim tris As List(Of P3()) = TinKernels.BuildTin(pts)
+                         If tris.Count = 0 Then Throw New ArgumentException("fewer than three distinct points with heights")
+                         Return EngineDataF.WriteTriangles(tris, EngineDataF.OutputPath(sName, inputFeatureLayer), EngineDataF.SrOf(inputFeatureLayer))
+                     End Function, "BuildETTin", outString)
     End Function
 
-    ''' <summary>Called by ETS_GPAnalyzeTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPAnalyzeTIN.vb: per-triangle characteristics.</summary>
     Public Function AnalyzeETTin(ByVal tinLayer As IFeatureClass, ByVal sPolygonName As String, ByVal value1 As Boolean, ByVal True3 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal domAngle As Double, ByVal zenithAngle As Double, ByVal True8 As Boolean, ByRef strResultMsg As String) As IFeatureClass Implements _ETS_Core.AnalyzeETTin
-        strResultMsg = ETS_CoreClass.NotWritten("AnalyzeETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.AnalyzeTriangles(ETTriangles(tinLayer), EngineDataF.OutputPath(sPolygonName, tinLayer), EngineDataF.SrOf(tinLayer)),
+                     "AnalyzeETTin", strResultMsg)
     End Function
 
-    ''' <summary>Called by ETS_GPSlopeFromPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPSlopeFromPolygonZTIN.vb: slope per triangle (percent or degrees)
+    ''' classed by the breaks (ascending upper bounds).</summary>
     Public Function SlopeFromETTin(ByVal ipFClass As IFeatureClass, ByVal strOutFClass As String, ByVal vClassbreaks As Object, ByVal blnSlopePercent As Boolean, ByRef strPath As String) As IFeatureClass Implements _ETS_Core.SlopeFromETTin
-        strPath = ETS_CoreClass.NotWritten("SlopeFromETTin")
-        Return Nothing
+        Return Guard(Function()
+                         Dim breaks As List(Of Double) = Nothing
+                         If TypeOf vClassbreaks Is System.Collections.IEnumerable AndAlso Not TypeOf vClassbreaks Is String Then
+                             breaks = CType(vClassbreaks, System.Collections.IEnumerable).Cast(Of Object)().Select(Function(o) CDbl(o)).OrderBy(Function(b) b).ToList()
+                         End If
+                         Return EngineDataF.SlopeTriangles(ETTriangles(ipFClass), EngineDataF.OutputPath(strOutFClass, ipFClass), EngineDataF.SrOf(ipFClass), breaks, blnSlopePercent)
+                     End Function, "SlopeFromETTin", strPath)
     End Function
 
-    ''' <summary>Called by ETS_GPAspectFromPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPAspectFromPolygonZTIN.vb: aspect per triangle.</summary>
     Public Function AspectFromETTin(ByVal fcInTin As IFeatureClass, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass Implements _ETS_Core.AspectFromETTin
-        errorReport = ETS_CoreClass.NotWritten("AspectFromETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.AspectTriangles(ETTriangles(fcInTin), EngineDataF.OutputPath(outFeatureCoverName, fcInTin), EngineDataF.SrOf(fcInTin)),
+                     "AspectFromETTin", errorReport)
     End Function
 
-    ''' <summary>Called by ETS_GPNodesPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPEdgesPolygonZTIN.vb: the edges; optimized, each shared edge once.</summary>
+    Public Function EdgesFromETTin(ByVal pInputLayer As IFeatureClass, ByVal strWorkname As String, ByVal bOptimize As Boolean, ByRef strError As String) As IFeatureClass Implements _ETS_Core.EdgesFromETTin
+        Return Guard(Function() EngineDataF.EdgeLines(ETTriangles(pInputLayer), EngineDataF.OutputPath(strWorkname, pInputLayer), EngineDataF.SrOf(pInputLayer), bOptimize),
+                     "EdgesFromETTin", strError)
+    End Function
+
+    ''' <summary>Called by ETS_GPNodesPolygonZTIN.vb: the nodes; standalone, each node once (not
+    ''' once for every triangle that holds it).</summary>
     Public Function NodesFromETTin(ByVal pInputFClass As IFeatureClass, ByVal sOutNodesFCLass As String, ByVal bStandAlone As Boolean, ByRef sLogFile As String) As IFeatureClass Implements _ETS_Core.NodesFromETTin
-        sLogFile = ETS_CoreClass.NotWritten("NodesFromETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.NodePoints(ETTriangles(pInputFClass), EngineDataF.OutputPath(sOutNodesFCLass, pInputFClass), EngineDataF.SrOf(pInputFClass), bStandAlone),
+                     "NodesFromETTin", sLogFile)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksPolygonZTIN.vb.</summary>
     Public Function PeaksAndSinksFromETTin(ByVal inputFCPoint As IFeatureClass, ByVal outFCName As String, ByVal treatFlatAsAPeak As Boolean, ByVal addXY As Boolean, ByRef message_not_used As String) As IFeatureClass Implements _ETS_Core.PeaksAndSinksFromETTin
-        message_not_used = ETS_CoreClass.NotWritten("PeaksAndSinksFromETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.PeakSinkPoints(ETTriangles(inputFCPoint), EngineDataF.OutputPath(outFCName, inputFCPoint), EngineDataF.SrOf(inputFCPoint), treatFlatAsAPeak, addXY),
+                     "PeaksAndSinksFromETTin", message_not_used)
     End Function
 
-    ''' <summary>Called by ETS_GPContoursFromPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPContoursFromPolygonZTIN.vb: contours at dContAttr (the base) + k * dInterval.</summary>
     Public Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursETTin
-        strReturnMessage = ETS_CoreClass.NotWritten("InterpolateContoursETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.ContourLines(ETTriangles(InputTIN), EngineDataF.OutputPath(strOutputContoursName, InputTIN), EngineDataF.SrOf(InputTIN), dInterval, dContAttr, bIndex),
+                     "InterpolateContoursETTin", strReturnMessage)
     End Function
 
-    ''' <summary>Called by ETS_GPVolumeOfPolygonsPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPVolumeOfPolygonZTIN.vb: 2D areas and volumes of the whole TIN
+    ''' above and below the height.</summary>
+    Public Function VolumeOfETTin(ByVal opFeatArea As IFeatureClass, ByVal dZvalue As Double, ByRef dAreaAbove As Double, ByRef dVolumeAbove As Double, ByRef dAreaBelow As Double, ByRef dVolumeBelow As Double, ByRef sInfo As String) As Boolean Implements _ETS_Core.VolumeOfETTin
+        Dim v As LevelVolume
+        Try
+            sInfo = String.Empty
+            v = TinVolumeKernels.VolumeAgainstLevel(ETTriangles(opFeatArea), dZvalue)
+        Catch ex As Exception
+            sInfo = "VolumeOfETTin: " & ex.Message
+            Return False
+        End Try
+        dAreaAbove = v.Area2DAbove : dVolumeAbove = v.VolumeAbove
+        dAreaBelow = v.Area2DBelow : dVolumeBelow = v.VolumeBelow
+        Return True
+    End Function
+
+    ''' <summary>Called by ETS_GPVolumeOfPolygonsPolygonZTIN.vb: per sheet polygon, the volumes of
+    ''' the base TIN inside it above and below its height (field sHc, else plVertical).</summary>
     Public Function VolumeOfPolygonsETTin(ByVal pFeatureClassBase As IFeatureClass, ByVal pFeatureClassSheet As IFeatureClass, ByVal resultLayer As String, ByVal plVertical As Double, ByVal sHc As String, ByRef sOut As String) As IFeatureClass Implements _ETS_Core.VolumeOfPolygonsETTin
-        sOut = ETS_CoreClass.NotWritten("VolumeOfPolygonsETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.VolumesInPolygons(ETTriangles(pFeatureClassBase), pFeatureClassSheet, EngineDataF.OutputPath(resultLayer, pFeatureClassSheet), plVertical, sHc, False),
+                     "VolumeOfPolygonsETTin", sOut)
     End Function
 
-    ''' <summary>Called by ETS_GPVisibilityPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPCutFillPolygonZTIN.vb: per polygon, cut (TIN above the polygon's
+    ''' height, field heightField, else dLayerHeight), fill (below) and their difference.</summary>
+    Public Function CutFillETTin(ByVal polygons As IFeatureClass, ByVal tinFC As IFeatureClass, ByVal strOutFeatClass As String, ByVal dLayerHeight As Double, ByVal heightField As String, ByRef strMsg As String) As IFeatureClass Implements _ETS_Core.CutFillETTin
+        Return Guard(Function() EngineDataF.VolumesInPolygons(ETTriangles(tinFC), polygons, EngineDataF.OutputPath(strOutFeatClass, polygons), dLayerHeight, heightField, True),
+                     "CutFillETTin", strMsg)
+    End Function
+
+    ''' <summary>Called by ETS_GPVisibilityPolygonZTIN.vb: sight lines from each from-point to each
+    ''' to-point over the TIN (offsets from the named fields), with earth curvature when bo1
+    ''' (refraction ds, radius factor dsFactor).</summary>
     Public Function VisibilityETTin(ByVal pfcBuffer As IFeatureClass, ByVal pToPointFC As IFeatureClass, ByVal pFromPointFC As IFeatureClass, ByVal lyrOutput As String, ByVal ToBasefieldName As String, ByVal FromBasefieldName As String, ByVal bo1 As Boolean, ByVal ds As Double, ByVal dsFactor As Double, ByRef oname As String) As IFeatureClass Implements _ETS_Core.VisibilityETTin
-        oname = ETS_CoreClass.NotWritten("VisibilityETTin")
-        Return Nothing
+        Return Guard(Function()
+                         If pToPointFC Is Nothing OrElse pFromPointFC Is Nothing Then Throw New ArgumentException("observer or target points missing")
+                         Return EngineDataF.SightLines(ETTriangles(pfcBuffer), pFromPointFC, pToPointFC, EngineDataF.OutputPath(lyrOutput, pFromPointFC),
+                                                       FromBasefieldName, ToBasefieldName, bo1, ds, dsFactor)
+                     End Function, "VisibilityETTin", oname)
     End Function
 
     ''' <summary>Called by ETS_GPPolygonToMultipatchPolygonZTIN.vb.</summary>
     Public Function PolygonToMultipatchETTin(ByVal inFeatureClass As IFeatureClass, ByVal surfaceFeatureClass As IFeatureClass, ByVal outPutPath As String, ByRef message2 As String) As IFeatureClass Implements _ETS_Core.PolygonToMultipatchETTin
-        message2 = ETS_CoreClass.NotWritten("PolygonToMultipatchETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.PolygonsToMultipatch(ETTriangles(surfaceFeatureClass), inFeatureClass, EngineDataF.OutputPath(outPutPath, inFeatureClass)),
+                     "PolygonToMultipatchETTin", message2)
     End Function
 
-    ''' <summary>Called by ETS_GPPolygon3dCharsPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPPolygon3dCharsPolygonZTIN.vb: pInFeatureClass is the TIN.</summary>
     Public Function Polygon3DCharsETTin(ByVal pPolygonFC As IFeatureClass, ByVal pInFeatureClass As IFeatureClass, ByVal strOutTinFC As String, ByRef strMsgBreak As String) As IFeatureClass Implements _ETS_Core.Polygon3DCharsETTin
-        strMsgBreak = ETS_CoreClass.NotWritten("Polygon3DCharsETTin")
-        Return Nothing
+        Return Guard(Function() EngineDataF.Polygon3DChars(ETTriangles(pInFeatureClass), pPolygonFC, EngineDataF.OutputPath(strOutTinFC, pPolygonFC)),
+                     "Polygon3DCharsETTin", strMsgBreak)
+    End Function
+
+    ''' <summary>Called by ETS_GPFeaturesTo3DPolygonZTIN.vb.</summary>
+    Public Function FeaturesTo3DETTin(ByVal fcInput As IFeatureClass, ByVal tinFC As IFeatureClass, ByVal outName As String, ByVal ownVerticesOnly As Boolean, ByRef message As String) As IFeatureClass Implements _ETS_Core.FeaturesTo3DETTin
+        Return Guard(Function() EngineDataF.FeaturesTo3D(ETTriangles(tinFC), fcInput, EngineDataF.OutputPath(outName, fcInput), ownVerticesOnly),
+                     "FeaturesTo3DETTin", message)
     End Function
 
 End Class
