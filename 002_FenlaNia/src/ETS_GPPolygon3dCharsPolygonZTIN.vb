@@ -367,7 +367,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
             End If
             ' Parameter 0 is decoded into pPolygonFC and parameter 1 into pInFeatureClass. The
             ' core engine receives them in that order.
-            m_gpUtilities.DecodeFeatureLayer(m_pInputValue, pPolygonFC, Nothing)
+            m_gpUtilities.DecodeFeatureLayer(m_pInputValue, pInFeatureClass, Nothing)
 
 
             pParam = CType(m_paramvarray.Element(1), IGPParameter)
@@ -377,7 +377,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 m_pInputValue = m_gpUtilities.UnpackGPValue(m_pInputValue)
             End If
 
-            m_gpUtilities.DecodeFeatureLayer(m_pInputValue, pInFeatureClass, Nothing)
+            m_gpUtilities.DecodeFeatureLayer(m_pInputValue, pPolygonFC, Nothing)
 
             pParam = CType(m_paramvarray.Element(2), IGPParameter)
             m_pInputValue = pParam.Value

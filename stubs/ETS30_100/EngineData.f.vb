@@ -142,6 +142,8 @@ Friend Module EngineDataF
     Public Function PolygonZ(ByVal rings As IEnumerable(Of P3()), Optional ByVal patch As Boolean = False) As IGeometry
         Dim g As PartsGeometry = If(patch, CType(New MultiPatch, PartsGeometry), New Polygon)
         For Each r As P3() In rings
+            ' The patches of a multipatch are each an outer ring: clockwise, as ArcObjects stores one.
+            If patch AndAlso TinKernels.SignedArea2D(r) > 0 Then r = r.Reverse().ToArray()
             Dim pts As List(Of IPoint) = r.Select(Function(v) Pt(v)).ToList()
             If r.Length > 0 AndAlso (r(0).X <> r(r.Length - 1).X OrElse r(0).Y <> r(r.Length - 1).Y) Then pts.Add(Pt(r(0)))
             g.Parts.Add(pts)
@@ -229,7 +231,7 @@ Friend Module EngineDataF
                 Next
             Next
         End If
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolyline, sr, ("ET_Tris", L), ("ET_Length3D", D))
+        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolyline, sr, ("ET_Tris", L), ("ET_Len3D", D))
         WriteRows(fc, edges.Select(Function(e) (PolylineZ({New P3() {e.A, e.B}}), New Object() {e.TriangleCount, Length3D({e.A, e.B})})))
         Return fc
     End Function
@@ -280,7 +282,7 @@ Friend Module EngineDataF
         If cutFill Then
             fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_Cut", D), ("ET_Fill", D), ("ET_Net", D), ("ET_Area2D", D))
         Else
-            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_VolAbove", D), ("ET_VolBelow", D), ("ET_Area3D", D), ("ET_Area2D", D))
+            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_VolAbv", D), ("ET_VolBlw", D), ("ET_Area3D", D), ("ET_Area2D", D))
         End If
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f As IFeature In FeaturesOf(polygons)
@@ -334,6 +336,7 @@ Friend Module EngineDataF
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f As IFeature In FeaturesOf(polygons)
             Dim cut As List(Of P3()) = TinVolumeKernels.DrapePolygon(index, PartsOf(f.Shape))
+            cut = cut.Where(Function(t) Math.Abs(TinKernels.SignedArea2D(t)) > 0.000000001).ToList()
             If cut.Count = 0 Then Continue For
             rows.Add((PolygonZ(cut, True), New Object() {f.OID, TinKernels.SurfaceCharsOf(cut).Area3D}))
         Next
@@ -373,7 +376,7 @@ Friend Module EngineDataF
     Public Function FeaturesTo3D(ByVal tris As IList(Of P3()), ByVal input As IFeatureClass, ByVal outPath As String, ByVal ownVerticesOnly As Boolean) As IFeatureClass
         Dim index As New TinIndex(tris)
         Dim gt As esriGeometryType = input.ShapeType
-        Dim fc As IFeatureClass = CreateOutput(outPath, gt, SrOf(input), ("ET_FID", L), ("ET_Z", D), ("ET_Length3D", D))
+        Dim fc As IFeatureClass = CreateOutput(outPath, gt, SrOf(input), ("ET_FID", L), ("ET_Z", D), ("ET_Len3D", D))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f As IFeature In FeaturesOf(input)
             Dim parts As List(Of P3()) = PartsOf(f.Shape)

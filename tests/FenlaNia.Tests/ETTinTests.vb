@@ -107,4 +107,122 @@ Public Class ETTinTests
         Assert.Equal(4.0, tris.Max(Function(r) CDbl(r.V("ET_MaxZ"))))
     End Sub
 
+    <Fact>
+    Public Sub AnalyzeSlopeAndAspectGiveEachTrianglesPlane()
+        Dim tin As String = PlaneTin()
+        Dim slope As Double = Math.Atan(0.1) * 180 / Math.PI
+        Assert.Empty(Run(New FenlaNia.ETS_GPAnalyzeTIN, tin, P("an.shp"), "315", "45"))
+        Dim an = Rows(P("an.shp"))
+        Assert.Equal(2, an.Count)
+        Assert.All(an, Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(100.0, an.Sum(Function(r) CDbl(r.V("ET_Area2D"))), 6)
+
+        ' Degrees chosen: degrees written (the tool once set percent here).
+        Assert.Empty(Run(New FenlaNia.ETS_GPSlopeFromPolygonZTIN, tin, P("sd.shp"), "Chc degree"))
+        Assert.All(Rows(P("sd.shp")), Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
+        Assert.Empty(Run(New FenlaNia.ETS_GPSlopeFromPolygonZTIN, tin, P("sp.shp"), "percent"))
+        Assert.All(Rows(P("sp.shp")), Sub(r) Assert.Equal(10.0, CDbl(r.V("ET_Slope")), 6))
+
+        ' z rises to the east, so the surface faces west.
+        Assert.Empty(Run(New FenlaNia.ETS_GPAspectFromPolygonZTIN, tin, P("as.shp")))
+        Assert.All(Rows(P("as.shp")), Sub(r) Assert.Equal(270.0, CDbl(r.V("ET_Aspect")), 6))
+    End Sub
+
+    <Fact>
+    Public Sub EdgesNodesAndPeaksOfTheTin()
+        Dim tin As String = PlaneTin()
+        Assert.Empty(Run(New FenlaNia.ETS_GPEdgesPolygonZTIN, tin, P("e1.shp"), "true"))
+        Assert.Equal(5, Rows(P("e1.shp")).Count)        ' the diagonal once
+        Assert.Empty(Run(New FenlaNia.ETS_GPEdgesPolygonZTIN, tin, P("e0.shp"), "false"))
+        Assert.Equal(6, Rows(P("e0.shp")).Count)
+        Assert.Empty(Run(New FenlaNia.ETS_GPNodesPolygonZTIN, tin, P("n.shp"), "true"))
+        Dim nodes = Rows(P("n.shp"))
+        Assert.Equal(4, nodes.Count)
+        Assert.Equal(2.0, nodes.Sum(Function(r) CDbl(r.V("ET_Z"))), 9)
+
+        ' A pyramid: apex (5,5,3) over a square at 0 is a peak; the add-to-map option adds no X/Y fields.
+        Dim pyr As String = Shapes("pyr", esriGeometryType.esriGeometryPolygon,
+                                   ({New Double() {0, 0, 0, 5, 5, 3, 10, 0, 0}}, 0), ({New Double() {10, 0, 0, 5, 5, 3, 10, 10, 0}}, 0),
+                                   ({New Double() {10, 10, 0, 5, 5, 3, 0, 10, 0}}, 0), ({New Double() {0, 10, 0, 5, 5, 3, 0, 0, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPPeaksAndSinksPolygonZTIN, pyr, P("pk.shp"), "false", "true"))
+        Dim peaks = Rows(P("pk.shp")).Where(Function(r) CInt(r.V("ET_Type")) = 1).ToList()
+        Assert.Single(peaks)
+        Assert.Equal(3.0, CDbl(peaks(0).V("ET_Z")))
+        Assert.False(peaks(0).V.ContainsKey("ET_X"))
+    End Sub
+
+    <Fact>
+    Public Sub ContoursRunAtBasePlusIntervalAsPolylines()
+        Assert.Empty(Run(New FenlaNia.ETS_GPContoursFromPolygonZTIN, PlaneTin(), P("c.shp"), "0.25", "0.5", "false"))
+        Dim c = Rows(P("c.shp"))
+        Assert.All(c, Sub(r) Assert.Equal(esriGeometryType.esriGeometryPolyline, r.Shape.GeometryType))
+        Dim half = c.Where(Function(r) CDbl(r.V("ET_Contour")) = 0.5).ToList()
+        Assert.NotEmpty(half)
+        For Each pt As IPoint In CType(half(0).Shape, PartsGeometry).Parts.SelectMany(Function(q) q)
+            Assert.Equal(5.0, pt.X, 9)
+        Next
+        Assert.Contains(c, Function(r) CDbl(r.V("ET_Contour")) = 0.25)
+    End Sub
+
+    <Fact>
+    Public Sub VolumesOfTheTinAndUnderPolygons()
+        Dim tin As String = PlaneTin()
+        ' Whole TIN against 0.5: 12.5 above (x from 5 to 10), 12.5 below.
+        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonZTIN, tin, P("vol.txt"), "0.5"))
+        Dim report As String = File.ReadAllText(P("vol.txt"))
+        Assert.Contains("12.5", report)
+        Assert.Contains("50", report)
+
+        ' The polygon x 0..5 against its own height 0 (field H).
+        Dim sq As String = Shapes("sq", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, tin, sq, P("vp.shp"), "H", "3"))
+        Dim vp = Rows(P("vp.shp"))(0).V
+        Assert.Equal(12.5, CDbl(vp("ET_VolAbv")), 6)
+        Assert.Equal(0.0, CDbl(vp("ET_VolBlw")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub PolygonsAndLinesTakeTheirHeightsFromTheTin()
+        Dim tin As String = PlaneTin()
+        Dim sq As String = Shapes("sq2", esriGeometryType.esriGeometryPolygon, ({New Double() {2, 2, 0, 2, 8, 0, 8, 8, 0, 8, 2, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPPolygon3dCharsPolygonZTIN, tin, sq, P("p3.shp")))
+        Dim p3 = Rows(P("p3.shp"))(0).V
+        Assert.Equal(0.2, CDbl(p3("ET_MinZ")), 9)
+        Assert.Equal(0.8, CDbl(p3("ET_MaxZ")), 9)
+        Assert.Equal(36.0 * Math.Sqrt(1.01), CDbl(p3("ET_Area3D")), 6)
+
+        Assert.Empty(Run(New FenlaNia.ETS_GPPolygonToMultipatchPolygonZTIN, sq, tin, P("mp.shp")))
+        Assert.True(File.Exists(P("mp.shp")))
+
+        Dim ln As String = Shapes("ln", esriGeometryType.esriGeometryPolyline, ({New Double() {1, 1, 0, 9, 1, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPFeaturesTo3DPolygonZTIN, ln, tin, P("l3.shp"), "true"))
+        Dim l3 = Rows(P("l3.shp"))(0)
+        Dim zs = CType(l3.Shape, PartsGeometry).Parts(0).Select(Function(q) q.Z).ToList()
+        Assert.Equal({0.1, 0.9}, zs.Select(Function(z) Math.Round(z, 9)))
+        Assert.Equal(Math.Sqrt(64 + 0.64), CDbl(l3.V("ET_Len3D")), 9)
+    End Sub
+
+    <Fact>
+    Public Sub VisibilityCutsTheSightLineBehindARidge()
+        ' A ridge at x = 5 (height 10) between an observer at x = 1 and a target at x = 9.
+        Dim ridge As String = Shapes("ridge", esriGeometryType.esriGeometryPolygon,
+                                     ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 10}}, 0), ({New Double() {0, 0, 0, 5, 10, 10, 5, 0, 10}}, 0),
+                                     ({New Double() {5, 0, 10, 5, 10, 10, 10, 10, 0}}, 0), ({New Double() {5, 0, 10, 10, 10, 0, 10, 0, 0}}, 0))
+        Dim obs As String = Shapes("obs", esriGeometryType.esriGeometryPoint, ({New Double() {1, 5, 0}}, 1))
+        Dim trg As String = Shapes("trg", esriGeometryType.esriGeometryPoint, ({New Double() {9, 5, 0}}, 1))
+        Assert.Empty(Run(New FenlaNia.ETS_GPVisibilityPolygonZTIN, obs, trg, ridge, P("vis.shp"), "H", "H", "false"))
+        Dim vis = Rows(P("vis.shp"))
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 1)
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 0)
+        Assert.All(vis, Sub(r) Assert.Equal(0, CInt(r.V("ET_TrgSeen"))))
+    End Sub
+
+    <Fact>
+    Public Sub ToolsReportAnEmptyTinAsAnError()
+        Dim empty As String = Shapes("empty", esriGeometryType.esriGeometryPolygon)
+        Assert.NotEmpty(Run(New FenlaNia.ETS_GPAspectFromPolygonZTIN, empty, P("x.shp")))
+        Assert.False(File.Exists(P("x.shp")))
+        Assert.NotEmpty(Run(New FenlaNia.ETS_GPVolumeOfPolygonZTIN, empty, P("x.txt"), "0"))
+    End Sub
+
 End Class
