@@ -97,7 +97,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 pFeatureParam.Domain = pFeatureDom
                 pFeatureParam.Value = New GPFeatureLayerClass
                 pFeatureParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_ZTIN_displayname")
+                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_KRF_displayname")
                 pFeatureParam.Name = My.Resources.ResourceManager.GetString("ETS_ZTIN_name")
                 pFeatureParam.Enabled = True
                 pFeatureParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
@@ -112,7 +112,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 pFeatureParam.Domain = pFeatureDom
                 pFeatureParam.Value = New GPFeatureLayerClass
                 pFeatureParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_KRF_displayname")
+                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_ZTIN_displayname")
                 pFeatureParam.Name = My.Resources.ResourceManager.GetString("ETS_KRF_name")
                 pFeatureParam.Enabled = True
                 pFeatureParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
@@ -402,7 +402,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 ipGPValue = mipUtils.UnpackGPValue(ipGPValue)
             End If
 
-            Call mipUtils.DecodeFeatureLayer(ipGPValue, ET_Flächen_ZTIN, ipQueryFilter)
+            Call mipUtils.DecodeFeatureLayer(ipGPValue, KDAAS_Features, ipQueryFilter)
 
             ipGpParam = mipParams.Element(1)
             ipGPValue = ipGpParam.Value
@@ -412,7 +412,7 @@ Public Class ETS_GPCutFillPolygonZTIN
 
             ' The filter is reset so the second layer is decoded without the first layer's filter.
             ipQueryFilter = Nothing
-            Call mipUtils.DecodeFeatureLayer(ipGPValue, KDAAS_Features, ipQueryFilter)
+            Call mipUtils.DecodeFeatureLayer(ipGPValue, ET_Flächen_ZTIN, ipQueryFilter)
 
             ipGpParam = mipParams.Element(2)
             ipGPValue = ipGpParam.Value

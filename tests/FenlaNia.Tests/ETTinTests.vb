@@ -173,12 +173,18 @@ Public Class ETTinTests
         Assert.Contains("12.5", report)
         Assert.Contains("50", report)
 
-        ' The polygon x 0..5 against its own height 0 (field H).
+        ' The polygon x 0..5 against its own height 0 (field H, before the given 3).
         Dim sq As String = Shapes("sq", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
         Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, tin, sq, P("vp.shp"), "H", "3"))
         Dim vp = Rows(P("vp.shp"))(0).V
         Assert.Equal(12.5, CDbl(vp("ET_VolAbv")), 6)
         Assert.Equal(0.0, CDbl(vp("ET_VolBlw")), 6)
+        ' Cut/fill of the same polygon against 1 (the given height, no height field): all fill.
+        Assert.Empty(Run(New FenlaNia.ETS_GPCutFillPolygonZTIN, sq, tin, P("KDAAS_null.shp"), Nothing, "1"))
+        Dim cf = Rows(P("KDAAS_null.shp"))(0).V
+        Assert.Equal(0.0, CDbl(cf("ET_Cut")), 6)
+        Assert.Equal(37.5, CDbl(cf("ET_Fill")), 6)
+        Assert.Equal(-37.5, CDbl(cf("ET_Net")), 6)
     End Sub
 
     <Fact>
