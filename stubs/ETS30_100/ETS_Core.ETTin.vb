@@ -149,14 +149,14 @@ Partial Public Class ETS_CoreClass
                      "CutFillETTin", strMsg)
     End Function
 
-    ''' <summary>Called by ETS_GPVisibilityPolygonZTIN.vb: sight lines from each from-point to each
-    ''' to-point over the TIN (offsets from the named fields), with earth curvature when bo1
-    ''' (refraction ds, radius factor dsFactor).</summary>
+    ''' <summary>Called by ETS_GPVisibilityPolygonZTIN.vb and frmETS_Visibility: sight lines from each
+    ''' observer (the first point class, offset field ToBasefieldName) to each target (the second,
+    ''' FromBasefieldName) over the TIN, with earth curvature when bo1 (refraction ds, radius factor dsFactor).</summary>
     Public Function VisibilityETTin(ByVal pfcBuffer As IFeatureClass, ByVal pToPointFC As IFeatureClass, ByVal pFromPointFC As IFeatureClass, ByVal lyrOutput As String, ByVal ToBasefieldName As String, ByVal FromBasefieldName As String, ByVal bo1 As Boolean, ByVal ds As Double, ByVal dsFactor As Double, ByRef oname As String) As IFeatureClass Implements _ETS_Core.VisibilityETTin
         Return Guard(Function()
                          If pToPointFC Is Nothing OrElse pFromPointFC Is Nothing Then Throw New ArgumentException("observer or target points missing")
-                         Return EngineDataF.SightLines(ETTriangles(pfcBuffer), pFromPointFC, pToPointFC, EngineDataF.OutputPath(lyrOutput, pFromPointFC),
-                                                       FromBasefieldName, ToBasefieldName, bo1, ds, dsFactor)
+                         Return EngineDataF.SightLines(ETTriangles(pfcBuffer), pToPointFC, pFromPointFC, EngineDataF.OutputPath(lyrOutput, pToPointFC),
+                                                       ToBasefieldName, FromBasefieldName, bo1, ds, dsFactor)
                      End Function, "VisibilityETTin", oname)
     End Function
 
