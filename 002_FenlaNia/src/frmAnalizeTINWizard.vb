@@ -262,7 +262,7 @@ Public Class frmAnalizeTINWizard
         KeyChar = e.KeyChar
         ' When the helper returns True the keystroke is dropped, so the box keeps only the
         ' characters the helper allows.
-        e.Handled = SpatialFunctions.General_KeyPress_(textBox, KeyChar, False)
+        e.Handled = SpatialFunctions.ET_CheckDouble(textBox, KeyChar, False)
 
     End Sub
 
@@ -326,7 +326,7 @@ Public Class frmAnalizeTINWizard
         Dim textBox As TextBox = CType(eventSender, TextBox)
 
         KeyChar = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.General_KeyPress_(textBox, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(textBox, KeyChar, False)
 
     End Sub
     Private Sub AzimuthTextBox_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AzimuthTextBox.TextChanged

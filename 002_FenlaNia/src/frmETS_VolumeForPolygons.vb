@@ -324,9 +324,9 @@ Public Class frmETS_VolumeForPolygons
     End Sub
 
     Private Sub LevelTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LevelTextBox.KeyPress
-        ' Setting e.Handled to True rejects the key, so only characters that IsCoordinate allows
+        ' Setting e.Handled to True rejects the key, so only characters that ET_CheckDouble allows
         ' reach the box.
-        e.Handled = SpatialFunctions.IsCoordinate(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_CheckDouble(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub LevelTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LevelTextBox.TextChanged

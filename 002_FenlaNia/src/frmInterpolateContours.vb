@@ -420,13 +420,13 @@ Public Class frmInterpolateContours
         Dim tb As TextBox = CType(sender, TextBox)
         ' The base box passes True and the interval box False, so the two boxes filter keys
         ' differently.
-        e.Handled = SpatialFunctions.FilterNumericKey(tb, e.KeyChar, True)
+        e.Handled = SpatialFunctions.ET_CheckDouble(tb, e.KeyChar, True)
     End Sub
 
     Private Sub IntervalTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles IntervalTextBox.KeyPress
         ' Allow only numeric input.
         Dim tb As TextBox = CType(sender, TextBox)
-        e.Handled = SpatialFunctions.FilterNumericKey(tb, e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_CheckDouble(tb, e.KeyChar, False)
     End Sub
     '******************************************************************************************************************************
     Private Sub SmoothCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SmoothCheckBox.CheckedChanged
