@@ -135,10 +135,11 @@ Partial Public Class ETS_CoreClass
         Return True
     End Function
 
-    ''' <summary>Called by ETS_GPVolumeOfPolygonsPolygonZTIN.vb: per sheet polygon, the volumes of
-    ''' the base TIN inside it above and below its height (field sHc, else plVertical).</summary>
+    ''' <summary>Called by ETS_GPVolumeOfPolygonsPolygonZTIN.vb and frmETS_VolumeForPolygons: per base
+    ''' polygon, the volumes of the sheet (the TIN) inside it above and below the polygon's height
+    ''' (field sHc, else plVertical).</summary>
     Public Function VolumeOfPolygonsETTin(ByVal pFeatureClassBase As IFeatureClass, ByVal pFeatureClassSheet As IFeatureClass, ByVal resultLayer As String, ByVal plVertical As Double, ByVal sHc As String, ByRef sOut As String) As IFeatureClass Implements _ETS_Core.VolumeOfPolygonsETTin
-        Return Guard(Function() EngineDataF.VolumesInPolygons(ETTriangles(pFeatureClassBase), pFeatureClassSheet, EngineDataF.OutputPath(resultLayer, pFeatureClassSheet), plVertical, sHc, False),
+        Return Guard(Function() EngineDataF.VolumesInPolygons(ETTriangles(pFeatureClassSheet), pFeatureClassBase, EngineDataF.OutputPath(resultLayer, pFeatureClassBase), plVertical, sHc, False),
                      "VolumeOfPolygonsETTin", sOut)
     End Function
 

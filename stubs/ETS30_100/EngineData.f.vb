@@ -176,10 +176,12 @@ Friend Module EngineDataF
 
 #Region "Jobs on a triangle list (shared by the ET TIN and Esri TIN methods)"
 
-    ''' <summary>Delaunay TIN of the points, one PolygonZ triangle a feature with its min and max Z.</summary>
+    ''' <summary>An ET TIN: one PolygonZ triangle a feature with its number (ID), the in-use flag
+    ''' (IS_USED 1; the two fields by which the map's layer lists know a TIN surface) and its min
+    ''' and max Z.</summary>
     Public Function WriteTriangles(ByVal tris As IList(Of P3()), ByVal outPath As String, ByVal sr As ISpatialReference) As IFeatureClass
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, sr, ("ET_MinZ", D), ("ET_MaxZ", D))
-        WriteRows(fc, tris.Select(Function(t) (PolygonZ({t}), New Object() {t.Min(Function(v) v.Z), t.Max(Function(v) v.Z)})))
+        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, sr, ("ID", L), ("IS_USED", L), ("ET_MinZ", D), ("ET_MaxZ", D))
+        WriteRows(fc, tris.Select(Function(t, i) (PolygonZ({t}), New Object() {i + 1, 1, t.Min(Function(v) v.Z), t.Max(Function(v) v.Z)})))
         Return fc
     End Function
 

@@ -175,7 +175,7 @@ Public Class ETTinTests
 
         ' The polygon x 0..5 against its own height 0 (field H, before the given 3).
         Dim sq As String = Shapes("sq", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
-        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, tin, sq, P("vp.shp"), "H", "3"))
+        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, sq, tin, P("vp.shp"), "H", "3"))
         Dim vp = Rows(P("vp.shp"))(0).V
         Assert.Equal(12.5, CDbl(vp("ET_VolAbv")), 6)
         Assert.Equal(0.0, CDbl(vp("ET_VolBlw")), 6)
@@ -229,6 +229,77 @@ Public Class ETTinTests
         Assert.NotEmpty(Run(New FenlaNia.ETS_GPAspectFromPolygonZTIN, empty, P("x.shp")))
         Assert.False(File.Exists(P("x.shp")))
         Assert.NotEmpty(Run(New FenlaNia.ETS_GPVolumeOfPolygonZTIN, empty, P("x.txt"), "0"))
+    End Sub
+
+    ' ---- Dialogs: opened as the launcher opens them (class by name, mode key), with the layers in
+    ' ---- the map; the output set as its chooser sets it; then Finish (the result window closed).
+
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each file As String In paths
+            map.AddLayer(StandInData.OpenLayer(file))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim pi = o.GetType().GetProperty(name, Inst)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, Inst).GetValue(o)
+    End Function
+
+    Private Shared Sub SetOutput(ByVal form As Object, ByVal field As String, ByVal file As String)
+        Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = file, .baseName = Path.GetFileNameWithoutExtension(file),
+                                                                 .locationPath = Path.GetDirectoryName(file), .classReplace = False}
+        form.GetType().GetField(field, Inst).SetValue(form, d)
+    End Sub
+
+    ''' <summary>Calls the dialog's Finish handler and returns the result window's message (the window is closed).</summary>
+    Private Shared Function Finish(ByVal form As System.Windows.Forms.Form, ByVal handler As String) As String
+        Dim msg As String = Nothing
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each w As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                   If TypeOf w Is FenlaNia.ResultForm Then msg = CType(w, FenlaNia.ResultForm).txtViolMessage.Text : w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing)
+        t.Stop()
+        Return msg
+    End Function
+
+    Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
+        Dim f = CType(Activator.CreateInstance(GetType(FenlaNia.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
+        f.Show()
+        Return f
+    End Function
+
+    ''' <summary>An ET TIN built by the Build TIN tool from the corners of the plane z = x / 10.</summary>
+    Private Function BuiltPlaneTin() As String
+        Dim pts As String = Shapes("corners", esriGeometryType.esriGeometryPoint,
+                                   ({New Double() {0, 0, 0}}, 0), ({New Double() {10, 0, 0}}, 1), ({New Double() {0, 10, 0}}, 0), ({New Double() {10, 10, 0}}, 1))
+        Assert.Empty(Run(New FenlaNia.ETS_GPBuildTIN, pts, P("etin.shp"), "H"))
+        Return P("etin.shp")
+    End Function
+
+    <Fact>
+    Public Sub EdgesDialogListsTheEtTinAndAddsItsEdges()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmTIN2EdgesNodes", App.StringTable.sw(108372))
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "ZCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            SetOutput(f, "m_ResultFCDetails", P("edges.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal(5, Rows(P("edges.shp")).Count)
+        Assert.Equal(2, map.LayerCount)
     End Sub
 
 End Class
