@@ -67,7 +67,7 @@ Public Class frmInterpolateContours
                 MainWizard.HelpTitle = "Interpolate Contours"
                 FirstPage.HelpText = "This wizard creates ContourPolyline layer from Tin dataset, using the Z-values of a TIN layer."
 
-                sLayers = LayerFinder.ET_GfenlaNiaLayers("TIN", False, 0)
+                sLayers = LayerFinder.ET_GfenlaNiaLayers(gETOverviewBreakType, False, 0)
 
                 If sLayers Is Nothing Then
                     Dim resp As MsgBoxResult = MsgBox("There are no TIN or GRID layers in the map.", MsgBoxStyle.OkOnly, "No GRID datasets found in the Map")
@@ -213,7 +213,7 @@ Public Class frmInterpolateContours
         Dim lType As String = LayerFinder.ET_SurfaceLayerType(cmbLay.Text)
 
         Select Case lType
-            Case "TIN"
+            Case gETBreakDelineateType
                 Dim pTin As ITinLayer = LayerFinder.ET_GetTinLayer(surfName)
 
                 If pTin Is Nothing Then
@@ -222,7 +222,7 @@ Public Class frmInterpolateContours
                     Exit Sub
                 End If
                 pGeoDS = pTin
-            Case "point"
+            Case gETTINBREAKAREA
                 Dim pFClayer As IFeatureLayer = LayerFinder.ET_getLayer(surfName)
 
                 If pFClayer Is Nothing Then
@@ -231,7 +231,7 @@ Public Class frmInterpolateContours
                     Exit Sub
                 End If
                 pGeoDS = pFClayer
-            Case "GRID"
+            Case gETPointType
                 Dim pRaster As IRasterLayer = LayerFinder.ET_GetRasterLayer(surfName)
 
                 If pRaster Is Nothing Then
@@ -333,7 +333,7 @@ Public Class frmInterpolateContours
             Dim surfType As String = LayerFinder.ET_SurfaceLayerType(sorcSurface)
 
             Select Case surfType
-                Case "TIN"
+                Case gETBreakDelineateType
                     Dim pTin As ITinLayer = LayerFinder.ET_GetTinLayer(sorcSurface)
 
                     If pTin Is Nothing Then Return False
@@ -341,7 +341,7 @@ Public Class frmInterpolateContours
                     Dim tinObj As ITin = pTin.Dataset
 
                     varResultContour = WindowInterop.CoreEngine.InterpolateContoursEsriTin(tinObj, outContFile, cInterval, cBase, tol, doZ, Nothing)
-                Case "point"
+                Case gETTINBREAKAREA
                     Dim pFC As IFeatureLayer = LayerFinder.ET_getLayer(sorcSurface)
 
                     If pFC Is Nothing Then Return False
@@ -352,7 +352,7 @@ Public Class frmInterpolateContours
                     ' TIN dataset.
                     varResultContour = WindowInterop.CoreEngine.InterpolateContoursETTin(fs, outContFile, cInterval, cBase, tol, doZ, Nothing)
 
-                Case "GRID"
+                Case gETPointType
                     Dim pRaster As IRasterLayer = LayerFinder.ET_GetRasterLayer(sorcSurface)
 
                     If pRaster Is Nothing Then Return False

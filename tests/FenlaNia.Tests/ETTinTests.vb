@@ -302,4 +302,22 @@ Public Class ETTinTests
         Assert.Equal(2, map.LayerCount)
     End Sub
 
+    <Fact>
+    Public Sub ContoursDialogTakesBaseAndIntervalFromTheirBoxes()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmInterpolateContours", "TIN")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "BaseTextBox"), System.Windows.Forms.TextBox).Text = "0.1"
+            CType(Member(f, "IntervalTextBox"), System.Windows.Forms.TextBox).Text = "0.25"
+            SetOutput(f, "outfc", P("cont.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        ' 0.1, 0.35, 0.6, 0.85: four contours, at x = 1, 3.5, 6, 8.5.
+        Dim heights = Rows(P("cont.shp")).Select(Function(r) Math.Round(CDbl(r.V("ET_Contour")), 9)).OrderBy(Function(h) h).ToArray()
+        Assert.Equal({0.1, 0.35, 0.6, 0.85}, heights)
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
 End Class
