@@ -320,4 +320,26 @@ Public Class ETTinTests
         Assert.Equal(2, map.LayerCount)
     End Sub
 
+    <Fact>
+    Public Sub CutFillDialogGivesFillUnderAPolygonAboveTheTin()
+        Dim sq As String = Shapes("half", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
+        Dim map = MapWith(sq, BuiltPlaneTin())
+        ' The launcher's "Cut/Fill of Polygons" key.
+        Using f = Dialog("frmETS_VolumeForPolygons", App.StringTable.sw(108884))
+            Dim lay = CType(Member(f, "LayerComboBox"), System.Windows.Forms.ComboBox)
+            Dim tins = CType(Member(f, "TinLayerComboBox"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, tins.Items.Cast(Of String).ToArray())
+            lay.SelectedItem = "half"
+            tins.SelectedIndex = 0
+            CType(Member(f, "VerticesCheckBox"), System.Windows.Forms.CheckBox).Checked = False
+            CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = "1"
+            SetOutput(f, "FCdt", P("cutfill.shp"))
+            Finish(f, "FinishClickButtonWizard")
+        End Using
+        Dim cf = Rows(P("cutfill.shp"))(0).V
+        Assert.Equal(37.5, CDbl(cf("ET_Fill")), 6)
+        Assert.Equal(0.0, CDbl(cf("ET_Cut")), 6)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
 End Class
