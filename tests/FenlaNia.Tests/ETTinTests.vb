@@ -342,4 +342,21 @@ Public Class ETTinTests
         Assert.Equal(3, map.LayerCount)
     End Sub
 
+    <Fact>
+    Public Sub AnalyzeDialogWritesEachTrianglesSlope()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmAnalizeTINWizard")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            ' The boxes' first texts are hidden texts (StringTable markers): typed as a user does.
+            CType(Member(f, "AzimuthTextBox"), System.Windows.Forms.TextBox).Text = "315"
+            CType(Member(f, "AltitudeTextBox"), System.Windows.Forms.TextBox).Text = "45"
+            SetOutput(f, "m_FC", P("anal.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
 End Class
