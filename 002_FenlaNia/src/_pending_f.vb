@@ -27,4 +27,22 @@ Partial Public Class ResultForm
             Return txtViolMessage
         End Get
     End Property
+    ''' <summary>The message (frmTINSlopeAspect).</summary>
+    Public ReadOnly Property dwf As TextBox
+        Get
+            Return txtViolMessage
+        End Get
+    End Property
+    ''' <summary>The message (frmTinVolume).</summary>
+    Public ReadOnly Property txtmessage As TextBox
+        Get
+            Return txtViolMessage
+        End Get
+    End Property
+    ''' <summary>The message (frmBuildTinWizard).</summary>
+    Public ReadOnly Property tbl As TextBox
+        Get
+            Return txtViolMessage
+        End Get
+    End Property
 End Class

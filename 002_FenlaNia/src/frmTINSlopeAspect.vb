@@ -15,7 +15,7 @@ Public Class frmTINSlopeAspect
 
         ' If there are no surface layers, whether the result is Nothing or an empty collection,
         ' the dialog closes before any layer is listed.
-        pcol = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(94148), False, 0)
+        pcol = LayerFinder.ET_GfenlaNiaLayers(gETOverviewBreakType, False, 0)
         If pcol Is Nothing Then
             Dim x As MsgBoxResult = MsgBox(StringTable.sw(82996), MsgBoxStyle.OkOnly, StringTable.sw(83055))
             Me.Close()
@@ -178,7 +178,7 @@ Public Class frmTINSlopeAspect
 
             ' Success and failure each write two log entries: a caption with the run name, then a
             ' second entry with empty text and a False flag.
-            If ysn = False Then
+            If ysn = True Then
                 today.dwf.Text = StringTable.sw(83838)
                 sCap = StringTable.sw(83907)
                 bOk = LogFile.ET_WriteLogEntry(sCap, sName, True)
@@ -309,12 +309,12 @@ Public Class frmTINSlopeAspect
             ' passes its feature class. Any other type leaves pOutFC as Nothing, and the function
             ' returns False.
             Select Case sType
-                Case StringTable.sw(45307)
+                Case gETBreakDelineateType
                     pTinL = LayerFinder.ET_GetTinLayer(sSurfaceLayer)
                     If pTinL Is Nothing Then Return False
                     pTin = pTinL.Dataset
                     pOutFC = WindowInterop.CoreEngine.AspectFromEsriTin(pTin, sOutFName, etGo)
-                Case StringTable.sw(45314)
+                Case gETTINBREAKAREA
                     pFLayer = LayerFinder.ET_getLayer(sSurfaceLayer)
                     If pFLayer Is Nothing Then Return False
                     pFC = pFLayer.FeatureClass
@@ -342,7 +342,7 @@ Public Class frmTINSlopeAspect
             Return False
         Finally
 
-            SpatialFunctions.ETReleaseObject(pApp)
+            SpatialFunctions.ETReleaseObject(pMxDoc)
             SpatialFunctions.ETReleaseObject(pMap)
         End Try
     End Function
@@ -382,12 +382,12 @@ Public Class frmTINSlopeAspect
             ' passes its feature class. Any other type leaves pOutFC as Nothing, and the function
             ' returns False.
             Select Case sType
-                Case StringTable.sw(45307)
+                Case gETBreakDelineateType
                     pTinL = LayerFinder.ET_GetTinLayer(sSurfaceLayer)
                     If pTinL Is Nothing Then Return False
                     pTin = pTinL.Dataset
                     pOutFC = WindowInterop.CoreEngine.SlopeFromEsriTin(pTin, sOutFName, breakDic, bPer, etGo)
-                Case StringTable.sw(45314)
+                Case gETTINBREAKAREA
                     pFLayer = LayerFinder.ET_getLayer(sSurfaceLayer)
                     If pFLayer Is Nothing Then Return False
                     pFC = pFLayer.FeatureClass
@@ -415,7 +415,7 @@ Public Class frmTINSlopeAspect
             Return False
         Finally
 
-            SpatialFunctions.ETReleaseObject(pApp)
+            SpatialFunctions.ETReleaseObject(pMxDoc)
             SpatialFunctions.ETReleaseObject(pMap)
         End Try
     End Function

@@ -359,4 +359,24 @@ Public Class ETTinTests
         Assert.Equal(2, map.LayerCount)
     End Sub
 
+    <Fact>
+    Public Sub SlopeDialogWritesDegreesAndReportsSuccess()
+        Dim map = MapWith(BuiltPlaneTin())
+        Dim msg As String
+        ' The launcher's "Slope" key.
+        Using f = Dialog("frmTINSlopeAspect", App.StringTable.sw(33904))
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "DegreesOption"), System.Windows.Forms.RadioButton).Checked = True
+            CType(Member(f, "PercentOption"), System.Windows.Forms.RadioButton).Checked = False
+            SetOutput(f, "m_FCDetails", P("slope.shp"))
+            msg = Finish(f, "MainWizard_FinishClick")
+        End Using
+        Assert.All(Rows(P("slope.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(2, map.LayerCount)
+        ' The success text (the dialog once showed it on failure).
+        Assert.Equal(App.StringTable.sw(83838), msg)
+    End Sub
+
 End Class
