@@ -270,9 +270,9 @@ Public Class frmTinVolume
 
     ' numeric only textbox
     Private Sub LevelTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LevelTextBox.KeyPress
-        ' Setting Handled to True suppresses the key, so keys for which IsNumericKey returns True
+        ' Setting Handled to True suppresses the key, so keys for which ET_CheckDouble returns True
         ' never reach the text box.
-        e.Handled = SpatialFunctions.IsNumericKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = SpatialFunctions.ET_CheckDouble(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub LevelTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LevelTextBox.TextChanged

@@ -379,4 +379,22 @@ Public Class ETTinTests
         Assert.Equal(App.StringTable.sw(83838), msg)
     End Sub
 
+    <Fact>
+    Public Sub VolumeDialogAppendsTheReportOfEachRun()
+        Dim map = MapWith(BuiltPlaneTin())
+        For Each level As String In {"0.5", "0"}
+            Using f = Dialog("frmTinVolume")
+                Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+                Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+                lay.SelectedIndex = 0
+                CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = level
+                CType(Member(f, "txtResult"), System.Windows.Forms.TextBox).Text = P("vol.txt")
+                Finish(f, "SetupWizard_FinishClick")
+            End Using
+        Next
+        Dim lines = File.ReadAllLines(P("vol.txt"))
+        Assert.Equal({"Volume above the height: 12.5", "Area above the height: 50"}, {lines(1), lines(2)})
+        Assert.Equal({"Volume above the height: 50", "Volume below the height: 0"}, {lines(7), lines(9)})
+    End Sub
+
 End Class
