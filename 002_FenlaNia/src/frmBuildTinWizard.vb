@@ -30,7 +30,7 @@ Public Class frmBuildTINWizard
         pLayer = New Collection
         pLayer = LayerFinder.ET_GetProjectedFL(c0048, success)
         ' Failure only shows a warning; the returned list is still checked and used below.
-        If success = False Then
+        If success = True Then
             Dim result3 As MsgBoxResult = MsgBox(c0259)
         End If
 

@@ -397,4 +397,22 @@ Public Class ETTinTests
         Assert.Equal({"Volume above the height: 50", "Volume below the height: 0"}, {lines(7), lines(9)})
     End Sub
 
+    <Fact>
+    Public Sub BuildDialogTriangulatesTheChosenLayerWithTheChosenZField()
+        Dim pts As String = Shapes("spots", esriGeometryType.esriGeometryPoint,
+                                   ({New Double() {0, 0, 0}}, 5), ({New Double() {10, 0, 0}}, 6), ({New Double() {5, 8, 0}}, 7))
+        Dim map = MapWith(pts)
+        Using f = Dialog("frmBuildTINWizard")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"spots"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "cmbZ"), System.Windows.Forms.ComboBox).SelectedItem = "H"
+            SetOutput(f, "m_CurrentResultFC", P("built.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        Dim tri = Rows(P("built.shp")).Single()
+        Assert.Equal({5.0, 7.0}, {CDbl(tri.V("ET_MinZ")), CDbl(tri.V("ET_MaxZ"))})
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
 End Class

@@ -165,7 +165,7 @@ Partial Friend Class WizardForm
         add(c(2), "Viewshed", "frmETG_Viewshed", "")
         add(c(2), "Contours from Raster", "frmInterpolateContours", "=GRID")
         add(c(2), "Contours from TIN", "frmInterpolateContours", "=TIN")
-        add(c(2), "Build TIN", "frmBuildTinWizard", "")
+        add(c(2), "Build TIN", "frmBuildTINWizard", "")
         add(c(2), "Analyze TIN", "frmAnalizeTINWizard", "")
         add(c(2), "Slope from PolygonZ TIN", "frmTINSlopeAspect", "#33904")
         add(c(2), "Aspect from PolygonZ TIN", "frmTINSlopeAspect", "#108640")
