@@ -44,7 +44,7 @@ Public Class frmETS_Visibility
         If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
         ' A True in success only shows the initialization-problem message. Loading still continues
         ' with whatever layers came back.
-        allTinLayers = LayerFinder.ET_GetProjectedFL(Localization.sw_Visibility, success)
+        allTinLayers = LayerFinder.ET_GetProjectedFL(Localization.sw_Location1, success)
         If allTinLayers Is Nothing Then
             Dim returnedValue As MsgBoxResult = MsgBox(Localization.sw_Noobserver_point, MsgBoxStyle.OkOnly, Localization.Msgbox_Infomation_text)
             'close this form and exit the sub
@@ -415,8 +415,8 @@ Public Class frmETS_Visibility
         Dim KeyChar As Char
         Dim senderBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         KeyChar = eventArgs.KeyChar
-        ' The result of Numbers_Only goes to Handled, so True drops the keystroke.
-        eventArgs.Handled = SpatialFunctions.Numbers_Only(senderBox, KeyChar, False)
+        ' The result of ET_CheckDouble goes to Handled, so True drops the keystroke.
+        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(senderBox, KeyChar, False)
     End Sub
 
 

@@ -415,4 +415,32 @@ Public Class ETTinTests
         Assert.Equal(2, map.LayerCount)
     End Sub
 
+    <Fact>
+    Public Sub VisibilityDialogCutsTheSightLineBehindTheRidge()
+        ' A ridge at x = 5 (height 10) built as an ET TIN; observer at x = 1, target at x = 9, both 1 above the ground.
+        Dim spots As String = Shapes("ridgepts", esriGeometryType.esriGeometryPoint,
+                                     ({New Double() {0, 0, 0}}, 0), ({New Double() {0, 10, 0}}, 0), ({New Double() {5, 0, 0}}, 10),
+                                     ({New Double() {5, 10, 0}}, 10), ({New Double() {10, 0, 0}}, 0), ({New Double() {10, 10, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPBuildTIN, spots, P("ridgetin.shp"), "H"))
+        Dim obs As String = Shapes("obs", esriGeometryType.esriGeometryPoint, ({New Double() {1, 5, 0}}, 1))
+        Dim trg As String = Shapes("trg", esriGeometryType.esriGeometryPoint, ({New Double() {9, 5, 0}}, 1))
+        Dim map = MapWith(obs, trg, P("ridgetin.shp"))
+        Using f = Dialog("frmETS_Visibility")
+            Dim surf = CType(Member(f, "TinLayerCombo"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"ridgetin"}, surf.Items.Cast(Of String).ToArray())
+            CType(Member(f, "LayerCombo"), System.Windows.Forms.ComboBox).SelectedItem = "obs"
+            CType(Member(f, "SecondLayerCombo"), System.Windows.Forms.ComboBox).SelectedItem = "trg"
+            surf.SelectedIndex = 0
+            CType(Member(f, "cmbObserverOffset"), System.Windows.Forms.ComboBox).Text = "H"
+            CType(Member(f, "cmbTargetOffset"), System.Windows.Forms.ComboBox).Text = "H"
+            SetOutput(f, "m_FCDetails", P("sight.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Dim vis = Rows(P("sight.shp"))
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 1)
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 0)
+        Assert.All(vis, Sub(r) Assert.Equal(0, CInt(r.V("ET_TrgSeen"))))
+        Assert.Equal(4, map.LayerCount)
+    End Sub
+
 End Class
