@@ -97,7 +97,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 pFeatureParam.Domain = pFeatureDom
                 pFeatureParam.Value = New GPFeatureLayerClass
                 pFeatureParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_ZTIN_displayname")
+                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_KRF_displayname")
                 pFeatureParam.Name = My.Resources.ResourceManager.GetString("ETS_ZTIN_name")
                 pFeatureParam.Enabled = True
                 pFeatureParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
@@ -112,7 +112,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                 pFeatureParam.Domain = pFeatureDom
                 pFeatureParam.Value = New GPFeatureLayerClass
                 pFeatureParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_KRF_displayname")
+                pFeatureParam.DisplayName = My.Resources.ResourceManager.GetString("ETS_ZTIN_displayname")
                 pFeatureParam.Name = My.Resources.ResourceManager.GetString("ETS_KRF_name")
                 pFeatureParam.Enabled = True
                 pFeatureParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired

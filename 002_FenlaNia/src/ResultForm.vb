@@ -98,6 +98,41 @@ Public Class ResultForm
         End Get
     End Property
 
+    ''' <summary>The message (frmETS_VolumeForPolygons).</summary>
+    Public ReadOnly Property TextBoxResults As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmInterpolateContours).</summary>
+    Public ReadOnly Property ResultText As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmTIN2EdgesNodes).</summary>
+    Public ReadOnly Property strStatusLabel As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmTinVolume).</summary>
+    Public ReadOnly Property txtmessage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmBuildTinWizard).</summary>
+    Public ReadOnly Property tbl As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
 End Class
 
 End Namespace

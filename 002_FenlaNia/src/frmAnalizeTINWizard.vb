@@ -38,7 +38,7 @@ Public Class frmAnalizeTINWizard
         Dim response As MsgBoxResult
 
         'Get the feature layers
-        pFLs = LayerFinder.ET_GetZFeatureLayers(StringTable.GetStr(50994), False)
+        pFLs = LayerFinder.ET_GetZFeatureLayers(gETBreakAreaLayerType_CNA, False)
         ' Without any Z-enabled layer there is nothing to analyse, so the user is told and the
         ' form closes.
         If pFLs Is Nothing Then
@@ -262,7 +262,7 @@ Public Class frmAnalizeTINWizard
         KeyChar = e.KeyChar
         ' When the helper returns True the keystroke is dropped, so the box keeps only the
         ' characters the helper allows.
-        e.Handled = SpatialFunctions.General_KeyPress_(textBox, KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(textBox, KeyChar, False)
 
     End Sub
 
@@ -326,7 +326,7 @@ Public Class frmAnalizeTINWizard
         Dim textBox As TextBox = CType(eventSender, TextBox)
 
         KeyChar = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.General_KeyPress_(textBox, KeyChar, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(textBox, KeyChar, False)
 
     End Sub
     Private Sub AzimuthTextBox_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AzimuthTextBox.TextChanged

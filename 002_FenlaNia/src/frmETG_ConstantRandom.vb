@@ -447,7 +447,7 @@ Public Class frmETG_ConstantRandom
         Dim KeyAscii As Char
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         KeyAscii = eventArgs.KeyChar
-        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtBox, KeyAscii, False)
+        eventArgs.Handled = SpatialFunctions.FilterNumericKey(txtBox, KeyAscii, False)
     End Sub
     Private Sub txtRange_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles RandomMaxTextBox.KeyPress, RandomMinTextBox.KeyPress
         Dim KeyAscii As Char

@@ -1,0 +1,446 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>The ET TIN jobs (JOBS.md F) through their GP tools, behind the licence check: each tool
+''' made as the factory makes it, its parameters filled as text, Validate then Execute, on small
+''' shapefiles written to a temp folder. An ET TIN is a PolygonZ shapefile, one triangle a polygon.</summary>
+Public Class ETTinTests
+
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "ETTinTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    Private Function P(ByVal name As String) As String
+        Return Path.Combine(m_dir, name)
+    End Function
+
+    ''' <summary>A shapefile of the given geometry type (Z aware) with one double field "H", one
+    ''' feature a (parts, H) pair; points given as x,y,z triples.</summary>
+    Private Function Shapes(ByVal name As String, ByVal t As esriGeometryType, ByVal ParamArray feats() As (Parts As Double()(), H As Double)) As String
+        Dim flds As IFieldsEdit = New Fields
+        Dim oid As IFieldEdit = New Field : oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID : flds.AddField(oid)
+        Dim gd As IGeometryDefEdit = New GeometryDef : gd.GeometryType_2 = t : gd.HasZ_2 = True
+        Dim shp As IFieldEdit = New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd : flds.AddField(shp)
+        Dim h As IFieldEdit = New Field : h.Name_2 = "H" : h.Type_2 = esriFieldType.esriFieldTypeDouble : flds.AddField(h)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name & ".shp", flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim cur As IFeatureCursor = fc.Insert(True)
+        For Each f In feats
+            Dim g As PartsGeometry = If(t = esriGeometryType.esriGeometryPolygon, CType(New Polygon, PartsGeometry), New Polyline)
+            Dim geom As IGeometry = g
+            For Each part As Double() In f.Parts
+                Dim pts As New List(Of IPoint)
+                For i As Integer = 0 To part.Length - 1 Step 3
+                    Dim q As New ESRI.ArcGIS.Geometry.Point : q.PutCoords(part(i), part(i + 1)) : q.Z = part(i + 2) : q.ZAware = True
+                    pts.Add(q)
+                Next
+                If t = esriGeometryType.esriGeometryPoint Then geom = pts(0) Else g.Parts.Add(pts)
+            Next
+            If g IsNot Nothing Then g.ZAware = True
+            Dim buf As IFeatureBuffer = fc.CreateFeatureBuffer()
+            buf.Shape = geom
+            buf.Value(fc.FindField("H")) = f.H
+            cur.InsertFeature(buf)
+        Next
+        cur.Flush()
+        Return P(name & ".shp")
+    End Function
+
+    ''' <summary>The plane z = x / 10 (slope 5.71 degrees, aspect 270) over the square 0..10 as an
+    ''' ET TIN of two triangles.</summary>
+    Private Function PlaneTin() As String
+        Return Shapes("plane", esriGeometryType.esriGeometryPolygon,
+                      ({New Double() {0, 0, 0, 0, 10, 0, 10, 10, 1, 0, 0, 0}}, 0),
+                      ({New Double() {0, 0, 0, 10, 10, 1, 10, 0, 1, 0, 0, 0}}, 0))
+    End Function
+
+    ''' <summary>Runs a tool: each parameter's value made from its text by its data type (Nothing
+    ''' leaves the default), Validate, then Execute; returns the error texts.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray values() As String) As List(Of String)
+        Dim pars As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            If values(i) Is Nothing Then Continue For
+            Dim par As IGPParameter = CType(pars.Element(i), IGPParameter)
+            CType(par, IGPParameterEdit).Value = par.DataType.CreateValue(values(i))
+        Next
+        Dim env As New GPEnvironmentManager With {.OverwriteOutput = True}
+        tool.Validate(pars, True, env)
+        Dim msgs As New GPMessages
+        tool.Execute(pars, Nothing, env, msgs)
+        Dim errs As New List(Of String)
+        For i As Integer = 0 To msgs.Count - 1
+            If msgs.GetMessage(i).IsError Then errs.Add(msgs.GetMessage(i).Description)
+        Next
+        Return errs
+    End Function
+
+    ''' <summary>Every row of a shapefile: its shape and its fields by name.</summary>
+    Private Shared Function Rows(ByVal file As String) As List(Of (Shape As IGeometry, V As Dictionary(Of String, Object)))
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(file)
+        Dim res As New List(Of (Shape As IGeometry, V As Dictionary(Of String, Object)))
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim f As IFeature = cur.NextFeature()
+        While f IsNot Nothing
+            Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+            For i As Integer = 0 To f.Fields.FieldCount - 1
+                d(f.Fields.Field(i).Name) = f.Value(i)
+            Next
+            res.Add((f.Shape, d))
+            f = cur.NextFeature()
+        End While
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub BuildTinTriangulatesThePointsWithZFromTheField()
+        Dim pts As String = Shapes("pts", esriGeometryType.esriGeometryPoint,
+                                   ({New Double() {0, 0, 0}}, 1), ({New Double() {10, 0, 0}}, 2), ({New Double() {0, 10, 0}}, 3), ({New Double() {10, 10, 0}}, 4))
+        Dim errs = Run(New FenlaNia.ETS_GPBuildTIN, pts, P("tin.shp"), "H")
+        Assert.Empty(errs)
+        Dim tris = Rows(P("tin.shp"))
+        Assert.Equal(2, tris.Count)
+        Assert.Equal(1.0, tris.Min(Function(r) CDbl(r.V("ET_MinZ"))))
+        Assert.Equal(4.0, tris.Max(Function(r) CDbl(r.V("ET_MaxZ"))))
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeSlopeAndAspectGiveEachTrianglesPlane()
+        Dim tin As String = PlaneTin()
+        Dim slope As Double = Math.Atan(0.1) * 180 / Math.PI
+        Assert.Empty(Run(New FenlaNia.ETS_GPAnalyzeTIN, tin, P("an.shp"), "315", "45"))
+        Dim an = Rows(P("an.shp"))
+        Assert.Equal(2, an.Count)
+        Assert.All(an, Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(100.0, an.Sum(Function(r) CDbl(r.V("ET_Area2D"))), 6)
+
+        ' Degrees chosen: degrees written (the tool once set percent here).
+        Assert.Empty(Run(New FenlaNia.ETS_GPSlopeFromPolygonZTIN, tin, P("sd.shp"), "Chc degree"))
+        Assert.All(Rows(P("sd.shp")), Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
+        Assert.Empty(Run(New FenlaNia.ETS_GPSlopeFromPolygonZTIN, tin, P("sp.shp"), "percent"))
+        Assert.All(Rows(P("sp.shp")), Sub(r) Assert.Equal(10.0, CDbl(r.V("ET_Slope")), 6))
+
+        ' z rises to the east, so the surface faces west.
+        Assert.Empty(Run(New FenlaNia.ETS_GPAspectFromPolygonZTIN, tin, P("as.shp")))
+        Assert.All(Rows(P("as.shp")), Sub(r) Assert.Equal(270.0, CDbl(r.V("ET_Aspect")), 6))
+    End Sub
+
+    <Fact>
+    Public Sub EdgesNodesAndPeaksOfTheTin()
+        Dim tin As String = PlaneTin()
+        Assert.Empty(Run(New FenlaNia.ETS_GPEdgesPolygonZTIN, tin, P("e1.shp"), "true"))
+        Assert.Equal(5, Rows(P("e1.shp")).Count)        ' the diagonal once
+        Assert.Empty(Run(New FenlaNia.ETS_GPEdgesPolygonZTIN, tin, P("e0.shp"), "false"))
+        Assert.Equal(6, Rows(P("e0.shp")).Count)
+        Assert.Empty(Run(New FenlaNia.ETS_GPNodesPolygonZTIN, tin, P("n.shp"), "true"))
+        Dim nodes = Rows(P("n.shp"))
+        Assert.Equal(4, nodes.Count)
+        Assert.Equal(2.0, nodes.Sum(Function(r) CDbl(r.V("ET_Z"))), 9)
+
+        ' A pyramid: apex (5,5,3) over a square at 0 is a peak; the add-to-map option adds no X/Y fields.
+        Dim pyr As String = Shapes("pyr", esriGeometryType.esriGeometryPolygon,
+                                   ({New Double() {0, 0, 0, 5, 5, 3, 10, 0, 0}}, 0), ({New Double() {10, 0, 0, 5, 5, 3, 10, 10, 0}}, 0),
+                                   ({New Double() {10, 10, 0, 5, 5, 3, 0, 10, 0}}, 0), ({New Double() {0, 10, 0, 5, 5, 3, 0, 0, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPPeaksAndSinksPolygonZTIN, pyr, P("pk.shp"), "false", "true"))
+        Dim peaks = Rows(P("pk.shp")).Where(Function(r) CInt(r.V("ET_Type")) = 1).ToList()
+        Assert.Single(peaks)
+        Assert.Equal(3.0, CDbl(peaks(0).V("ET_Z")))
+        Assert.False(peaks(0).V.ContainsKey("ET_X"))
+    End Sub
+
+    <Fact>
+    Public Sub ContoursRunAtBasePlusIntervalAsPolylines()
+        Assert.Empty(Run(New FenlaNia.ETS_GPContoursFromPolygonZTIN, PlaneTin(), P("c.shp"), "0.25", "0.5", "false"))
+        Dim c = Rows(P("c.shp"))
+        Assert.All(c, Sub(r) Assert.Equal(esriGeometryType.esriGeometryPolyline, r.Shape.GeometryType))
+        Dim half = c.Where(Function(r) CDbl(r.V("ET_Contour")) = 0.5).ToList()
+        Assert.NotEmpty(half)
+        For Each pt As IPoint In CType(half(0).Shape, PartsGeometry).Parts.SelectMany(Function(q) q)
+            Assert.Equal(5.0, pt.X, 9)
+        Next
+        Assert.Contains(c, Function(r) CDbl(r.V("ET_Contour")) = 0.25)
+    End Sub
+
+    <Fact>
+    Public Sub VolumesOfTheTinAndUnderPolygons()
+        Dim tin As String = PlaneTin()
+        ' Whole TIN against 0.5: 12.5 above (x from 5 to 10), 12.5 below.
+        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonZTIN, tin, P("vol.txt"), "0.5"))
+        Dim report As String = File.ReadAllText(P("vol.txt"))
+        Assert.Contains("12.5", report)
+        Assert.Contains("50", report)
+
+        ' The polygon x 0..5 against its own height 0 (field H, before the given 3).
+        Dim sq As String = Shapes("sq", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, sq, tin, P("vp.shp"), "H", "3"))
+        Dim vp = Rows(P("vp.shp"))(0).V
+        Assert.Equal(12.5, CDbl(vp("ET_VolAbv")), 6)
+        Assert.Equal(0.0, CDbl(vp("ET_VolBlw")), 6)
+        ' Cut/fill of the same polygon against 1 (the given height, no height field): all fill.
+        Assert.Empty(Run(New FenlaNia.ETS_GPCutFillPolygonZTIN, sq, tin, P("KDAAS_null.shp"), Nothing, "1"))
+        Dim cf = Rows(P("KDAAS_null.shp"))(0).V
+        Assert.Equal(0.0, CDbl(cf("ET_Cut")), 6)
+        Assert.Equal(37.5, CDbl(cf("ET_Fill")), 6)
+        Assert.Equal(-37.5, CDbl(cf("ET_Net")), 6)
+    End Sub
+
+    <Fact>
+    Public Sub PolygonsAndLinesTakeTheirHeightsFromTheTin()
+        Dim tin As String = PlaneTin()
+        Dim sq As String = Shapes("sq2", esriGeometryType.esriGeometryPolygon, ({New Double() {2, 2, 0, 2, 8, 0, 8, 8, 0, 8, 2, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPPolygon3dCharsPolygonZTIN, tin, sq, P("p3.shp")))
+        Dim p3 = Rows(P("p3.shp"))(0).V
+        Assert.Equal(0.2, CDbl(p3("ET_MinZ")), 9)
+        Assert.Equal(0.8, CDbl(p3("ET_MaxZ")), 9)
+        Assert.Equal(36.0 * Math.Sqrt(1.01), CDbl(p3("ET_Area3D")), 6)
+
+        Assert.Empty(Run(New FenlaNia.ETS_GPPolygonToMultipatchPolygonZTIN, sq, tin, P("mp.shp")))
+        Assert.True(File.Exists(P("mp.shp")))
+
+        Dim ln As String = Shapes("ln", esriGeometryType.esriGeometryPolyline, ({New Double() {1, 1, 0, 9, 1, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPFeaturesTo3DPolygonZTIN, ln, tin, P("l3.shp"), "true"))
+        Dim l3 = Rows(P("l3.shp"))(0)
+        Dim zs = CType(l3.Shape, PartsGeometry).Parts(0).Select(Function(q) q.Z).ToList()
+        Assert.Equal({0.1, 0.9}, zs.Select(Function(z) Math.Round(z, 9)))
+        Assert.Equal(Math.Sqrt(64 + 0.64), CDbl(l3.V("ET_Len3D")), 9)
+    End Sub
+
+    <Fact>
+    Public Sub VisibilityCutsTheSightLineBehindARidge()
+        ' A ridge at x = 5 (height 10) between an observer at x = 1 and a target at x = 9.
+        Dim ridge As String = Shapes("ridge", esriGeometryType.esriGeometryPolygon,
+                                     ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 10}}, 0), ({New Double() {0, 0, 0, 5, 10, 10, 5, 0, 10}}, 0),
+                                     ({New Double() {5, 0, 10, 5, 10, 10, 10, 10, 0}}, 0), ({New Double() {5, 0, 10, 10, 10, 0, 10, 0, 0}}, 0))
+        Dim obs As String = Shapes("obs", esriGeometryType.esriGeometryPoint, ({New Double() {1, 5, 0}}, 1))
+        Dim trg As String = Shapes("trg", esriGeometryType.esriGeometryPoint, ({New Double() {9, 5, 0}}, 1))
+        Assert.Empty(Run(New FenlaNia.ETS_GPVisibilityPolygonZTIN, obs, trg, ridge, P("vis.shp"), "H", "H", "false"))
+        Dim vis = Rows(P("vis.shp"))
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 1)
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 0)
+        Assert.All(vis, Sub(r) Assert.Equal(0, CInt(r.V("ET_TrgSeen"))))
+    End Sub
+
+    <Fact>
+    Public Sub ToolsReportAnEmptyTinAsAnError()
+        Dim empty As String = Shapes("empty", esriGeometryType.esriGeometryPolygon)
+        Assert.NotEmpty(Run(New FenlaNia.ETS_GPAspectFromPolygonZTIN, empty, P("x.shp")))
+        Assert.False(File.Exists(P("x.shp")))
+        Assert.NotEmpty(Run(New FenlaNia.ETS_GPVolumeOfPolygonZTIN, empty, P("x.txt"), "0"))
+    End Sub
+
+    ' ---- Dialogs: opened as the launcher opens them (class by name, mode key), with the layers in
+    ' ---- the map; the output set as its chooser sets it; then Finish (the result window closed).
+
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each file As String In paths
+            map.AddLayer(StandInData.OpenLayer(file))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim pi = o.GetType().GetProperty(name, Inst)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, Inst).GetValue(o)
+    End Function
+
+    Private Shared Sub SetOutput(ByVal form As Object, ByVal field As String, ByVal file As String)
+        Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = file, .baseName = Path.GetFileNameWithoutExtension(file),
+                                                                 .locationPath = Path.GetDirectoryName(file), .classReplace = False}
+        form.GetType().GetField(field, Inst).SetValue(form, d)
+    End Sub
+
+    ''' <summary>Calls the dialog's Finish handler and returns the result window's message (the window is closed).</summary>
+    Private Shared Function Finish(ByVal form As System.Windows.Forms.Form, ByVal handler As String) As String
+        Dim msg As String = Nothing
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each w As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                   If TypeOf w Is App.ResultForm Then msg = CType(w, App.ResultForm).txtViolMessage.Text : w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing)
+        t.Stop()
+        Return msg
+    End Function
+
+    Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
+        Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
+        f.Show()
+        Return f
+    End Function
+
+    ''' <summary>An ET TIN built by the Build TIN tool from the corners of the plane z = x / 10.</summary>
+    Private Function BuiltPlaneTin() As String
+        Dim pts As String = Shapes("corners", esriGeometryType.esriGeometryPoint,
+                                   ({New Double() {0, 0, 0}}, 0), ({New Double() {10, 0, 0}}, 1), ({New Double() {0, 10, 0}}, 0), ({New Double() {10, 10, 0}}, 1))
+        Assert.Empty(Run(New FenlaNia.ETS_GPBuildTIN, pts, P("etin.shp"), "H"))
+        Return P("etin.shp")
+    End Function
+
+    <Fact>
+    Public Sub EdgesDialogListsTheEtTinAndAddsItsEdges()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmTIN2EdgesNodes", App.StringTable.sw(108372))
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "ZCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            SetOutput(f, "m_ResultFCDetails", P("edges.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Assert.Equal(5, Rows(P("edges.shp")).Count)
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub ContoursDialogTakesBaseAndIntervalFromTheirBoxes()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmInterpolateContours", "TIN")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "BaseTextBox"), System.Windows.Forms.TextBox).Text = "0.1"
+            CType(Member(f, "IntervalTextBox"), System.Windows.Forms.TextBox).Text = "0.25"
+            SetOutput(f, "outfc", P("cont.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        ' 0.1, 0.35, 0.6, 0.85: four contours, at x = 1, 3.5, 6, 8.5.
+        Dim heights = Rows(P("cont.shp")).Select(Function(r) Math.Round(CDbl(r.V("ET_Contour")), 9)).OrderBy(Function(h) h).ToArray()
+        Assert.Equal({0.1, 0.35, 0.6, 0.85}, heights)
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub CutFillDialogGivesFillUnderAPolygonAboveTheTin()
+        Dim sq As String = Shapes("half", esriGeometryType.esriGeometryPolygon, ({New Double() {0, 0, 0, 0, 10, 0, 5, 10, 0, 5, 0, 0}}, 0))
+        Dim map = MapWith(sq, BuiltPlaneTin())
+        ' The launcher's "Cut/Fill of Polygons" key.
+        Using f = Dialog("frmETS_VolumeForPolygons", App.StringTable.sw(108884))
+            Dim lay = CType(Member(f, "LayerComboBox"), System.Windows.Forms.ComboBox)
+            Dim tins = CType(Member(f, "TinLayerComboBox"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, tins.Items.Cast(Of String).ToArray())
+            lay.SelectedItem = "half"
+            tins.SelectedIndex = 0
+            CType(Member(f, "VerticesCheckBox"), System.Windows.Forms.CheckBox).Checked = False
+            CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = "1"
+            SetOutput(f, "FCdt", P("cutfill.shp"))
+            Finish(f, "FinishClickButtonWizard")
+        End Using
+        Dim cf = Rows(P("cutfill.shp"))(0).V
+        Assert.Equal(37.5, CDbl(cf("ET_Fill")), 6)
+        Assert.Equal(0.0, CDbl(cf("ET_Cut")), 6)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeDialogWritesEachTrianglesSlope()
+        Dim map = MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmAnalizeTINWizard")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            ' The boxes' first texts are hidden texts (StringTable markers): typed as a user does.
+            CType(Member(f, "AzimuthTextBox"), System.Windows.Forms.TextBox).Text = "315"
+            CType(Member(f, "AltitudeTextBox"), System.Windows.Forms.TextBox).Text = "45"
+            SetOutput(f, "m_FC", P("anal.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub SlopeDialogWritesDegreesAndReportsSuccess()
+        Dim map = MapWith(BuiltPlaneTin())
+        Dim msg As String
+        ' The launcher's "Slope" key.
+        Using f = Dialog("frmTINSlopeAspect", App.StringTable.sw(33904))
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "DegreesOption"), System.Windows.Forms.RadioButton).Checked = True
+            CType(Member(f, "PercentOption"), System.Windows.Forms.RadioButton).Checked = False
+            SetOutput(f, "m_FCDetails", P("slope.shp"))
+            msg = Finish(f, "MainWizard_FinishClick")
+        End Using
+        Assert.All(Rows(P("slope.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
+        Assert.Equal(2, map.LayerCount)
+        ' The success text (the dialog once showed it on failure).
+        Assert.Equal(App.StringTable.sw(83838), msg)
+    End Sub
+
+    <Fact>
+    Public Sub VolumeDialogAppendsTheReportOfEachRun()
+        Dim map = MapWith(BuiltPlaneTin())
+        For Each level As String In {"0.5", "0"}
+            Using f = Dialog("frmTinVolume")
+                Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+                Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
+                lay.SelectedIndex = 0
+                CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = level
+                CType(Member(f, "txtResult"), System.Windows.Forms.TextBox).Text = P("vol.txt")
+                Finish(f, "SetupWizard_FinishClick")
+            End Using
+        Next
+        Dim lines = File.ReadAllLines(P("vol.txt"))
+        Assert.Equal({"Volume above the height: 12.5", "Area above the height: 50"}, {lines(1), lines(2)})
+        Assert.Equal({"Volume above the height: 50", "Volume below the height: 0"}, {lines(7), lines(9)})
+    End Sub
+
+    <Fact>
+    Public Sub BuildDialogTriangulatesTheChosenLayerWithTheChosenZField()
+        Dim pts As String = Shapes("spots", esriGeometryType.esriGeometryPoint,
+                                   ({New Double() {0, 0, 0}}, 5), ({New Double() {10, 0, 0}}, 6), ({New Double() {5, 8, 0}}, 7))
+        Dim map = MapWith(pts)
+        Using f = Dialog("frmBuildTINWizard")
+            Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"spots"}, lay.Items.Cast(Of String).ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "cmbZ"), System.Windows.Forms.ComboBox).SelectedItem = "H"
+            SetOutput(f, "m_CurrentResultFC", P("built.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        Dim tri = Rows(P("built.shp")).Single()
+        Assert.Equal({5.0, 7.0}, {CDbl(tri.V("ET_MinZ")), CDbl(tri.V("ET_MaxZ"))})
+        Assert.Equal(2, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub VisibilityDialogCutsTheSightLineBehindTheRidge()
+        ' A ridge at x = 5 (height 10) built as an ET TIN; observer at x = 1, target at x = 9, both 1 above the ground.
+        Dim spots As String = Shapes("ridgepts", esriGeometryType.esriGeometryPoint,
+                                     ({New Double() {0, 0, 0}}, 0), ({New Double() {0, 10, 0}}, 0), ({New Double() {5, 0, 0}}, 10),
+                                     ({New Double() {5, 10, 0}}, 10), ({New Double() {10, 0, 0}}, 0), ({New Double() {10, 10, 0}}, 0))
+        Assert.Empty(Run(New FenlaNia.ETS_GPBuildTIN, spots, P("ridgetin.shp"), "H"))
+        Dim obs As String = Shapes("obs", esriGeometryType.esriGeometryPoint, ({New Double() {1, 5, 0}}, 1))
+        Dim trg As String = Shapes("trg", esriGeometryType.esriGeometryPoint, ({New Double() {9, 5, 0}}, 1))
+        Dim map = MapWith(obs, trg, P("ridgetin.shp"))
+        Using f = Dialog("frmETS_Visibility")
+            Dim surf = CType(Member(f, "TinLayerCombo"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"ridgetin"}, surf.Items.Cast(Of String).ToArray())
+            CType(Member(f, "LayerCombo"), System.Windows.Forms.ComboBox).SelectedItem = "obs"
+            CType(Member(f, "SecondLayerCombo"), System.Windows.Forms.ComboBox).SelectedItem = "trg"
+            surf.SelectedIndex = 0
+            CType(Member(f, "cmbObserverOffset"), System.Windows.Forms.ComboBox).Text = "H"
+            CType(Member(f, "cmbTargetOffset"), System.Windows.Forms.ComboBox).Text = "H"
+            SetOutput(f, "m_FCDetails", P("sight.shp"))
+            Finish(f, "Wizard1_FinishClick")
+        End Using
+        Dim vis = Rows(P("sight.shp"))
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 1)
+        Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 0)
+        Assert.All(vis, Sub(r) Assert.Equal(0, CInt(r.V("ET_TrgSeen"))))
+        Assert.Equal(4, map.LayerCount)
+    End Sub
+
+End Class
