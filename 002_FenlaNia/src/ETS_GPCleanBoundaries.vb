@@ -182,10 +182,10 @@ Public Class ETS_GPCleanBoundaries
                             ' so later steps see the normalized text.
                             If path.Contains("@") Then path = FileTypeResolver.ETG_ConvertPathToETSFormat(path)
                             Dim gpMessage As IGPMessage = m_value.SetAsText(path)
-                            If m_value.DataType.Name = "Raster Layer" Then
+                            If m_value.DataType.Name = "GPRasterLayer" Then
                                 inrLayer = CType(m_gpUtilities.OpenDataset(m_value), IRasterLayer)
                                 inrst = RasterHelpers.ETG_OpenRasterFromLayer(inrLayer)
-                            ElseIf m_value.DataType.Name = "Raster Dataset" Then
+                            ElseIf m_value.DataType.Name = "DERasterDataset" Then
                                 inras = CType(m_gpUtilities.OpenDataset(m_value), IRasterDataset2)
                                 inrst = inras.CreateFullRaster()
                             End If
@@ -201,9 +201,9 @@ Public Class ETS_GPCleanBoundaries
                             Dim pixelType As String
                             Dim rasType As Short
                             pixelType = RasterHelpers.ETG_GetPixelType(inrst, rasType)
-                            ' Pixel type codes above 9, or equal to 99, are rejected as not
+                            ' Pixel type codes of 9 or lower (whole numbers), or 99, are rejected as not
                             ' floating point.
-                            If (rasType > 9) Or (rasType = 99) Then gpMessages.ReplaceError(i, 2, inParam.Name + "must be floating point")
+                            If (rasType <= 9) Or (rasType = 99) Then gpMessages.ReplaceError(i, 2, inParam.Name + "must be floating point")
 
                         Else
                             ' When the input does not exist yet, the extent and spatial reference
@@ -230,10 +230,10 @@ Public Class ETS_GPCleanBoundaries
                         Dim eflEr As String = RasterFileUtils.ETG_IsValidRasterName(tempPath, efDir, efFileName, OutArcMap, isArcMap, True)
 
                         Select Case eflEr
-                            Case "Good"
+                            Case StringTable.sw(30084)
                             ' An existing output is reported as an error here, while Execute
                             ' handles the same result by deleting the existing raster.
-                            Case "Folder"
+                            Case StringTable.sw(30089)
                                 gpMessages.ReplaceError(i, 2, inParam.Name + " Already Exists")
                                 GoTo Continue_i
                             Case Else
@@ -299,10 +299,10 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             End If
 
             Select Case m_value.DataType.Name
-                Case "Raster Layer"
+                Case "GPRasterLayer"
                     inrLayer = CType(m_gpUtilities.OpenDataset(m_value), IRasterLayer)
                     inrst = RasterHelpers.ETG_OpenRasterFromLayer(inrLayer)
-                Case "Raster Dataset"
+                Case "DERasterDataset"
                     inras = CType(m_gpUtilities.OpenDataset(m_value), IRasterDataset2)
                     inrst = inras.CreateFullRaster()
                 Case Else
@@ -329,8 +329,8 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             Dim _err As String = RasterFileUtils.ETG_IsValidRasterName(outName, eFol, ieFC, pNameRas, inMem, True)
 
             Select Case _err
-                Case "Good"
-                Case "Folder"
+                Case StringTable.sw(30084)
+                Case StringTable.sw(30089)
                     ' An existing output raster is overwritten by opening and then deleting it. A
                     ' failed open gives code 1 and a failed delete gives code 2.
                     Dim iRas As IRasterDataset = RasterHelpers.ETG_OpenRasterDataset(eFol, ieFC)
@@ -361,7 +361,7 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             ' The depth check from Validate is repeated because Execute works on its own parameter
             ' values.
             pixelText = RasterHelpers.ETG_GetPixelType(inrst, pixelType)
-            If (pixelType > 9) Or (pixelType = 99) Then
+            If (pixelType <= 9) Or (pixelType = 99) Then
 
                 message.AddError(2, "Input surface must be a floating point grid")
                 Exit Sub
@@ -377,10 +377,10 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             If GridUtilities.ETG_NeedToChangeType(inrst) Then
 
                 Dim inG As String = LicenseChecks.cc()
-                Dim iName As String = RasterFileUtils.ETG_GetTempRasterName("SPF", "")
+                Dim iName As String = RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, "")
 
-                If GridUtilities.ETG_CanChangeType(inrst, 0, "32_BIT_FLOAT", 0, 0) Then
-                    Dim outTemp As IRasterDataset2 = GridUtilities.ETG_ChangeDataType(inrst, inG, iName, "SPF", "32_BIT_FLOAT", False, False, DisplayName, "C")
+                If GridUtilities.ETG_CanChangeType(inrst, 0, My.Resources.Floating_Point_Decimal, 0, 0) Then
+                    Dim outTemp As IRasterDataset2 = GridUtilities.ETG_ChangeDataType(inrst, inG, iName, My.Resources.Text_Type, My.Resources.Floating_Point_Decimal, False, False, DisplayName, "C")
                     inrst = Nothing
                     inrst = outTemp.CreateFullRaster
                     Success = RasterFileUtils.ETG_DeleteTempRaster(outTemp)

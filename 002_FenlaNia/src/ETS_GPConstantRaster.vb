@@ -183,6 +183,17 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                 pParam.AddDependency("Reference_Raster")
                 pParameters.Add(pParam)
 
+                'Cell Size
+                pParam = New GPParameter
+                pParam.DataType = New GPDoubleType
+                pParam.Value = New GPDouble
+                pParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
+                pParam.DisplayName = "Cell Size"
+                pParam.Enabled = True
+                pParam.Name = "Cell_Size"
+                pParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
+                pParameters.Add(pParam)
+
                 'Constant Value
                 pParam = New GPParameter
                 pParam.DataType = New GPDoubleType
@@ -191,17 +202,6 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                 pParam.DisplayName = "Constant Value"
                 pParam.Enabled = True
                 pParam.Name = "Constant_Value"
-                pParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
-                pParameters.Add(pParam)
-
-                'NoData Value
-                pParam = New GPParameter
-                pParam.DataType = New GPDoubleType
-                pParam.Value = New GPDouble
-                pParam.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                pParam.DisplayName = "NoData Value"
-                pParam.Enabled = True
-                pParam.Name = "No_Data_Value"
                 pParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 pParameters.Add(pParam)
                 Return pParameters
@@ -279,8 +279,8 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                             ' delete and replace.
                             sCreateMRF = RasterFileUtils.ETG_IsValidRasterName(sVal, sPath, sFilename, sExtension, bMRF, True)
                             Select Case sCreateMRF
-                                Case "Valid"
-                                Case "Valid-Folder"
+                                Case StringTable.sw(30084)
+                                Case StringTable.sw(30089)
                                     messages.ReplaceError(i, 2, "Filename is write protected or the working folder does not exists.")
                                 Case Else
                                     messages.ReplaceError(i, 2, pFuncParam.Name & ": " & sCreateMRF)
@@ -470,8 +470,8 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
             Dim sExtension As String = String.Empty
             Dim bMRF As Boolean = False
             Dim sCreateMRF As String = RasterFileUtils.ETG_IsValidRasterName(sVal, sPath, sFilename, sExtension, bMRF, True)
-            If sCreateMRF = "Valid" Then
-            ElseIf sCreateMRF = "Valid-Folder" Then
+            If sCreateMRF = StringTable.sw(30084) Then
+            ElseIf sCreateMRF = StringTable.sw(30089) Then
                 Dim pRasterDataset As IRasterDataset
                 pRasterDataset = RasterHelpers.ETG_OpenRasterDataset(sPath, sFilename)
                 If pRasterDataset Is Nothing Then
@@ -483,7 +483,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
                         sCreateMRF = "Input dataset is invalid: " & sVal
                         message.AddError(2, sCreateMRF)
                     Else
-                        sCreateMRF = "Valid"
+                        sCreateMRF = StringTable.sw(30084)
                     End If
                 End If
             Else
@@ -527,7 +527,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
             pVariable = TryCast(m_value, IGPVariable)
             If Not pVariable Is Nothing Then m_value = m_gpUtilities.UnpackGPValue(m_value)
 
-            ' The value at index 5, shown to the user as "Constant Value", is passed to
+            ' The value at index 5, the cell size, is passed to
             ' CreateConstantRaster in the Cellsize position.
             Cellsize = CDbl(m_value.GetAsText)
 
@@ -536,8 +536,7 @@ Public Class ETS_GPConstantRaster : Implements IGPFunction
 
             pVariable = TryCast(m_value, IGPVariable)
             If Not pVariable Is Nothing Then m_value = m_gpUtilities.UnpackGPValue(m_value)
-            ' NoData is converted to Single, so a Double NoData value loses precision. For
-            ' example, 0.1 becomes 0.100000001490116.
+            ' The constant (index 6) is converted to Single, so 0.1 becomes 0.100000001490116.
             Nodata = CSng(m_value.GetAsText)
 
             Dim sCommand As String = String.Empty

@@ -272,12 +272,12 @@ Public Class ETS_GPRandomRaster
                             End If
 
                             sValidName = RasterFileUtils.ETG_IsValidRasterName(pRasterName, Folder, RasterDatasetName, Extension, UnCompressed, True)
-                            ' "TRUE" means the name is usable and "FALSE" means the dataset
+                            ' sw(30084) means the name is usable and sw(30089) that the dataset
                             ' already exists. Any other return is an error text that is appended
                             ' to the parameter name.
                             Select Case sValidName
-                                Case "TRUE"
-                                Case "FALSE"
+                                Case StringTable.sw(30084)
+                                Case StringTable.sw(30089)
                                     msgs.ReplaceError(i, 2, "Dataset already exists")
                                 Case Else
                                     msgs.ReplaceError(i, 2, param.Name + StringTable.GetString(30201) + sValidName)
@@ -439,7 +439,7 @@ Public Class ETS_GPRandomRaster
 
 
         Dim pSpatRef As ISpatialReference = Nothing
-        Dim pEnv As IEnvelope = Nothing
+        Dim pEnv As IGPEnvelope = Nothing
         Dim pGpSr As ESRI.ArcGIS.Geoprocessing.IGPSpatialReference
 
         Dim pGpParam As IGPParameter
@@ -479,11 +479,11 @@ Public Class ETS_GPRandomRaster
             ' come from this parse of the output path.
             pRasterName = RasterFileUtils.ETG_IsValidRasterName(OutputRaster, Folder, RasterName, Extension, UnCompressed, True)
             Select Case pRasterName
-                Case "TRUE"
+                Case StringTable.sw(30084)
                 ' "FALSE" means the dataset already exists. It is opened and deleted so the new
                 ' raster can take its place, and a failure to open or delete becomes an error
                 ' message.
-                Case "FALSE"
+                Case StringTable.sw(30089)
                     Dim pRasterDS As ESRI.ArcGIS.Geodatabase.IRasterDataset
                     pRasterDS = RasterHelpers.ETG_OpenRasterDataset(Folder, RasterName)
                     If pRasterDS Is Nothing Then
@@ -495,7 +495,7 @@ Public Class ETS_GPRandomRaster
                             pRasterName = "An error occured valdiating the location of " + OutputRaster
                             message.AddError(2, pRasterName)
                         Else
-                            pRasterName = "TRUE"
+                            pRasterName = StringTable.sw(30084)
                         End If
                     End If
                 Case Else
@@ -538,7 +538,7 @@ Public Class ETS_GPRandomRaster
             Else
                 Dim pGPEnv As ESRI.ArcGIS.Geoprocessing.IGPEnvelope
                 pGPEnv = CType(m_pGpValue, IGPEnvelope)
-                pEnv = pGPEnv.Extent
+                pEnv = pGPEnv
             End If
 
             '*********************************

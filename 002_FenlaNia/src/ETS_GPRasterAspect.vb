@@ -151,10 +151,10 @@ Public Class ETS_GPRasterAspect
                                     Dim pGPMsg As IGPMessage = m_pInDE.SetAsText(strMessage)
                                 End If
                                 Select Case m_pInDE.DataType.Name
-                                    Case "RasterLayer"
+                                    Case "GPRasterLayer"
                                         pRasterLayer = m_gpUtilities.OpenDataset(m_pInDE)
                                         pOutRaster = RasterHelpers.ETG_OpenRasterFromLayer(pRasterLayer)
-                                    Case "RasterDataset"
+                                    Case "DERasterDataset"
                                         pRasterDs = m_gpUtilities.OpenDataset(m_pInDE)
                                         pOutRaster = pRasterDs.CreateFullRaster
                                 End Select
@@ -164,10 +164,10 @@ Public Class ETS_GPRasterAspect
                                 pGeoDS = pOutRaster
                                 pExt = pGeoDS.Extent : pSpatialRef = pGeoDS.SpatialReference
                                 Dim strPixelType As String = RasterHelpers.ETG_GetPixelType(pOutRaster, intPixelType)
-                                ' ETG_GetPixelType fills intPixelType, and pixel type codes of 9
-                                ' or lower, and code 99, are rejected. Only the error message is
+                                ' ETG_GetPixelType fills intPixelType, and pixel type codes above 9 (floats),
+                                ' and code 99, are rejected. Only the error message is
                                 ' replaced, so validation continues with the extent already read.
-                                If intPixelType <= 9 Or intPixelType = 99 Then
+                                If intPixelType > 9 Or intPixelType = 99 Then
                                     gpMessages.ReplaceError(j, 2, _
                                                                 pOutputParam.Name & " input raster dataset must be byte, short or int pixel type")
                                 End If
@@ -191,8 +191,8 @@ Public Class ETS_GPRasterAspect
                             End If
                             Dim strName As String = RasterFileUtils.ETG_IsValidRasterName(strMessage, strDrive, strPath, strRasterName, pFileSystem, True)
                             Select Case (strName)
-                                Case "Valid Raster Name"
-                                Case "Invalid Name"
+                                Case StringTable.sw(30084)
+                                Case StringTable.sw(30089)
                                     gpMessages.ReplaceError(j, 2, "Invalid Raster Name")
                                 Case Else
                                     gpMessages.ReplaceError(j, 2, _
@@ -238,10 +238,10 @@ Public Class ETS_GPRasterAspect
             ' type is read.
             If Not pVarOutputDirectory Is Nothing Then m_pInDE = m_gpUtilities.UnpackGPValue(m_pInDE)
             Select Case m_pInDE.DataType.Name
-                Case "RasterLayer"
+                Case "GPRasterLayer"
                     pOutRasterLayer = m_gpUtilities.OpenDataset(m_pInDE)
                     pInRaster = RasterHelpers.ETG_OpenRasterFromLayer(pOutRasterLayer)
-                Case "RasterDataset"
+                Case "DERasterDataset"
                     pInRasterDS = CType(m_gpUtilities.OpenDataset(m_pInDE), IRasterDataset2)
                     pInRaster = pInRasterDS.CreateFullRaster
                 Case Else
@@ -258,8 +258,8 @@ Public Class ETS_GPRasterAspect
             strDrive = String.Empty : strPath = String.Empty : strRasterName = String.Empty : pFileSystem = False
             Dim strValid As String = RasterFileUtils.ETG_IsValidRasterName(strName, strDrive, strPath, strRasterName, pFileSystem, True)
             Select Case strValid
-                Case "Valid Raster Name"
-                Case "Invalid Name"
+                Case StringTable.sw(30084)
+                Case StringTable.sw(30089)
                     ' Here an "Invalid Name" result is handled by opening the dataset at the
                     ' parsed drive and path and deleting it. Only if both succeed is the name
                     ' treated as valid. Otherwise the error uses text entry 30255 followed by the
@@ -274,7 +274,7 @@ Public Class ETS_GPRasterAspect
                             strValid = StringTable.sw(30255) & strName
                             message.AddError(2, strValid)
                         Else
-                            strValid = "Valid Raster Name"
+                            strValid = StringTable.sw(30084)
                         End If
                     End If
                 Case Else
@@ -287,12 +287,12 @@ Public Class ETS_GPRasterAspect
 
             Dim pTempRaster As IRasterDataset2 = Nothing
             ' The input is converted only when it needs a type change and ETG_CanChangeType allows
-            ' "BIT". Otherwise the original raster is passed on unchanged.
+            ' a 32-bit integer type. Otherwise the original raster is passed on unchanged.
             If GridUtilities.ETG_NeedToChangeType(pInRaster) = True Then
                 Dim strTempWorkspace As String = LicenseChecks.cc()
-                Dim strTempRasterName As String = RasterFileUtils.ETG_GetTempRasterName("ETG_Temp_ChangeType", "")
-                If GridUtilities.ETG_CanChangeType(pInRaster, 0, "BIT", 0, 0) Then
-                    pTempRaster = GridUtilities.ETG_ChangeDataType(pInRaster, strTempWorkspace, strTempRasterName, "ETG_Temp_ChangeType", "BIT", False, False, DisplayName, "")
+                Dim strTempRasterName As String = RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, "")
+                If GridUtilities.ETG_CanChangeType(pInRaster, 0, My.Resources.Floating_Point, 0, 0) Then
+                    pTempRaster = GridUtilities.ETG_ChangeDataType(pInRaster, strTempWorkspace, strTempRasterName, My.Resources.Text_Type, My.Resources.Floating_Point, False, False, DisplayName, "")
                     pInRaster = Nothing
                     ' The full raster is taken from the converted dataset before that dataset is
                     ' handed to ETG_DeleteTempRaster. The result of the delete is not checked.
