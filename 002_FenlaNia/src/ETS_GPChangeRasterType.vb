@@ -221,10 +221,10 @@ Public Class ETS_GPChangeRasterType
                                     val = FileTypeResolver.ETG_ConvertPathToETSFormat(val)
                                     m_InputValue.SetAsText(val)
                                 End If
-                                If m_InputValue.DataType.Name = "DERasterDataset" Then
+                                If m_InputValue.DataType.Name = "GPRasterLayer" Then
                                     inrasterlayer = CType(m_gpUtilities.OpenDataset(m_InputValue), IRasterLayer)
                                     inputraster = RasterHelpers.ETG_OpenRasterFromLayer(inrasterlayer)
-                                ElseIf m_InputValue.DataType.Name = "DERasterCatalog" Then
+                                ElseIf m_InputValue.DataType.Name = "DERasterDataset" Then
                                     inputDataset = CType(m_gpUtilities.OpenDataset(m_InputValue), IRasterDataset2)
                                     inputraster = inputDataset.CreateFullRaster
                                 End If
@@ -259,8 +259,8 @@ Public Class ETS_GPChangeRasterType
 
                             Select Case outputstring
 
-                                Case "File"
-                                Case "DB"
+                                Case StringTable.sw(30084)
+                                Case StringTable.sw(30089)
                                     msgs.ReplaceError(Index, 2, "Invalid Output Raster!")
                                 Case Else
                                     msgs.ReplaceError(Index, 2, inParam.Name & " - " & outputstring)
@@ -322,10 +322,10 @@ Public Class ETS_GPChangeRasterType
             End If
             'Get the geodataset
           
-            If m_InputValue.DataType.Name = "DERasterDataset" Then
+            If m_InputValue.DataType.Name = "GPRasterLayer" Then
                 inrasterlayer = CType(m_gpUtilities.OpenDataset(m_InputValue), IRasterLayer)
                 inputraster = RasterHelpers.ETG_OpenRasterFromLayer(inrasterlayer)
-            ElseIf m_InputValue.DataType.Name = "DERasterCatalog" Then
+            ElseIf m_InputValue.DataType.Name = "DERasterDataset" Then
                 inputDataset = CType(m_gpUtilities.OpenDataset(m_InputValue), IRasterDataset2)
                 inputraster = inputDataset.CreateFullRaster()
             Else
@@ -345,12 +345,12 @@ Public Class ETS_GPChangeRasterType
             outputFormat = String.Empty
             Dim xx As Boolean = False
             ' outputName, outputLocation and outputFormat are filled by reference. The return is
-            ' "File", "DB" or an error text that is passed on as the message.
+            ' sw(30084) (valid), sw(30089) (exists) or an error text that is passed on as the message.
             outputstring = RasterFileUtils.ETG_IsValidRasterName(val, outputName, outputLocation, outputFormat, xx, True)
 
             Select Case outputstring
-                Case "File"
-                Case "DB"
+                Case StringTable.sw(30084)
+                Case StringTable.sw(30089)
                     Dim TempRaster As IRasterDataset
                     ' An existing database raster of the same name is opened so it can be deleted
                     ' before the new one is written under that name.
@@ -363,7 +363,7 @@ Public Class ETS_GPChangeRasterType
                     OptionBool = RasterFileUtils.ETG_DeleteTempRaster(TempRaster)
                     ' After a successful delete the output is treated like a file output.
                     If OptionBool Then
-                        outputstring = "File"
+                        outputstring = StringTable.sw(30084)
                     Else
                         outputstring = "Could not open Raster " & val
                         message.AddError(2, outputstring)

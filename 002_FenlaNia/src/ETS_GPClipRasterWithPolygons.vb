@@ -213,10 +213,10 @@ Public Class ETS_GPClipRasterWithPolygons
                                 pIGPValue.SetAsText(sFN)
                             End If
 
-                            If pIGPValue.DataType.Name = "Raster Layer" Then
+                            If pIGPValue.DataType.Name = "GPRasterLayer" Then
                                 oRasterLayer = pGPUtilities.OpenDataset(pIGPValue)
                                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(oRasterLayer)
-                            ElseIf pIGPValue.DataType.Name = "Raster Dataset" Then
+                            ElseIf pIGPValue.DataType.Name = "DERasterDataset" Then
                                 pRasterDataset = CType(pGPUtilities.OpenDataset(pIGPValue), IRasterDataset2)
                                 pRaster = pRasterDataset.CreateFullRaster
                             End If
@@ -348,10 +348,10 @@ Public Class ETS_GPClipRasterWithPolygons
 
             ' Only the "Raster Layer" and "Raster Dataset" type names are opened. Any other type
             ' adds an error.
-            If pIGPValue.DataType.Name = "Raster Layer" Then
+            If pIGPValue.DataType.Name = "GPRasterLayer" Then
                 oRasterLayer = CType(pGPUtilities.OpenDataset(pIGPValue), ESRI.ArcGIS.Carto.IRasterLayer)
                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(oRasterLayer)
-            ElseIf pIGPValue.DataType.Name = "Raster Dataset" Then
+            ElseIf pIGPValue.DataType.Name = "DERasterDataset" Then
                 pRasterDataset = CType(pGPUtilities.OpenDataset(pIGPValue), IRasterDataset2)
                 pRaster = pRasterDataset.CreateFullRaster
             Else
@@ -430,7 +430,7 @@ Public Class ETS_GPClipRasterWithPolygons
 
             ' Both inputs are clipped in one call. sOurRaster starts empty and is passed in after
             ' it.
-            pRasterDataset = pETSSys.ClipRasterWithFeatures(pRaster, pFeatureClass, sOutWS, sOutRasterName, _
+            pRasterDataset = pETSSys.ClipRasterWithFeatures(pRaster, pFeatureClass, sOutWorkspace, sOutRasterName, _
                         ETS_PcstInputOutputString.csNone, sOurRaster)
 
             ' A Nothing result is the only failure signal from the clip. It is reported as an

@@ -480,7 +480,7 @@ Public Class ETS_GPRandomRaster
             pRasterName = RasterFileUtils.ETG_IsValidRasterName(OutputRaster, Folder, RasterName, Extension, UnCompressed, True)
             Select Case pRasterName
                 Case StringTable.sw(30084)
-                ' "FALSE" means the dataset already exists. It is opened and deleted so the new
+                ' sw(30089) means the dataset already exists. It is opened and deleted so the new
                 ' raster can take its place, and a failure to open or delete becomes an error
                 ' message.
                 Case StringTable.sw(30089)
