@@ -1,0 +1,143 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>Rasters from rasters (JOBS.md D1) through their GP tools, made as the factory makes
+''' them, behind IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder.</summary>
+Public Class RastersFromRastersTests
+
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RastersFromRasters_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
+    Private Function Grid(ByVal name As String, ByVal rows As String) As String
+        Dim lines() As String = rows.Split(ControlChars.Lf)
+        Dim p As String = Path.Combine(m_dir, name)
+        File.WriteAllText(p, "ncols " & lines(0).Split(" "c).Length & vbLf & "nrows " & lines.Length & vbLf &
+                          "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
+        Return p
+    End Function
+
+    ''' <summary>A polygon shapefile holding one rectangle.</summary>
+    Private Function Rectangle(ByVal name As String, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As String
+        Dim flds As IFieldsEdit = New Fields
+        Dim gd As IGeometryDefEdit = New GeometryDef
+        gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
+        Dim shp As IFieldEdit = New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        flds.AddField(shp)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim pg As New Polygon
+        Dim ring As New List(Of IPoint)
+        For Each xy As Double() In {New Double() {x0, y0}, New Double() {x0, y1}, New Double() {x1, y1}, New Double() {x1, y0}, New Double() {x0, y0}}
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(xy(0), xy(1))
+            ring.Add(p)
+        Next
+        pg.Parts.Add(ring)
+        Dim f As IFeature = fc.CreateFeature()
+        f.Shape = pg
+        f.Store()
+        Return Path.Combine(m_dir, name & ".shp")
+    End Function
+
+    Private Shared Function RasterValue(ByVal path As String) As IGPValue
+        Return New DERasterDatasetType().CreateValue(path)
+    End Function
+
+    ''' <summary>Fills the tool's parameters (text, or a value as it is), then Validate and (unless
+    ''' validateOnly) Execute; the messages of Validate by parameter index and the errors of Execute.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByRef validation As IGPMessages, ByVal validateOnly As Boolean, ByVal ParamArray values() As Object) As List(Of String)
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
+            If TypeOf values(i) Is IGPValue Then
+                p.Value = CType(values(i), IGPValue)
+            ElseIf values(i) IsNot Nothing Then
+                p.Value = p.DataType.CreateValue(CStr(values(i)))
+            End If
+        Next
+        Dim env As New GPEnvironmentManager
+        validation = tool.Validate(params, True, env)
+        Dim res As New List(Of String)
+        If validateOnly Then Return res
+        Dim ex As IGPMessages = New GPMessages
+        tool.Execute(params, Nothing, env, ex)
+        For i As Integer = 0 To ex.Count - 1
+            Console.Error.WriteLine("MSG " & ex.GetMessage(i).Type.ToString() & " " & ex.GetMessage(i).Description)
+            If ex.GetMessage(i).Type = esriGPMessageType.esriGPMessageTypeError Then res.Add(ex.GetMessage(i).Description)
+        Next
+        Return res
+    End Function
+
+    Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray values() As Object) As List(Of String)
+        Dim v As IGPMessages = Nothing
+        Return Run(tool, v, False, values)
+    End Function
+
+    ''' <summary>Each tool of the group checks its output name with RasterFileUtils.ETG_IsValidRasterName,
+    ''' which splits paths at a hidden separator no path holds: the run stops there with the
+    ''' invalid-name message and writes nothing (the engine gets no output folder).</summary>
+    <Theory>
+    <InlineData("ConstantRaster")>
+    <InlineData("RandomRaster")>
+    <InlineData("RasterSlope")>
+    <InlineData("RasterAspect")>
+    <InlineData("RasterHillshade")>
+    <InlineData("SmoothRaster")>
+    <InlineData("CleanBoundaries")>
+    <InlineData("ClipRasterWithEnvelope")>
+    <InlineData("ClipRasterWithPolygons")>
+    <InlineData("EraseRasterWithPolygons")>
+    <InlineData("ChangeRasterType")>
+    Public Sub EachToolStopsAtTheHiddenNameSeparator(ByVal job As String)
+        Dim dem As IGPValue = RasterValue(Grid("dem.asc", "5 15 25" & vbLf & "5 15 25" & vbLf & "5 15 25"))
+        Dim o As String = Path.Combine(m_dir, "out.asc")
+        Dim errs As List(Of String)
+        Select Case job
+            Case "ConstantRaster" : errs = Run(New FenlaNia.ETS_GPConstantRaster, o, Nothing, "Float", Nothing, "0 0 30 30", "10", "7")
+            Case "RandomRaster" : errs = Run(New FenlaNia.ETS_GPRandomRaster, o, Nothing, Nothing, "0 0 30 30", "10", "3", "50")
+            Case "RasterSlope" : errs = Run(New FenlaNia.ETS_GPRasterSlope, dem, o, FenlaNia.ET_Main_Slope_Slope_Unit_Degree)
+            Case "RasterAspect" : errs = Run(New FenlaNia.ETS_GPRasterAspect, dem, o)
+            Case "RasterHillshade" : errs = Run(New FenlaNia.ETS_GPRasterHillshade, dem, o, "315", "45")
+            Case "SmoothRaster" : errs = Run(New FenlaNia.ETS_GPSmoothRaster, dem, o)
+            Case "CleanBoundaries" : errs = Run(New FenlaNia.ETS_GPCleanBoundaries, dem, o)
+            Case "ClipRasterWithEnvelope" : errs = Run(New FenlaNia.ETS_GPClipRasterWithEnvelope, dem, o, Nothing, "0 0 20 20")
+            Case "ClipRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPClipRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
+            Case "EraseRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPEraseRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
+            Case Else : errs = Run(New FenlaNia.ETS_GPChangeRasterType, dem, o, "8_BIT_UNSIGNED")
+        End Select
+        Assert.Contains(App.StringTable.GetString(86510) & o, errs)
+        Assert.False(File.Exists(o))
+    End Sub
+
+    ''' <summary>Aspect asks for byte, short or int pixels: a whole-number grid passes, a float grid
+    ''' is refused with that message.</summary>
+    <Fact>
+    Public Sub AspectTakesWholeNumberGridsAndRefusesFloats()
+        Dim v As IGPMessages = Nothing
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Assert.Contains("must be byte, short or int pixel type", v.GetMessage(0).Description)
+    End Sub
+
+    ''' <summary>Clean boundaries asks for floating point: a float grid passes, a whole-number grid
+    ''' is refused with that message.</summary>
+    <Fact>
+    Public Sub CleanBoundariesTakesFloatGridsAndRefusesWholeNumbers()
+        Dim v As IGPMessages = Nothing
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Assert.Contains("must be floating point", v.GetMessage(0).Description)
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+    End Sub
+
+End Class
