@@ -48,7 +48,7 @@ Public Class frmETG_ConstantRandom
 
         End Select
 
-        colLayers = LayerFinder.ET_GetProjectedFL("ALL", bIsempty)
+        colLayers = LayerFinder.ET_GetProjectedFL(gETEventLayerType_CNA, bIsempty)
         If bIsempty Then
             Dim iMsgBox As MsgBoxResult
             iMsgBox = MsgBox("There are no feature layers in the map.", MsgBoxStyle.OkOnly)
@@ -59,7 +59,7 @@ Public Class frmETG_ConstantRandom
             cmbLay.Items.Add(colLayers.Item(i))
         Next
 
-        colLayers = LayerFinder.ETG_GetRasterLayers(True, iNum, "ALL")
+        colLayers = LayerFinder.ETG_GetRasterLayers(True, iNum, "All")
 
         If iNum > 0 Then
             Dim iMsgBox As MsgBoxResult
@@ -218,11 +218,11 @@ Public Class frmETG_ConstantRandom
             '*************************************************************************
             Select Case m_Fun
 
-                ' Under "GR" the dataset comes from CreateConstantRaster, using
+                ' Under "GC" (constant) the dataset comes from CreateConstantRaster, using
                 ' ConstantValueTextBox and the Integer/Float option. TestNext shows
                 ' ConstantOptionsGroup for the same code, so the two Select blocks must be changed
                 ' together.
-                Case "GR"
+                Case "GC"
                     'Read the information required
                     If IntOption.Checked Then
                         sValueT = "INTEGER"
@@ -237,7 +237,7 @@ Public Class frmETG_ConstantRandom
 
                 ' Under "GC" CreateRandomRaster takes the integer range, and TestNext shows
                 ' RandomGroup for this code.
-                Case "GC"
+                Case "GR"
 
                     ' The implicit conversion rounds the same way as CInt in TestNext, so the min
                     ' < max check made there still holds here.
@@ -349,7 +349,7 @@ Public Class frmETG_ConstantRandom
 
         Select Case m_Fun
 
-            Case "GR"
+            Case "GC"
 
                 ConstantOptionsGroup.Visible = True
                 RandomGroup.Visible = False
@@ -361,7 +361,7 @@ Public Class frmETG_ConstantRandom
                     Exit Sub
                 End If
 
-            Case "GC"
+            Case "GR"
 
                 RandomGroup.Visible = True
                 ConstantOptionsGroup.Visible = False
