@@ -160,7 +160,7 @@ Public Class frmETG_ConstantRandom
         ' released on every early return.
         Try
 
-            If sErrorMessage <> "OK" Then
+            If sErrorMessage <> StringTable.sw(30084) Then
                 Dim iMsgBox As MsgBoxResult
                 iMsgBox = MsgBox(sErrorMessage, MsgBoxStyle.OkOnly)
                 Exit Sub

@@ -20,7 +20,7 @@ Public Class frmETG_SlopeAspectHill
         'Interface Initialization
         Dim ReturnCount As Integer
         Dim Items As New Collection
-        Items = LayerFinder.ETG_GetRasterLayers(True, ReturnCount, "")
+        Items = LayerFinder.ETG_GetRasterLayers(True, ReturnCount, "All")
         ' Any value other than these three leaves the designer title "Slope". No tool then runs at
         ' Finish, and the generic failure message is shown.
         Select Case m_Function
@@ -44,7 +44,7 @@ Public Class frmETG_SlopeAspectHill
             Close()
             Exit Sub
         End If
-        If ReturnCount < 1 Then
+        If ReturnCount > 0 Then
             Dim Msg As Microsoft.VisualBasic.MsgBoxResult
             Msg = MsgBox("There are no raster layers in the Map.", MsgBoxStyle.OkOnly)
         End If
@@ -132,7 +132,7 @@ Public Class frmETG_SlopeAspectHill
         ' The check returns "OK" on success and fills RastPath, RastName and Format by reference.
         ' Any other return text is shown to the user as the reason.
         Dim IsRasterNameValid As String = RasterFileUtils.ETG_IsValidRasterName(ResultRasterPath, RastPath, RastName, Format, NeedToChange, True)
-        If IsRasterNameValid <> "OK" Then
+        If IsRasterNameValid <> StringTable.sw(30084) Then
             MsgBox(IsRasterNameValid)
             Exit Sub
         End If
@@ -154,9 +154,9 @@ Public Class frmETG_SlopeAspectHill
             ' the original raster is passed on unchanged.
             If GridUtilities.ETG_NeedToChangeType(InputRaster) Then
                 Dim tempF As String = LicenseChecks.cc()
-                Dim tempN As String = RasterFileUtils.ETG_GetTempRasterName("GRID", "")
-                If GridUtilities.ETG_CanChangeType(InputRaster, 0, "32_BIT_FLOAT", 0, 0) Then
-                    pChangeDs = GridUtilities.ETG_ChangeDataType(InputRaster, tempF, tempN, "GRID", "32_BIT_FLOAT", False, False, Msg)
+                Dim tempN As String = RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, "")
+                If GridUtilities.ETG_CanChangeType(InputRaster, 0, My.Resources.Floating_Point_Decimal, 0, 0) Then
+                    pChangeDs = GridUtilities.ETG_ChangeDataType(InputRaster, tempF, tempN, My.Resources.Text_Type, My.Resources.Floating_Point_Decimal, False, False, Msg)
                     InputRaster = Nothing
                     ' The full raster is taken from the converted dataset before that temporary
                     ' dataset is deleted on the next line.
@@ -338,7 +338,7 @@ Public Class frmETG_SlopeAspectHill
         Dim KeyAscii As Char = eventArgs.KeyChar
         Dim txtbox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         ' A True result marks the key handled, so it never reaches the box.
-        eventArgs.Handled = SpatialFunctions.ETM_NumericKeysOnly(txtbox, KeyAscii, False)
+        eventArgs.Handled = SpatialFunctions.ET_CheckDouble(txtbox, KeyAscii, False)
     End Sub
 
     Private Sub cmbFormat_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbFormat.KeyPress
