@@ -1,8 +1,15 @@
-' ResultForm: the message under the name frmETG_SlopeAspectHill gives it (branch d1).
+' ResultForm: the message under the names frmETG_SlopeAspectHill and frmETG_Smooth give it (branch d1).
 Partial Public Class ResultForm
 
     ''' <summary>The message (frmETG_SlopeAspectHill).</summary>
     Public ReadOnly Property rtfOutput As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_Smooth).</summary>
+    Public ReadOnly Property txtSuc As TextBox
         Get
             Return m_message
         End Get

@@ -198,7 +198,7 @@ Partial Public Class frmETG_Smooth
                     ' If the type cannot be changed, the output dataset stays Nothing. The error
                     ' branch below then shows theMsg or the generic message.
                     If GridUtilities.ETG_CanChangeType(pOutputRaster, 0, conFGDBRasterType, dMinValue, dMaxValue) = True Then
-                        pOutputRasterDatasetTmp = GridUtilities.ETG_ChangeDataType(pOutputRaster, folderName, rasname, Raster_Value, conFGDBRasterType, False, False, sApp, conOPtrGeoBE)
+                        pOutputRasterDatasetTmp = GridUtilities.ETG_ChangeDataType(pOutputRaster, LicenseChecks.cc(), RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, ""), My.Resources.Text_Type, conFGDBRasterType, False, False, sApp, conOPtrGeoBE)
                         ' Create the Raster after the datatype change
                         pOutTmpRaster = Nothing
                         ' The converted temporary dataset is turned into a full raster so
