@@ -57,7 +57,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
         '---------------------------------------------------------------------------
         'grab all the raster layers from the TOC and populate the combobox
         '---------------------------------------------------------------------------
-        lProjLayers = ETG_GetRasterLayers(False, lCounter, cET_PolygonFeature)
+        lProjLayers = ETG_GetRasterLayers(False, lCounter, "All")
         ' Nothing and an empty collection below get the same message and stop setup. cmbLayExtent
         ' may already hold polygon layers by then.
         If lProjLayers Is Nothing Then
@@ -112,7 +112,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
         '----------------------------------------------------
         If KeyCode = System.Windows.Forms.Keys.F1 Then
             ' Reaches the form because KeyPreview is True, even when a child control has focus.
-            ET_ShowHelp(Me.Handle.ToInt32, cET_ClipRasterExtentsHelpTopic)
+            HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, cET_ClipRasterExtentsHelpTopic)
         End If
         '----------------------------------------------------
         'End context help
@@ -120,7 +120,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
-        ET_ShowHelp(Me.Handle.ToInt32, cET_ClipRasterExtentsHelpTopic)
+        HelpInvoker.ET_ShowHelp(Me.Handle.ToInt32, cET_ClipRasterExtentsHelpTopic)
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
@@ -455,7 +455,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
         Dim lTextBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         Dim KeyAscii As Char = eventArgs.KeyChar
         ' A True result from ET_ValidateCoordinates rejects the key.
-        eventArgs.Handled = ET_ValidateCoordinates(lTextBox, KeyAscii, False)
+        eventArgs.Handled = ET_CheckDouble(lTextBox, KeyAscii, False)
     End Sub
 
     Private Sub Coordinates_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles YmaxTextBox.TextChanged, YminTextBox.TextChanged, _
