@@ -1,4 +1,4 @@
-' ResultForm: the message under the names frmETG_SlopeAspectHill, frmETG_Smooth and frmETG_ClipRasterEnvelope give it (branch d1).
+' ResultForm: the message under the names frmETG_SlopeAspectHill, frmETG_Smooth, frmETG_ClipRasterEnvelope and frmETG_ClipEraseRaster give it (branch d1).
 Partial Public Class ResultForm
 
     ''' <summary>The message (frmETG_SlopeAspectHill).</summary>
@@ -17,6 +17,13 @@ Partial Public Class ResultForm
 
     ''' <summary>The message (frmETG_ClipRasterEnvelope).</summary>
     Public ReadOnly Property wpLastpage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_ClipEraseRaster).</summary>
+    Public ReadOnly Property txtMessage As TextBox
         Get
             Return m_message
         End Get

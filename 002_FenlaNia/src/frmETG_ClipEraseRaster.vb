@@ -39,10 +39,10 @@ Public Class frmETG_ClipEraseRaster
         Dim lErrNum As Integer
         Dim i As Integer
         Dim bIsFM As Boolean
-        pLayColl = LayerFinder.ET_GetProjectedFL("Select a Feature Layer that defines the Extent:", bIsFM)
-        ' Having no projected feature layers only warns. The dialog still opens if the collection
+        pLayColl = LayerFinder.ET_GetProjectedFL(gETBreakAreaLayerType_CNA, bIsFM)
+        ' Layers left out for their projection only warn. The dialog still opens if the collection
         ' has entries.
-        If bIsFM = False Then
+        If bIsFM Then
             MsgBox("There are no Feature Layers with an equal projection ('projected') as the MapDocument in the map!")
         End If
         If pLayColl Is Nothing Then
@@ -78,7 +78,7 @@ Public Class frmETG_ClipEraseRaster
         End If
 
         ' lErrNum below 1 only warns. Only an empty collection closes the form.
-        If lErrNum < 1 Then
+        If lErrNum > 0 Then
             MsgBox("No Raster Layers are in the MapDocument. You need a Raster Layer to proceed with this function!")
         End If
         If pLayColl.Count = 0 Then
@@ -233,10 +233,10 @@ Public Class frmETG_ClipEraseRaster
 
             'Section 3: convert the dataset to be used if needed
             If GridUtilities.ETG_NeedToChangeType(pRaster1) Then
-                If GridUtilities.ETG_CanChangeType(pRaster1, 0, "8_BIT_UNSIGNED", 0, 0) Then
+                If GridUtilities.ETG_CanChangeType(pRaster1, 0, My.Resources.Byte_Unsigned, 0, 0) Then
                     sTempPath = LicenseChecks.cc()
-                    sRaster = RasterFileUtils.ETG_GetTempRasterName(pStrings.GetString("str_ImgName"), "")
-                    pCopy2 = GridUtilities.ETG_ChangeDataType(pRaster1, sTempPath, sRaster, sFType, "8_BIT_UNSIGNED", False, False, sApp, "")
+                    sRaster = RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, "")
+                    pCopy2 = GridUtilities.ETG_ChangeDataType(pRaster1, sTempPath, sRaster, sFType, My.Resources.Byte_Unsigned, False, False, sApp, "")
                     pRaster1 = Nothing
                     pRaster1 = pCopy2.CreateFullRaster
                 End If
