@@ -1,4 +1,4 @@
-' ResultForm: the message under the names frmETG_SlopeAspectHill, frmETG_Smooth, frmETG_ClipRasterEnvelope and frmETG_ClipEraseRaster give it (branch d1).
+' ResultForm: the message under the names frmETG_SlopeAspectHill, frmETG_Smooth, frmETG_ClipRasterEnvelope, frmETG_ClipEraseRaster and frmETG_ChangeRasterType give it (branch d1).
 Partial Public Class ResultForm
 
     ''' <summary>The message (frmETG_SlopeAspectHill).</summary>
@@ -24,6 +24,13 @@ Partial Public Class ResultForm
 
     ''' <summary>The message (frmETG_ClipEraseRaster).</summary>
     Public ReadOnly Property txtMessage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_ChangeRasterType).</summary>
+    Public ReadOnly Property lblResultText As TextBox
         Get
             Return m_message
         End Get
