@@ -140,4 +140,101 @@ Public Class RastersFromRastersTests
         Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
     End Sub
 
+    ' ---- Dialogs: opened as the launcher opens them (class name and mode key), with the layers in
+    ' ---- the map of a stand-in application.
+
+    Private Const Prj As String = "PROJCS[""Test_Grid"",GEOGCS[""GCS_WGS_1984""],PROJECTION[""Transverse_Mercator""],UNIT[""Meter"",1.0]]"
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    ''' <summary>The map of a stand-in application holding the layers (each file given a projected .prj).</summary>
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each p As String In paths
+            File.WriteAllText(Path.ChangeExtension(p, ".prj"), Prj)
+            map.AddLayer(StandInData.OpenLayer(p))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim pi = o.GetType().GetProperty(name, Inst)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, Inst).GetValue(o)
+    End Function
+
+    Private Shared Function Items(ByVal f As Form, ByVal combo As String) As String()
+        Return CType(Member(f, combo), ComboBox).Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
+    End Function
+
+    ''' <summary>Runs an action of a dialog; each other window it opens (message box, result window) is
+    ''' closed at once. The texts shown in those windows.</summary>
+    Private Shared Function Closing(ByVal dialogType As Type, ByVal action As Action) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If w.GetType() Is dialogType OrElse Not w.Visible Then Continue For
+                                   Dim mb = w.GetType().GetField("msgbox_text", Inst)
+                                   shown.Add(If(mb IsNot Nothing, CStr(mb.GetValue(w)), String.Join(" ", w.Controls.Cast(Of Control).Select(Function(c) c.Text))))
+                                   w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        action()
+        t.Stop()
+        Return shown
+    End Function
+
+    Private Shared Function Dialog(ByVal name As String, ByRef messages As List(Of String), ByVal ParamArray args() As Object) As Form
+        Dim ft As Type = GetType(FenlaNia.ResultForm).Assembly.GetType("FenlaNia." & name, True)
+        Dim f As Form = Nothing
+        messages = Closing(ft, Sub() f = CType(Activator.CreateInstance(ft, args), Form))
+        If Not f.IsDisposed Then Closing(ft, Sub() f.Show())
+        Return f
+    End Function
+
+    ''' <summary>Calls the dialog's Finish handler; the texts of the windows it opened.</summary>
+    Private Shared Function Finish(ByVal form As Form, ByVal handler As String) As List(Of String)
+        Return Closing(form.GetType(), Sub() form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing))
+    End Function
+
+    ''' <summary>Constant mode: the layer chosen gives the extent and the spatial reference; Finish
+    ''' stops at the hidden name separator and writes nothing.</summary>
+    <Fact>
+    Public Sub ConstantDialogTakesExtentAndReferenceFromTheChosenLayer()
+        MapWith(Rectangle("box", 0, 0, 20, 30))
+        Dim msgs As List(Of String) = Nothing
+        Dim o As String = Path.Combine(m_dir, "c.asc")
+        Using f As Form = Dialog("frmETG_ConstantRandom", msgs, "GC")
+            Assert.Equal({"box"}, Items(f, "cmbLay"))
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            Assert.Equal({"0", "20", "0", "30"}, {"MinXTextBox", "MaxXTextBox", "MinYTextBox", "MaxYTextBox"}.Select(Function(n) CType(Member(f, n), TextBox).Text).ToArray())
+            Assert.Equal("Test_Grid", CType(Member(f, "SpatialRefLabel"), Label).Text)
+            CType(Member(f, "txtResult"), TextBox).Text = o
+            Assert.Contains(App.StringTable.GetString(86510) & o, Finish(f, "Wizard1_FinishClick"))
+        End Using
+        Assert.False(File.Exists(o))
+    End Sub
+
+    ''' <summary>The polygon lists fill; a raster layer of the map is opened through
+    ''' RasterHelpers.ETG_OpenRasterFromLayer, whose name check splits at the hidden separator, so
+    ''' no raster is listed: each raster dialog says so and closes.</summary>
+    <Theory>
+    <InlineData("frmETG_SlopeAspectHill", "TOPO_SLOPE")>
+    <InlineData("frmETG_Smooth", "Smooth")>
+    <InlineData("frmETG_ClipRasterEnvelope", Nothing)>
+    <InlineData("frmETG_ClipEraseRaster", "Clip")>
+    <InlineData("frmETG_ChangeRasterType", Nothing)>
+    Public Sub RasterDialogsStopWhereTheMapsRasterCannotBeOpened(ByVal dialogName As String, ByVal mode As String)
+        MapWith(Grid("dem.asc", "1.5 2" & vbLf & "3 4"), Rectangle("box", 0, 0, 10, 20))
+        Dim msgs As List(Of String) = Nothing
+        Dim f As Form = If(mode Is Nothing, Dialog(dialogName, msgs), Dialog(dialogName, msgs, mode))
+        Assert.True(f.IsDisposed)
+        Assert.NotEmpty(msgs)
+        If dialogName = "frmETG_ClipRasterEnvelope" Then Assert.Equal({"box"}, Items(f, "cmbLayExtent"))
+        If dialogName = "frmETG_ClipEraseRaster" Then Assert.Equal({"box"}, Items(f, "cmbLay"))
+    End Sub
+
 End Class
