@@ -5,7 +5,10 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
 ''' <summary>Rasters from rasters (JOBS.md D1) through their GP tools, made as the factory makes
-''' them, behind IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder.</summary>
+''' them, behind IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder;
+''' the dialogs opened as the launcher opens them. The dialogs set the program's one application and
+''' show message boxes, so this class runs apart from the others (not in parallel).</summary>
+<Collection("RastersFromRasters")>
 Public Class RastersFromRastersTests
 
     Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RastersFromRasters_" & Guid.NewGuid().ToString("N").Substring(0, 8))
@@ -237,4 +240,8 @@ Public Class RastersFromRastersTests
         If dialogName = "frmETG_ClipEraseRaster" Then Assert.Equal({"box"}, Items(f, "cmbLay"))
     End Sub
 
+End Class
+
+<CollectionDefinition("RastersFromRasters", DisableParallelization:=True)>
+Public Class RastersFromRastersCollection
 End Class
