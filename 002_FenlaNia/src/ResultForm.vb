@@ -133,6 +133,34 @@ Public Class ResultForm
         End Get
     End Property
 
+    ''' <summary>The message (frmETG_SlopeAspectHill).</summary>
+    Public ReadOnly Property rtfOutput As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_Smooth).</summary>
+    Public ReadOnly Property txtSuc As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_ClipRasterEnvelope).</summary>
+    Public ReadOnly Property wpLastpage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_ChangeRasterType).</summary>
+    Public ReadOnly Property lblResultText As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
 End Class
 
 End Namespace

@@ -415,7 +415,7 @@ Public Class frmETS_Visibility
         Dim KeyChar As Char
         Dim senderBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         KeyChar = eventArgs.KeyChar
-        ' The result of ET_CheckDouble goes to Handled, so True drops the keystroke.
+        ' The result of FilterNumericKey goes to Handled, so True drops the keystroke.
         eventArgs.Handled = SpatialFunctions.FilterNumericKey(senderBox, KeyChar, False)
     End Sub
 

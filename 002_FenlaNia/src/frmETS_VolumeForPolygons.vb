@@ -324,7 +324,7 @@ Public Class frmETS_VolumeForPolygons
     End Sub
 
     Private Sub LevelTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LevelTextBox.KeyPress
-        ' Setting e.Handled to True rejects the key, so only characters that ET_CheckDouble allows
+        ' Setting e.Handled to True rejects the key, so only characters that FilterNumericKey allows
         ' reach the box.
         e.Handled = SpatialFunctions.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub

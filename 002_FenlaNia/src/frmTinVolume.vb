@@ -270,7 +270,7 @@ Public Class frmTinVolume
 
     ' numeric only textbox
     Private Sub LevelTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LevelTextBox.KeyPress
-        ' Setting Handled to True suppresses the key, so keys for which ET_CheckDouble returns True
+        ' Setting Handled to True suppresses the key, so keys for which FilterNumericKey returns True
         ' never reach the text box.
         e.Handled = SpatialFunctions.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub

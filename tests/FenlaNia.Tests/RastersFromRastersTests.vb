@@ -1,0 +1,247 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+
+''' <summary>Rasters from rasters (JOBS.md D1) through their GP tools, made as the factory makes
+''' them, behind IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder;
+''' the dialogs opened as the launcher opens them. The dialogs set the program's one application and
+''' show message boxes, so this class runs apart from the others (not in parallel).</summary>
+<Collection("RastersFromRasters")>
+Public Class RastersFromRastersTests
+
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RastersFromRasters_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
+    Private Function Grid(ByVal name As String, ByVal rows As String) As String
+        Dim lines() As String = rows.Split(ControlChars.Lf)
+        Dim p As String = Path.Combine(m_dir, name)
+        File.WriteAllText(p, "ncols " & lines(0).Split(" "c).Length & vbLf & "nrows " & lines.Length & vbLf &
+                          "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
+        Return p
+    End Function
+
+    ''' <summary>A polygon shapefile holding one rectangle.</summary>
+    Private Function Rectangle(ByVal name As String, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As String
+        Dim flds As IFieldsEdit = New Fields
+        Dim gd As IGeometryDefEdit = New GeometryDef
+        gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
+        Dim shp As IFieldEdit = New Field
+        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        flds.AddField(shp)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim pg As New Polygon
+        Dim ring As New List(Of IPoint)
+        For Each xy As Double() In {New Double() {x0, y0}, New Double() {x0, y1}, New Double() {x1, y1}, New Double() {x1, y0}, New Double() {x0, y0}}
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(xy(0), xy(1))
+            ring.Add(p)
+        Next
+        pg.Parts.Add(ring)
+        Dim f As IFeature = fc.CreateFeature()
+        f.Shape = pg
+        f.Store()
+        Return Path.Combine(m_dir, name & ".shp")
+    End Function
+
+    Private Shared Function RasterValue(ByVal path As String) As IGPValue
+        Return New DERasterDatasetType().CreateValue(path)
+    End Function
+
+    ''' <summary>Fills the tool's parameters (text, or a value as it is), then Validate and (unless
+    ''' validateOnly) Execute; the messages of Validate by parameter index and the errors of Execute.</summary>
+    Private Shared Function Run(ByVal tool As IGPFunction, ByRef validation As IGPMessages, ByVal validateOnly As Boolean, ByVal ParamArray values() As Object) As List(Of String)
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
+            If TypeOf values(i) Is IGPValue Then
+                p.Value = CType(values(i), IGPValue)
+            ElseIf values(i) IsNot Nothing Then
+                p.Value = p.DataType.CreateValue(CStr(values(i)))
+            End If
+        Next
+        Dim env As New GPEnvironmentManager
+        validation = tool.Validate(params, True, env)
+        Dim res As New List(Of String)
+        If validateOnly Then Return res
+        Dim ex As IGPMessages = New GPMessages
+        tool.Execute(params, Nothing, env, ex)
+        For i As Integer = 0 To ex.Count - 1
+            Console.Error.WriteLine("MSG " & ex.GetMessage(i).Type.ToString() & " " & ex.GetMessage(i).Description)
+            If ex.GetMessage(i).Type = esriGPMessageType.esriGPMessageTypeError Then res.Add(ex.GetMessage(i).Description)
+        Next
+        Return res
+    End Function
+
+    Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray values() As Object) As List(Of String)
+        Dim v As IGPMessages = Nothing
+        Return Run(tool, v, False, values)
+    End Function
+
+    ''' <summary>Each tool of the group checks its output name with RasterFileUtils.ETG_IsValidRasterName,
+    ''' which splits paths at a hidden separator no path holds: the run stops there with the
+    ''' invalid-name message and writes nothing (the engine gets no output folder).</summary>
+    <Theory>
+    <InlineData("ConstantRaster")>
+    <InlineData("RandomRaster")>
+    <InlineData("RasterSlope")>
+    <InlineData("RasterAspect")>
+    <InlineData("RasterHillshade")>
+    <InlineData("SmoothRaster")>
+    <InlineData("CleanBoundaries")>
+    <InlineData("ClipRasterWithEnvelope")>
+    <InlineData("ClipRasterWithPolygons")>
+    <InlineData("EraseRasterWithPolygons")>
+    <InlineData("ChangeRasterType")>
+    Public Sub EachToolStopsAtTheHiddenNameSeparator(ByVal job As String)
+        Dim dem As IGPValue = RasterValue(Grid("dem.asc", "5 15 25" & vbLf & "5 15 25" & vbLf & "5 15 25"))
+        Dim o As String = Path.Combine(m_dir, "out.asc")
+        Dim errs As List(Of String)
+        Select Case job
+            Case "ConstantRaster" : errs = Run(New FenlaNia.ETS_GPConstantRaster, o, Nothing, "Float", Nothing, "0 0 30 30", "10", "7")
+            Case "RandomRaster" : errs = Run(New FenlaNia.ETS_GPRandomRaster, o, Nothing, Nothing, "0 0 30 30", "10", "3", "50")
+            Case "RasterSlope" : errs = Run(New FenlaNia.ETS_GPRasterSlope, dem, o, FenlaNia.ET_Main_Slope_Slope_Unit_Degree)
+            Case "RasterAspect" : errs = Run(New FenlaNia.ETS_GPRasterAspect, dem, o)
+            Case "RasterHillshade" : errs = Run(New FenlaNia.ETS_GPRasterHillshade, dem, o, "315", "45")
+            Case "SmoothRaster" : errs = Run(New FenlaNia.ETS_GPSmoothRaster, dem, o)
+            Case "CleanBoundaries" : errs = Run(New FenlaNia.ETS_GPCleanBoundaries, dem, o)
+            Case "ClipRasterWithEnvelope" : errs = Run(New FenlaNia.ETS_GPClipRasterWithEnvelope, dem, o, Nothing, "0 0 20 20")
+            Case "ClipRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPClipRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
+            Case "EraseRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPEraseRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
+            Case Else : errs = Run(New FenlaNia.ETS_GPChangeRasterType, dem, o, "8_BIT_UNSIGNED")
+        End Select
+        Assert.Contains(App.StringTable.GetString(86510) & o, errs)
+        Assert.False(File.Exists(o))
+    End Sub
+
+    ''' <summary>Aspect asks for byte, short or int pixels: a whole-number grid passes, a float grid
+    ''' is refused with that message.</summary>
+    <Fact>
+    Public Sub AspectTakesWholeNumberGridsAndRefusesFloats()
+        Dim v As IGPMessages = Nothing
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Assert.Contains("must be byte, short or int pixel type", v.GetMessage(0).Description)
+    End Sub
+
+    ''' <summary>Clean boundaries asks for floating point: a float grid passes, a whole-number grid
+    ''' is refused with that message.</summary>
+    <Fact>
+    Public Sub CleanBoundariesTakesFloatGridsAndRefusesWholeNumbers()
+        Dim v As IGPMessages = Nothing
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Assert.Contains("must be floating point", v.GetMessage(0).Description)
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
+    End Sub
+
+    ' ---- Dialogs: opened as the launcher opens them (class name and mode key), with the layers in
+    ' ---- the map of a stand-in application.
+
+    Private Const Prj As String = "PROJCS[""Test_Grid"",GEOGCS[""GCS_WGS_1984""],PROJECTION[""Transverse_Mercator""],UNIT[""Meter"",1.0]]"
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+
+    ''' <summary>The map of a stand-in application holding the layers (each file given a projected .prj).</summary>
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each p As String In paths
+            File.WriteAllText(Path.ChangeExtension(p, ".prj"), Prj)
+            map.AddLayer(StandInData.OpenLayer(p))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim pi = o.GetType().GetProperty(name, Inst)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, Inst).GetValue(o)
+    End Function
+
+    Private Shared Function Items(ByVal f As Form, ByVal combo As String) As String()
+        Return CType(Member(f, combo), ComboBox).Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
+    End Function
+
+    ''' <summary>Runs an action of a dialog; each other window it opens (message box, result window) is
+    ''' closed at once. The texts shown in those windows.</summary>
+    Private Shared Function Closing(ByVal dialogType As Type, ByVal action As Action) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If w.GetType() Is dialogType OrElse Not w.Visible Then Continue For
+                                   Dim mb = w.GetType().GetField("msgbox_text", Inst)
+                                   shown.Add(If(mb IsNot Nothing, CStr(mb.GetValue(w)), String.Join(" ", w.Controls.Cast(Of Control).Select(Function(c) c.Text))))
+                                   w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        action()
+        t.Stop()
+        Return shown
+    End Function
+
+    Private Shared Function Dialog(ByVal name As String, ByRef messages As List(Of String), ByVal ParamArray args() As Object) As Form
+        Dim ft As Type = GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True)
+        Dim f As Form = Nothing
+        messages = Closing(ft, Sub() f = CType(Activator.CreateInstance(ft, args), Form))
+        If Not f.IsDisposed Then Closing(ft, Sub() f.Show())
+        Return f
+    End Function
+
+    ''' <summary>Calls the dialog's Finish handler; the texts of the windows it opened.</summary>
+    Private Shared Function Finish(ByVal form As Form, ByVal handler As String) As List(Of String)
+        Return Closing(form.GetType(), Sub() form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing))
+    End Function
+
+    ''' <summary>Constant mode: the layer chosen gives the extent and the spatial reference; Finish
+    ''' stops at the hidden name separator and writes nothing.</summary>
+    <Fact>
+    Public Sub ConstantDialogTakesExtentAndReferenceFromTheChosenLayer()
+        MapWith(Rectangle("box", 0, 0, 20, 30))
+        Dim msgs As List(Of String) = Nothing
+        Dim o As String = Path.Combine(m_dir, "c.asc")
+        Using f As Form = Dialog("frmETG_ConstantRandom", msgs, "GC")
+            Assert.Equal({"box"}, Items(f, "cmbLay"))
+            CType(Member(f, "cmbLay"), ComboBox).SelectedIndex = 0
+            Assert.Equal({"0", "20", "0", "30"}, {"MinXTextBox", "MaxXTextBox", "MinYTextBox", "MaxYTextBox"}.Select(Function(n) CType(Member(f, n), TextBox).Text).ToArray())
+            Assert.Equal("Test_Grid", CType(Member(f, "SpatialRefLabel"), Label).Text)
+            CType(Member(f, "txtResult"), TextBox).Text = o
+            Assert.Contains(App.StringTable.GetString(86510) & o, Finish(f, "Wizard1_FinishClick"))
+        End Using
+        Assert.False(File.Exists(o))
+    End Sub
+
+    ''' <summary>The polygon lists fill; a raster layer of the map is opened through
+    ''' RasterHelpers.ETG_OpenRasterFromLayer, whose name check splits at the hidden separator, so
+    ''' no raster is listed: each raster dialog says so and closes.</summary>
+    <Theory>
+    <InlineData("frmETG_SlopeAspectHill", "TOPO_SLOPE")>
+    <InlineData("frmETG_Smooth", "Smooth")>
+    <InlineData("frmETG_ClipRasterEnvelope", Nothing)>
+    <InlineData("frmETG_ClipEraseRaster", "Clip")>
+    <InlineData("frmETG_ChangeRasterType", Nothing)>
+    Public Sub RasterDialogsStopWhereTheMapsRasterCannotBeOpened(ByVal dialogName As String, ByVal mode As String)
+        MapWith(Grid("dem.asc", "1.5 2" & vbLf & "3 4"), Rectangle("box", 0, 0, 10, 20))
+        Dim msgs As List(Of String) = Nothing
+        Dim f As Form = If(mode Is Nothing, Dialog(dialogName, msgs), Dialog(dialogName, msgs, mode))
+        Assert.True(f.IsDisposed)
+        Assert.NotEmpty(msgs)
+        If dialogName = "frmETG_ClipRasterEnvelope" Then Assert.Equal({"box"}, Items(f, "cmbLayExtent"))
+        If dialogName = "frmETG_ClipEraseRaster" Then Assert.Equal({"box"}, Items(f, "cmbLay"))
+    End Sub
+
+End Class
+
+<CollectionDefinition("RastersFromRasters", DisableParallelization:=True)>
+Public Class RastersFromRastersCollection
+End Class
