@@ -5,19 +5,21 @@ Imports ESRI.ArcGIS.Geoprocessing
 ''' <summary>The GP framework the tools share: the licence check, validation and the release tool.</summary>
 Public Class GPFrameworkTests
 
-    Private Shared Function ToolClasses() As IEnumerable(Of Type)
-        Return GetType(FenlaNia.ETS_GPEUCDistance).Assembly.GetTypes().Where(
-            Function(t) GetType(IGPFunction).IsAssignableFrom(t) AndAlso Not t.IsAbstract)
-    End Function
-
     <Fact>
-    Public Sub EveryToolIsRefusedByTheLicenceServer()
-        Dim tools As List(Of Type) = ToolClasses().ToList()
-        Assert.True(tools.Count >= 50)
-        For Each t As Type In tools
-            Dim tool As IGPFunction = CType(Activator.CreateInstance(t), IGPFunction)
-            Assert.False(tool.IsLicensed(), t.Name)
-        Next
+    Public Sub TheFactoryCreatesEveryToolItListsAndTheLicenceServerRefusesEach()
+        Dim factory As IGPFunctionFactory = New FenlaNia.ETS_GPFactory
+        Dim names As IEnumGPName = factory.GetFunctionNames()
+        Dim count As Integer = 0
+        Dim gpName As IGPName = names.Next()
+        While gpName IsNot Nothing
+            Dim tool As IGPFunction = factory.GetFunction(gpName.Name)
+            Assert.True(tool IsNot Nothing, gpName.Name)
+            Assert.False(tool.IsLicensed(), gpName.Name)
+            count += 1
+            gpName = names.Next()
+        End While
+        Assert.Equal(69, count)
+        Assert.Null(factory.GetFunction("NoSuchTool"))
     End Sub
 
     <Fact>
