@@ -171,6 +171,7 @@ Public Class MapToolTests
         Assert.NotNull(f)
         Assert.True(f.Visible)
         Assert.Equal(mode, f.DisplayType)
+        Assert.NotEmpty(f.cControl.ColProfiles)
         Dim pc As IPointCollection = CType(f.pPolyline, IPointCollection)
         Assert.Equal(xy.Length \ 2, pc.PointCount)
         For i As Integer = 0 To pc.PointCount - 1
@@ -179,8 +180,9 @@ Public Class MapToolTests
         Next
     End Sub
 
+    ''' <summary>Disposes the window without closing it: closing asks whether to save the profiles.</summary>
     Private Shared Sub CloseProfile()
-        If App.WindowInterop.ProfileForm IsNot Nothing Then App.WindowInterop.ProfileForm.Close()
+        If App.WindowInterop.ProfileForm IsNot Nothing Then App.WindowInterop.ProfileForm.Dispose()
         App.WindowInterop.ProfileForm = Nothing
         App.WindowInterop.StartPoint = Nothing
         App.WindowInterop.EndPoint = Nothing
@@ -335,7 +337,9 @@ Public Class MapToolTests
         Dim roads As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(LineShapefile("roads", 10, 10, 35, 10, 60, 10))
         roads.Name = "roads"
         map.AddLayer(roads)
-        Chooser().SelectedItem = "roads"
+        ' The chooser offers surfaces and point layers; the line layer is chosen as its text would be.
+        Chooser()
+        App.WindowInterop.ProfileName = "roads"
         Dim tool As New FenlaNia.ETS_ProfileFeature()
         tool.OnCreate(m_app)
         Assert.True(tool.Enabled)

@@ -22,7 +22,11 @@ Partial Module SurfaceLayerHelpers
         End If
         If form IsNot Nothing AndAlso Not form.IsDisposed Then form.Close()
         WindowInterop.ProfileForm = New FenlaNia.frmETS_Profile(pPolyline, sMode)
-        If Not WindowInterop.ProfileForm.IsDisposed Then WindowInterop.ProfileForm.Show()
+        If WindowInterop.ProfileForm.IsDisposed Then Exit Sub
+        ' Only the elevation profile mode fills the window as it opens; in the others the line's
+        ' profile over the chosen surface is drawn into it.
+        If WindowInterop.ProfileForm.cControl.ColProfiles.Count = 0 Then WindowInterop.ProfileForm.newVisibilityProfile(pPolyline)
+        WindowInterop.ProfileForm.Show()
     End Sub
 
     ''' <summary>

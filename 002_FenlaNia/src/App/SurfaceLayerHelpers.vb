@@ -71,7 +71,7 @@ Module SurfaceLayerHelpers
 
 
             'also add Point feature layers
-            allSurfaceLayers = ET_GetFeatureLayers(esriGeometryType.esriGeometryPoint, True)
+            allSurfaceLayers = ET_GetFeatureLayers(gETSpotLayerType_CNA, True)
             If Not allSurfaceLayers Is Nothing Then
                 If allSurfaceLayers.Count > 0 Then
 
