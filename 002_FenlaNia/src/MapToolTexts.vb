@@ -1,6 +1,7 @@
 ' The named texts the polyline and polygon map tools read and no file held, written from their
 ' callers (branch map). et_msgs.id_N is StringTable id N under another name; the rest are the ids
 ' the other tools use for the same text, or plain names.
+Imports FenlaNia
 Namespace Global.App
 
     ''' <summary>StringTable's texts under the names ETS_PolylineOnSurface reads.</summary>

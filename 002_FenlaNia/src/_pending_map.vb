@@ -10,12 +10,6 @@ Imports ESRI.ArcGIS.Geometry
 
 Namespace Global.App
 
-    Public Module MapLayerConstants_Pending
-        Public Const gETNotValid As String = "NotValid"
-        Public Const gETPolylineType As String = "Polyline"
-    End Module
-
-
     ''' <summary>A graphic as the pending drawing helpers make it: geometry, name, type and, for a
     ''' text, its text.</summary>
     Public Class PendingMapElement

@@ -7,12 +7,6 @@ Imports ESRI.ArcGIS.Geometry
 
 Namespace Global.App
 
-    Public Module ProfileLayerConstants_Pending
-        Public Const gETPointType As String = "Raster"
-        Public Const gETBreakDelineateType As String = "Tin"
-        Public Const gETISurfaceType As String = "Surface"
-        Public Const gETTINBREAKAREA As String = "TinBreakArea"
-    End Module
 
 
 End Namespace
