@@ -124,6 +124,7 @@ Namespace ESRI.ArcGIS.Carto
             RaiseAdded(Element)
         End Sub
         Public Sub DeleteElement(ByVal Element As IElement) Implements IGraphicsContainer.DeleteElement
+            m_selected.Remove(Element)
             If m_elements.Remove(Element) Then RaiseDeleted(Element)
         End Sub
         Public Sub DeleteAllElements() Implements IGraphicsContainer.DeleteAllElements

@@ -294,7 +294,7 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
         Public ReadOnly Property Geometry(index As Integer) As IGeometry Implements IGeometryCollection.Geometry
             Get
-                Dim g As New Polyline
+                Dim g As Polyline = If(TypeOf Me Is Polygon, New Ring(), New Polyline())
                 g.Parts.Add(Parts(index))
                 Return g
             End Get

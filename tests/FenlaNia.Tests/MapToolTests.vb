@@ -109,7 +109,7 @@ Public Class MapToolTests
         Dim g As List(Of IElement) = Graphics(map)
         Assert.Equal(4, g.Count)
         For Each k As Integer In {0, 2}
-            Assert.Equal(FormatNumber(95, 2), CType(g(k), App.PendingMapElement).Text)
+            Assert.Equal(FormatNumber(95, 2), CType(g(k), ITextElement).Text)
             Dim p As IPoint = CType(g(k + 1).Geometry, IPoint)
             Assert.Equal(25.0, p.X)
             Assert.Equal(35.0, p.Y)
@@ -130,8 +130,9 @@ Public Class MapToolTests
         Click(tool, 60, 50)
         tool.OnDblClick()
         Dim ring As IPointCollection = CType(Graphics(map).Single().Geometry, IPointCollection)
-        ' The vertices, a station every 20 along the outline (40 + 30 + 50 long), and back to the start.
-        Dim expected(,) As Double = {{20, 20}, {40, 20}, {60, 20}, {60, 40}, {60, 50}, {52, 44}, {36, 32}, {20, 20}}
+        ' The vertices, a station every 20 along the outline (40 + 30 + 50 long), and back to the
+        ' start, turned clockwise as an exterior ring runs.
+        Dim expected(,) As Double = {{20, 20}, {36, 32}, {52, 44}, {60, 50}, {60, 40}, {60, 20}, {40, 20}, {20, 20}}
         Assert.Equal(expected.GetLength(0), ring.PointCount)
         For i As Integer = 0 To ring.PointCount - 1
             Assert.Equal(expected(i, 0), ring.Point(i).X, 6)
@@ -199,8 +200,9 @@ Public Class MapToolTests
         tool.OnClick()
         Drag(tool, 10, 10, 70, 50)
         AssertOpenFor("VisLine", 10, 10, 70, 50)
-        ' Its two observers are on the map; a new observer 1 redraws the line from there.
-        Assert.Equal({"ProfObserver1", "ProfObserver2"}, Graphics(map).Select(Function(g) CType(g, IElementProperties).Name).ToArray())
+        ' Its two observers and the visible and hidden stretches are on the map; a new observer 1
+        ' redraws the line from there.
+        Assert.Equal({"ProfObserver1", "ProfObserver2", App.StringTable.sw(95694)}, Graphics(map).Select(Function(g) CType(g, IElementProperties).Name).ToArray())
         Dim observer As New FenlaNia.ETS_DrawVisObserver()
         observer.OnCreate(m_app)
         Assert.True(observer.Enabled)
@@ -273,7 +275,7 @@ Public Class MapToolTests
         Assert.True(tool.Enabled)
         tool.OnClick()
         Click(tool, 40, 21)
-        AssertOpenFor("Profile Graphic", 20, 20, 60, 20, 60, 50, 20, 20)
+        AssertOpenFor("Profile Graphic", 20, 20, 60, 50, 60, 20, 20, 20)
         Assert.False(tool.Enabled)
         CloseProfile()
         ' The selection dialog selects the point's two graphics by name, groups them, deletes the group.
@@ -282,7 +284,8 @@ Public Class MapToolTests
         cmd.OnClick()
         Dim dlg As App.ElementSelectionForm = Application.OpenForms.OfType(Of App.ElementSelectionForm)().Single()
         Dim names As String() = dlg.NamesComboBox.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray()
-        Assert.Equal(4, names.Length)
+        ' All, the polygon, the point's text and symbol, the sight stretches drawn with the profile.
+        Assert.Equal(5, names.Length)
         dlg.NamesComboBox.SelectedItem = App.StringTable.ET_StrRes(45465)
         dlg.SelectButton.PerformClick()
         Assert.Equal("1", dlg.SelectedLabel.Text)
@@ -290,11 +293,18 @@ Public Class MapToolTests
         dlg.HowComboBox.SelectedIndex = 1
         dlg.SelectButton.PerformClick()
         Assert.Equal("2", dlg.SelectedLabel.Text)
+        ' The two become one group graphic in their place; the deleted originals leave the selection.
         dlg.GroupElementsButton.PerformClick()
-        Assert.Equal(2, Graphics(map).Count)
+        Assert.Equal("0", dlg.SelectedLabel.Text)
+        Assert.Equal(3, Graphics(map).Count)
+        Assert.Equal(2, Graphics(map).OfType(Of IGroupElement)().Single(Function(g) CType(g, IElementProperties).Name = "").ElementCount)
+        dlg.NamesComboBox.SelectedItem = App.StringTable.sw(95694)
+        dlg.HowComboBox.SelectedIndex = 0
+        dlg.SelectButton.PerformClick()
+        Assert.Equal("1", dlg.SelectedLabel.Text)
         dlg.DeleteButton.PerformClick()
         Assert.Equal("0", dlg.SelectedLabel.Text)
-        Assert.Equal(ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon, Graphics(map).Single().Geometry.GeometryType)
+        Assert.Equal({"Polygon", "Group"}, Graphics(map).Select(Function(g) CType(g, IElementProperties).Type).ToArray())
         dlg.Close()
     End Sub
 
