@@ -1,19 +1,7 @@
-' TEMPORARY (profile branch): minimal versions of App members that other helpers own (the app helper
-' brings LayerFinder in) and that the profile window needs before those land. Only the members the
-' profile files call. The lead replaces every piece with the owners' versions at merge, then deletes
-' this file.
-Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.Geometry
-Imports ESRI.ArcGIS.ArcMapUI
-
-Namespace Global.App
-
-
-
-End Namespace
-
-' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
-' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
+' TEMPORARY (profile branch): minimal versions of members the profile window needs before their
+' files are in the build. Only the members the profile files call. The lead replaces every piece
+' with the owners' versions at merge, then deletes this file.
+' The profile window's dialogs still out of the build come first.
 Public Class frmETS_AddLayer
     Inherits System.Windows.Forms.Form
     Public profNames As List(Of String)
