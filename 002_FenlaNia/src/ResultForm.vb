@@ -1,3 +1,5 @@
+Namespace Global.App
+
 ''' <summary>
 ''' The result window the tool dialogs show after a run: the run's title (Text) and one message
 ''' (the outcome or the engine's reason), closed with OK. The dialogs name the message under many
@@ -82,4 +84,55 @@ Public Class ResultForm
         End Get
     End Property
 
+    ''' <summary>The message (frmETG_IDW, frmETG_FeaturesToRaster, frmETG_ContoursToRaster, frmETG_RasterDistance, the cost distance dialogs).</summary>
+    Public ReadOnly Property txtReturnData As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETG_EsriTINToRaster).</summary>
+    Public ReadOnly Property rtfMsg As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmETS_VolumeForPolygons).</summary>
+    Public ReadOnly Property TextBoxResults As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmInterpolateContours).</summary>
+    Public ReadOnly Property ResultText As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmTIN2EdgesNodes).</summary>
+    Public ReadOnly Property strStatusLabel As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmTinVolume).</summary>
+    Public ReadOnly Property txtmessage As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
+    ''' <summary>The message (frmBuildTinWizard).</summary>
+    Public ReadOnly Property tbl As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
 End Class
+
+End Namespace

@@ -182,7 +182,7 @@ Public Class frmETG_IDW
             End If
 
             'Call the IDW function
-            pOutRasterdataset = WindowInterop.CoreEngine.IDW(ResultFC, UserResultsPath, UserResultsName, NewName, InFld, CellSize, Pow, nbrPoints, CutDist, OutputData)
+            pOutRasterdataset = WindowInterop.CoreEngine.IDW(ResultFC, UserResultsPath, UserResultsName, NewName, InFld, CellSize, CutDist, nbrPoints, Pow, OutputData)
 
             Dim res As New ResultForm
             res.Text = Src
@@ -309,7 +309,7 @@ Public Class frmETG_IDW
         Dim txtvals As TextBox = CType(sender, TextBox)
 
 
-        e.Handled = SpatialFunctions.ET_Validate_Key_TextBox(txtvals, e.KeyChar, False)
+        e.Handled = SpatialFunctions.FilterNumericKey(txtvals, e.KeyChar, False)
     End Sub
 
     Private Sub CellSizeTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CellSizeTextBox.TextChanged

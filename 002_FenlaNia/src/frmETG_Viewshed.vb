@@ -191,8 +191,8 @@ Public Class frmETG_Viewshed
             Else
                 mdRaster = Nothing
             End If
-            If IsNumeric(OffsetTextBox.Text) = False Then Cutoff = 0
-            If IsNumeric(OffsetTextBox.Text) = False Then OffB = 0
+            If IsNumeric(OffsetTextBox.Text) = False Then Cutoff = 0 Else Cutoff = CDbl(OffsetTextBox.Text)
+            If IsNumeric(CutoffTextBox.Text) = False Then OffB = 0 Else OffB = CDbl(CutoffTextBox.Text)
 
             CurvCorrect = CurvCheckBox.Checked
             ' Refraction is used only when curvature correction is on, and the radio-wave

@@ -1,7 +1,7 @@
-' Stand-in additions (branch fix): the graphic elements and symbols App.GraphicElementHelpers draws
-' with (marker, line, polygon, text and group elements; simple marker, line, fill, text and
-' character marker symbols; fonts), the selected graphics' bounds, a document's default symbols, a
-' polygon's rings. Plain in-memory objects: an element keeps its geometry, name, type, custom
+' Stand-in additions (branch fix): the graphic elements and symbols App.GraphicElementHelpers and
+' the profile's layout dialog draw with (marker, line, polygon, text and group elements; simple
+' marker, line, fill, text and character marker symbols, a text's size; fonts), the selected
+' graphics' bounds, a document's default symbols, a polygon's rings. Plain in-memory objects: an element keeps its geometry, name, type, custom
 ' property and symbol; drawing on screen does nothing.
 
 Namespace stdole
@@ -70,11 +70,13 @@ Namespace ESRI.ArcGIS.Display
         esriTVABottom = 3
     End Enum
 
+    Partial Public Interface IMarkerSymbol
+        Property Color() As IColor
+        Property Size() As Double
+    End Interface
     Public Interface ISimpleMarkerSymbol
         Inherits IMarkerSymbol
         Property Style() As esriSimpleMarkerStyle
-        Property Size() As Double
-        Property Color() As IColor
         Property Outline() As Boolean
         Property OutlineSize() As Double
         Property OutlineColor() As IColor
@@ -82,8 +84,8 @@ Namespace ESRI.ArcGIS.Display
     Public Class SimpleMarkerSymbol
         Implements ISimpleMarkerSymbol
         Public Property Style As esriSimpleMarkerStyle Implements ISimpleMarkerSymbol.Style
-        Public Property Size As Double = 8 Implements ISimpleMarkerSymbol.Size
-        Public Property Color As IColor Implements ISimpleMarkerSymbol.Color
+        Public Property Size As Double = 8 Implements IMarkerSymbol.Size
+        Public Property Color As IColor Implements IMarkerSymbol.Color
         Public Property Outline As Boolean Implements ISimpleMarkerSymbol.Outline
         Public Property OutlineSize As Double Implements ISimpleMarkerSymbol.OutlineSize
         Public Property OutlineColor As IColor Implements ISimpleMarkerSymbol.OutlineColor
@@ -93,9 +95,7 @@ Namespace ESRI.ArcGIS.Display
         Inherits IMarkerSymbol
         Property Angle() As Double
         Property CharacterIndex() As Integer
-        Property Color() As IColor
         Property Font() As stdole.IFontDisp
-        Property Size() As Double
         Property XOffset() As Double
         Property YOffset() As Double
     End Interface
@@ -103,33 +103,37 @@ Namespace ESRI.ArcGIS.Display
         Implements ICharacterMarkerSymbol
         Public Property Angle As Double Implements ICharacterMarkerSymbol.Angle
         Public Property CharacterIndex As Integer Implements ICharacterMarkerSymbol.CharacterIndex
-        Public Property Color As IColor Implements ICharacterMarkerSymbol.Color
+        Public Property Color As IColor Implements IMarkerSymbol.Color
         Public Property Font As stdole.IFontDisp Implements ICharacterMarkerSymbol.Font
-        Public Property Size As Double = 8 Implements ICharacterMarkerSymbol.Size
+        Public Property Size As Double = 8 Implements IMarkerSymbol.Size
         Public Property XOffset As Double Implements ICharacterMarkerSymbol.XOffset
         Public Property YOffset As Double Implements ICharacterMarkerSymbol.YOffset
     End Class
 
+    Partial Public Interface ILineSymbol
+        Property Color() As IColor
+        Property Width() As Double
+    End Interface
     Public Interface ISimpleLineSymbol
         Inherits ILineSymbol
-        Property Color() As IColor
         Property Style() As esriSimpleLineStyle
-        Property Width() As Double
     End Interface
     Public Class SimpleLineSymbol
         Implements ISimpleLineSymbol
-        Public Property Color As IColor Implements ISimpleLineSymbol.Color
+        Public Property Color As IColor Implements ILineSymbol.Color
         Public Property Style As esriSimpleLineStyle Implements ISimpleLineSymbol.Style
-        Public Property Width As Double = 1 Implements ISimpleLineSymbol.Width
+        Public Property Width As Double = 1 Implements ILineSymbol.Width
     End Class
 
+    Partial Public Interface IFillSymbol
+        Property Outline() As ILineSymbol
+    End Interface
     Partial Public Interface ISimpleFillSymbol
         Property Style() As esriSimpleFillStyle
-        Property Outline() As ILineSymbol
     End Interface
     Partial Public Class SimpleFillSymbol
         Public Property Style As esriSimpleFillStyle Implements ISimpleFillSymbol.Style
-        Public Property Outline As ILineSymbol Implements ISimpleFillSymbol.Outline
+        Public Property Outline As ILineSymbol Implements IFillSymbol.Outline
     End Class
 
     Partial Public Interface ITextSymbol
@@ -138,6 +142,7 @@ Namespace ESRI.ArcGIS.Display
         Property Size() As Double
         Property HorizontalAlignment() As esriTextHorizontalAlignment
         Property VerticalAlignment() As esriTextVerticalAlignment
+        Sub GetTextSize(ByVal hDC As Integer, ByVal transformation As ITransformation, ByVal text As String, ByRef xSize As Double, ByRef ySize As Double)
     End Interface
     Public Class TextSymbol
         Implements ITextSymbol
@@ -146,6 +151,21 @@ Namespace ESRI.ArcGIS.Display
         Public Property Size As Double = 8 Implements ITextSymbol.Size
         Public Property HorizontalAlignment As esriTextHorizontalAlignment Implements ITextSymbol.HorizontalAlignment
         Public Property VerticalAlignment As esriTextVerticalAlignment Implements ITextSymbol.VerticalAlignment
+        ''' <summary>The text's width and height in points, set in the symbol's font and size.</summary>
+        Public Sub GetTextSize(hDC As Integer, transformation As ITransformation, text As String, ByRef xSize As Double, ByRef ySize As Double) Implements ITextSymbol.GetTextSize
+            Dim st As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular
+            If Font.Bold Then st = st Or System.Drawing.FontStyle.Bold
+            If Font.Italic Then st = st Or System.Drawing.FontStyle.Italic
+            If Font.Underline Then st = st Or System.Drawing.FontStyle.Underline
+            Using f As New System.Drawing.Font(Font.Name, CSng(Size), st, System.Drawing.GraphicsUnit.Point), bmp As New System.Drawing.Bitmap(1, 1)
+                bmp.SetResolution(72, 72)
+                Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
+                    Dim sz As System.Drawing.SizeF = g.MeasureString(text, f)
+                    xSize = sz.Width
+                    ySize = sz.Height
+                End Using
+            End Using
+        End Sub
     End Class
 
 End Namespace
@@ -317,11 +337,24 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits ICurve
         ReadOnly Property IsExterior() As Boolean
         Sub ReverseOrientation()
+        Sub Close()
     End Interface
-    ''' <summary>A polygon's part handed out by IGeometryCollection.Geometry.</summary>
+    ''' <summary>A polygon's part handed out by IGeometryCollection.Geometry, or a path built point by
+    ''' point and closed before it goes into a polygon.</summary>
     Public Class Ring
         Inherits Polyline
         Implements IRing
+        Public Overrides ReadOnly Property GeometryType As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryRing
+            End Get
+        End Property
+        ''' <summary>Repeats the first point at the end when the ring is open.</summary>
+        Public Sub Close() Implements IRing.Close
+            If Parts.Count = 0 OrElse Parts(0).Count = 0 Then Return
+            Dim a As IPoint = Parts(0)(0), b As IPoint = Parts(0)(Parts(0).Count - 1)
+            If a.X <> b.X OrElse a.Y <> b.Y Then Parts(0).Add(CType(CType(a, ESRI.ArcGIS.esriSystem.IClone).Clone(), IPoint))
+        End Sub
         Public ReadOnly Property IsExterior As Boolean Implements IRing.IsExterior
             Get
                 Dim pts As List(Of IPoint) = Parts(0)

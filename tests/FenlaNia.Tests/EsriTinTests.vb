@@ -251,7 +251,7 @@ Public Class EsriTinTests
             Using closer As New Timer With {.Interval = 50}
                 AddHandler closer.Tick, Sub()
                                             For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                If TypeOf w Is FenlaNia.ResultForm Then w.Close()
+                                                If TypeOf w Is App.ResultForm Then w.Close()
                                             Next
                                         End Sub
                 closer.Start()

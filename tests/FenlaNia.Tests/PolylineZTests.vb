@@ -279,7 +279,7 @@ Public Class PolylineZTests
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If TypeOf w Is FenlaNia.ResultForm Then w.Close()
+                                   If TypeOf w Is App.ResultForm Then w.Close()
                                Next
                            End Sub
         t.Start()
@@ -288,7 +288,7 @@ Public Class PolylineZTests
     End Sub
 
     Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As Form
-        Dim f As Form = CType(Activator.CreateInstance(GetType(FenlaNia.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), Form)
+        Dim f As Form = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), Form)
         f.Show()
         Return f
     End Function
