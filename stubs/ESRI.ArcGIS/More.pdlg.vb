@@ -14,8 +14,8 @@ Namespace ESRI.ArcGIS.ArcMapUI
     End Class
 End Namespace
 
-' ---- The profile on the page layout: units, symbols, group elements, rings, the page and its map
-' frame (only the members frmETS_ProfileOnLayout calls).
+' ---- The profile on the page layout: units, gradient fills, the page and its map frame (only the
+' members frmETS_ProfileOnLayout calls; its symbols, group elements and rings are in More.fix.vb).
 
 Namespace ESRI.ArcGIS.esriSystem
     Public Enum esriUnits
@@ -65,52 +65,7 @@ Namespace ESRI.ArcGIS.esriSystem
     End Class
 End Namespace
 
-Namespace stdole
-    ''' <summary>A font as the symbols take it: name, size and style.</summary>
-    Public Interface IFontDisp
-        Property Name() As String
-        Property Size() As Decimal
-        Property Bold() As Boolean
-        Property Italic() As Boolean
-        Property Underline() As Boolean
-    End Interface
-    Public Class StdFont
-        Implements IFontDisp
-        Public Property Name As String = "Arial" Implements IFontDisp.Name
-        Public Property Size As Decimal = 8 Implements IFontDisp.Size
-        Public Property Bold As Boolean Implements IFontDisp.Bold
-        Public Property Italic As Boolean Implements IFontDisp.Italic
-        Public Property Underline As Boolean Implements IFontDisp.Underline
-    End Class
-End Namespace
-
 Namespace ESRI.ArcGIS.Display
-    Public Enum esriSimpleLineStyle
-        esriSLSSolid = 0
-        esriSLSDash = 1
-        esriSLSDot = 2
-        esriSLSDashDot = 3
-        esriSLSDashDotDot = 4
-        esriSLSNull = 5
-        esriSLSInsideFrame = 6
-    End Enum
-    Public Enum esriSimpleMarkerStyle
-        esriSMSCircle = 0
-        esriSMSSquare = 1
-        esriSMSCross = 2
-        esriSMSX = 3
-        esriSMSDiamond = 4
-    End Enum
-    Public Enum esriSimpleFillStyle
-        esriSFSSolid = 0
-        esriSFSNull = 1
-        esriSFSHorizontal = 2
-        esriSFSVertical = 3
-        esriSFSForwardDiagonal = 4
-        esriSFSBackwardDiagonal = 5
-        esriSFSCross = 6
-        esriSFSDiagonalCross = 7
-    End Enum
     Public Enum esriGradientFillStyle
         esriGFSLinear = 0
         esriGFSRectangular = 1
@@ -122,19 +77,6 @@ Namespace ESRI.ArcGIS.Display
         esriCIELabAlgorithm = 1
         esriLabLChAlgorithm = 2
     End Enum
-    Public Enum esriTextHorizontalAlignment
-        esriTHALeft = 0
-        esriTHACenter = 1
-        esriTHARight = 2
-        esriTHAFull = 3
-    End Enum
-    Public Enum esriTextVerticalAlignment
-        esriTVATop = 0
-        esriTVACenter = 1
-        esriTVABaseline = 2
-        esriTVABottom = 3
-    End Enum
-
     Partial Public Interface IRgbColor
         Property Transparency() As Byte
     End Interface
@@ -149,52 +91,6 @@ Namespace ESRI.ArcGIS.Display
         Public Property Algorithm As esriColorRampAlgorithm Implements IAlgorithmicColorRamp.Algorithm
     End Class
 
-    Partial Public Interface ILineSymbol
-        Property Color() As IColor
-        Property Width() As Double
-    End Interface
-    Public Interface ISimpleLineSymbol
-        Inherits ILineSymbol
-        Property Style() As esriSimpleLineStyle
-    End Interface
-    Public Class SimpleLineSymbol
-        Implements ISimpleLineSymbol
-        Public Property Color As IColor Implements ILineSymbol.Color
-        Public Property Width As Double = 1 Implements ILineSymbol.Width
-        Public Property Style As esriSimpleLineStyle Implements ISimpleLineSymbol.Style
-    End Class
-
-    Partial Public Interface IMarkerSymbol
-        Property Color() As IColor
-        Property Size() As Double
-    End Interface
-    Public Interface ISimpleMarkerSymbol
-        Inherits IMarkerSymbol
-        Property Style() As esriSimpleMarkerStyle
-        Property Outline() As Boolean
-        Property OutlineColor() As IColor
-        Property OutlineSize() As Double
-    End Interface
-    Public Class SimpleMarkerSymbol
-        Implements ISimpleMarkerSymbol
-        Public Property Color As IColor Implements IMarkerSymbol.Color
-        Public Property Size As Double = 8 Implements IMarkerSymbol.Size
-        Public Property Style As esriSimpleMarkerStyle Implements ISimpleMarkerSymbol.Style
-        Public Property Outline As Boolean Implements ISimpleMarkerSymbol.Outline
-        Public Property OutlineColor As IColor Implements ISimpleMarkerSymbol.OutlineColor
-        Public Property OutlineSize As Double Implements ISimpleMarkerSymbol.OutlineSize
-    End Class
-
-    Partial Public Interface IFillSymbol
-        Property Outline() As ILineSymbol
-    End Interface
-    Partial Public Interface ISimpleFillSymbol
-        Property Style() As esriSimpleFillStyle
-    End Interface
-    Partial Public Class SimpleFillSymbol
-        Public Property Outline As ILineSymbol Implements IFillSymbol.Outline
-        Public Property Style As esriSimpleFillStyle Implements ISimpleFillSymbol.Style
-    End Class
     Public Interface IGradientFillSymbol
         Inherits IFillSymbol
         Property ColorRamp() As IAlgorithmicColorRamp
@@ -214,55 +110,15 @@ Namespace ESRI.ArcGIS.Display
         Public Property Style As esriGradientFillStyle Implements IGradientFillSymbol.Style
     End Class
 
-    Partial Public Interface ITextSymbol
-        Property Font() As stdole.IFontDisp
-        Property Size() As Double
-        Property Color() As IColor
-        Property HorizontalAlignment() As esriTextHorizontalAlignment
-        Property VerticalAlignment() As esriTextVerticalAlignment
-        Sub GetTextSize(ByVal hDC As Integer, ByVal transformation As ITransformation, ByVal text As String, ByRef xSize As Double, ByRef ySize As Double)
-    End Interface
     ''' <summary>The display's transformation, as the text size asks it.</summary>
     Public Interface ITransformation
     End Interface
     Partial Public Interface IDisplayTransformation
         Inherits ITransformation
     End Interface
-    Public Class TextSymbol
-        Implements ITextSymbol
-        Public Property Font As stdole.IFontDisp = New stdole.StdFont Implements ITextSymbol.Font
-        Public Property Size As Double = 8 Implements ITextSymbol.Size
-        Public Property Color As IColor Implements ITextSymbol.Color
-        Public Property HorizontalAlignment As esriTextHorizontalAlignment Implements ITextSymbol.HorizontalAlignment
-        Public Property VerticalAlignment As esriTextVerticalAlignment Implements ITextSymbol.VerticalAlignment
-        ''' <summary>The text's width and height in points, set in the symbol's font and size.</summary>
-        Public Sub GetTextSize(hDC As Integer, transformation As ITransformation, text As String, ByRef xSize As Double, ByRef ySize As Double) Implements ITextSymbol.GetTextSize
-            Dim st As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular
-            If Font.Bold Then st = st Or System.Drawing.FontStyle.Bold
-            If Font.Italic Then st = st Or System.Drawing.FontStyle.Italic
-            If Font.Underline Then st = st Or System.Drawing.FontStyle.Underline
-            Using f As New System.Drawing.Font(Font.Name, CSng(Size), st, System.Drawing.GraphicsUnit.Point), bmp As New System.Drawing.Bitmap(1, 1)
-                bmp.SetResolution(72, 72)
-                Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
-                    Dim sz As System.Drawing.SizeF = g.MeasureString(text, f)
-                    xSize = sz.Width
-                    ySize = sz.Height
-                End Using
-            End Using
-        End Sub
-    End Class
 End Namespace
 
 Namespace ESRI.ArcGIS.Carto
-    ''' <summary>Elements held together under one name on a view.</summary>
-    Public Class GroupElement
-        Implements IGroupElement, IElement, IElementProperties
-        Public Property Geometry As ESRI.ArcGIS.Geometry.IGeometry Implements IElement.Geometry
-        Public Property Name As String Implements IElementProperties.Name
-        Public Property Type As String = "Group" Implements IElementProperties.Type
-        Public Property CustomProperty As Object Implements IElementProperties.CustomProperty
-    End Class
-
     ''' <summary>The sheet of a page layout: its size in its units (a letter page in inches at
     ''' first).</summary>
     Public Interface IPage
@@ -332,38 +188,6 @@ Namespace ESRI.ArcGIS.Carto
 End Namespace
 
 Namespace ESRI.ArcGIS.Geometry
-    ''' <summary>A closed path.</summary>
-    Public Interface IRing
-        Inherits IGeometry
-        Sub Close()
-    End Interface
-    Public Class Ring
-        Inherits PartsGeometry
-        Implements IRing
-        Public Overrides ReadOnly Property GeometryType As esriGeometryType
-            Get
-                Return esriGeometryType.esriGeometryRing
-            End Get
-        End Property
-        ''' <summary>Repeats the first point at the end when the ring is open.</summary>
-        Public Sub Close() Implements IRing.Close
-            If Parts.Count = 0 OrElse Parts(0).Count = 0 Then Return
-            Dim a As IPoint = Parts(0)(0), b As IPoint = Parts(0)(Parts(0).Count - 1)
-            If a.X <> b.X OrElse a.Y <> b.Y Then Parts(0).Add(CType(CType(a, ESRI.ArcGIS.esriSystem.IClone).Clone(), IPoint))
-        End Sub
-    End Class
-
-    Partial Public Interface IGeometryCollection
-        Sub AddGeometry(ByVal inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing)
-    End Interface
-    Partial Public MustInherit Class PartsGeometry
-        ''' <summary>Adds the parts (paths, rings) of the given geometry as parts of this one.</summary>
-        Public Sub AddGeometry(inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IGeometryCollection.AddGeometry
-            Dim g As PartsGeometry = CType(CType(inGeometry, ESRI.ArcGIS.esriSystem.IClone).Clone(), PartsGeometry)
-            Parts.AddRange(g.Parts)
-        End Sub
-    End Class
-
     ''' <summary>The segments of a polygon: set to a rectangle.</summary>
     Public Interface ISegmentCollection
         Sub SetRectangle(ByVal inEnvelope As IEnvelope)

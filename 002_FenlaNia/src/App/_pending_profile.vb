@@ -1,47 +1,11 @@
-' TEMPORARY (profile branch): minimal versions of App members that other helpers own (the app helper
-' brings LayerFinder in) and that the profile window needs before those land. Only the members the
-' profile files call. The lead replaces every piece with the owners' versions at merge, then deletes
-' this file.
-Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.Geometry
+' TEMPORARY (profile branch): minimal versions of members the profile window needs before their
+' files are in the build. Only the members the profile files call. The lead replaces every piece
+' with the owners' versions at merge, then deletes this file.
 
+' TEMPORARY: the profile window's station marker on the map, which no file holds yet.
 Namespace Global.App
-
-    Public Module ProfileLayerConstants_Pending
-        Public Const gETPointType As String = "Raster"
-        Public Const gETBreakDelineateType As String = "Tin"
-        Public Const gETISurfaceType As String = "Surface"
-        Public Const gETTINBREAKAREA As String = "TinBreakArea"
-    End Module
-
-
-End Namespace
-
-' TEMPORARY (profile branch): its own dialogs and map-drawing helpers whose files are not in the
-' build yet (they need more of the ArcObjects stand-in); each piece is dropped as its file comes in.
-
-
-Namespace Global.App
-    Module GraphicElementHelpers
+    Partial Module GraphicElementHelpers
         Public Sub ShowStationOnMap(ByVal pPolyline As Object, ByVal station As Double, ByVal mode As String)
-        End Sub
-        Public Sub ETS_DeleteGraphicElements(ByVal sName As String, ByVal bMap As Boolean, ByVal bAll As Boolean)
-        End Sub
-        Public Sub ETS_DrawPolyline(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal lColor As Integer, ByVal dWidth As Double, ByVal iStyle As Integer)
-        End Sub
-        Public Sub ETS_DrawPoint(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal iStyle As Integer, ByVal lColor As Integer, ByVal dSize As Double)
-        End Sub
-        Public Sub ETS_GroupGraphicsByName(ByVal sElName As String, ByVal grNames As List(Of String), ByVal bMap As Boolean)
-        End Sub
-        Public Sub ETS_DrawPoint1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal bMap As Boolean, ByVal sName As String, ByVal pSimpleMarker As ESRI.ArcGIS.Display.IMarkerSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
-        End Sub
-        Public Sub ETS_DrawPolyline1(ByVal pPl As ESRI.ArcGIS.Geometry.IPolyline, ByVal bMap As Boolean, ByVal sName As String, ByVal pLineSymbol As ESRI.ArcGIS.Display.ILineSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
-        End Sub
-        Public Sub ETS_DrawPolygon1(ByVal pPolygon As ESRI.ArcGIS.Geometry.IPolygon, ByVal bMap As Boolean, ByVal sName As String, ByVal pFillSymbol As ESRI.ArcGIS.Display.IFillSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
-        End Sub
-        Public Sub ETS_DrawText1(ByVal pPoint As ESRI.ArcGIS.Geometry.IPoint, ByVal sText As String, ByVal bMap As Boolean, ByVal sName As String, ByVal pTextSymbol As ESRI.ArcGIS.Display.ITextSymbol, ByVal pGroupEl As ESRI.ArcGIS.Carto.IGroupElement)
-        End Sub
-        Public Sub ETS_DrawVisibilityOnMap(ByVal pPolyline As ESRI.ArcGIS.Geometry.IPolyline, ByVal visCollection As Collection)
         End Sub
     End Module
 End Namespace
