@@ -67,7 +67,7 @@ Partial Public Class ETS_CoreClass
     Private Shared Function RasterToRaster(ByVal r As IRaster, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
                                            ByVal kernel As Func(Of KGrid, KGrid), ByRef msg As String) As IRasterDataset2
         Try
-            Dim g As KGrid = EngineDataD1.GridOfRaster(r)
+            Dim g As KGrid = EngineDataD2.GridOfRaster(r)
             If g Is Nothing Then msg = ": no input raster" : Return Nothing
             Dim o As KGrid = kernel(g)
             If o Is Nothing Then msg = ": no cell of the input is left" : Return Nothing

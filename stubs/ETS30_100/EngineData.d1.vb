@@ -8,30 +8,6 @@ Imports ESRI.ArcGIS.DataSourcesRaster
 
 Friend Module EngineDataD1
 
-    ''' <summary>The cells of a raster (band 1) as a KGrid; Nothing when there is no raster.</summary>
-    Public Function GridOfRaster(ByVal r As IRaster) As KGrid
-        Dim props As IRasterProps = TryCast(r, IRasterProps)
-        If props Is Nothing Then Return Nothing
-        Dim w As Integer = props.Width, h As Integer = props.Height
-        Dim ext As IEnvelope = props.Extent
-        Dim ndObj As Object = props.NoDataValue
-        If TypeOf ndObj Is System.Array Then ndObj = CType(ndObj, System.Array).GetValue(0)
-        Dim nd As Double = If(ndObj Is Nothing, -9999.0, Convert.ToDouble(ndObj))
-        Dim g As New KGrid(w, h, ext.XMin, ext.YMin, (ext.XMax - ext.XMin) / w, nd)
-        Dim size As IPnt = New Pnt
-        size.SetCoords(w, h)
-        Dim block As IPixelBlock = r.CreatePixelBlock(size)
-        Dim tlc As IPnt = New Pnt
-        tlc.SetCoords(0, 0)
-        r.Read(tlc, block)
-        For row As Integer = 0 To h - 1
-            For col As Integer = 0 To w - 1
-                g.Values(row, col) = Convert.ToDouble(block.GetVal(0, col, row))
-            Next
-        Next
-        Return g
-    End Function
-
     ''' <summary>Whether a raster's cells are whole numbers (an integer pixel type).</summary>
     Public Function IsWhole(ByVal r As IRaster) As Boolean
         Dim props As IRasterProps = TryCast(r, IRasterProps)
