@@ -1,18 +1,24 @@
-' TEMPORARY (profile branch): minimal versions of members the profile window needs before their
-' files are in the build. Only the members the profile files call. The lead replaces every piece
-' with the owners' versions at merge, then deletes this file.
+' The profile window's station marker on the map and the names the profile window reads that no
+' other file holds, written from their callers.
+Imports ESRI.ArcGIS.Geometry
 
-' TEMPORARY: the profile window's station marker on the map, which no file holds yet.
 Namespace Global.App
     Partial Module GraphicElementHelpers
+        ''' <summary>Marks the station (distance along the profile line) on the map with a point
+        ''' graphic named after the chart tool, replacing the earlier mark of that tool.</summary>
         Public Sub ShowStationOnMap(ByVal pPolyline As Object, ByVal station As Double, ByVal mode As String)
+            Dim pCurve As ICurve = TryCast(pPolyline, ICurve)
+            If pCurve Is Nothing Then Exit Sub
+            Dim pPoint As IPoint = New Point
+            pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, station, False, pPoint)
+            ETS_DeleteGraphicElements("Station" & mode, True)
+            ETS_DrawPoint(pPoint, True, "Station" & mode)
         End Sub
     End Module
 End Namespace
 
 Namespace Global.App
-    ' PENDING (names/cmds): the names the profile window reads and no file holds yet.
-    Public Module ProfileNames_Pending
+    Public Module ProfileNames
         Public Const gstrERROR_CAPTION As String = "Error: "
     End Module
 
@@ -58,9 +64,9 @@ Namespace Global.App
 End Namespace
 
 Namespace Global.App
-    ' PENDING (names): the statistics dialog's row captions and number format, the save-data
+    ' the statistics dialog's row captions and number format, the save-data
     ' dialog's "every surface" entry.
-    Public Module ProfileStatsNames_Pending
+    Public Module ProfileStatsNames
         Public Const ET_STATISTICS As String = "Statistics"
         Public Const ET_STF_DIST_LONG As String = "Elevation change"
         Public Const ET_FLOW_DIST_TXT As String = "Slope distance"
@@ -80,12 +86,12 @@ Namespace Global.App
     End Module
 End Namespace
 
-' PENDING (names): the save-data dialog's "every surface" entry.
+' the save-data dialog's "every surface" entry.
 Public Module ETConstant
     Public Const EMPTY_SURFACE_NAME As String = "<All surfaces>"
 End Module
 
-' PENDING (names): the project dialog's layer states and project types.
+' the project dialog's layer states and project types.
 Public Module ETG
     Public Const STAT_IMPORTED_OK As String = "Imported"
     Public Const STAT_IMPORTED_ERROR As String = "Not found"
@@ -93,7 +99,7 @@ Public Module ETG
 End Module
 
 Namespace Global.App
-    ' PENDING (profile dialogs): written from frmETS_OpenProject, its one caller.
+    ' written from frmETS_OpenProject, its one caller.
     Partial Module SurfaceLayerHelpers
         ''' <summary>The numeric profile ID a new project's database ID (its first layer's name)
         ''' stands for; -1000000000.0 when the name is no number, so no ID can be made from it.</summary>
@@ -105,12 +111,12 @@ Namespace Global.App
     End Module
 End Namespace
 
-' PENDING (names): the save dialog title of the profile's "save to a new layer".
+' the save dialog title of the profile's "save to a new layer".
 Partial Public Module ETHelperFunctions
     Public Const ability_createfeature As String = "Save profile points as feature class"
 End Module
 
-' PENDING (names): the texts the profile-on-map dialog reads by key (line styles in the order of
+' the texts the profile-on-map dialog reads by key (line styles in the order of
 ' the map's line styles, its messages, the tag field of exported graphics), the culture its
 ' numbers are shown in, and the folder code of the last export.
 Partial Public Module ETHelperFunctions
@@ -146,10 +152,10 @@ Partial Public Module ETHelperFunctions
 End Module
 
 Namespace Global.App
-    ' PENDING (names): what the profile-on-layout dialog reads: its log texts (": " and the method
+    ' what the profile-on-layout dialog reads: its log texts (": " and the method
     ' the entry comes from), its label brackets, the number format of distances, and the profile
     ' and intersection types it draws, which are the chart's own type names.
-    Public Module ProfileLayoutNames_Pending
+    Public Module ProfileLayoutNames
         Public Const gcsError1 As String = "Error: "
         Public Const gcsOpenBr As String = "("
         Public Const gcsCloseBr As String = ")"
