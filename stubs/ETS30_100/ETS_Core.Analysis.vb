@@ -14,7 +14,6 @@ Partial Public Interface _ETS_Core
     Function ViewshedRaster(ByVal featureclass As IFeatureClass, ByVal pRaster As IRaster, ByVal rsName As String, ByVal rsPath As String, ByVal rsLayerName As String, ByVal heightValue As String, ByVal minmaxRes As Double, ByVal setRadius As Boolean, ByVal minRadius As Double, ByVal maxRadius As Double, ByVal refractCoef As Double, ByRef errMsg As String) As IRasterDataset
     Function ZonalStatistics(ByVal pInFeatureClass As IFeatureClass, ByVal pRaster As IRaster, ByVal sOutputFC As String, ByVal sParam As String, ByRef sParam2 As String) As IFeatureClass
     Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String) As IFeatureClass
-    Function ETG_ReplaceNoDataValues(ByVal strPath As String, ByVal strFileName As String, ByVal strExtension As String, ByVal cTargetSourceRaster As IRaster, ByVal cReplaceSourceRaster As IRaster, ByVal dblReplaceVal As Double, ByVal value1 As Boolean, ByRef False7 As Boolean) As IRasterDataset2
 End Interface
 
 Partial Public Class ETS_CoreClass
@@ -159,12 +158,6 @@ Partial Public Class ETS_CoreClass
             strMsg = "InterpolateContoursRaster: " & ex.Message
             Return Nothing
         End Try
-    End Function
-
-    ''' <summary>Called by ETS_GPReplaceNoData.vb.</summary>
-    Public Function ETG_ReplaceNoDataValues(ByVal strPath As String, ByVal strFileName As String, ByVal strExtension As String, ByVal cTargetSourceRaster As IRaster, ByVal cReplaceSourceRaster As IRaster, ByVal dblReplaceVal As Double, ByVal value1 As Boolean, ByRef False7 As Boolean) As IRasterDataset2 Implements _ETS_Core.ETG_ReplaceNoDataValues
-        
-        Return Nothing
     End Function
 
 End Class

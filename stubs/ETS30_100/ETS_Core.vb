@@ -1,6 +1,6 @@
 ' Replacement for the missing core engine assembly ETS30_100: ETS_Core, ETS_CoreClass and _ETS_Core
 ' are one class. Its methods are declared in partial files by job group (ETS_Core.Rasters.vb,
-' .Analysis.vb, .Features.vb, .ETTin.vb, .EsriTin.vb, .Polylines.vb, .Other.vb), each with the
+' .Analysis.vb, .Features.vb, .ETTin.vb, .EsriTin.vb, .Polylines.vb), each with the
 ' signature its callers imply. A method not written yet returns Nothing and says so in its ByRef
 ' message.
 
@@ -16,9 +16,4 @@ End Interface
 
 Partial Public Class ETS_CoreClass
     Implements ETS_Core
-
-    ''' <summary>The message of a computation that is not written yet.</summary>
-    Friend Shared Function NotWritten(ByVal name As String) As String
-        Return name & ": the computation is not written yet"
-    End Function
 End Class
