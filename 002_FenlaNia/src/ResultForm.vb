@@ -28,6 +28,13 @@ Public Class ResultForm
         Me.AcceptButton = m_ok
     End Sub
 
+    ''' <summary>The message (frmFeaturesTo3D).</summary>
+    Public ReadOnly Property txtResult As TextBox
+        Get
+            Return m_message
+        End Get
+    End Property
+
     ''' <summary>The message (frmZCharsWizard).</summary>
     Public ReadOnly Property txtViolMessage As TextBox
         Get

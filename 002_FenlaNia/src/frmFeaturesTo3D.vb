@@ -101,7 +101,7 @@ Public Class frmFeaturesTo3D
     Select Case e.KeyCode
       Case Windows.Forms.Keys.F1
         Dim strHelpString As String
-        ET_ShowHelp((Me.Handle.ToInt32), strHelpString)
+        HelpInvoker.ET_ShowHelp((Me.Handle.ToInt32), strHelpString)
     End Select
 
   End Sub
@@ -110,7 +110,7 @@ Public Class frmFeaturesTo3D
     Dim HelpValue As Integer
     HelpValue = (Me.Handle.ToInt32)
     Dim strHelpString As String
-    ET_ShowHelp(HelpValue, strHelpString)
+    HelpInvoker.ET_ShowHelp(HelpValue, strHelpString)
   End Sub
 
   'Cancel button handler
@@ -216,7 +216,7 @@ Public Class frmFeaturesTo3D
           ' Integer conversion goes through a temporary raster. The full raster is created from it
           ' before the temporary dataset is passed to delete, so keep that order.
           If ETG_NeedToChangeType(pInRaster) Then
-            Dim strOutDir As String = ETG_GetScratchDirectory()
+            Dim strOutDir As String = LicenseChecks.cc()
             Dim strTempRasterName As String = ETG_GetTempRasterName(ET_messages(ID_TEMP_RASTER), "")
             ' If the type cannot be changed, Finish returns with no message and no result form,
             ' and the dialog stays open.
@@ -368,7 +368,7 @@ Public Class frmFeaturesTo3D
   Private Sub SampleTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles SampleTextBox.KeyPress
     Dim IB As TextBox = CType(sender, TextBox)
     ' Keystrokes are filtered here, but IsNumeric in WizardStatus still guards the final text.
-    e.Handled = CheckDouble(IB, (e.KeyChar), False)
+    e.Handled = FilterNumericKey(IB, (e.KeyChar), False)
   End Sub
 
   Private Sub SampleTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SampleTextBox.TextChanged

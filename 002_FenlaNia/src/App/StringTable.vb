@@ -67,6 +67,10 @@ Namespace Global.App
             Return sw(id)
         End Function
 
+        Public Shared Function ET_messages(ByVal id As Integer) As String
+            Return sw(id)
+        End Function
+
     End Class
 
 End Namespace
