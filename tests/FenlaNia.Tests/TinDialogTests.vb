@@ -1,0 +1,152 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+
+''' <summary>The two shared TIN dialogs (frmMultipatchToFromPolygon, frmFeaturesTo3D) opened as the
+''' launcher opens them (class by name, mode key), the layers in the map, the output set as its
+''' chooser sets it, then Finish with the result window closed as soon as it shows.</summary>
+<Collection("EsriTin")>
+Public Class TinDialogTests
+
+    Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "TinDlg_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_dir)
+    End Sub
+
+    Private Function P(ByVal name As String) As String
+        Return Path.Combine(m_dir, name)
+    End Function
+
+    ''' <summary>The plane z = x over 0..10 as an Esri TIN folder.</summary>
+    Private Function PlaneTin() As String
+        TinFolder.Write(P("tin"), New Double()() {New Double() {0, 0, 0}, New Double() {10, 0, 10}, New Double() {0, 10, 0}, New Double() {10, 10, 10}})
+        Return P("tin")
+    End Function
+
+    ''' <summary>The square 2..8 as a polygon shapefile.</summary>
+    Private Function Square() As String
+        Dim fields As New Fields
+        Dim gd As New GeometryDef : gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
+        Dim shp As New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        fields.AddField(shp)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass("poly.shp", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim f As IFeature = fc.CreateFeature()
+        Dim g As New Polygon
+        Dim pts As New List(Of IPoint)
+        For Each xy As Double() In New Double()() {New Double() {2, 2}, New Double() {2, 8}, New Double() {8, 8}, New Double() {8, 2}, New Double() {2, 2}}
+            Dim q As New ESRI.ArcGIS.Geometry.Point : q.PutCoords(xy(0), xy(1)) : pts.Add(q)
+        Next
+        g.Parts.Add(pts)
+        f.Shape = g
+        f.Store()
+        Return P("poly.shp")
+    End Function
+
+    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
+        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
+        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
+        For Each file As String In paths
+            map.AddLayer(StandInData.OpenLayer(file))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    Private Shared Function Combo(ByVal f As Form, ByVal name As String) As ComboBox
+        Return CType(f.GetType().GetProperty(name, Inst).GetValue(f), ComboBox)
+    End Function
+
+    ''' <summary>Sets the output as the chooser does, calls Finish and returns the result window's message.</summary>
+    Private Shared Function Finish(ByVal f As Form, ByVal field As String, ByVal file As String, ByVal handler As String) As String
+        Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = file, .baseName = Path.GetFileNameWithoutExtension(file),
+                                                                 .locationPath = Path.GetDirectoryName(file), .classReplace = False}
+        f.GetType().GetField(field, Inst).SetValue(f, d)
+        Dim msg As String = Nothing
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If TypeOf w Is App.ResultForm Then msg = CType(w, App.ResultForm).dwf.Text : w.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            f.GetType().GetMethod(handler, Inst).Invoke(f, Nothing)
+        End Using
+        Return msg
+    End Function
+
+    ''' <summary>Opens frmMultipatchToFromPolygon in a mode as the launcher does ("=" keys are plain).</summary>
+    Private Shared Function Dialog(ByVal mode As String) As Form
+        Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia.frmMultipatchToFromPolygon", True), {mode}), Form)
+        f.Show()
+        Return f
+    End Function
+
+    Private Shared Function Rows(ByVal file As String) As List(Of IFeature)
+        Dim fc As IFeatureClass = StandInData.OpenFeatureClass(file)
+        Dim res As New List(Of IFeature)
+        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
+        Dim r As IFeature = cur.NextFeature()
+        While r IsNot Nothing
+            res.Add(r) : r = cur.NextFeature()
+        End While
+        Return res
+    End Function
+
+    Private Shared Function Num(ByVal f As IFeature, ByVal field As String) As Double
+        Return CDbl(f.Value(f.Fields.FindField(field)))
+    End Function
+
+    <Fact>
+    Public Sub PolygonToMultipatchDialogDrapesThePolygonOnTheEsriTin()
+        Dim map = MapWith(Square(), PlaneTin())
+        Dim msg As String
+        Using f = Dialog("tinpatch")
+            Assert.Equal({"poly"}, Combo(f, "cmbLay").Items.Cast(Of String).ToArray())
+            Assert.Equal({"tin"}, Combo(f, "cmbTINLay").Items.Cast(Of String).ToArray())
+            Combo(f, "cmbLay").SelectedIndex = 0 : Combo(f, "cmbTINLay").SelectedIndex = 0
+            msg = Finish(f, "m_FCdetails", P("patch.shp"), "cmdFinish_Click")
+        End Using
+        Assert.Equal(FenlaNia.ETMessages.ET_LOG_SUCCESS, msg)
+        Dim r = Rows(P("patch.shp")).Single()
+        ' The added layer holds multipatches (the stand-in's shapefile keeps their faces as polygon Z).
+        Dim added = Enumerable.Range(0, map.LayerCount).Select(Function(i) map.Layer(i)).Single(Function(l) l.Name = "patch")
+        Assert.Equal(esriGeometryType.esriGeometryMultiPatch, CType(added, ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass.ShapeType)
+        Assert.Equal(36 * Math.Sqrt(2), Num(r, "ET_Area3D"), 6)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub Polygon3DCharsDialogGivesTheSlopeOfThePlane()
+        Dim map = MapWith(Square(), PlaneTin())
+        Using f = Dialog("tinpatchchrs")
+            Combo(f, "cmbLay").SelectedIndex = 0 : Combo(f, "cmbTINLay").SelectedIndex = 0
+            Finish(f, "m_FCdetails", P("chars.shp"), "cmdFinish_Click")
+        End Using
+        Dim r = Rows(P("chars.shp")).Single()
+        Assert.Equal(45.0, Num(r, "ET_Slope"), 6)
+        Assert.Equal(5.0, Num(r, "ET_MeanZ"), 6)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub MultipatchToPolygonDialogWritesTheFootprint()
+        Dim map = MapWith(Square(), PlaneTin())
+        Using f = Dialog("tinpatch")
+            Combo(f, "cmbLay").SelectedIndex = 0 : Combo(f, "cmbTINLay").SelectedIndex = 0
+            Finish(f, "m_FCdetails", P("patch.shp"), "cmdFinish_Click")
+        End Using
+        Using f = Dialog("mptpol")
+            Assert.Equal({"patch"}, Combo(f, "cmbLay").Items.Cast(Of String).ToArray())
+            Combo(f, "cmbLay").SelectedIndex = 0
+            Finish(f, "m_FCdetails", P("foot.shp"), "cmdFinish_Click")
+        End Using
+        Dim r = Rows(P("foot.shp")).Single()
+        Assert.Equal(esriGeometryType.esriGeometryPolygon, r.Shape.GeometryType)
+        Assert.Equal(36.0, CType(r.Shape, IArea).Area, 6)
+        Assert.Equal(4, map.LayerCount)
+    End Sub
+
+End Class
