@@ -77,7 +77,7 @@ Public Class frmMultipatchToFromPolygon
             Dim iNoSel As Integer
             iNoSel = 0
             ' iNoSel greater than zero only produces a warning. The TIN list is still filled.
-            cColl = LayerFinder.ET_GfenlaNiaLayers(ETM.ET_OBJ_GTIN, False, iNoSel)
+            cColl = LayerFinder.ET_GfenlaNiaLayers(ETM.ET_OBJ_TINS, False, iNoSel)
             'check for no feature layers 
             If cColl Is Nothing Then
                 MsgBox(ETM.ET_ERR_NO_INPUTFEATURE_DATA, , ETM.ET_TITLE_INPUTDATA)
@@ -124,7 +124,7 @@ Public Class frmMultipatchToFromPolygon
 
             Dim iNoSel As Integer
             iNoSel = 0
-            cColl = LayerFinder.ET_GfenlaNiaLayers(ETM.ET_OBJ_GTIN, False, iNoSel)
+            cColl = LayerFinder.ET_GfenlaNiaLayers(ETM.ET_OBJ_TINS, False, iNoSel)
             'check for no feature layers 
             If cColl Is Nothing Then
                 MsgBox(ETM.ET_ERR_NO_INPUTFEATURE_DATA, , ETM.ET_TITLE_INPUTDATA)

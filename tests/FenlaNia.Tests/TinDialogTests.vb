@@ -26,6 +26,32 @@ Public Class TinDialogTests
         Return P("tin")
     End Function
 
+    ''' <summary>The plane z = x over 0..10 as an ET TIN, built by the Build TIN tool from its corners.</summary>
+    Private Function PlaneEtTin() As String
+        Dim fields As New Fields
+        Dim gd As New GeometryDef : gd.GeometryType_2 = esriGeometryType.esriGeometryPoint : gd.HasZ_2 = True
+        Dim shp As New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
+        fields.AddField(shp)
+        Dim h As New Field : h.Name_2 = "H" : h.Type_2 = esriFieldType.esriFieldTypeDouble : fields.AddField(h)
+        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass("corners.shp", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        For Each xy As Double() In New Double()() {New Double() {0, 0}, New Double() {10, 0}, New Double() {0, 10}, New Double() {10, 10}}
+            Dim f As IFeature = fc.CreateFeature()
+            Dim q As New ESRI.ArcGIS.Geometry.Point : q.PutCoords(xy(0), xy(1)) : q.Z = xy(0) : q.ZAware = True
+            f.Shape = q : f.Value(fc.FindField("H")) = xy(0) : f.Store()
+        Next
+        Dim tool As ESRI.ArcGIS.Geoprocessing.IGPFunction = New FenlaNia.ETS_GPBuildTIN
+        Dim pars As ESRI.ArcGIS.esriSystem.IArray = tool.ParameterInfo
+        Dim texts = {P("corners.shp"), P("etin.shp"), "H"}
+        For i As Integer = 0 To 2
+            Dim par = CType(pars.Element(i), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            CType(par, ESRI.ArcGIS.Geoprocessing.IGPParameterEdit).Value = par.DataType.CreateValue(texts(i))
+        Next
+        Dim env As New ESRI.ArcGIS.Geoprocessing.GPEnvironmentManager With {.OverwriteOutput = True}
+        tool.Validate(pars, True, env)
+        tool.Execute(pars, Nothing, env, New ESRI.ArcGIS.Geodatabase.GPMessages)
+        Return P("etin.shp")
+    End Function
+
     ''' <summary>The square 2..8 as a polygon shapefile.</summary>
     Private Function Square() As String
         Dim fields As New Fields
@@ -146,6 +172,28 @@ Public Class TinDialogTests
         Dim r = Rows(P("foot.shp")).Single()
         Assert.Equal(esriGeometryType.esriGeometryPolygon, r.Shape.GeometryType)
         Assert.Equal(36.0, CType(r.Shape, IArea).Area, 6)
+        Assert.Equal(4, map.LayerCount)
+    End Sub
+
+    <Fact>
+    Public Sub PolygonDialogsTakeTheEtTinToo()
+        Dim map = MapWith(Square(), PlaneEtTin())
+        Dim msg As String
+        Using f = Dialog("tinpatch")
+            Assert.Equal({"etin"}, Combo(f, "cmbTINLay").Items.Cast(Of String).ToArray())
+            Combo(f, "cmbLay").SelectedItem = "poly" : Combo(f, "cmbTINLay").SelectedIndex = 0
+            msg = Finish(f, "m_FCdetails", P("patch.shp"), "cmdFinish_Click")
+        End Using
+        Assert.Equal(FenlaNia.ETMessages.ET_LOG_SUCCESS, msg)
+        ' The class the engine returned, as added to the map (the file's faces do not read back as one polygon).
+        Dim added = CType(Enumerable.Range(0, map.LayerCount).Select(Function(i) map.Layer(i)).Single(Function(l) l.Name = "patch"), ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass
+        Assert.Equal(esriGeometryType.esriGeometryMultiPatch, added.ShapeType)
+        Assert.Equal(36 * Math.Sqrt(2), CDbl(added.GetFeature(0).Value(added.FindField("ET_Area3D"))), 6)
+        Using f = Dialog("tinpatchchrs")
+            Combo(f, "cmbLay").SelectedItem = "poly" : Combo(f, "cmbTINLay").SelectedIndex = 0
+            Finish(f, "m_FCdetails", P("chars.shp"), "cmdFinish_Click")
+        End Using
+        Assert.Equal(45.0, Num(Rows(P("chars.shp")).Single(), "ET_Slope"), 6)
         Assert.Equal(4, map.LayerCount)
     End Sub
 

@@ -6,7 +6,9 @@ Public Module ETMessages
     ''' <summary>Input-list keys for LayerFinder.ET_GetProjectedFL: multipatch and polygon layers.</summary>
     Public Const ET_OBJ_MULTIPATCH As String = gETSpotMPolyLayerType_CNA
     Public Const ET_OBJ_POLYGON As String = gETBreakAreaLayerType_CNA
-    ''' <summary>TIN list key of ET_GfenlaNiaLayers and the surface type of an Esri TIN layer.</summary>
+    ''' <summary>TIN list key of ET_GfenlaNiaLayers: Esri TINs and ET TINs, the two surfaces Finish takes.</summary>
+    Public Const ET_OBJ_TINS As String = gETOverviewBreakType
+    ''' <summary>Surface type of an Esri TIN layer.</summary>
     Public Const ET_OBJ_GTIN As String = gETBreakDelineateType
     ''' <summary>Surface type of an ET TIN (polygon Z TIN) layer.</summary>
     Public Const ET_OBJ_GFCTIN As String = gETTINBREAKAREA
