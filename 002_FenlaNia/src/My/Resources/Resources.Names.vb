@@ -245,7 +245,7 @@ Namespace My.Resources
         ''' <summary>msg, read in frmETG_FeaturesToRaster.vb:25</summary>
         Friend ReadOnly Property ETGeoWizardsCaption() As String
             Get
-                Return "Etgeo wizards caption"
+                Return "Wizards"
             End Get
         End Property
         ''' <summary>msg, read in ETS_GPEsriTINToPolygonZ.vb:463</summary>
@@ -617,13 +617,13 @@ Namespace My.Resources
         ''' <summary>label, read in frmETG_FeaturesToRaster.vb:77</summary>
         Friend ReadOnly Property strETGeoWizardHelp_FeaturesToRaster() As String
             Get
-                Return "Etgeo wizard help features to raster"
+                Return "Features to raster"
             End Get
         End Property
         ''' <summary>msg, read in frmETG_FeaturesToRaster.vb:274</summary>
         Friend ReadOnly Property strETGeoWizardsCaption() As String
             Get
-                Return "Etgeo wizards caption"
+                Return "Wizards"
             End Get
         End Property
         ''' <summary>label, read in ETS_GPCleanPolylineZSpikes.vb:141</summary>
