@@ -1,4 +1,3 @@
-Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -11,15 +10,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
     ''' m_SpatialRef; the boxes' TextChanged then decides whether Finish is enabled.</summary>
     Private Sub ET_FillXYCoordsFromLayer()
         Dim sName As String = If(cmbLayExtent.SelectedItem Is Nothing, "", CStr(cmbLayExtent.SelectedItem))
-        If sName = "" Then Exit Sub
-        Dim pGeoDs As IGeoDataset = Nothing
-        Dim pFLayer As IFeatureLayer = LayerFinder.ET_getLayer(sName)
-        If pFLayer IsNot Nothing Then
-            pGeoDs = TryCast(pFLayer.FeatureClass, IGeoDataset)
-        Else
-            Dim pRLayer As IRasterLayer = LayerFinder.ET_GetRasterLayer(sName)
-            If pRLayer IsNot Nothing Then pGeoDs = TryCast(RasterHelpers.ETG_OpenRasterFromLayer(pRLayer), IGeoDataset)
-        End If
+        Dim pGeoDs As IGeoDataset = LayerFinder.ET_GetLayerGeoDataset(sName)
         If pGeoDs Is Nothing Then Exit Sub
         If pGeoDs.SpatialReference IsNot Nothing Then m_SpatialRef = pGeoDs.SpatialReference
         Dim pEnv As IEnvelope = pGeoDs.Extent

@@ -1,4 +1,3 @@
-Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
@@ -11,16 +10,7 @@ Partial Public Class frmETG_ConstantRandom
     ''' its units, then checks whether Finish may be enabled.</summary>
     Private Sub UpdateLayerInfo()
         Dim sName As String = If(cmbLay.SelectedItem Is Nothing, "", CStr(cmbLay.SelectedItem))
-        Dim pGeoDs As IGeoDataset = Nothing
-        If sName <> "" Then
-            Dim pFLayer As IFeatureLayer = LayerFinder.ET_getLayer(sName)
-            If pFLayer IsNot Nothing Then
-                pGeoDs = TryCast(pFLayer.FeatureClass, IGeoDataset)
-            Else
-                Dim pRLayer As IRasterLayer = LayerFinder.ET_GetRasterLayer(sName)
-                If pRLayer IsNot Nothing Then pGeoDs = TryCast(RasterHelpers.ETG_OpenRasterFromLayer(pRLayer), IGeoDataset)
-            End If
-        End If
+        Dim pGeoDs As IGeoDataset = LayerFinder.ET_GetLayerGeoDataset(sName)
         If pGeoDs IsNot Nothing Then
             Dim pEnv As IEnvelope = pGeoDs.Extent
             MinXTextBox.Text = CStr(pEnv.XMin)

@@ -48,7 +48,7 @@ Partial Public Class ETS_CoreClass
             Next
         Next
         Try
-            Return EngineDataE.WriteGrid(g, folder, name, whole, EngineDataE.SpatialReferenceOf(srcData))
+            Return EngineDataE.WriteGrid(g, folder, name, whole, EngineData.SpatialReferenceOf(srcData))
         Catch ex As Exception
             msg = "cannot write " & System.IO.Path.Combine(folder, name) & ": " & ex.Message
             Return Nothing
@@ -243,7 +243,7 @@ Partial Public Class ETS_CoreClass
                 If f.Type = esriFieldType.esriFieldTypeOID OrElse f.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
                 extra.Add(f) : srcIdx.Add(i)
             Next
-            Dim outFc As IFeatureClass = EngineDataE.NewFeatureClass(strOutFeat, pInputFeatures.ShapeType, EngineDataE.SpatialReferenceOf(pInputFeatures), extra)
+            Dim outFc As IFeatureClass = EngineDataD2.NewFeatureClass(strOutFeat, pInputFeatures.ShapeType, True, EngineData.SpatialReferenceOf(pInputFeatures), extra)
             Dim cur As IFeatureCursor = pInputFeatures.Search(Nothing, False)
             Dim feat As IFeature = cur.NextFeature()
             While feat IsNot Nothing

@@ -101,34 +101,6 @@ Friend Module EngineDataE
         Return AsciiGridDataset.Open(p)
     End Function
 
-    Public Function SpatialReferenceOf(ByVal o As Object) As ISpatialReference
-        Dim gd As IGeoDataset = TryCast(o, IGeoDataset)
-        Return If(gd Is Nothing, Nothing, gd.SpatialReference)
-    End Function
-
-    ''' <summary>A new Z-aware shapefile feature class at a full path (".shp" added when missing): shape
-    ''' field of the given type, then the extra fields; an existing one is replaced.</summary>
-    Public Function NewFeatureClass(ByVal fullPath As String, ByVal geomType As esriGeometryType,
-                                    ByVal sr As ISpatialReference, ByVal extra As IList(Of IField)) As IFeatureClass
-        Dim folder As String = System.IO.Path.GetDirectoryName(fullPath)
-        Dim name As String = System.IO.Path.GetFileName(fullPath)
-        If Not name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name &= ".shp"
-        StandInData.DeletePath(System.IO.Path.Combine(folder, name))
-        Dim flds As IFieldsEdit = New Fields
-        Dim oid As IFieldEdit = New Field
-        oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID
-        flds.AddField(oid)
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = geomType : gd.HasZ_2 = True : gd.SpatialReference_2 = sr
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        flds.AddField(shp)
-        For Each f As IField In extra
-            flds.AddField(f)
-        Next
-        Return CType(New FolderWorkspace(folder), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-    End Function
-
     ''' <summary>The geometry with every vertex's Z read from the surface (defaultZ off the surface).</summary>
     Public Function Draped(ByVal g As IGeometry, ByVal surface As KGrid, ByVal defaultZ As Double) As IGeometry
         Dim p As IPoint = TryCast(g, IPoint)
