@@ -20,10 +20,8 @@ Public Class RasterToolsTests
     End Function
 
     Private Function Grid(ByVal name As String, ByVal rows As String) As IRaster
-        File.WriteAllText(Path.Combine(m_dir, name), "ncols 2" & vbLf & "nrows 2" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
-                          "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
-        Dim ws As ESRI.ArcGIS.DataSourcesRaster.IRasterWorkspace = New ESRI.ArcGIS.DataSourcesRaster.RasterWorkspaceFactory().OpenFromFile(m_dir, 0)
-        Return CType(ws.OpenRasterDataset(name), IRasterDataset2).CreateFullRaster()
+        TestGrids.WriteAsciiGrid(m_dir, name, rows)
+        Return TestGrids.OpenRaster(m_dir, name)
     End Function
 
     Private Function Cells(ByVal name As String) As Double(,)

@@ -58,8 +58,7 @@ Public Class RastersFromFeaturesTests
     Private Function Grid(ByVal name As String, ByVal header As String, ByVal rows As String) As IRaster
         File.WriteAllText(Path.Combine(m_dir, name), header & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf &
                           "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
-        Dim ws As ESRI.ArcGIS.DataSourcesRaster.IRasterWorkspace = New ESRI.ArcGIS.DataSourcesRaster.RasterWorkspaceFactory().OpenFromFile(m_dir, 0)
-        Return CType(ws.OpenRasterDataset(name), IRasterDataset2).CreateFullRaster()
+        Return TestGrids.OpenRaster(m_dir, name)
     End Function
 
     Private Function Cells(ByVal name As String) As Double(,)

@@ -19,11 +19,7 @@ Public Class RastersFromRastersTests
 
     ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
     Private Function Grid(ByVal name As String, ByVal rows As String) As String
-        Dim lines() As String = rows.Split(ControlChars.Lf)
-        Dim p As String = Path.Combine(m_dir, name)
-        File.WriteAllText(p, "ncols " & lines(0).Split(" "c).Length & vbLf & "nrows " & lines.Length & vbLf &
-                          "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf & rows)
-        Return p
+        Return TestGrids.WriteAsciiGrid(m_dir, name, rows)
     End Function
 
     ''' <summary>A polygon shapefile holding one rectangle.</summary>
