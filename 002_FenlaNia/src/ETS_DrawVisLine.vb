@@ -111,7 +111,7 @@ Public NotInheritable Class ETS_DrawVisLine
     End Sub
     ''' <summary>
     ''' Enabled only when the active view is a map rather than a layout, a profile surface is named,
-    ''' that surface is not imagery, and any open profile form is showing a "VisLine" profile.
+    ''' that surface is not imagery, and any open profile form is showing a line-of-sight profile.
     ''' </summary>
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
@@ -128,7 +128,7 @@ Public NotInheritable Class ETS_DrawVisLine
                         m_bEnable = False
                     ElseIf ProfileForm IsNot Nothing Then
                         If Not ProfileForm.IsDisposed Then
-                            If ProfileForm.DisplayType = "VisLine" Then
+                            If ProfileForm.DisplayType = StringTable.sw(42539) Then
                                 m_bEnable = True
                             Else
                                 m_bEnable = False
@@ -265,8 +265,8 @@ Public NotInheritable Class ETS_DrawVisLine
             Else
                 Exit Sub
             End If
-            ' "VisLine" is the display type that Enabled checks on ProfileForm.
-            newVisibilityProfile(pLine, "VisLine")
+            ' The line-of-sight display type is the one Enabled checks on ProfileForm.
+            newVisibilityProfile(pLine, StringTable.sw(42539))
 
         Catch ex As Exception
             MsgBox("Error setting symbol: " & ex.Message)

@@ -115,7 +115,7 @@ Public NotInheritable Class ETS_DrawVisObserver
                         m_bEnable = False
                     ElseIf ProfileForm IsNot Nothing Then
                         If Not ProfileForm.IsDisposed Then
-                            If ProfileForm.DisplayType = "VisLine" Then
+                            If ProfileForm.DisplayType = StringTable.sw(42539) Then
                                 m_bEnable = True
                             Else
                                 m_bEnable = False
@@ -189,9 +189,9 @@ Public NotInheritable Class ETS_DrawVisObserver
                     ' A click exactly on observer 2 gives a zero-length line, so no profile is
                     ' drawn.
                     If pLine.Length > 0 Then
-                        ' The "VisLine" display type keeps both tools enabled while this profile
+                        ' The line-of-sight display type keeps both tools enabled while this profile
                         ' is open.
-                        newVisibilityProfile(pLine, "VisLine")
+                        newVisibilityProfile(pLine, StringTable.sw(42539))
                     End If
                 End If
             End If

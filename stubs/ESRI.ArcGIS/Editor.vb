@@ -1,6 +1,6 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects), namespace ESRI.ArcGIS.Editor: the editor
-' extension as the map tools ask it (edit state, operations, snapping). The stand-in has no edit
-' session; only the members FenlaNia calls.
+' extension as the map tools ask it (edit state, operations, snapping), and the edit session the
+' user opens in ArcMap on a workspace with a target layer; only the members FenlaNia calls.
 
 Imports ESRI.ArcGIS.Geometry
 
@@ -19,11 +19,14 @@ Namespace ESRI.ArcGIS.Editor
         Sub StartOperation()
         Sub StopOperation(ByVal menuText As String)
         Sub InvertAgent(ByVal loc As IPoint, ByVal hDC As Integer)
+        Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace)
+        Sub StopEditing(ByVal saveChanges As Boolean)
     End Interface
 
     ''' <summary>The layer edits go to.</summary>
     Public Interface IEditLayers
         ReadOnly Property CurrentLayer() As ESRI.ArcGIS.Carto.IFeatureLayer
+        Sub SetCurrentLayer(ByVal layer As ESRI.ArcGIS.Carto.IFeatureLayer, ByVal subtype As Integer)
     End Interface
 
     ''' <summary>Moves a point onto the nearest snapping agent's location, if any.</summary>
@@ -31,17 +34,30 @@ Namespace ESRI.ArcGIS.Editor
         Function SnapPoint(ByVal point As IPoint) As Boolean
     End Interface
 
-    ''' <summary>An editor with no edit session open: nothing is being edited, and with no snapping
-    ''' agents a point is never snapped.</summary>
+    ''' <summary>The editor: editing between StartEditing and StopEditing, which keeps the target
+    ''' layer's new features when asked; with no snapping agents a point is never snapped.</summary>
     Public Class Editor
         Implements IEditor, IEditLayers, ISnapEnvironment
         Private ReadOnly m_display As New ESRI.ArcGIS.Display.ScreenDisplay()
         Private m_operations As Integer
+        Private m_editing As Boolean
+        Private m_layer As ESRI.ArcGIS.Carto.IFeatureLayer
         Public ReadOnly Property EditState() As esriEditState Implements IEditor.EditState
             Get
-                Return esriEditState.esriStateNotEditing
+                Return If(m_editing, esriEditState.esriStateEditing, esriEditState.esriStateNotEditing)
             End Get
         End Property
+        Public Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace) Implements IEditor.StartEditing
+            m_editing = True
+        End Sub
+        Public Sub StopEditing(ByVal saveChanges As Boolean) Implements IEditor.StopEditing
+            Dim fc As ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass = If(m_layer Is Nothing, Nothing, TryCast(m_layer.FeatureClass, ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass))
+            If saveChanges AndAlso fc IsNot Nothing Then fc.Save()
+            m_editing = False
+        End Sub
+        Public Sub SetCurrentLayer(ByVal layer As ESRI.ArcGIS.Carto.IFeatureLayer, ByVal subtype As Integer) Implements IEditLayers.SetCurrentLayer
+            m_layer = layer
+        End Sub
         Public ReadOnly Property Display() As ESRI.ArcGIS.Display.IScreenDisplay Implements IEditor.Display
             Get
                 Return m_display
@@ -58,7 +74,7 @@ Namespace ESRI.ArcGIS.Editor
         End Sub
         Public ReadOnly Property CurrentLayer() As ESRI.ArcGIS.Carto.IFeatureLayer Implements IEditLayers.CurrentLayer
             Get
-                Return Nothing
+                Return If(m_editing, m_layer, Nothing)
             End Get
         End Property
         Public Function SnapPoint(ByVal point As IPoint) As Boolean Implements ISnapEnvironment.SnapPoint

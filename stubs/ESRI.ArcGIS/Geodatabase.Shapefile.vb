@@ -151,6 +151,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             If src IsNot Nothing Then f.Values = New List(Of Object)(src.Values)
             f.Shape = buffer.Shape
             m_fc.AddFeature(f)
+            m_fc.MarkUnsaved()
             Return f.OID
         End Function
         Public Sub UpdateFeature(feature As IFeature) Implements IFeatureCursor.UpdateFeature
@@ -204,8 +205,35 @@ Namespace ESRI.ArcGIS.Geodatabase
             Save()
         End Sub
 
+        ''' <summary>Classes with inserted features not yet flushed. As ArcObjects writes a buffered
+        ''' insert cursor's features when the cursor is released, they are written before their file
+        ''' is read again, or when the program ends.</summary>
+        Private Shared ReadOnly s_unsaved As New HashSet(Of ShapefileFeatureClass)
+
+        Shared Sub New()
+            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) SaveUnsaved(Nothing)
+        End Sub
+
+        Friend Sub MarkUnsaved()
+            SyncLock s_unsaved
+                s_unsaved.Add(Me)
+            End SyncLock
+        End Sub
+
+        ''' <summary>Writes the unsaved classes stored at path (all of them when path is Nothing).</summary>
+        Friend Shared Sub SaveUnsaved(ByVal path As String)
+            Dim due As List(Of ShapefileFeatureClass)
+            SyncLock s_unsaved
+                due = s_unsaved.Where(Function(c) path Is Nothing OrElse c.Path.Replace("\"c, "/"c) = path.Replace("\"c, "/"c)).ToList()
+            End SyncLock
+            For Each c In due
+                c.Save()
+            Next
+        End Sub
+
         ''' <summary>Reads a shapefile: schema from its dbf, shapes with Z where the file has them.</summary>
         Friend Shared Function Load(ByVal path As String) As ShapefileFeatureClass
+            SaveUnsaved(path)
             Dim shapeType As ShapeType = Shapefile.GetShapeType(path)
             Dim hasZ As Boolean = shapeType.HasZ() OrElse shapeType = NetTopologySuite.IO.Esri.ShapeType.MultiPatch
             Dim fields As New Fields
@@ -256,6 +284,9 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>Writes the whole feature class back to its shapefile.</summary>
         Friend Sub Save()
+            SyncLock s_unsaved
+                s_unsaved.Remove(Me)
+            End SyncLock
             Dim dir As String = System.IO.Path.GetDirectoryName(Path)
             If dir <> "" Then System.IO.Directory.CreateDirectory(dir)
             Dim dbf As New List(Of NetTopologySuite.IO.Esri.Dbf.Fields.DbfField)

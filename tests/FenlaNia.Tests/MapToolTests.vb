@@ -199,7 +199,7 @@ Public Class MapToolTests
         Assert.True(tool.Enabled)
         tool.OnClick()
         Drag(tool, 10, 10, 70, 50)
-        AssertOpenFor("VisLine", 10, 10, 70, 50)
+        AssertOpenFor(App.StringTable.sw(42539), 10, 10, 70, 50)
         ' Its two observers and the visible and hidden stretches are on the map; a new observer 1
         ' redraws the line from there.
         Assert.Equal({"ProfObserver1", "ProfObserver2", App.StringTable.sw(95694)}, Graphics(map).Select(Function(g) CType(g, IElementProperties).Name).ToArray())
@@ -208,7 +208,7 @@ Public Class MapToolTests
         Assert.True(observer.Enabled)
         observer.OnClick()
         Click(observer, 20, 80)
-        AssertOpenFor("VisLine", 20, 80, 70, 50)
+        AssertOpenFor(App.StringTable.sw(42539), 20, 80, 70, 50)
         CloseProfile()
     End Sub
 

@@ -62,27 +62,37 @@ Public Class ProfileDialogTests
 
     ''' <summary>A point layer "wells" (fields NAME, DEPTH) in the window's map, one well at (50, 35).</summary>
     Private Sub AddWells()
+        AddPointLayer("wells", False, {"NAME", "DEPTH"}, {ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble}, 50, 35)
+    End Sub
+
+    ''' <summary>A point shapefile layer of the given fields and points (x, y pairs) in the window's map.</summary>
+    Private Function AddPointLayer(ByVal name As String, ByVal hasZ As Boolean, ByVal names() As String, ByVal types() As ESRI.ArcGIS.Geodatabase.esriFieldType, ParamArray xy() As Double) As ILayer
         Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
         Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
         gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
-        For Each fd In {("Shape", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry), ("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}
+        gd.HasZ_2 = hasZ
+        For i As Integer = -1 To names.Length - 1
             Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-            fe.Name_2 = fd.Item1 : fe.Type_2 = fd.Item2
-            If fd.Item1 = "Shape" Then fe.GeometryDef_2 = gd
+            fe.Name_2 = If(i < 0, "Shape", names(i))
+            fe.Type_2 = If(i < 0, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry, types(i))
+            If i < 0 Then fe.GeometryDef_2 = gd
             flds.AddField(fe)
         Next
-        Dim fc = CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass("wells", flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
-        Dim buf = fc.CreateFeatureBuffer()
-        Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.PutCoords(50, 35)
-        buf.Shape = p
+        Dim fc = CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
         Dim cur = fc.Insert(True)
-        cur.InsertFeature(buf)
+        For i As Integer = 0 To xy.Length - 1 Step 2
+            Dim buf = fc.CreateFeatureBuffer()
+            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
+            p.PutCoords(xy(i), xy(i + 1))
+            buf.Shape = p
+            cur.InsertFeature(buf)
+        Next
         cur.Flush()
-        Dim lw As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "wells.shp"))
-        lw.Name = "wells"
-        CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(lw)
-    End Sub
+        Dim layer As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, name & ".shp"))
+        layer.Name = name
+        CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(layer)
+        Return layer
+    End Function
 
     Private Shared Sub Raise(ByVal o As Object, ByVal handler As String)
         o.GetType().GetMethod(handler, Inst).Invoke(o, {o, EventArgs.Empty})
@@ -135,14 +145,23 @@ Public Class ProfileDialogTests
             v.cmbSurface.Text = "plane"
             v.txtBase.Text = "0"
             v.txtZScale.Text = "1"
+            v.opLeft.Checked = True
             v.GetType().GetMethod("Main_CalcVertices", Inst).Invoke(v, Nothing)
             Dim data = CType(v.GetType().GetField("pDataSegments", Inst).GetValue(v), List(Of IPolyline))
             ' Stations 10 ... 50 lie between the line's ends: one line each, as long as the
-            ' height (z = x + 60) times the scale, square to the line.
+            ' height (z = x + 60) times the scale, square to the line, on its left (north).
             Assert.Equal(5, data.Count)
-            Assert.Equal(90.0, data(0).Length, 3)
             Assert.Equal(30.0, data(0).FromPoint.X, 3)
             Assert.Equal(30.0, data(0).ToPoint.X, 3)
+            Assert.Equal(120.0, data(0).ToPoint.Y, 3)
+            ' The line's ends get the vertex lines: 80 high at its start, 140 at its end.
+            Dim ends = CType(v.GetType().GetField("pCrossSegments", Inst).GetValue(v), List(Of IPolyline))
+            Assert.Equal({20.0, 80.0}, ends.Select(Function(l) l.FromPoint.X).ToArray())
+            Assert.Equal({110.0, 170.0}, ends.Select(Function(l) l.ToPoint.Y).ToArray())
+            v.opRight.Checked = True
+            v.GetType().GetMethod("Main_CalcVertices", Inst).Invoke(v, Nothing)
+            data = CType(v.GetType().GetField("pDataSegments", Inst).GetValue(v), List(Of IPolyline))
+            Assert.Equal(-60.0, data(0).ToPoint.Y, 3)
         End Using
     End Sub
 
@@ -208,6 +227,36 @@ Public Class ProfileDialogTests
                 el = layout.Next()
             Loop
             Assert.Equal({"ETSProfile_LayoutGraphics", "ETSProfile_LayoutGraphics1"}, names.OrderBy(Function(n) n).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavingInTheEditedLayerAddsAPointZAtEveryStation()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow()
+            Dim layer As ILayer = AddPointLayer("stations", True, {"LevelHigh"}, {ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString})
+            ' The edit session the user opens in ArcMap, on the layer the profile is saved in.
+            Dim editor = CType(FenlaNia.ETHelperFunctions.m_App.FindExtensionByCLSID(New ESRI.ArcGIS.esriSystem.UID With {.Value = "esriEditor.Editor"}), ESRI.ArcGIS.Editor.IEditor)
+            editor.StartEditing(Nothing)
+            CType(editor, ESRI.ArcGIS.Editor.IEditLayers).SetCurrentLayer(CType(layer, IFeatureLayer), 0)
+            Using d As New FenlaNia.frmETS_SaveInLayer(f)
+                d.pPolyline = Line()
+                d.SurfaceComboBox.Items.Add("plane")
+                d.SurfaceComboBox.Text = "plane"
+                Raise(d, "cmbSurface_TextChanged")
+                Raise(d, "btnSave_Click")
+            End Using
+            editor.StopEditing(True)
+            Dim fc = CType(ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, "stations.shp")), IFeatureLayer).FeatureClass
+            Assert.Equal(7, fc.FeatureCount(Nothing))
+            Dim cursor = fc.Search(Nothing, False)
+            For i As Integer = 1 To 3
+                cursor.NextFeature()
+            Next
+            ' The fourth station, 30 along the line, lies at (50, 30) where z = 110.
+            Dim fourth = cursor.NextFeature()
+            Dim p As IPoint = CType(fourth.Shape, IPoint)
+            Assert.Equal({50.0, 30.0, 110.0}, {p.X, p.Y, p.Z})
+            Assert.Equal("30", CStr(fourth.Value(fc.FindField("LevelHigh"))))
         End Using
     End Sub
 

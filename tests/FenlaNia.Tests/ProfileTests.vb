@@ -150,4 +150,48 @@ Public Class ProfileTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheSightLineTurnsAboutItsObserverByTheRotationAngle()
+        MapWithPlane()
+        App.AppConfig.Settings.SampleDistance = 10
+        Dim angle As Double = App.AppConfig.Settings.VisRotationAngle
+        App.AppConfig.Settings.VisRotationAngle = 90
+        App.WindowInterop.ProfileName = "plane"
+        App.SurfaceLayerHelpers.newVisibilityProfile(Line(20, 30, 80, 30), App.StringTable.sw(42539))
+        Using f As FenlaNia.frmETS_Profile = App.WindowInterop.ProfileForm
+            f.RotateForwardButton.PerformClick()
+            ' A quarter turn about (20, 30) points the line north, where z = 20 + 2y.
+            Assert.Equal(20.0, f.pPolyline.ToPoint.X, 3)
+            Assert.Equal(90.0, f.pPolyline.ToPoint.Y, 3)
+            Assert.Equal(200.0F, CType(f.cControl.ColProfiles("plane"), Profile).pointList.Last().Height, 3)
+            f.RotateBackwardButton.PerformClick()
+            Assert.Equal(80.0, f.pPolyline.ToPoint.X, 3)
+        End Using
+        App.AppConfig.Settings.VisRotationAngle = angle
+        App.WindowInterop.ProfileForm = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub CrossSectionsStepAlongTheLineAndStopAtItsEnds()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30))
+            ' As the cross-section dialog leaves them: sections 20 long, 25 apart, from the start.
+            App.WindowInterop.CurrentPolyline = f.pPolyline
+            App.WindowInterop.MeasuredLength = 20
+            App.WindowInterop.SegmentLength = 25
+            App.WindowInterop.RunningTotal = 0
+            f.bAnimation = True
+            f.ClearSelectionButton.PerformClick()
+            ' The section at x = 45 runs from y = 40 down to y = 20: z = 45 + 2y.
+            Dim p As Profile = CType(f.cControl.ColProfiles("plane"), Profile)
+            Assert.Equal({125.0F, 85.0F}, {p.pointList.First().Height, p.pointList.Last().Height})
+            f.ClearSelectionButton.PerformClick()
+            f.ClearSelectionButton.PerformClick()
+            Assert.Equal(60.0, App.WindowInterop.RunningTotal)
+            Assert.False(f.ClearSelectionButton.Enabled)
+            f.CollapseButton.PerformClick()
+            Assert.Equal(35.0, App.WindowInterop.RunningTotal)
+            Assert.Equal(135.0F, CType(f.cControl.ColProfiles("tin"), Profile).pointList.First().Height, 3)
+        End Using
+    End Sub
+
 End Class

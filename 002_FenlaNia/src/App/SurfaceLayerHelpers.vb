@@ -462,18 +462,19 @@ Module SurfaceLayerHelpers
     End Function
 
     ''' <summary>
-    ''' A line dHeight long standing square on the segment pFrom-pTo at pFrom, to the left of the
-    ''' segment's direction when bLeft, else to the right.
+    ''' A line dHeight long standing square on the segment pFrom-pTo, at pFrom when bAtFrom, else at
+    ''' pTo, to the right of the direction from pFrom to pTo (to its left for a negative height).
     ''' </summary>
-    Public Function CreateOffsetLine(ByVal pFrom As IPoint, ByVal pTo As IPoint, ByVal dHeight As Double, ByVal bLeft As Boolean) As IPolyline
+    Public Function CreateOffsetLine(ByVal pFrom As IPoint, ByVal pTo As IPoint, ByVal dHeight As Double, ByVal bAtFrom As Boolean) As IPolyline
         Dim dx As Double = pTo.X - pFrom.X, dy As Double = pTo.Y - pFrom.Y
         Dim len As Double = Sqrt(dx * dx + dy * dy)
         Dim pLine As IPolyline = New Polyline
         If len = 0 Then Return pLine
-        Dim sgn As Double = If(bLeft, 1.0, -1.0)
+        Dim pAt As IPoint = If(bAtFrom, pFrom, pTo)
         Dim p0 As IPoint = New Point, p1 As IPoint = New Point
-        p0.PutCoords(pFrom.X, pFrom.Y)
-        p1.PutCoords(pFrom.X - sgn * dy / len * dHeight, pFrom.Y + sgn * dx / len * dHeight)
+        p0.PutCoords(pAt.X, pAt.Y)
+        ' (dy, -dx) is the right normal of the direction (dx, dy).
+        p1.PutCoords(pAt.X + dy / len * dHeight, pAt.Y - dx / len * dHeight)
         Dim pc As IPointCollection = pLine
         pc.AddPoint(p0)
         pc.AddPoint(p1)
