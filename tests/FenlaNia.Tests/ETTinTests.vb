@@ -22,13 +22,7 @@ Public Class ETTinTests
     ''' <summary>A shapefile of the given geometry type (Z aware) with one double field "H", one
     ''' feature a (parts, H) pair; points given as x,y,z triples.</summary>
     Private Function Shapes(ByVal name As String, ByVal t As esriGeometryType, ByVal ParamArray feats() As (Parts As Double()(), H As Double)) As String
-        Dim flds As IFieldsEdit = New Fields
-        Dim oid As IFieldEdit = New Field : oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID : flds.AddField(oid)
-        Dim gd As IGeometryDefEdit = New GeometryDef : gd.GeometryType_2 = t : gd.HasZ_2 = True
-        Dim shp As IFieldEdit = New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd : flds.AddField(shp)
-        Dim h As IFieldEdit = New Field : h.Name_2 = "H" : h.Type_2 = esriFieldType.esriFieldTypeDouble : flds.AddField(h)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name & ".shp", flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Dim cur As IFeatureCursor = fc.Insert(True)
+        Dim rows As New List(Of Object())
         For Each f In feats
             Dim g As PartsGeometry = If(t = esriGeometryType.esriGeometryPolygon, CType(New Polygon, PartsGeometry), New Polyline)
             Dim geom As IGeometry = g
@@ -41,13 +35,9 @@ Public Class ETTinTests
                 If t = esriGeometryType.esriGeometryPoint Then geom = pts(0) Else g.Parts.Add(pts)
             Next
             If g IsNot Nothing Then g.ZAware = True
-            Dim buf As IFeatureBuffer = fc.CreateFeatureBuffer()
-            buf.Shape = geom
-            buf.Value(fc.FindField("H")) = f.H
-            cur.InsertFeature(buf)
+            rows.Add({geom, f.H})
         Next
-        cur.Flush()
-        Return P(name & ".shp")
+        Return TestShapes.WriteShapefile(m_dir, name, t, True, {("H", esriFieldType.esriFieldTypeDouble)}, rows.ToArray())
     End Function
 
     ''' <summary>The plane z = x / 10 (slope 5.71 degrees, aspect 270) over the square 0..10 as an

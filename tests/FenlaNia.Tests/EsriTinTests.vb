@@ -136,15 +136,8 @@ Public Class EsriTinTests
 
     ''' <summary>A shapefile of features at the given parts (one ring or one point each).</summary>
     Private Shared Function Shapes(ByVal path As String, ByVal kind As esriGeometryType, ByVal ParamArray parts()() As Double) As String
-        Dim fields As New Fields
-        Dim gd As New GeometryDef
-        gd.GeometryType_2 = kind
-        Dim shp As New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        fields.AddField(shp)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(IO.Path.GetDirectoryName(path)), IFeatureWorkspace).CreateFeatureClass(IO.Path.GetFileName(path), fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim rows As New List(Of Object())
         For Each xy In parts
-            Dim f As IFeature = fc.CreateFeature()
             Dim pts As New List(Of IPoint)
             For k As Integer = 0 To xy.Length - 1 Step 2
                 Dim q As New ESRI.ArcGIS.Geometry.Point
@@ -152,15 +145,14 @@ Public Class EsriTinTests
                 pts.Add(q)
             Next
             If kind = esriGeometryType.esriGeometryPoint Then
-                f.Shape = pts(0)
+                rows.Add({pts(0)})
             Else
                 Dim g As New ESRI.ArcGIS.Geometry.Polygon
                 g.Parts.Add(pts)
-                f.Shape = g
+                rows.Add({g})
             End If
-            f.Store()
         Next
-        Return path
+        Return TestShapes.WriteShapefile(IO.Path.GetDirectoryName(path), IO.Path.GetFileName(path), kind, False, {}, rows.ToArray())
     End Function
 
     <Fact>

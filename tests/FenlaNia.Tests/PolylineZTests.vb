@@ -22,17 +22,7 @@ Public Class PolylineZTests
     ''' <summary>A Z-aware shapefile of the given type; each feature its parts (x, y, z triples)
     ''' and the value of the double field ELEV.</summary>
     Private Function MakeShapefile(ByVal name As String, ByVal t As esriGeometryType, ByVal hasZ As Boolean, ByVal ParamArray feats() As (Elev As Double, Parts As Double()())) As String
-        Dim fields As IFieldsEdit = New Fields
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = t : gd.HasZ_2 = hasZ
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        fields.AddField(shp)
-        Dim elev As IFieldEdit = New Field
-        elev.Name_2 = "ELEV" : elev.Type_2 = esriFieldType.esriFieldTypeDouble
-        fields.AddField(elev)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Dim cur As IFeatureCursor = fc.Insert(True)
+        Dim rows As New List(Of Object())
         For Each f In feats
             Dim g As PartsGeometry = If(t = esriGeometryType.esriGeometryPolyline, CType(New Polyline, PartsGeometry), New MultiPatch)
             For Each part As Double() In f.Parts
@@ -42,13 +32,9 @@ Public Class PolylineZTests
                 Next
                 g.Parts.Add(l)
             Next
-            Dim buf As IFeatureBuffer = fc.CreateFeatureBuffer()
-            buf.Shape = g
-            buf.Value(fc.FindField("ELEV")) = f.Elev
-            cur.InsertFeature(buf)
+            rows.Add({g, f.Elev})
         Next
-        cur.Flush()
-        Return P(name & ".shp")
+        Return TestShapes.WriteShapefile(m_dir, name, t, hasZ, {("ELEV", esriFieldType.esriFieldTypeDouble)}, rows.ToArray())
     End Function
 
     Private Function Line(ByVal ParamArray xyz() As Double) As String

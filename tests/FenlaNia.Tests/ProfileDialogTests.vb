@@ -62,33 +62,14 @@ Public Class ProfileDialogTests
 
     ''' <summary>A point layer "wells" (fields NAME, DEPTH) in the window's map, one well at (50, 35).</summary>
     Private Sub AddWells()
-        AddPointLayer("wells", False, {"NAME", "DEPTH"}, {ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble}, 50, 35)
+        Dim well As IPoint = New ESRI.ArcGIS.Geometry.Point
+        well.PutCoords(50, 35)
+        AddPointLayer("wells", False, {("NAME", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString), ("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}, New Object() {well})
     End Sub
 
-    ''' <summary>A point shapefile layer of the given fields and points (x, y pairs) in the window's map.</summary>
-    Private Function AddPointLayer(ByVal name As String, ByVal hasZ As Boolean, ByVal names() As String, ByVal types() As ESRI.ArcGIS.Geodatabase.esriFieldType, ParamArray xy() As Double) As ILayer
-        Dim flds As ESRI.ArcGIS.Geodatabase.IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
-        Dim gd As ESRI.ArcGIS.Geodatabase.IGeometryDefEdit = New ESRI.ArcGIS.Geodatabase.GeometryDef
-        gd.GeometryType_2 = esriGeometryType.esriGeometryPoint
-        gd.HasZ_2 = hasZ
-        For i As Integer = -1 To names.Length - 1
-            Dim fe As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
-            fe.Name_2 = If(i < 0, "Shape", names(i))
-            fe.Type_2 = If(i < 0, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry, types(i))
-            If i < 0 Then fe.GeometryDef_2 = gd
-            flds.AddField(fe)
-        Next
-        Dim fc = CType(New ESRI.ArcGIS.Geodatabase.FolderWorkspace(m_dir), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
-        Dim cur = fc.Insert(True)
-        For i As Integer = 0 To xy.Length - 1 Step 2
-            Dim buf = fc.CreateFeatureBuffer()
-            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-            p.PutCoords(xy(i), xy(i + 1))
-            buf.Shape = p
-            cur.InsertFeature(buf)
-        Next
-        cur.Flush()
-        Dim layer As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(IO.Path.Combine(m_dir, name & ".shp"))
+    ''' <summary>A point shapefile layer of the given fields and rows (a point and its values) in the window's map.</summary>
+    Private Function AddPointLayer(ByVal name As String, ByVal hasZ As Boolean, ByVal fields() As (Name As String, Type As ESRI.ArcGIS.Geodatabase.esriFieldType), ParamArray rows()() As Object) As ILayer
+        Dim layer As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(TestShapes.WriteShapefile(m_dir, name, esriGeometryType.esriGeometryPoint, hasZ, fields, rows))
         layer.Name = name
         CType(CType(FenlaNia.ETHelperFunctions.m_App.Document, IMxDocument).FocusMap, IMap).AddLayer(layer)
         Return layer
@@ -233,7 +214,7 @@ Public Class ProfileDialogTests
     <Fact>
     Public Sub SavingInTheEditedLayerAddsAPointZAtEveryStation()
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
-            Dim layer As ILayer = AddPointLayer("stations", True, {"LevelHigh"}, {ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString})
+            Dim layer As ILayer = AddPointLayer("stations", True, {("LevelHigh", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)})
             ' The edit session the user opens in ArcMap, on the layer the profile is saved in.
             Dim editor = CType(FenlaNia.ETHelperFunctions.m_App.FindExtensionByCLSID(New ESRI.ArcGIS.esriSystem.UID With {.Value = "esriEditor.Editor"}), ESRI.ArcGIS.Editor.IEditor)
             editor.StartEditing(Nothing)

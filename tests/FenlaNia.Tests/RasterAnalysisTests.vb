@@ -21,31 +21,8 @@ Public Class RasterAnalysisTests
 
     ''' <summary>A polygon shapefile, one rectangle (x0, y0, x1, y1) a feature, field LEVEL its value.</summary>
     Private Function Rectangles(ByVal name As String, ByVal ParamArray rects()() As Double) As String
-        Dim flds As IFieldsEdit = New Fields
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        flds.AddField(shp)
-        Dim lvl As IFieldEdit = New Field
-        lvl.Name_2 = "LEVEL" : lvl.Type_2 = esriFieldType.esriFieldTypeDouble
-        flds.AddField(lvl)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        For Each r As Double() In rects
-            Dim pg As New Polygon
-            Dim ring As New List(Of IPoint)
-            For Each xy As Double() In {New Double() {r(0), r(1)}, New Double() {r(0), r(3)}, New Double() {r(2), r(3)}, New Double() {r(2), r(1)}, New Double() {r(0), r(1)}}
-                Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-                p.PutCoords(xy(0), xy(1))
-                ring.Add(p)
-            Next
-            pg.Parts.Add(ring)
-            Dim f As IFeature = fc.CreateFeature()
-            f.Shape = pg
-            f.Value(fc.FindField("LEVEL")) = r(4)
-            f.Store()
-        Next
-        Return Path.Combine(m_dir, name & ".shp")
+        Return TestShapes.WriteShapefile(m_dir, name, esriGeometryType.esriGeometryPolygon, False, {("LEVEL", esriFieldType.esriFieldTypeDouble)},
+                                         rects.Select(Function(r) New Object() {TestShapes.Rectangle(r(0), r(1), r(2), r(3)), r(4)}).ToArray())
     End Function
 
     ''' <summary>A raster given by its path, as a raster dataset value (a raster opened through a map

@@ -27,26 +27,7 @@ Public Class RastersFromFeaturesTests
 
     ''' <summary>A shapefile with double fields H and W; one feature per (geometry, H, W).</summary>
     Private Function Shapes(ByVal name As String, ByVal t As esriGeometryType, ByVal ParamArray rows()() As Object) As IFeatureClass
-        Dim flds As IFieldsEdit = New Fields
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = t
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        flds.AddField(shp)
-        For Each n As String In {"H", "W"}
-            Dim f As IFieldEdit = New Field
-            f.Name_2 = n : f.Type_2 = esriFieldType.esriFieldTypeDouble
-            flds.AddField(f)
-        Next
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        For Each r As Object() In rows
-            Dim f As IFeature = fc.CreateFeature()
-            f.Shape = CType(r(0), IGeometry)
-            f.Value(fc.FindField("H")) = r(1)
-            f.Value(fc.FindField("W")) = r(2)
-            f.Store()
-        Next
-        Return StandInData.OpenFeatureClass(Path.Combine(m_dir, name))
+        Return StandInData.OpenFeatureClass(TestShapes.WriteShapefile(m_dir, name, t, False, {("H", esriFieldType.esriFieldTypeDouble), ("W", esriFieldType.esriFieldTypeDouble)}, rows))
     End Function
 
     ''' <summary>Two points: (0,0) H 1 W 1 and (40,20) H 2 W 4. With cell size 10 the grid is 4 x 2,

@@ -24,25 +24,7 @@ Public Class RastersFromRastersTests
 
     ''' <summary>A polygon shapefile holding one rectangle.</summary>
     Private Function Rectangle(ByVal name As String, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As String
-        Dim flds As IFieldsEdit = New Fields
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        flds.AddField(shp)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Dim pg As New Polygon
-        Dim ring As New List(Of IPoint)
-        For Each xy As Double() In {New Double() {x0, y0}, New Double() {x0, y1}, New Double() {x1, y1}, New Double() {x1, y0}, New Double() {x0, y0}}
-            Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-            p.PutCoords(xy(0), xy(1))
-            ring.Add(p)
-        Next
-        pg.Parts.Add(ring)
-        Dim f As IFeature = fc.CreateFeature()
-        f.Shape = pg
-        f.Store()
-        Return Path.Combine(m_dir, name & ".shp")
+        Return TestShapes.WriteShapefile(m_dir, name, esriGeometryType.esriGeometryPolygon, False, {}, New Object() {TestShapes.Rectangle(x0, y0, x1, y1)})
     End Function
 
     Private Shared Function RasterValue(ByVal path As String) As IGPValue

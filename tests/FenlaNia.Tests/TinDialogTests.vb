@@ -28,17 +28,12 @@ Public Class TinDialogTests
 
     ''' <summary>The plane z = x over 0..10 as an ET TIN, built by the Build TIN tool from its corners.</summary>
     Private Function PlaneEtTin() As String
-        Dim fields As New Fields
-        Dim gd As New GeometryDef : gd.GeometryType_2 = esriGeometryType.esriGeometryPoint : gd.HasZ_2 = True
-        Dim shp As New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        fields.AddField(shp)
-        Dim h As New Field : h.Name_2 = "H" : h.Type_2 = esriFieldType.esriFieldTypeDouble : fields.AddField(h)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass("corners.shp", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim corners As New List(Of Object())
         For Each xy As Double() In New Double()() {New Double() {0, 0}, New Double() {10, 0}, New Double() {0, 10}, New Double() {10, 10}}
-            Dim f As IFeature = fc.CreateFeature()
             Dim q As New ESRI.ArcGIS.Geometry.Point : q.PutCoords(xy(0), xy(1)) : q.Z = xy(0) : q.ZAware = True
-            f.Shape = q : f.Value(fc.FindField("H")) = xy(0) : f.Store()
+            corners.Add({q, xy(0)})
         Next
+        TestShapes.WriteShapefile(m_dir, "corners.shp", esriGeometryType.esriGeometryPoint, True, {("H", esriFieldType.esriFieldTypeDouble)}, corners.ToArray())
         Dim tool As ESRI.ArcGIS.Geoprocessing.IGPFunction = New FenlaNia.ETS_GPBuildTIN
         Dim pars As ESRI.ArcGIS.esriSystem.IArray = tool.ParameterInfo
         Dim texts = {P("corners.shp"), P("etin.shp"), "H"}
@@ -54,21 +49,7 @@ Public Class TinDialogTests
 
     ''' <summary>The square 2..8 as a polygon shapefile.</summary>
     Private Function Square() As String
-        Dim fields As New Fields
-        Dim gd As New GeometryDef : gd.GeometryType_2 = esriGeometryType.esriGeometryPolygon
-        Dim shp As New Field : shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        fields.AddField(shp)
-        Dim fc As IFeatureClass = CType(New FolderWorkspace(m_dir), IFeatureWorkspace).CreateFeatureClass("poly.shp", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        Dim f As IFeature = fc.CreateFeature()
-        Dim g As New Polygon
-        Dim pts As New List(Of IPoint)
-        For Each xy As Double() In New Double()() {New Double() {2, 2}, New Double() {2, 8}, New Double() {8, 8}, New Double() {8, 2}, New Double() {2, 2}}
-            Dim q As New ESRI.ArcGIS.Geometry.Point : q.PutCoords(xy(0), xy(1)) : pts.Add(q)
-        Next
-        g.Parts.Add(pts)
-        f.Shape = g
-        f.Store()
-        Return P("poly.shp")
+        Return TestShapes.WriteShapefile(m_dir, "poly.shp", esriGeometryType.esriGeometryPolygon, False, {}, New Object() {TestShapes.Rectangle(2, 2, 8, 8)})
     End Function
 
     Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
