@@ -34,8 +34,8 @@ Namespace ESRI.ArcGIS.Editor
         Function SnapPoint(ByVal point As IPoint) As Boolean
     End Interface
 
-    ''' <summary>The editor: editing between StartEditing and StopEditing, which keeps the target
-    ''' layer's new features when asked; with no snapping agents a point is never snapped.</summary>
+    ''' <summary>The editor: editing between StartEditing and StopEditing, which writes the new
+    ''' features when asked; with no snapping agents a point is never snapped.</summary>
     Public Class Editor
         Implements IEditor, IEditLayers, ISnapEnvironment
         Private ReadOnly m_display As New ESRI.ArcGIS.Display.ScreenDisplay()
@@ -50,9 +50,9 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace) Implements IEditor.StartEditing
             m_editing = True
         End Sub
+        ''' <summary>Saving writes every feature class with inserts not yet written.</summary>
         Public Sub StopEditing(ByVal saveChanges As Boolean) Implements IEditor.StopEditing
-            Dim fc As ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass = If(m_layer Is Nothing, Nothing, TryCast(m_layer.FeatureClass, ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass))
-            If saveChanges AndAlso fc IsNot Nothing Then fc.Save()
+            If saveChanges Then ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass.SaveUnsaved(Nothing)
             m_editing = False
         End Sub
         Public Sub SetCurrentLayer(ByVal layer As ESRI.ArcGIS.Carto.IFeatureLayer, ByVal subtype As Integer) Implements IEditLayers.SetCurrentLayer
