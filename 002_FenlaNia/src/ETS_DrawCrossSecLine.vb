@@ -151,7 +151,7 @@ Public NotInheritable Class ETS_DrawCrossSecLine
             Dim colLayers As New Collection
 
             If TypeOf pActiveview Is IMap Then
-                colLayers = LayerFinder.ET_GfenlaNiaLayers(gETISurfaceType, True, 0)
+                colLayers = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(43214), True, 0)
                 ' A missing collection and an empty one both disable the tool.
                 If colLayers Is Nothing Then
                     m_enbled = False

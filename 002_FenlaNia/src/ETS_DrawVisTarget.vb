@@ -118,9 +118,9 @@ Public NotInheritable Class ETS_DrawVisTarget
             End If
 
             If Not WindowInterop.ProfileName = String.Empty Then
-                ' A surface layer whose type matches gETNotValid (no surface) disables the tool, even
+                ' A surface layer whose type matches StringTable.sw(42688) disables the tool, even
                 ' if a profile is set.
-                If LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName) = gETNotValid Then
+                If LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName) = StringTable.sw(42688) Then
                     aaj = False
                     Return aaj
                 Else

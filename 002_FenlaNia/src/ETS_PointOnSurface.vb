@@ -138,7 +138,7 @@ Public NotInheritable Class ETS_PointOnSurface
 
     ''' <summary>
     ''' The tool is disabled in layout view (the active view is not a map), when no profile is set,
-    ''' or when the profile's surface type matches gETNotValid (no surface).
+    ''' or when the profile's surface type matches string 42688.
     ''' </summary>
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
@@ -155,7 +155,7 @@ Public NotInheritable Class ETS_PointOnSurface
                         m_en = False
                     Case Else
                         Select Case LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName)
-                            Case gETNotValid
+                            Case StringTable.ET_StrRes(42688)
                                 m_en = False
                             Case Else
                                 m_en = True
@@ -201,17 +201,17 @@ Public NotInheritable Class ETS_PointOnSurface
             ' Only these three surface types are handled; any other type, or a missing layer, ends
             ' the click with no message.
             Select Case LayerFinder.ET_SurfaceLayerType(WindowInterop.ProfileName)
-                Case gETPointType
+                Case StringTable.ET_StrRes(45294)
                     Dim pRstrLayer As ILayer = LayerFinder.ET_GetRasterLayer(WindowInterop.ProfileName)
                     If pRstrLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pRstrLayer, IGeoDataset)
                     pSpRef = pGeoDS.SpatialReference
-                Case gETBreakDelineateType
+                Case StringTable.ET_StrRes(45307)
                     Dim pTinLayer As ILayer = LayerFinder.ET_GetTinLayer(WindowInterop.ProfileName)
                     If pTinLayer Is Nothing Then Exit Sub
                     pGeoDS = CType(pTinLayer, IGeoDataset)
                     pSpRef = pGeoDS.SpatialReference
-                Case gETTINBREAKAREA
+                Case StringTable.ET_StrRes(45314)
                     pFL = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
                     If pFL Is Nothing Then Exit Sub
                     pGeoDS = CType(pFL, IGeoDataset)

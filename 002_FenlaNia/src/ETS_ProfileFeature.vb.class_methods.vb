@@ -49,14 +49,14 @@ Partial Public NotInheritable Class ETS_ProfileFeature
                 Return False
             End If
             If WindowInterop.ProfileName <> String.Empty Then
-                If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) = gETPolylineType Then
+                If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) = StringTable.sw(47130) Then
                     Dim pLayer As IFeatureLayer = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
                     Dim lfc As IFeatureClass = pLayer.FeatureClass
                     If SpatialFunctions.ET_FCHasZ(lfc) Then
                         blnEnabled = True
                     Else
                         Dim sLayers As New Collection
-                        sLayers = LayerFinder.ET_GfenlaNiaLayers(gETISurfaceType, True, 0)
+                        sLayers = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(43214), True, 0)
                         ' No collection and an empty collection both mean no surface to take
                         ' heights from.
                         If sLayers Is Nothing Then
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
             ' The layer is checked again because the selection can change after Enabled was
             ' evaluated.
             If WindowInterop.ProfileName = "" Then Exit Sub
-            If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) <> gETPolylineType Then Exit Sub
+            If LayerFinder.ET_GetLayerType(WindowInterop.ProfileName) <> StringTable.sw(47130) Then Exit Sub
             Dim pFE As IFeatureLayer = LayerFinder.ET_getLayer(WindowInterop.ProfileName)
             If pFE Is Nothing Then Exit Sub
             Dim gds As IGeoDataset = pFE

@@ -119,10 +119,10 @@ Namespace Global.App
     ''' <summary>The surface layer kinds ETS_PolygonOnSurface compares with
     ''' LayerFinder.ET_SurfaceLayerType's answer: that function's values.</summary>
     Friend Module PolygonOnSurfaceLayerKinds
-        Friend Const ET_IRstLayer As String = gETPointType
-        Friend Const ET_ITinLayer As String = gETBreakDelineateType
-        Friend Const ET_IFeatLayer As String = gETTINBREAKAREA
-        Friend Const ET_IRstBandCollection As String = gETNotValid
+        Friend ReadOnly ET_IRstLayer As String = gETPointType
+        Friend ReadOnly ET_ITinLayer As String = gETBreakDelineateType
+        Friend ReadOnly ET_IFeatLayer As String = gETTINBREAKAREA
+        Friend ReadOnly ET_IRstBandCollection As String = gETNotValid
     End Module
 
     ''' <summary>The log entry kind the sight line tools write.</summary>
@@ -133,7 +133,7 @@ Namespace Global.App
     ''' <summary>The surface kind the sight line tools refuse, compared with
     ''' LayerFinder.ET_SurfaceLayerType's answer: no surface.</summary>
     Friend NotInheritable Class LayerTypes
-        Friend Const Imagery_Layer As String = gETNotValid
+        Friend Shared ReadOnly Imagery_Layer As String = gETNotValid
     End Class
 
     ''' <summary>The tags (name and custom property) of the two observer symbols of a sight line.</summary>

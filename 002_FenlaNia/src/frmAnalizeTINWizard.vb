@@ -38,7 +38,7 @@ Public Class frmAnalizeTINWizard
         Dim response As MsgBoxResult
 
         'Get the feature layers
-        pFLs = LayerFinder.ET_GetZFeatureLayers(gETBreakAreaLayerType_CNA, False)
+        pFLs = LayerFinder.ET_GetZFeatureLayers(StringTable.GetStr(50994), False)
         ' Without any Z-enabled layer there is nothing to analyse, so the user is told and the
         ' form closes.
         If pFLs Is Nothing Then

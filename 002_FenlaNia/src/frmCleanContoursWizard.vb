@@ -33,7 +33,7 @@ Public Class frmCleanContoursWizard
         Call Me.InitializeComponent()
 
         Dim myList As New Collection
-        myList = LayerFinder.ET_GetFeatureLayers(gETBreakLineLayerType_CNA, False)
+        myList = LayerFinder.ET_GetFeatureLayers(ET_Language.ReadINIString(ETDefaultLang), False)
 
 
         If myList Is Nothing Then

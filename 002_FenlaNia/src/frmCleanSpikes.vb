@@ -19,7 +19,7 @@ Public Class frmCleanSpikes
         Dim lCollection As New Collection
 
         'Fill the combobox with the elevation layers
-        lCollection = LayerFinder.ET_GetZFeatureLayers(gETBreakLineLayerType_CNA, False)
+        lCollection = LayerFinder.ET_GetZFeatureLayers(StringTable.GetPhrase(41308), False)
         ' Nothing and an empty collection get the same message, and the form is closed.
         If lCollection Is Nothing Then
             'No Layers Exist

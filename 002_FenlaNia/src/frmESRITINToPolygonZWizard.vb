@@ -27,7 +27,7 @@ Public Class frmESRITINToPolygonZWizard
 
         ' The result is a Visual Basic Collection, which is 1-based, so the loop below runs from 1
         ' to Count.
-        LayerCombo = LayerFinder.ET_GfenlaNiaLayers(gETBreakDelineateType, False, 0)
+        LayerCombo = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(45307), False, 0)
 
         If LayerCombo Is Nothing Then
             Dim response As MsgBoxResult

@@ -29,7 +29,7 @@ Public Class frmETG_ChangeRasterType
         WizardPage.HelpText = StringTable.LOADSTRING(7960)
 
         'fill the combo box with the raster layers in the TOC
-        myColl = LayerFinder.ETG_GetRasterLayers(False, cnt, "All")
+        myColl = LayerFinder.ETG_GetRasterLayers(False, cnt, StringTable.LOADSTRING(28743))
 
         ' A Nothing result and an empty collection both show the same message and close the form.
         If myColl Is Nothing Then

@@ -57,7 +57,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
         '---------------------------------------------------------------------------
         'grab all the raster layers from the TOC and populate the combobox
         '---------------------------------------------------------------------------
-        lProjLayers = ETG_GetRasterLayers(False, lCounter, "All")
+        lProjLayers = ETG_GetRasterLayers(False, lCounter, gETAllLayerType)
         ' Nothing and an empty collection below get the same message and stop setup. cmbLayExtent
         ' may already hold polygon layers by then.
         If lProjLayers Is Nothing Then

@@ -59,7 +59,7 @@ Public Class frmETG_ConstantRandom
             cmbLay.Items.Add(colLayers.Item(i))
         Next
 
-        colLayers = LayerFinder.ETG_GetRasterLayers(True, iNum, "All")
+        colLayers = LayerFinder.ETG_GetRasterLayers(True, iNum, gETAllLayerType)
 
         If iNum > 0 Then
             Dim iMsgBox As MsgBoxResult

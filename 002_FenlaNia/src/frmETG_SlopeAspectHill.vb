@@ -20,7 +20,7 @@ Public Class frmETG_SlopeAspectHill
         'Interface Initialization
         Dim ReturnCount As Integer
         Dim Items As New Collection
-        Items = LayerFinder.ETG_GetRasterLayers(True, ReturnCount, "All")
+        Items = LayerFinder.ETG_GetRasterLayers(True, ReturnCount, gETAllLayerType)
         ' Any value other than these three leaves the designer title "Slope". No tool then runs at
         ' Finish, and the generic failure message is shown.
         Select Case m_Function

@@ -212,7 +212,7 @@ Partial Public Class frmETS_Profile
         Try
 
             'collection of the list of surface layer names
-            pSfLayers = LayerFinder.ET_GfenlaNiaLayers(gETISurfaceType, False, 0)
+            pSfLayers = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(43214), False, 0)
 
             surfList = New List(Of String)
 

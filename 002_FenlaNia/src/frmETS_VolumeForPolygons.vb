@@ -28,7 +28,7 @@ Public Class frmETS_VolumeForPolygons
         End If
         ' Cancel comes back set when the coordinate system is unknown. Processing still goes on,
         ' with a planar system assumed.
-        layersList = LayerFinder.ET_GetProjectedFL(gETBreakAreaLayerType_CNA, Cancel)
+        layersList = LayerFinder.ET_GetProjectedFL(StringTable.sw(28743), Cancel)
         If layersList Is Nothing Then
             Dim r As MsgBoxResult = MsgBox(StringTable.sw(82996), MsgBoxStyle.OkOnly, StringTable.sw(83055))
             Me.Close()
@@ -49,7 +49,7 @@ Public Class frmETS_VolumeForPolygons
         Dim iu As Integer = 0
         ' iu receives a count from the lookup. When it is positive, the user is told that 3D
         ' layers are left out.
-        layersList = LayerFinder.ET_GfenlaNiaLayers(gETOverviewBreakType, False, iu)
+        layersList = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(94148), False, iu)
         If layersList Is Nothing Then
             MsgBox(StringTable.sw(82996), MsgBoxStyle.OkOnly, StringTable.sw(83055))
             Me.Close()
@@ -187,7 +187,7 @@ Public Class frmETS_VolumeForPolygons
             ' A surface type matching neither case leaves pOutputFC as Nothing, and the run is
             ' reported as a failure.
             Select Case surfaceType
-                Case gETBreakDelineateType
+                Case StringTable.sw(45307)
                     Dim pTinL As ESRI.ArcGIS.Carto.ITinLayer
                     pTinL = LayerFinder.ET_GetTinLayer(outputTinPathName)
                     If pTinL Is Nothing Then
@@ -201,7 +201,7 @@ Public Class frmETS_VolumeForPolygons
                     ElseIf what = StringTable.sw(108884) Then
                         pOutputFC = WindowInterop.CoreEngine.CutFillEsriTin(pFtCl, pTin, outputPathName, offset, fldLevelName, what0)
                     End If
-                Case gETTINBREAKAREA
+                Case StringTable.sw(45314)
                     Dim pTinFc As ESRI.ArcGIS.Carto.IFeatureLayer
                     pTinFc = LayerFinder.ET_getLayer(outputTinPathName)
                     If pTinFc Is Nothing Then

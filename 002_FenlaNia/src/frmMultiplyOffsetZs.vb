@@ -43,7 +43,7 @@ Public Class frmMultiplyOffsetZs
 
         ' Both a missing and an empty collection mean there is no suitable layer, and the form
         ' closes.
-        FLayersCol = LayerFinder.ET_GetZMFeatureLayers(gETBreakLineLayerType_CNA) 'Feature layers with ZM enabled
+        FLayersCol = LayerFinder.ET_GetZMFeatureLayers(StringTable.g_sLanguage(28743)) 'Feature layers with ZM enabled
         If FLayersCol Is Nothing Then
             Dim result = MsgBox(StringTable.g_sLanguage(82996), MsgBoxStyle.OkOnly, StringTable.g_sLanguage(83055))
             Me.Close()

@@ -33,7 +33,7 @@ Public Class frmTIN2EdgesNodes
         FunctionName = sFun
         Dim colLayers As New Collection
 
-        colLayers = LayerFinder.ET_GfenlaNiaLayers(gETOverviewBreakType, False, 0)
+        colLayers = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(94148), False, 0)
 
         If colLayers Is Nothing Then
             Dim m = MsgBox(StringTable.sw(82996), MsgBoxStyle.OkOnly, StringTable.sw(83055))
@@ -180,7 +180,7 @@ Public Class frmTIN2EdgesNodes
 
             ' Only these two surface types are handled. Any other type leaves pNewFC as Nothing
             ' and is reported as a failure.
-            If tintype = gETBreakDelineateType Then
+            If tintype = StringTable.sw(45307) Then
                 pMetadata = LayerFinder.ET_GetTinLayer(Tin)
                 ' Returns before any outcome is logged or the status dialog opens. The form stays
                 ' open.
@@ -198,7 +198,7 @@ Public Class frmTIN2EdgesNodes
 
                 End If
 
-            ElseIf tintype = gETTINBREAKAREA Then  'Master TIN
+            ElseIf tintype = StringTable.sw(45314) Then  'Master TIN
                 pLayer = LayerFinder.ET_getLayer(Tin)
                 If pLayer Is Nothing Then Exit Sub
                 pFeatClass = pLayer.FeatureClass

@@ -15,7 +15,7 @@ Public Class frmTINSlopeAspect
 
         ' If there are no surface layers, whether the result is Nothing or an empty collection,
         ' the dialog closes before any layer is listed.
-        pcol = LayerFinder.ET_GfenlaNiaLayers(gETOverviewBreakType, False, 0)
+        pcol = LayerFinder.ET_GfenlaNiaLayers(StringTable.sw(94148), False, 0)
         If pcol Is Nothing Then
             Dim x As MsgBoxResult = MsgBox(StringTable.sw(82996), MsgBoxStyle.OkOnly, StringTable.sw(83055))
             Me.Close()
@@ -309,12 +309,12 @@ Public Class frmTINSlopeAspect
             ' passes its feature class. Any other type leaves pOutFC as Nothing, and the function
             ' returns False.
             Select Case sType
-                Case gETBreakDelineateType
+                Case StringTable.sw(45307)
                     pTinL = LayerFinder.ET_GetTinLayer(sSurfaceLayer)
                     If pTinL Is Nothing Then Return False
                     pTin = pTinL.Dataset
                     pOutFC = WindowInterop.CoreEngine.AspectFromEsriTin(pTin, sOutFName, etGo)
-                Case gETTINBREAKAREA
+                Case StringTable.sw(45314)
                     pFLayer = LayerFinder.ET_getLayer(sSurfaceLayer)
                     If pFLayer Is Nothing Then Return False
                     pFC = pFLayer.FeatureClass
@@ -382,12 +382,12 @@ Public Class frmTINSlopeAspect
             ' passes its feature class. Any other type leaves pOutFC as Nothing, and the function
             ' returns False.
             Select Case sType
-                Case gETBreakDelineateType
+                Case StringTable.sw(45307)
                     pTinL = LayerFinder.ET_GetTinLayer(sSurfaceLayer)
                     If pTinL Is Nothing Then Return False
                     pTin = pTinL.Dataset
                     pOutFC = WindowInterop.CoreEngine.SlopeFromEsriTin(pTin, sOutFName, breakDic, bPer, etGo)
-                Case gETTINBREAKAREA
+                Case StringTable.sw(45314)
                     pFLayer = LayerFinder.ET_getLayer(sSurfaceLayer)
                     If pFLayer Is Nothing Then Return False
                     pFC = pFLayer.FeatureClass

@@ -126,7 +126,7 @@ Public Class ProfileTests
             Assert.True(App.SurfaceLayerHelpers.ET_SaveAllProfilesToCSV(csv, App.StringTable.GetString(43445), f.cControl))
             Dim lines() As String = IO.File.ReadAllLines(csv)
             Assert.Equal(1 + 14, lines.Length)
-            Assert.Contains("plane,Raster,30,110,,", lines)
+            Assert.Contains("plane," & gETPointType & ",30,110,,", lines)
             Assert.DoesNotContain(",,,,,,", String.Join(vbLf, lines))
         End Using
     End Sub

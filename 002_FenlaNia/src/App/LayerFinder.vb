@@ -117,8 +117,8 @@ Partial Module LayerFinder
                                 pFeatureLayers.Add(pFeatureLayer.Name)
                             End If
                         End If
-                    ' "All" drops only multipoint. Annotation classes are still included.
-                    Case "All" 'For cases where we need list of All Featureclasses except MultiPoint
+                    ' gETAllLayerType drops only multipoint. Annotation classes are still included.
+                    Case gETAllLayerType 'For cases where we need list of All Featureclasses except MultiPoint
                         If Not pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultipoint Then
                             If bVis Then
                                 If pFeatureLayer.Visible Then
@@ -200,7 +200,7 @@ NextLayer:
                         End If
 
                     ' Multipoint is excluded here, but annotation classes pass if they carry M.
-                    Case "All"
+                    Case gETAllLayerType
                         If pGeometryDef.HasM Then
                             If Not pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultipoint Then
                                 pFeatureLayers.Add(pFeatureLayer.Name)
@@ -335,9 +335,9 @@ NextLayer:
                                 End If
                             End If
 
-                        ' "All" here keeps multipoint and annotation classes, unlike the "All"
+                        ' gETAllLayerType here keeps multipoint and annotation classes, unlike that
                         ' case in ET_GetMFeatureLayers and ET_GetNoZMFeatureLayers.
-                        Case "All"
+                        Case gETAllLayerType
                             If pGeometryDef.HasZ Or pGeometryDef.HasM Then
                                 pFeatureLayers.Add(pFeatureLayer.Name)
                             End If
@@ -407,7 +407,7 @@ NextLayer:
                                     pFeatureLayers.Add(pFeatureLayer.Name)
                                 End If
                             End If
-                        Case "All" 'any featureclass with Z
+                        Case gETAllLayerType 'any featureclass with Z
                             If pGeometryDef.HasZ Then
                                 pFeatureLayers.Add(pFeatureLayer.Name)
                             End If
@@ -478,7 +478,7 @@ NextLayer:
                             End If
                         End If
 
-                    Case "All"
+                    Case gETAllLayerType
                         If Not pGeometryDef.HasZ And Not pGeometryDef.HasM Then
                             ' Multipoint is excluded, annotation is not.
                             If Not pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultipoint Then
@@ -761,7 +761,7 @@ FoundOutFunction:
                                     pFeatureLayers.Add(pFeatureLayer.Name)
                                 End If
                             End If
-                        Case "All"
+                        Case gETAllLayerType
                             If Not pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultipoint Then
                                 If (pFeatureLayer.DataSourceType = gCADDataType) Then
                                     pFeatureLayers.Add(pFeatureLayer.Name)
@@ -909,7 +909,7 @@ FoundOutFunction:
                                         bInvalid = True
                                     End If
                                 End If
-                            Case "All" 'all but MultiPoint and MultiPatch
+                            Case gETAllLayerType 'all but MultiPoint and MultiPatch
                                 ' Annotation classes are not excluded by this test.
                                 If Not (pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultipoint Or _
                                     pFeatureLayer.FeatureClass.ShapeType = esriGeometryType.esriGeometryMultiPatch) Then
@@ -1066,7 +1066,7 @@ FoundOutFunction:
                         pRasterBands = pRaster
                         If pRasterBands.Count = 1 Then
                             Select Case sType
-                                Case "All"
+                                Case gETAllLayerType
                                     pRasterLayers.Add(pLayer.Name)
                                 Case "Float"
                                     ' With one band, a pixel type of 9 or below counts as Float
@@ -1079,7 +1079,7 @@ FoundOutFunction:
                         End If
                     Else
                         Select Case sType
-                            Case "All"
+                            Case gETAllLayerType
                                 pRasterLayers.Add(pLayer.Name)
                             Case "Float"
                                 ' Without the single-band filter, Float stops at 8 and 9 counts as

@@ -5,13 +5,13 @@ Public Module ETMessages
 
     ''' <summary>Input-list keys for LayerFinder.ET_GetProjectedFL: multipatch and polygon layers.</summary>
     Public Const ET_OBJ_MULTIPATCH As String = gETSpotMPolyLayerType_CNA
-    Public Const ET_OBJ_POLYGON As String = gETBreakAreaLayerType_CNA
+    Public ReadOnly ET_OBJ_POLYGON As String = gETBreakAreaLayerType_CNA
     ''' <summary>TIN list key of ET_GfenlaNiaLayers: Esri TINs and ET TINs, the two surfaces Finish takes.</summary>
-    Public Const ET_OBJ_TINS As String = gETOverviewBreakType
+    Public ReadOnly ET_OBJ_TINS As String = gETOverviewBreakType
     ''' <summary>Surface type of an Esri TIN layer.</summary>
-    Public Const ET_OBJ_GTIN As String = gETBreakDelineateType
+    Public ReadOnly ET_OBJ_GTIN As String = gETBreakDelineateType
     ''' <summary>Surface type of an ET TIN (polygon Z TIN) layer.</summary>
-    Public Const ET_OBJ_GFCTIN As String = gETTINBREAKAREA
+    Public ReadOnly ET_OBJ_GFCTIN As String = gETTINBREAKAREA
 
     Public Const ET_ERR_NO_INPUTFEATURE_DATA As String = "There is no suitable input layer in the map."
     Public Const ET_TITLE_INPUTDATA As String = "Input data"

@@ -4,9 +4,9 @@
 Public Module ETbarr
 
     ' layer type of the pad polygons for LayerFinder.ET_GetProjectedFL (polygons only)
-    Public Const head As String = gETBreakAreaLayerType_CNA
+    Public ReadOnly head As String = gETBreakAreaLayerType_CNA
     ' pixel-type filter of LayerFinder.ETG_GetRasterLayers
-    Public Const KeyRasterLayer As String = "All"
+    Public ReadOnly KeyRasterLayer As String = gETAllLayerType
     ' the raster-name check's success text
     Public ReadOnly Property ProgramStart As String
         Get

@@ -1,27 +1,29 @@
 ' The layer-type keys, the feature-layer interface id and the TIN surface field names that
-' App.LayerFinder selects and returns. The keys only need to differ from each other: callers pass
-' these names back.
+' App.LayerFinder selects and returns. A key that the callers also name by a hidden text id is that
+' id's marker (StringTable.sw); the others only need to differ from each other.
 Public Module LayerFinderConstants
     ''' <summary>The interface id of a feature layer (IFeatureLayer), for IMap.Layers.</summary>
     Public Const BASELAYER_GUID As String = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
-    Public Const gETBreakLineLayerType_CNA As String = "BreakLine"
-    Public Const gETBreakAreaLayerType_CNA As String = "BreakArea"
-    Public Const gETSpotLayerType_CNA As String = "Spot"
-    Public Const gETSpotPolyLayerType_CNA As String = "SpotPoly"
+    Public ReadOnly gETBreakLineLayerType_CNA As String = App.StringTable.sw(41308)
+    Public ReadOnly gETBreakAreaLayerType_CNA As String = App.StringTable.sw(50994)
+    Public ReadOnly gETSpotLayerType_CNA As String = App.StringTable.sw(41281)
+    Public ReadOnly gETSpotPolyLayerType_CNA As String = App.StringTable.sw(94257)
     Public Const gETSpotMPolyLayerType_CNA As String = "SpotMultiPatch"
     Public Const gETEventLayerType_CNA As String = "Event"
     Public Const gETPipeLayerType_CNA As String = "Pipe"
     Public Const gETVPointsLayerType_CNA As String = "VPoints"
     Public Const gETMultiPointLayerType_CNA As String = "MultiPoint"
-    Public Const gETPointType As String = "Raster"
-    Public Const gETBreakDelineateType As String = "Tin"
-    Public Const gETOverviewBreakType As String = "OverviewBreak"
+    ''' <summary>The key under which a lookup lists every layer of its kind.</summary>
+    Public ReadOnly gETAllLayerType As String = App.StringTable.sw(28743)
+    Public ReadOnly gETPointType As String = App.StringTable.sw(45294)
+    Public ReadOnly gETBreakDelineateType As String = App.StringTable.sw(45307)
+    Public ReadOnly gETOverviewBreakType As String = App.StringTable.sw(94148)
     Public Const gETOverviewTinType As String = "OverviewTin"
-    Public Const gETISurfaceType As String = "Surface"
+    Public ReadOnly gETISurfaceType As String = App.StringTable.sw(43214)
     Public Const gETVPointsTinType As String = "VPointsTin"
-    Public Const gETPolylineType As String = "Polyline"
-    Public Const gETTINBREAKAREA As String = "TinBreakArea"
-    Public Const gETNotValid As String = "NotValid"
+    Public ReadOnly gETPolylineType As String = App.StringTable.sw(47130)
+    Public ReadOnly gETTINBREAKAREA As String = App.StringTable.sw(45314)
+    Public ReadOnly gETNotValid As String = App.StringTable.sw(42688)
     ''' <summary>IFeatureLayer.DataSourceType of a CAD layer.</summary>
     Public Const gCADDataType As String = "CAD Feature Class"
     ''' <summary>The fields a polygon Z TIN surface carries.</summary>

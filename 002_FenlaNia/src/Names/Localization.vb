@@ -4,13 +4,13 @@
 Public Module Localization
 
     ''' <summary>Layer-list key of the observer and target layers: point layers.</summary>
-    Public Const sw_Location1 As String = gETSpotLayerType_CNA
+    Public ReadOnly sw_Location1 As String = gETSpotLayerType_CNA
     ''' <summary>Layer-list key of the surfaces: Esri TIN and polygon Z TIN (ET TIN) layers.</summary>
-    Public Const sw_Reference_surface As String = gETOverviewBreakType
+    Public ReadOnly sw_Reference_surface As String = gETOverviewBreakType
     ''' <summary>Surface type of an Esri TIN layer.</summary>
-    Public Const SurfaceType_TIN As String = gETBreakDelineateType
+    Public ReadOnly SurfaceType_TIN As String = gETBreakDelineateType
     ''' <summary>Surface type of an ET TIN (polygon Z TIN) layer.</summary>
-    Public Const SurfaceType_ET_GeoTIN As String = gETTINBREAKAREA
+    Public ReadOnly SurfaceType_ET_GeoTIN As String = gETTINBREAKAREA
 
     Public Const sw_Visibility As String = "Visibility"
     Public Const sw_VisibilitySurfaceDesc As String = "Finds the parts of the sight lines from each observer to each target that are visible and hidden over the TIN surface."

@@ -3,7 +3,7 @@
 Public Module frmBuildTINWizard_Names
 
     ''' <summary>Layer-list key: point or polyline layers (the spots a TIN is built from).</summary>
-    Public Const c0048 As String = gETSpotPolyLayerType_CNA
+    Public ReadOnly c0048 As String = gETSpotPolyLayerType_CNA
 
     Public Const c0259 As String = "The coordinate system is unknown. A planar system is assumed."
     Public Const c0260 As String = "There is no point or polyline layer in the map."

@@ -13,7 +13,7 @@ Public Class ClipEraseRasterStrings
     Private ReadOnly m_texts As New Dictionary(Of String, String) From {
         {"str_ClipText", "Clip"},
         {"str_EraseText", "Erase"},
-        {"str_BS29", "All"},
+        {"str_BS29", gETAllLayerType},
         {"str_ImgName", "IMAGINE Image"},
         {"str_GridNameGrid", "ESRI Grid"},
         {"str_TifName", "TIFF"},

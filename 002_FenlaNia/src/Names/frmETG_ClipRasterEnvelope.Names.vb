@@ -4,7 +4,7 @@
 ' GridUtilities and RasterFileUtils know, format labels, help topic, log lines and messages.
 Public Module frmETG_ClipRasterEnvelope_Names
 
-    Public Const cET_PolygonFeature As String = gETBreakAreaLayerType_CNA
+    Public ReadOnly cET_PolygonFeature As String = gETBreakAreaLayerType_CNA
 
     Public ReadOnly Property cETSuccess As String
         Get

@@ -4,7 +4,7 @@
 Public Module frmETG_ContoursToRaster_Names
 
     ' layer type, read in frmETG_ContoursToRaster.vb:36 (contour lines)
-    Public Const ET_Qry As String = LayerFinderConstants.gETBreakLineLayerType_CNA
+    Public ReadOnly ET_Qry As String = LayerFinderConstants.gETBreakLineLayerType_CNA
     ' msg, read in frmETG_ContoursToRaster.vb:38
     Public Const ET_Msg01 As String = "Some contour layers are not in a projected coordinate system and are not listed."
     ' msg, read in frmETG_ContoursToRaster.vb:41

@@ -8,7 +8,7 @@ Public Module frmETG_CostDistanceWSource_Names
     Public Const ET_TagCostAllocationSource As String = "CostAllocationSource"
     Public Const ET_TagWeightedVoronoiDiagram As String = "WeightedVoronoi"
     ' layer type, read in frmETG_CostDistanceWSource.vb:31 (source points)
-    Public Const ET_MsgSourcePoints As String = LayerFinderConstants.gETSpotLayerType_CNA
+    Public ReadOnly ET_MsgSourcePoints As String = LayerFinderConstants.gETSpotLayerType_CNA
     ' msg, read in frmETG_CostDistanceWSource.vb:35, 41, 465, 189
     Public Const ET_MsgNoLayerProj As String = "Some point layers are not in a projected coordinate system and are not listed."
     Public Const ET_MsgNoLay As String = "There are no point layers in the map."

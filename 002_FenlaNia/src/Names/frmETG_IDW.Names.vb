@@ -4,7 +4,7 @@
 Public Module frmETG_IDW_Names
 
     ' layer type, read in frmETG_IDW.vb:24 (points or polylines with heights)
-    Public Const FsrInputNbr As String = LayerFinderConstants.gETSpotPolyLayerType_CNA
+    Public ReadOnly FsrInputNbr As String = LayerFinderConstants.gETSpotPolyLayerType_CNA
     ' extension, read in frmETG_IDW.vb:278: the extension ETG_ChangeRasterFormat gives the image format
     Public ReadOnly Property cFileRasterFolder As String
         Get

@@ -9,8 +9,8 @@ Public Module frmETG_Smooth_Names
     Public Const conETG_Generalize As String = "Generalize"
     Public Const conETG_Neighbor_3 As String = "3x3"
     Public Const conETG_Neighbor_5 As String = "5x5"
-    Public Const conETRasterFilter As String = "All"
-    Public Const conETFeatLay As String = "All"
+    Public ReadOnly conETRasterFilter As String = gETAllLayerType
+    Public ReadOnly conETFeatLay As String = gETAllLayerType
 
     Public ReadOnly Property conSubOK As String
         Get

@@ -1,9 +1,10 @@
 ' The message ids frmFeaturesTo3D reads through ET_messages (a StringTable accessor: numbered ids,
-' each giving its marker). The ids themselves are not in the sources: they are numbered here only so
-' that each name is its own id (the three surface kinds must differ in its Select Case).
+' each giving its marker). The ids themselves are not in the sources: the layer kinds it asks
+' LayerFinder for and the surface kinds it compares with LayerFinder's answer are the ids of those
+' keys (LayerFinderConstants); the others are numbered here only so that each name is its own id.
 Public Module frmFeaturesTo3D_Names
-    Public Const ID_TOOL As Integer = 1
-    Public Const ID_TIN As Integer = 2
+    Public Const ID_TOOL As Integer = 28743
+    Public Const ID_TIN As Integer = 43214
     Public Const ID_NO_LAYERS As Integer = 3
     Public Const ID_NO_LAYERS_TITLE As Integer = 4
     Public Const ID_NOUNIT_LAYERS As Integer = 5
@@ -23,7 +24,7 @@ Public Module frmFeaturesTo3D_Names
     Public Const ID_WARNING_TITLE As Integer = 19
     Public Const ID_RES_SHAPE As Integer = 20
     ''' <summary>The surface kinds compared with LayerFinder.ET_SurfaceLayerType's answer.</summary>
-    Public Const LAY_TIN As Integer = 21
-    Public Const LAY_FCTIN As Integer = 22
-    Public Const LAY_RASTER As Integer = 23
+    Public Const LAY_TIN As Integer = 45307
+    Public Const LAY_FCTIN As Integer = 45314
+    Public Const LAY_RASTER As Integer = 45294
 End Module

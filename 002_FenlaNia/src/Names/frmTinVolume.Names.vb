@@ -4,11 +4,11 @@
 Public Module frmTinVolume_Names
 
     ''' <summary>Layer-list key: Esri TIN layers and polygon Z TIN (ET TIN) layers.</summary>
-    Public Const ie012slo23 As String = gETOverviewBreakType
+    Public ReadOnly ie012slo23 As String = gETOverviewBreakType
     ''' <summary>Surface type of an Esri TIN layer.</summary>
-    Public Const ArcScan As String = gETBreakDelineateType
+    Public ReadOnly ArcScan As String = gETBreakDelineateType
     ''' <summary>Surface type of an ET TIN (polygon Z TIN) layer.</summary>
-    Public Const ETT As String = gETTINBREAKAREA
+    Public ReadOnly ETT As String = gETTINBREAKAREA
 
     Public Const ie012slo23a As String = "There is no TIN layer in the map."
     Public Const ie012slo23b As String = "No TIN"
