@@ -246,6 +246,10 @@ Public Class MapToolTests
         Assert.Null(App.WindowInterop.ProfileForm)
         Drag(tool, 5, 50, 95, 50)
         AssertOpenFor(App.StringTable.sw(43445), 5, 50, 95, 50)
+        ' A second line is profiled over every surface of the open window.
+        Drag(tool, 5, 20, 55, 20)
+        AssertOpenFor(App.StringTable.sw(43445), 5, 20, 55, 20)
+        Assert.Equal({50.0, 50.0}, App.WindowInterop.ProfileForm.cControl.ColProfiles.Cast(Of FenlaNia.ZalsaZo.Profile).Select(Function(p) p.MaxStationing).ToArray())
         CloseProfile()
         ' The observer needs the surface under the click: outside the grid nothing is set.
         Assert.Equal(-1000000000.0, App.SurfaceLayerHelpers.ET_Get_XY_Resolution("plane", New ESRI.ArcGIS.Geometry.Point With {.X = 150, .Y = 50}))
@@ -347,9 +351,7 @@ Public Class MapToolTests
         Dim roads As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(LineShapefile("roads", 10, 10, 35, 10, 60, 10))
         roads.Name = "roads"
         map.AddLayer(roads)
-        ' The chooser offers surfaces and point layers; the line layer is chosen as its text would be.
-        Chooser()
-        App.WindowInterop.ProfileName = "roads"
+        Chooser().SelectedItem = "roads"
         Dim tool As New FenlaNia.ETS_ProfileFeature()
         tool.OnCreate(m_app)
         Assert.True(tool.Enabled)

@@ -156,7 +156,9 @@ Public Class ProfileTests
         App.AppConfig.Settings.SampleDistance = 10
         Dim angle As Double = App.AppConfig.Settings.VisRotationAngle
         App.AppConfig.Settings.VisRotationAngle = 90
-        App.WindowInterop.ProfileName = "plane"
+        Dim chooser As New FenlaNia.ETS_SurfaceLayerCombo()
+        chooser.OnCreate(FenlaNia.ETHelperFunctions.m_App)
+        CType(Control.FromHandle(New IntPtr(CType(chooser, ESRI.ArcGIS.SystemUI.IToolControl).hWnd)), ComboBox).SelectedItem = "plane"
         App.SurfaceLayerHelpers.newVisibilityProfile(Line(20, 30, 80, 30), App.StringTable.sw(42539))
         Using f As FenlaNia.frmETS_Profile = App.WindowInterop.ProfileForm
             f.RotateForwardButton.PerformClick()

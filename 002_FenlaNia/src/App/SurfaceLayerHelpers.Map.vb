@@ -10,13 +10,13 @@ Partial Module SurfaceLayerHelpers
 
     ''' <summary>
     ''' Opens the profile window for the line in the given display type (mode), or, when it is open
-    ''' in that mode, draws the new line's profile in it.
+    ''' in that mode, draws the new line's profiles in it (every profile of the elevation mode).
     ''' </summary>
     Public Sub newVisibilityProfile(ByVal pPolyline As IPolyline, ByVal sMode As String)
         If pPolyline Is Nothing Then Exit Sub
         Dim form As FenlaNia.frmETS_Profile = WindowInterop.ProfileForm
         If form IsNot Nothing AndAlso Not form.IsDisposed AndAlso form.DisplayType = sMode Then
-            form.newVisibilityProfile(pPolyline)
+            If sMode = StringTable.sw(43445) Then form.newProfile(pPolyline) Else form.newVisibilityProfile(pPolyline)
             form.Activate()
             Exit Sub
         End If

@@ -26,8 +26,8 @@ Module SurfaceLayerHelpers
 #Region "Surface Layer functions"
 
     ''' <summary>
-    ''' Fills the picker with surface layers of gETISurfaceType, then point feature
-    ''' layers. Entries are deduplicated by display text, and the first one is kept. Returns False
+    ''' Fills the picker with surface layers of gETISurfaceType, then the other feature
+    ''' layers (all but multipoint). Entries are deduplicated by display text, and the first one is kept. Returns False
     ''' on any exception, which can leave the list partly filled.
     ''' </summary>
     Public Function ETS_PopulateSurfaceLayersCombo(ByVal frmSLCombo As LayerComboForm) As Boolean
@@ -70,8 +70,8 @@ Module SurfaceLayerHelpers
             End If
 
 
-            'also add Point feature layers
-            allSurfaceLayers = ET_GetFeatureLayers(gETSpotLayerType_CNA, True)
+            'also add feature layers (points; lines for the profile of a feature)
+            allSurfaceLayers = ET_GetFeatureLayers(gETAllLayerType, True)
             If Not allSurfaceLayers Is Nothing Then
                 If allSurfaceLayers.Count > 0 Then
 
