@@ -333,6 +333,23 @@ Public Class ETTinTests
     End Sub
 
     <Fact>
+    Public Sub FeaturesTo3DDialogListsTheSurfacesAndDrapesTheLine()
+        Dim ln As String = Shapes("ln", esriGeometryType.esriGeometryPolyline, ({New Double() {0, 0, 0, 5, 5, 0, 9, 9, 0}}, 0))
+        Dim map = MapWith(ln, BuiltPlaneTin())
+        Using f = Dialog("frmFeaturesTo3D")
+            Dim surf = CType(Member(f, "cmbTINLay"), System.Windows.Forms.ComboBox)
+            Assert.Equal({"etin"}, surf.Items.Cast(Of String).ToArray())
+            CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox).SelectedItem = "ln"
+            surf.SelectedIndex = 0
+            SetOutput(f, "FC_Details", P("l3d.shp"))
+            Finish(f, "MainWizard_FinishClick")
+        End Using
+        Dim zs = CType(Rows(P("l3d.shp"))(0).Shape, PartsGeometry).Parts(0).Select(Function(q) Math.Round(q.Z, 9))
+        Assert.Equal({0.0, 0.5, 0.9}, zs)
+        Assert.Equal(3, map.LayerCount)
+    End Sub
+
+    <Fact>
     Public Sub AnalyzeDialogWritesEachTrianglesSlope()
         Dim map = MapWith(BuiltPlaneTin())
         Using f = Dialog("frmAnalizeTINWizard")

@@ -257,6 +257,35 @@ Public Class EsriTinTests
             Assert.Equal({"tin"}, CType(Member(f, "cmbLay"), ComboBox).Items.Cast(Of String)().ToArray())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SlopeDialogTakesAnEsriTinUnderTheLaunchersSlopeKey()
+        Dim d As String = Folder()
+        Dim mx As New ESRI.ArcGIS.ArcMapUI.MxApplication
+        CType(mx.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.AddLayer(StandInData.OpenLayer(Plane(d)))
+        FenlaNia.ETHelperFunctions.m_App = mx
+        Dim out As String = IO.Path.Combine(d, "slope.shp")
+        Using f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia.frmTINSlopeAspect", True), App.StringTable.sw(33904)), Form)
+            f.Show()
+            Dim lay As ComboBox = CType(Member(f, "cmbLay"), ComboBox)
+            Assert.Equal({"tin"}, lay.Items.Cast(Of String)().ToArray())
+            lay.SelectedIndex = 0
+            CType(Member(f, "DegreesOption"), RadioButton).Checked = True
+            CType(Member(f, "PercentOption"), RadioButton).Checked = False
+            f.GetType().GetField("m_FCDetails", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, New FenlaNia.ETHelperFunctions.FCdetails With {
+                .fullName = out, .baseName = "slope", .locationPath = d, .classReplace = False})
+            Using closer As New Timer With {.Interval = 50}
+                AddHandler closer.Tick, Sub()
+                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                If TypeOf w Is App.ResultForm Then w.Close()
+                                            Next
+                                        End Sub
+                closer.Start()
+                f.GetType().GetMethod("MainWizard_FinishClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
+            End Using
+        End Using
+        Assert.Equal({45.0, 45.0}, FeaturesAt(out).Select(Function(r) Math.Round(Num(r, "ET_Slope"), 6)))
+    End Sub
 End Class
 
 <CollectionDefinition("EsriTin", DisableParallelization:=True)>

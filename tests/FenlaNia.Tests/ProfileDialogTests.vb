@@ -150,17 +150,24 @@ Public Class ProfileDialogTests
     Public Sub AddingAPointLayerListsItsFieldsAndProposesAPointDisplay()
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
             AddWells()
-            Using a As New FenlaNia.frmETS_AddLayer()
-                a.profNames = New List(Of String) From {"plane", "tin"}
-                a.layerNames = New List(Of String) From {"wells"}
-                Raise(a, "frmETS_AddLayer_Load")
+            Dim a As FenlaNia.frmETS_AddLayer = Nothing, fields() As String = Nothing
+            Dim drive As EventHandler = Sub()
+                a = Windows.Forms.Application.OpenForms.OfType(Of FenlaNia.frmETS_AddLayer)().FirstOrDefault()
+                If a Is Nothing OrElse fields IsNot Nothing OrElse Not a.Visible Then Return
                 a.cmbLay.Text = "wells"
                 Raise(a, "cmbLay_SelectedIndexChanged")
-                Assert.Equal({"NAME", "DEPTH"}, a.FieldListCombo.Items.Cast(Of String)().ToArray())
-                Assert.Equal({"DEPTH"}, a.FieldsCombo.Items.Cast(Of String)().ToArray())
-                Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
-                Assert.Single(a.defList)
-            End Using
+                fields = a.FieldListCombo.Items.Cast(Of String)().ToArray()
+                a.Close()
+            End Sub
+            AddHandler Windows.Forms.Application.Idle, drive
+            ' The window's Add Layer action lists the map's feature layers for the dialog.
+            f.exr.PerformClick()
+            RemoveHandler Windows.Forms.Application.Idle, drive
+            Assert.Equal({"wells"}, a.cmbLay.Items.Cast(Of String)().ToArray())
+            Assert.Equal({"NAME", "DEPTH"}, fields)
+            Assert.Equal({"DEPTH"}, a.FieldsCombo.Items.Cast(Of String)().ToArray())
+            Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
+            Assert.Single(a.defList)
         End Using
     End Sub
 

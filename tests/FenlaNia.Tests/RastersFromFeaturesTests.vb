@@ -202,9 +202,8 @@ Public Class RastersFromFeaturesTests
     End Sub
 
     ''' <summary>The dialogs as App.WizardForm opens them (class by name, mode key), with a point, a
-    ''' line layer in the map: each lists the layers its job takes. (Density and RasterDistance ask
-    ''' for their layers under a hidden layer type, and CostDistanceWRaster needs a raster layer,
-    ''' which is read through the hidden separator, so they are left out.)</summary>
+    ''' line layer in the map: each lists the layers its job takes. (CostDistanceWRaster needs a
+    ''' raster layer, which is read through the hidden separator, so it is left out.)</summary>
     <Fact>
     Public Sub DialogsListTheLayersTheirJobTakes()
         TwoPoints()
@@ -221,7 +220,8 @@ Public Class RastersFromFeaturesTests
         Try
         Dim cases(,) As String = {{"frmETG_IDW", Nothing, "cmbLay", "cont|pts"}, {"frmETG_FeaturesToRaster", Nothing, "LayerCombo", "cont|pts"},
                                   {"frmETG_ContoursToRaster", Nothing, "cmbLay", "cont"},
-                                  {"frmETG_CostDistanceWSource", "CostDistanceSource", "cmbLay", "pts"}}
+                                  {"frmETG_CostDistanceWSource", "CostDistanceSource", "cmbLay", "pts"},
+                                  {"frmETG_Density", Nothing, "cmbLay", "cont|pts"}, {"frmETG_RasterDistance", Global.App.StringTable.sw(109115), "cmbLay", "cont|pts"}}
         For i As Integer = 0 To cases.GetLength(0) - 1
             Dim t As Type = GetType(FenlaNia.ETS_GPIDW).Assembly.GetType("FenlaNia." & cases(i, 0), True)
             Dim args() As Object = If(cases(i, 1) Is Nothing, New Object() {}, New Object() {cases(i, 1)})
