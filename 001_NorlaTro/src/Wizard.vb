@@ -183,11 +183,11 @@ Partial Public Class Wizard
             If Pages.Count > 0 Then
 
                 For Each SelPage In Pages
-                    ' Every page sits just below the 50-pixel logo and fills 285x200, so it spans
-                    ' y 50 to 250 and stays clear of the help panel at x 290 and the nav panel at
-                    ' y 255.
-                    SelPage.Location = New Point(0, 50)
-                    SelPage.Size = New System.Drawing.Size(285, 200)
+                    ' Every page sits just below the logo, as wide as it, down to the help panel's
+                    ' bottom (at the designer's scale 285x200 from y 50 to 250), so it stays clear
+                    ' of the help panel at x 290 and the nav panel at y 255.
+                    SelPage.Location = New Point(0, picLogo.Height)
+                    SelPage.Size = New System.Drawing.Size(picLogo.Width, pnlHelp.Height - picLogo.Height)
                     ' Only the page at the current index is shown; all others are hidden.
                     SelPage.Visible = (m_lCurrentItem = Pages.IndexOf(SelPage))
                 Next
@@ -315,6 +315,19 @@ Partial Public Class Wizard
         SetPageProperties()
         SetZIndexes()
         Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Scales the designer's minimum and maximum size with the control when the form scales to its
+    ''' font, as the .NET Framework does; Mono's scaling keeps them, which cut the wizard's right side.
+    ''' </summary>
+    Protected Overrides Sub ScaleControl(ByVal factor As SizeF, ByVal specified As BoundsSpecified)
+        Dim minSize As Size = MinimumSize, maxSize As Size = MaximumSize
+        MinimumSize = Size.Empty
+        MaximumSize = Size.Empty
+        MyBase.ScaleControl(factor, specified)
+        MinimumSize = New Size(CInt(minSize.Width * factor.Width), CInt(minSize.Height * factor.Height))
+        MaximumSize = New Size(CInt(maxSize.Width * factor.Width), CInt(maxSize.Height * factor.Height))
     End Sub
 
     Private Sub m_colPages_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_colPages.Changed

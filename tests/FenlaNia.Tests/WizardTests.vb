@@ -78,4 +78,22 @@ Public Class WizardTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AFormScaledToALargerFontShowsTheWholeWizard()
+        Using f As New ThreePageForm
+            ' As the dialogs' designers set them: a fixed wizard size on a form scaling to its font.
+            f.MainWizard.MaximumSize = New Drawing.Size(460, 290)
+            f.MainWizard.MinimumSize = New Drawing.Size(460, 290)
+            f.AutoScaleDimensions = New Drawing.SizeF(6.0F, 13.0F)
+            f.AutoScaleMode = AutoScaleMode.Font
+            f.Font = New Drawing.Font(f.Font.FontFamily, 12.0F)
+            f.Show()
+            Dim w As Wizard = f.MainWizard
+            w.cmdNext.PerformClick()
+            Assert.True(w.Width > 460)
+            Assert.True(w.cmdFinish.Right <= w.pnlNav.Width AndAlso w.pnlHelp.Right <= w.Width)
+            Assert.Equal(New Drawing.Rectangle(0, w.picLogo.Bottom, w.picLogo.Width, w.pnlHelp.Bottom - w.picLogo.Bottom), f.Pages(1).Bounds)
+        End Using
+    End Sub
+
 End Class
