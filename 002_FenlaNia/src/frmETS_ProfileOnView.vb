@@ -64,7 +64,7 @@ Public Class frmETS_ProfileOnView
     End Sub
 #End Region
 
-    Private Sub cmbSurface_TextChanged(sender As Object, e As EventArgs) Handles cmbSurface.TextChanged
+    Private Sub cmbSurface_TextChanged(sender As Object, e As EventArgs) Handles cmbSurface.TextChanged, cmbSurface.SelectedIndexChanged
         Try
             CheckOkButtonsStatus()
         Catch ex As Exception

@@ -106,7 +106,7 @@ Public Class frmETS_SaveData
     ''' With a DropDownList combo this fires on each new selection and rebuilds the grid from
     ''' scratch.
     ''' </summary>
-    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged, SurfaceComboBox.SelectedIndexChanged
         'INFO. Manage the event OnTextChanged of the surfaceName element to populate the datagridview
 
         'Variables definition and initialisation

@@ -43,7 +43,7 @@ Public Class frmETS_SaveInLayer
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged, SurfaceComboBox.SelectedIndexChanged
         Dim pPoint As IPoint
         Dim pProfile As ZalsaZo.Profile
         Dim sProfile As String

@@ -64,7 +64,7 @@ Public Class frmETS_SaveNewLayer
         End Try
     End Sub
 
-    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged
+    Private Sub cmbSurface_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged, SurfaceComboBox.SelectedIndexChanged
         Try
             Dim tempStr As String = SurfaceComboBox.Text
             ' The surface text is the key into ColProfiles, and every change of it rebuilds the

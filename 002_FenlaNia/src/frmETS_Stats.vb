@@ -93,7 +93,7 @@ Public Class frmETS_Stats
     ''' Recomputes every statistic from the profile's points each time the selected profile name
     ''' changes.
     ''' </summary>
-    Private Sub SurfaceComboBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged
+    Private Sub SurfaceComboBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SurfaceComboBox.TextChanged, SurfaceComboBox.SelectedIndexChanged
 
         Try
 

@@ -84,9 +84,7 @@ Public Class ProfileDialogTests
         Using f As FenlaNia.frmETS_Profile = OpenWindow(), d As New FenlaNia.frmETS_SaveNewLayer(f)
             d.pPolyline = Line()
             d.SurfaceComboBox.Items.Add("plane")
-            d.SurfaceComboBox.Text = "plane"
-            ' Mono's combo raises no TextChanged on a pick: the handler is called as Windows calls it.
-            Raise(d, "cmbSurface_TextChanged")
+            d.SurfaceComboBox.SelectedIndex = 0
             Dim grid As DataGridView = d.PointsGrid
             Assert.Equal(7, grid.Rows.Count)
             Dim r As DataGridViewRow = grid.Rows(3)
@@ -222,8 +220,7 @@ Public Class ProfileDialogTests
             Using d As New FenlaNia.frmETS_SaveInLayer(f)
                 d.pPolyline = Line()
                 d.SurfaceComboBox.Items.Add("plane")
-                d.SurfaceComboBox.Text = "plane"
-                Raise(d, "cmbSurface_TextChanged")
+                d.SurfaceComboBox.SelectedIndex = 0
                 Raise(d, "btnSave_Click")
             End Using
             editor.StopEditing(True)

@@ -109,13 +109,21 @@ Public Class ProfileTests
     Public Sub StatisticsGiveTheLowestAndHighestHeight()
         Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30)), st As New FenlaNia.frmETS_Stats(f)
             st.SurfaceComboBox.Items.Add("plane")
-            st.SurfaceComboBox.Text = "plane"
-            ' The grid fills when the chosen surface's text changes (Mono's list box raises no
-            ' TextChanged on a pick, so the dialog's handler is called as Windows calls it).
-            GetType(FenlaNia.frmETS_Stats).GetMethod("SurfaceComboBox_TextChanged", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(st, {st.SurfaceComboBox, EventArgs.Empty})
+            st.SurfaceComboBox.SelectedIndex = 0
             Dim rows = st.StatsGrid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).ToDictionary(Function(r) CStr(r.Cells("colHeader").Value), Function(r) CStr(r.Cells("colValue").Value))
             Assert.Equal(80.0.ToString(App.ET_NumFormat), rows(App.ET_STF_MINZ_TXT))
             Assert.Equal(140.0.ToString(App.ET_NumFormat), rows(App.ET_STF_MAXZ_TXT))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProfileDataListsTheChosenSurfacesHeightAtEachStation()
+        Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30)), d As New FenlaNia.frmETS_SaveData(f)
+            d.pPolyline = Line(20, 30, 80, 30)
+            d.SurfaceComboBox.Items.Add("plane")
+            d.SurfaceComboBox.SelectedIndex = 1
+            ' The fourth station, 30 along the line, lies at (50, 30) where z = 110.
+            Assert.Equal(110.0, CDbl(d.SurfaceGrid.Rows(3).Cells("plane").Value), 3)
         End Using
     End Sub
 
