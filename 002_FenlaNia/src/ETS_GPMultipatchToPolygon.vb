@@ -189,7 +189,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             ' Extend GP validation with respect to ET Surface.
             Dim idx As Integer
             Dim pGPParam As IGPParameter
-            Dim pGPValue As IGPValue
+            Dim pGPValue As IGPParameter
             Dim pMessage As IGPMessage
             Dim sOut As String
             Dim jxc As Long
