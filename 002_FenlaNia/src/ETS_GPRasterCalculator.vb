@@ -34,9 +34,10 @@ Public Class ETS_GPRasterCalculator
     Private pParameterInfo As IArray
     Private pHelper As GPUtilities = New GPUtilitiesClass
     ''' <summary>
-    ''' Built with the tool, with the current decimal sign; IsLicensed builds it again.
+    ''' Only IsLicensed assigns this in this class, so the expression check in Validate needs
+    ''' IsLicensed to have run first.
     ''' </summary>
-    Private myParser As muWrapper.Parser = App.ExpressionEvaluator.ETG_InitParser(ET_GetDecimalSign())
+    Private myParser As muWrapper.Parser
 
 #End Region
 

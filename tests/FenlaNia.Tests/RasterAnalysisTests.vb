@@ -134,6 +134,8 @@ Public Class RasterAnalysisTests
         Dim a As String = Path.Combine(m_dir, "later.asc")
         Dim nameA As String = App.StringTable.GetString(78301), nameB As String = App.StringTable.GetString(78565)
         Dim tool As IGPFunction = New FenlaNia.ETS_GPRasterCalculator
+        ' As ArcGIS asks first: the check builds the tool's parser and is refused.
+        Assert.False(tool.IsLicensed())
         Dim params As IArray = tool.ParameterInfo
         Dim exprIndex As Integer = params.Count - 1
         Dim p0 As IGPParameterEdit = CType(params.Element(0), IGPParameterEdit)
