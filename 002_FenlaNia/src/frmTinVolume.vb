@@ -110,6 +110,9 @@ Public Class frmTinVolume
         Dim layName As String
         Dim i9 As Double
         Dim T3 As String
+        ' The labels of the four values: an Esri TIN's engine method gives other values in the same
+        ' places (see frmTinVolume_Names).
+        Dim sLabels() As String = {ie1663, ie1664, ie1665, ie1666}
         pFC = Nothing
 
         Try
@@ -137,6 +140,7 @@ Public Class frmTinVolume
                 pArcTINlay = LayerFinder.ET_GetTinLayer(layName)
                 If pArcTINlay Is Nothing Then Exit Sub
                 pArcTIN = pArcTINlay.Dataset
+                sLabels = EsriTinLabels
 
                 bResult = WindowInterop.CoreEngine.VolumeOfEsriTin(pArcTIN, i9, cx, Cy, Sx, cz, sLogFile)
 
@@ -160,10 +164,10 @@ Public Class frmTinVolume
                             ' Block order is level, Cy, cx, cz, Sx, then a closing line; keep both
                             ' branches in the same order.
                             .WriteLine(ie1662 & i9)
-                            .WriteLine(ie1663 & Cy)
-                            .WriteLine(ie1664 & cx)
-                            .WriteLine(ie1665 & cz)
-                            .WriteLine(ie1666 & Sx)
+                            .WriteLine(sLabels(0) & Cy)
+                            .WriteLine(sLabels(1) & cx)
+                            .WriteLine(sLabels(2) & cz)
+                            .WriteLine(sLabels(3) & Sx)
                             .WriteLine(ie1667)
                             .Close()
                         End With
@@ -173,10 +177,10 @@ Public Class frmTinVolume
                     Using writer As System.IO.StreamWriter = System.IO.File.AppendText(Outfile)
                         With writer
                             .WriteLine(ie1662 & i9)
-                            .WriteLine(ie1663 & Cy)
-                            .WriteLine(ie1664 & cx)
-                            .WriteLine(ie1665 & cz)
-                            .WriteLine(ie1666 & Sx)
+                            .WriteLine(sLabels(0) & Cy)
+                            .WriteLine(sLabels(1) & cx)
+                            .WriteLine(sLabels(2) & cz)
+                            .WriteLine(sLabels(3) & Sx)
                             .WriteLine(ie1667)
                             .Close()
                         End With

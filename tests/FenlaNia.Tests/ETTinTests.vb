@@ -371,13 +371,15 @@ Public Class ETTinTests
 
     <Fact>
     Public Sub VolumeDialogAppendsTheReportOfEachRun()
-        Dim map = MapWith(BuiltPlaneTin())
-        For Each level As String In {"0.5", "0"}
+        ' The same plane as an Esri TIN too.
+        ESRI.ArcGIS.Geodatabase.TinFolder.Write(P("esri"), {New Double() {0, 0, 0}, New Double() {10, 0, 1}, New Double() {0, 10, 0}, New Double() {10, 10, 1}})
+        Dim map = MapWith(BuiltPlaneTin(), P("esri"))
+        For Each tv In {("etin", "0.5"), ("etin", "0"), ("esri", "0.5")}
             Using f = Dialog("frmTinVolume")
                 Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
-                Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
-                lay.SelectedIndex = 0
-                CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = level
+                Assert.Equal({"esri", "etin"}, lay.Items.Cast(Of String).OrderBy(Function(n) n).ToArray())
+                lay.SelectedItem = tv.Item1
+                CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = tv.Item2
                 CType(Member(f, "txtResult"), System.Windows.Forms.TextBox).Text = P("vol.txt")
                 Finish(f, "SetupWizard_FinishClick")
             End Using
@@ -385,6 +387,8 @@ Public Class ETTinTests
         Dim lines = File.ReadAllLines(P("vol.txt"))
         Assert.Equal({"Volume above the height: 12.5", "Area above the height: 50"}, {lines(1), lines(2)})
         Assert.Equal({"Volume above the height: 50", "Volume below the height: 0"}, {lines(7), lines(9)})
+        ' The Esri TIN's engine method gives cut, fill, 2D area and wall area.
+        Assert.Equal({"Cut volume (above the height): 12.5", "Fill volume (below the height): 12.5", "2D area: 100", "Wall area: 15"}, lines.Skip(13).Take(4))
     End Sub
 
     <Fact>

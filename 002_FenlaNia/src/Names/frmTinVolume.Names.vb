@@ -27,13 +27,17 @@ Public Module frmTinVolume_Names
     ''' <summary>Caption of the text file chooser.</summary>
     Public Const ie142 As String = "Output report file"
 
-    ''' <summary>Labels of the report lines: height, volume above, area above, volume below,
-    ''' area below, then a blank separator line.</summary>
+    ''' <summary>Labels of the report lines of an ET TIN, whose engine method gives the areas and
+    ''' volumes above and below the height: height, volume above, area above, volume below, area
+    ''' below, then a blank separator line.</summary>
     Public Const ie1662 As String = "Z value for calculations: "
     Public Const ie1663 As String = "Volume above the height: "
     Public Const ie1664 As String = "Area above the height: "
     Public Const ie1665 As String = "Volume below the height: "
     Public Const ie1666 As String = "Area below the height: "
     Public Const ie1667 As String = ""
+    ''' <summary>Labels of the four values of an Esri TIN, whose engine method gives fill, cut, wall
+    ''' area and 2D area where the other gives the areas and volumes: cut, fill, 2D area, wall area.</summary>
+    Public ReadOnly EsriTinLabels() As String = {"Cut volume (above the height): ", "Fill volume (below the height): ", "2D area: ", "Wall area: "}
 
 End Module
