@@ -155,8 +155,8 @@ Public Class ETS_GPEdgesPolygonZTIN
                             ' A missing input keeps the message InternalValidate already gave it.
                             If pGPUtilities.Exists(pEdgesVar) = False Then Continue For
                             strWorkname = pEdgesVar.GetAsText
-                            ' Whitespace is stripped only when the marker text is found, and the
-                            ' message returned by SetAsText is not used.
+                            ' The path is brought to the form the tools open only when the marker
+                            ' text is found, and the message returned by SetAsText is not used.
                             If strWorkname.Contains(StringTable.ETSTextRes(28454)) Then
                                 strWorkname = FileTypeResolver.ETG_ConvertPathToETSFormat(strWorkname)
                                 Dim pMsg As IGPMessage = pEdgesVar.SetAsText(strWorkname)

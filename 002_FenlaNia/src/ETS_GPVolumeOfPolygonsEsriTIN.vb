@@ -224,8 +224,8 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
 
                             If gpUtils.Exists(inParamPolygon) Then
                                 sSource = inParamPolygon.GetAsText
-                                ' A path holding this token is quoted before being written back
-                                ' into the value.
+                                ' A path holding this token is brought to the form the tools open
+                                ' before being written back into the value.
                                 If sSource.Contains(StringTable.GetString(28454)) = True Then
                                     sSource = FileTypeResolver.ETG_ConvertPathToETSFormat(sSource)
                                     pGPMsg = inParamPolygon.SetAsText(sSource)
@@ -252,7 +252,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                                 End If
                             End If
 
-                        ' The output path is quoted here the same way as the inputs before its
+                        ' The output path is brought to the same form as the inputs before its
                         ' postfix is split off.
                         Case 2              ' out_feature_class
                             sSource = inParamPolygon.GetAsText
