@@ -29,11 +29,6 @@ Namespace Global.App
                 Return StringTable.sw(63957)
             End Get
         End Property
-        Friend ReadOnly Property id_64066() As String
-            Get
-                Return StringTable.sw(64066)
-            End Get
-        End Property
         Friend ReadOnly Property id_64111() As String
             Get
                 Return StringTable.sw(64111)
@@ -97,21 +92,6 @@ Namespace Global.App
         Friend ReadOnly Property id_64420() As String
             Get
                 Return StringTable.sw(64420)
-            End Get
-        End Property
-        Friend ReadOnly Property id_64457() As String
-            Get
-                Return StringTable.sw(64457)
-            End Get
-        End Property
-        Friend ReadOnly Property id_64461() As String
-            Get
-                Return StringTable.sw(64461)
-            End Get
-        End Property
-        Friend ReadOnly Property id_64463() As String
-            Get
-                Return StringTable.sw(64463)
             End Get
         End Property
     End Module

@@ -176,12 +176,6 @@ Public Class frmETS_SampleDistance
             Return SampleDistanceTextBox
         End Get
     End Property
-
-    Friend ReadOnly Property txtSampleDist As TextBox
-        Get
-            Return SampleDistanceTextBox
-        End Get
-    End Property
 End Class
 
 ''' <summary>The station at which to label the profiles.</summary>

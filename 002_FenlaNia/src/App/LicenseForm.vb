@@ -6,25 +6,22 @@ Namespace Global.App
     ''' not passed on, so no key can license the product here.
     ''' </summary>
     Public Class LicenseForm
-        Inherits System.Windows.Forms.Form
+        Inherits FenlaNia.frmETS_DialogBase
 
-        Friend txtName As New TextBox()
-        Friend txtCompany As New TextBox()
-        Friend txtKey As New TextBox()
+        Friend txtName As New TextBox With {.Width = 218}
+        Friend txtCompany As New TextBox With {.Width = 218}
+        Friend txtKey As New TextBox With {.Width = 218}
         Friend lblStatus As New Label()
         Private WithEvents btnRegister As New Button()
         Private WithEvents btnClose As New Button()
 
         Public Sub New()
-            Text = "Register"
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
+            MyBase.New("Register")
             StartPosition = FormStartPosition.CenterScreen
             ClientSize = New Size(400, 200)
-            AddRow("Name:", txtName, 12)
-            AddRow("Company:", txtCompany, 42)
-            AddRow("Licence key:", txtKey, 72)
+            AddRow("Name:", txtName)
+            AddRow("Company:", txtCompany)
+            AddRow("Licence key:", txtKey)
             lblStatus.SetBounds(12, 106, 376, 48)
             btnRegister.Text = "Register"
             btnRegister.SetBounds(232, 165, 75, 25)
@@ -35,15 +32,6 @@ Namespace Global.App
             CancelButton = btnClose
             Controls.AddRange(New Control() {lblStatus, btnRegister, btnClose})
             ShowState()
-        End Sub
-
-        Private Sub AddRow(ByVal caption As String, ByVal box As TextBox, ByVal top As Integer)
-            Dim lbl As New Label()
-            lbl.Text = caption
-            lbl.SetBounds(12, top + 3, 90, 18)
-            box.SetBounds(108, top, 280, 20)
-            Controls.Add(lbl)
-            Controls.Add(box)
         End Sub
 
         ''' <summary>Shows what the licence component answers; True when it licenses the product.</summary>
@@ -75,31 +63,22 @@ Namespace Global.App
     ''' received. Activate asks the licence component (STE_GenFR); the code typed is not passed on.
     ''' </summary>
     Public Class LicenseForm2
-        Inherits System.Windows.Forms.Form
+        Inherits FenlaNia.frmETS_DialogBase
 
-        Friend txtRequest As New TextBox()
-        Friend txtActivation As New TextBox()
+        Friend txtRequest As New TextBox With {.Width = 218}
+        Friend txtActivation As New TextBox With {.Width = 218}
         Friend lblStatus As New Label()
         Private WithEvents btnActivate As New Button()
         Private WithEvents btnClose As New Button()
 
         Public Sub New()
-            Text = "Activation"
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
+            MyBase.New("Activation")
             StartPosition = FormStartPosition.CenterScreen
             ClientSize = New Size(400, 170)
-            Dim lblRequest As New Label()
-            lblRequest.Text = "Request code:"
-            lblRequest.SetBounds(12, 15, 90, 18)
             txtRequest.ReadOnly = True
             txtRequest.Text = Environment.MachineName
-            txtRequest.SetBounds(108, 12, 280, 20)
-            Dim lblActivation As New Label()
-            lblActivation.Text = "Activation code:"
-            lblActivation.SetBounds(12, 45, 90, 18)
-            txtActivation.SetBounds(108, 42, 280, 20)
+            AddRow("Request code:", txtRequest)
+            AddRow("Activation code:", txtActivation)
             lblStatus.SetBounds(12, 76, 376, 48)
             btnActivate.Text = "Activate"
             btnActivate.SetBounds(232, 135, 75, 25)
@@ -108,7 +87,7 @@ Namespace Global.App
             btnClose.SetBounds(313, 135, 75, 25)
             AcceptButton = btnActivate
             CancelButton = btnClose
-            Controls.AddRange(New Control() {lblRequest, txtRequest, lblActivation, txtActivation, lblStatus, btnActivate, btnClose})
+            Controls.AddRange(New Control() {lblStatus, btnActivate, btnClose})
         End Sub
 
         Private Sub btnActivate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnActivate.Click

@@ -5,29 +5,25 @@ Namespace Global.App
     ''' Send opens a new e-mail with the request in the user's mail program (SpatialFunctions.OpenEmail).
     ''' </summary>
     Public Class SurfaceForm
-        Inherits System.Windows.Forms.Form
+        Inherits FenlaNia.frmETS_DialogBase
 
-        Friend txtTo As New TextBox()
-        Friend txtName As New TextBox()
-        Friend txtOrganisation As New TextBox()
-        Friend txtArea As New TextBox()
-        Friend txtData As New TextBox()
+        Friend txtTo As New TextBox With {.Width = 238}
+        Friend txtName As New TextBox With {.Width = 238}
+        Friend txtOrganisation As New TextBox With {.Width = 238}
+        Friend txtArea As New TextBox With {.Width = 238}
+        Friend txtData As New TextBox With {.Multiline = True, .Width = 238, .Height = 110}
         Private WithEvents btnSend As New Button()
         Private WithEvents btnClose As New Button()
 
         Public Sub New()
-            Text = "Data Request"
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
+            MyBase.New("Data Request")
             StartPosition = FormStartPosition.CenterScreen
             ClientSize = New Size(420, 290)
-            AddRow("Send to:", txtTo, 12, 20)
-            AddRow("Name:", txtName, 42, 20)
-            AddRow("Organisation:", txtOrganisation, 72, 20)
-            AddRow("Area:", txtArea, 102, 20)
-            AddRow("Data wanted:", txtData, 132, 110)
-            txtData.Multiline = True
+            AddRow("Send to:", txtTo)
+            AddRow("Name:", txtName)
+            AddRow("Organisation:", txtOrganisation)
+            AddRow("Area:", txtArea)
+            AddRow("Data wanted:", txtData)
             btnSend.Text = "Send"
             btnSend.SetBounds(252, 255, 75, 25)
             btnClose.Text = "Close"
@@ -35,15 +31,6 @@ Namespace Global.App
             btnClose.SetBounds(333, 255, 75, 25)
             CancelButton = btnClose
             Controls.AddRange(New Control() {btnSend, btnClose})
-        End Sub
-
-        Private Sub AddRow(ByVal caption As String, ByVal box As TextBox, ByVal top As Integer, ByVal height As Integer)
-            Dim lbl As New Label()
-            lbl.Text = caption
-            lbl.SetBounds(12, top + 3, 90, 18)
-            box.SetBounds(108, top, 300, height)
-            Controls.Add(lbl)
-            Controls.Add(box)
         End Sub
 
         ''' <summary>The request as the body of the e-mail, one field a line.</summary>

@@ -885,12 +885,6 @@ Namespace My.Resources
                 Return "VolumeOfPolygonZTIN.xml"
             End Get
         End Property
-        ''' <summary>msg, read in App/Utility.Raster.vb:380</summary>
-        Friend ReadOnly Property Text_Unknown() As String
-            Get
-                Return "Text unknown"
-            End Get
-        End Property
         ''' <summary>msg, read in ETS_GPVolumeOfPolygonZTIN.vb:215</summary>
         Friend ReadOnly Property V_001_ValidateError() As String
             Get
