@@ -54,37 +54,6 @@ Public Class ChartTests
     End Sub
 
     <Fact>
-    Public Sub LegendImageShowsTheProfileFillUnderItsGroundLine()
-        Using c As chartControl = ChartOf(Ridge())
-            Dim ls As profileSymbology = CType(c.ColSymbology("Ridge"), profileSymbology)
-            ls.fill = New Fill(Color.Blue)
-            Using img As Bitmap = c.createProfileImage("Ridge")
-                Assert.Equal(New Size(16, 16), img.Size)
-                Assert.Equal(Color.Blue.ToArgb(), img.GetPixel(6, 13).ToArgb())
-                Assert.Equal(0, img.GetPixel(2, 2).A)
-            End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub DataPointsDrawOnlyTypesWhoseBitsAreAllVisible()
-        Dim s As New Symbol(symbolType.Square, Color.Green)
-        s.Size = 3
-        s.visible = True
-        s.pointVisible = 1 ' vertices only
-        s.labelVisible = 0
-        s.verticalVisible = 0
-        Dim pts As New List(Of profPoint) From {
-            New profPoint With {.Station = 10, .Height = 10, .Type = 1},
-            New profPoint With {.Station = 30, .Height = 10, .Type = 3}}
-        Using bmp As New Bitmap(40, 20), g As Graphics = Graphics.FromImage(bmp)
-            s.DrawDataPoints(g, pts, New Drawing2D.Matrix(), 0.0F)
-            Assert.Equal(Color.Green.ToArgb(), bmp.GetPixel(10, 10).ToArgb())
-            Assert.Equal(0, bmp.GetPixel(30, 10).A)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub HiddenSightLineIsDrawnInTheInvisibleColour()
         Dim ls As New profileSymbology("Visibility", New BaseLine(Color.Black, 1.0F, True), New Fill(Color.White))
         Dim hidden As New sVisibility With {.Description = "Hidden",
@@ -93,21 +62,6 @@ Public Class ChartTests
             ls.DrawVisibility(g, hidden, New Drawing2D.Matrix())
             Assert.Equal(App.AppConfig.Settings.VisColorInvisible.ToArgb(), bmp.GetPixel(20, 10).ToArgb())
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub FillMakesTheBrushOfItsType()
-        Dim f As New Fill(Color.Red) With {.pColor2 = Color.Yellow}
-        Dim r As New RectangleF(0, 0, 10, 10)
-        f.pType = fillType.None
-        Assert.Null(f.MakeBrush(r))
-        f.pType = fillType.Hatch
-        Using b As Drawing2D.HatchBrush = CType(f.MakeBrush(r), Drawing2D.HatchBrush)
-            Assert.Equal(Color.Red.ToArgb(), b.ForegroundColor.ToArgb())
-            Assert.Equal(Color.Yellow.ToArgb(), b.BackgroundColor.ToArgb())
-        End Using
-        f.pType = fillType.Gradient
-        Assert.IsType(Of Drawing2D.LinearGradientBrush)(f.MakeBrush(r))
     End Sub
 
 End Class

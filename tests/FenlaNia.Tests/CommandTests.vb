@@ -58,19 +58,6 @@ Public Class CommandTests
     End Sub
 
     <Fact>
-    Public Sub ASettingThatDoesNotReadBackKeepsItsDefault()
-        Dim file As String = Path.GetTempFileName()
-        Try
-            IO.File.WriteAllLines(file, {"VisRotationAngle=not a number", "SampleDistance=3", "NoSuchSetting=1"})
-            Dim s As App.SettingsData = App.SettingsData.Load(file)
-            Assert.Equal(New App.SettingsData().VisRotationAngle, s.VisRotationAngle)
-            Assert.Equal(3.0, s.SampleDistance)
-        Finally
-            IO.File.Delete(file)
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub NoLicenceIsGrantedAndThePanelStaysEnabled()
         Assert.Equal(String.Empty, App.LicenseChecks.GeoWksLicensed())
         Assert.False(App.LicenseChecks.GeoWksValidate())

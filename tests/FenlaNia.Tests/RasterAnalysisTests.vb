@@ -113,20 +113,6 @@ Public Class RasterAnalysisTests
         Assert.Equal({1.25, 1.0}, Rows(fc, "DEM_RS_VAR").Select(Function(v) CDbl(v)).ToArray())
     End Sub
 
-    ''' <summary>The tools writing a raster check the output name with RasterFileUtils.ETG_IsValidRasterName,
-    ''' which splits at a hidden separator no path holds: each run stops there with the invalid-name
-    ''' message and writes nothing (see the report).</summary>
-    <Fact>
-    Public Sub RasterOutputToolsStopAtTheHiddenNameSeparator()
-        Dim surf As String = Grid("s.asc", "10 12" & vbLf & "14 16")
-        Dim pads As String = Rectangles("pads", New Double() {0, 0, 20, 20, 11})
-        Dim outR As String = Path.Combine(m_dir, "out.asc")
-        Dim invalid As String = App.StringTable.GetString(86510) & outR
-        Assert.Contains(invalid, Run(New FenlaNia.ETS_GPRasterCutFill, pads, RasterValue(surf), outR, "LEVEL"))
-        Assert.Contains(invalid, Run(New FenlaNia.ETS_GPRasterVolume, RasterValue(surf), outR, "11", "greater"))
-        Assert.False(File.Exists(outR))
-    End Sub
-
     ''' <summary>Raster A is a model's intermediate (not written yet): an existing raster is opened only
     ''' under a hidden data-type name, so Validate stops there before the expression check.</summary>
     <Fact>

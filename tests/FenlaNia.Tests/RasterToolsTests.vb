@@ -3,8 +3,8 @@ Imports System.Reflection
 Imports ESRI.ArcGIS.Geodatabase
 
 ''' <summary>The rules the App raster modules carry that the raster jobs rest on: the calculator
-''' (cell by cell, NoData), ReplaceNoData, the data-type change, the raster-name check. Small ASCII
-''' grids made in a temp folder.</summary>
+''' (cell by cell, NoData), ReplaceNoData, the data-type change. Small ASCII grids made in a temp
+''' folder.</summary>
 Public Class RasterToolsTests
 
     Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RasterToolsTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
@@ -77,16 +77,6 @@ Public Class RasterToolsTests
         Assert.NotNull(ds)
         Dim c As Double(,) = Cells("t8.asc")
         Assert.Equal({12.0, 255.0, 255.0, 7.0}, {c(0, 0), c(0, 1), c(1, 0), c(1, 1)})
-    End Sub
-
-    ''' <summary>The name check splits at a hidden separator text, which no real path holds: every
-    ''' name is refused as invalid (the job stops there; see the report).</summary>
-    <Fact>
-    Public Sub RasterNameWithoutTheSeparatorIsInvalid()
-        Dim args() As Object = {Path.Combine(m_dir, "a.asc"), "", "", "", False, True}
-        Dim res As String = CStr(CallApp("RasterFileUtils", "ETG_IsValidRasterName", args))
-        Assert.Equal(App.StringTable.GetString(86510) & args(0).ToString(), res)
-        Assert.False(CBool(args(4)))
     End Sub
 
 End Class

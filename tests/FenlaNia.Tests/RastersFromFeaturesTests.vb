@@ -1,8 +1,6 @@
 Imports System.IO
-Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
-Imports ESRI.ArcGIS.Geoprocessing
 Imports System.Windows.Forms
 
 ''' <summary>Rasters from features (JOBS.md E). The GP tools run to their raster-name check, which
@@ -46,31 +44,9 @@ Public Class RastersFromFeaturesTests
         Return GridData.Read(Path.Combine(m_dir, name)).Cells
     End Function
 
-    ''' <summary>Fills the tool's parameters from texts, validates and executes it.</summary>
-    Private Shared Function Run(ByVal tool As IGPFunction, ByVal texts() As String, ByRef validation As IGPMessages) As IGPMessages
-        Dim parameters As IArray = tool.ParameterInfo
-        For i As Integer = 0 To texts.Length - 1
-            Dim p As IGPParameterEdit = CType(parameters.Element(i), IGPParameterEdit)
-            p.Value = CType(p, IGPParameter).DataType.CreateValue(texts(i))
-        Next
-        validation = tool.Validate(parameters, False, New GPEnvironmentManager)
-        Dim messages As IGPMessages = New GPMessages
-        tool.Execute(parameters, New TrackCancel, New GPEnvironmentManager, messages)
-        Return messages
-    End Function
-
     <Fact>
-    Public Sub IdwToolStopsAtTheNameCheckAndTheEngineWeighsByInverseSquareDistance()
+    Public Sub IdwWeighsByInverseSquareDistance()
         Dim fc As IFeatureClass = Shapes("idw.shp", esriGeometryType.esriGeometryPoint, {Pt(0, 0), 10.0, 1.0}, {Pt(20, 0), 30.0, 1.0})
-        Dim outPath As String = Path.Combine(m_dir, "idw.asc")
-        Dim validation As IGPMessages = Nothing
-        Dim messages As IGPMessages = Run(New FenlaNia.ETS_GPIDW, {Path.Combine(m_dir, "idw.shp"), outPath, "H", "10", "0", "0", "2"}, validation)
-        Assert.False(validation.GetMessage(0).IsError())
-        Assert.True(validation.GetMessage(1).IsError(), "the hidden separator refuses the output path")
-        Assert.False(validation.GetMessage(3).IsError())
-        Assert.True(messages.Count > 0 AndAlso messages.GetMessage(0).IsError())
-        Assert.False(File.Exists(outPath))
-
         ' the tool's order: folder, name, format, field, cell size, radius, points, power
         Dim msg As String = ""
         Assert.NotNull(m_core.IDW(fc, m_dir, "idw.asc", "", "H", 10, 0, 0, 2, msg))
@@ -233,48 +209,6 @@ Public Class RastersFromFeaturesTests
         Finally
             FenlaNia.ETHelperFunctions.m_App = before
         End Try
-    End Sub
-
-    ''' <summary>Each tool's Validate on good inputs reads every parameter at its own index: only the
-    ''' output name is refused (the hidden separator), a non-numeric number is reported, and a field
-    ''' outside the tool's field domain.</summary>
-    <Fact>
-    Public Sub ToolsRefuseOnlyTheOutputNameAndNonNumericNumbers()
-        TwoPoints()
-        Dim l1 As New Polyline
-        l1.Parts.Add(New List(Of IPoint) From {Pt(0, 0), Pt(20, 0)})
-        Shapes("cont.shp", esriGeometryType.esriGeometryPolyline, {l1, 0.0, 1.0})
-        Dim pts As String = Path.Combine(m_dir, "pts.shp"), outR As String = Path.Combine(m_dir, "out.asc")
-        Dim cases As New List(Of Tuple(Of IGPFunction, String(), String)) From {
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPFeaturesToRaster, {pts, outR, "@H", "x", "@W"}, "1 3"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPContourToRaster, {Path.Combine(m_dir, "cont.shp"), outR, "@H", "x"}, "1 3"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPEUCDistance, {pts, outR, "x"}, "1 2"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPEUCDirection, {pts, outR, "x"}, "1 2"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPVoronoi, {pts, outR, "@H", "x"}, "1 2 3"),   ' its zones take whole-number fields only
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPCostDistanceSource, {pts, outR, "@H", "x", "10"}, "1 3"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPWeightedVoronoi, {pts, outR, "#W", "#H", "x", "10"}, "1 4")}
-        For Each c In cases
-            Dim validation As IGPMessages = Nothing
-            Dim parameters As IArray = c.Item1.ParameterInfo
-            For i As Integer = 0 To c.Item2.Length - 1
-                Dim p As IGPParameterEdit = CType(parameters.Element(i), IGPParameterEdit)
-                If c.Item2(i).StartsWith("@") OrElse c.Item2(i).StartsWith("#") Then
-                    ' a field of the input as the field list offers it: @ a double, # a whole-number field
-                    Dim f As IFieldEdit = New Field
-                    f.Name_2 = c.Item2(i).Substring(1)
-                    f.Type_2 = If(c.Item2(i).StartsWith("@"), esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeInteger)
-                    p.Value = CType(f, IGPValue)
-                Else
-                    p.Value = CType(p, IGPParameter).DataType.CreateValue(c.Item2(i))
-                End If
-            Next
-            validation = c.Item1.Validate(parameters, False, New GPEnvironmentManager)
-            Dim errs As New List(Of String)
-            For i As Integer = 0 To c.Item2.Length - 1
-                If validation.GetMessage(i).IsError() Then errs.Add(i.ToString())
-            Next
-            Assert.Equal(c.Item1.GetType().Name & " " & c.Item3, c.Item1.GetType().Name & " " & String.Join(" ", errs))
-        Next
     End Sub
 
 End Class

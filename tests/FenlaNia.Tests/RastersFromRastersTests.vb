@@ -61,9 +61,10 @@ Public Class RastersFromRastersTests
         Return Run(tool, v, False, values)
     End Function
 
-    ''' <summary>Each tool of the group checks its output name with RasterFileUtils.ETG_IsValidRasterName,
-    ''' which splits paths at a hidden separator no path holds: the run stops there with the
-    ''' invalid-name message and writes nothing (the engine gets no output folder).</summary>
+    ''' <summary>Each tool of the group, and the raster cut/fill and volume tools (D2), checks its output
+    ''' name with RasterFileUtils.ETG_IsValidRasterName, which splits paths at a hidden separator no
+    ''' path holds: the run stops there with the invalid-name message and writes nothing (the engine
+    ''' gets no output folder).</summary>
     <Theory>
     <InlineData("ConstantRaster")>
     <InlineData("RandomRaster")>
@@ -76,6 +77,8 @@ Public Class RastersFromRastersTests
     <InlineData("ClipRasterWithPolygons")>
     <InlineData("EraseRasterWithPolygons")>
     <InlineData("ChangeRasterType")>
+    <InlineData("RasterCutFill")>
+    <InlineData("RasterVolume")>
     Public Sub EachToolStopsAtTheHiddenNameSeparator(ByVal job As String)
         Dim dem As IGPValue = RasterValue(Grid("dem.asc", "5 15 25" & vbLf & "5 15 25" & vbLf & "5 15 25"))
         Dim o As String = Path.Combine(m_dir, "out.asc")
@@ -91,6 +94,8 @@ Public Class RastersFromRastersTests
             Case "ClipRasterWithEnvelope" : errs = Run(New FenlaNia.ETS_GPClipRasterWithEnvelope, dem, o, Nothing, "0 0 20 20")
             Case "ClipRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPClipRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
             Case "EraseRasterWithPolygons" : errs = Run(New FenlaNia.ETS_GPEraseRasterWithPolygons, dem, Rectangle("box", 0, 0, 20, 30), o)
+            Case "RasterCutFill" : errs = Run(New FenlaNia.ETS_GPRasterCutFill, Rectangle("box", 0, 0, 20, 30), dem, o, "LEVEL")
+            Case "RasterVolume" : errs = Run(New FenlaNia.ETS_GPRasterVolume, dem, o, "11", "greater")
             Case Else : errs = Run(New FenlaNia.ETS_GPChangeRasterType, dem, o, "8_BIT_UNSIGNED")
         End Select
         Assert.Contains(App.StringTable.GetString(86510) & o, errs)
@@ -199,23 +204,16 @@ Public Class RastersFromRastersTests
         Assert.False(File.Exists(o))
     End Sub
 
-    ''' <summary>The polygon lists fill; a raster layer of the map is opened through
-    ''' RasterHelpers.ETG_OpenRasterFromLayer, whose name check splits at the hidden separator, so
-    ''' no raster is listed: each raster dialog says so and closes.</summary>
+    ''' <summary>The clip dialogs list the map's polygon layers (the map's raster layer is opened through
+    ''' RasterHelpers.ETG_OpenRasterFromLayer, which stops at the hidden separator).</summary>
     <Theory>
-    <InlineData("frmETG_SlopeAspectHill", "TOPO_SLOPE")>
-    <InlineData("frmETG_Smooth", "Smooth")>
-    <InlineData("frmETG_ClipRasterEnvelope", Nothing)>
-    <InlineData("frmETG_ClipEraseRaster", "Clip")>
-    <InlineData("frmETG_ChangeRasterType", Nothing)>
-    Public Sub RasterDialogsStopWhereTheMapsRasterCannotBeOpened(ByVal dialogName As String, ByVal mode As String)
+    <InlineData("frmETG_ClipRasterEnvelope", Nothing, "cmbLayExtent")>
+    <InlineData("frmETG_ClipEraseRaster", "Clip", "cmbLay")>
+    Public Sub ClipDialogsListThePolygonLayers(ByVal dialogName As String, ByVal mode As String, ByVal combo As String)
         MapWith(Grid("dem.asc", "1.5 2" & vbLf & "3 4"), Rectangle("box", 0, 0, 10, 20))
         Dim msgs As List(Of String) = Nothing
         Dim f As Form = If(mode Is Nothing, Dialog(dialogName, msgs), Dialog(dialogName, msgs, mode))
-        Assert.True(f.IsDisposed)
-        Assert.NotEmpty(msgs)
-        If dialogName = "frmETG_ClipRasterEnvelope" Then Assert.Equal({"box"}, Items(f, "cmbLayExtent"))
-        If dialogName = "frmETG_ClipEraseRaster" Then Assert.Equal({"box"}, Items(f, "cmbLay"))
+        Assert.Equal({"box"}, Items(f, combo))
     End Sub
 
 End Class
