@@ -9,11 +9,7 @@ Imports ESRI.ArcGIS.Geoprocessing
 ''' shapefiles written to a temp folder. An ET TIN is a PolygonZ shapefile, one triangle a polygon.</summary>
 Public Class ETTinTests
 
-    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "ETTinTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-
-    Public Sub New()
-        Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("ETTinTests_")
 
     Private Function P(ByVal name As String) As String
         Return Path.Combine(m_dir, name)

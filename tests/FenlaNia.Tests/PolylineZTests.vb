@@ -9,11 +9,7 @@ Imports ESRI.ArcGIS.Geoprocessing
 ''' parameters filled as text, Validate then Execute, on small shapefiles written to a temp folder.</summary>
 Public Class PolylineZTests
 
-    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "PolylineZTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-
-    Public Sub New()
-        Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("PolylineZTests_")
 
     Private Function P(ByVal name As String) As String
         Return Path.Combine(m_dir, name)

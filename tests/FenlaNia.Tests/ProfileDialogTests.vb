@@ -25,24 +25,7 @@ Public Class ProfileDialogTests
     ''' <summary>The profile window over a 10 x 10 grid of cell size 10 with z = x + 2y at the cell
     ''' centres, and a TIN of the same plane, for the line y = 30 from x = 20 to x = 80.</summary>
     Private Function OpenWindow() As FenlaNia.frmETS_Profile
-        Dim sb As New Text.StringBuilder("ncols 10" & vbLf & "nrows 10" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
-        For r As Integer = 0 To 9
-            Dim y As Double = 95 - r * 10
-            sb.AppendLine(String.Join(" ", Enumerable.Range(0, 10).Select(Function(c) (5 + c * 10 + 2 * y).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
-        Next
-        Dim grid As String = IO.Path.Combine(m_dir, "plane.asc")
-        IO.File.WriteAllText(grid, sb.ToString())
-        Dim tin As String = IO.Path.Combine(m_dir, "tin")
-        ESRI.ArcGIS.Geodatabase.TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
-        Dim mx As New MxApplication()
-        Dim map As IMap = CType(mx.Document, IMxDocument).FocusMap
-        Dim lg As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(grid)
-        lg.Name = "plane"
-        map.AddLayer(lg)
-        Dim lt As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(tin)
-        lt.Name = "tin"
-        map.AddLayer(lt)
-        FenlaNia.ETHelperFunctions.m_App = mx
+        TestSetup.MapWithPlane(m_dir)
         App.AppConfig.Settings.SampleDistance = 10
         Dim f As New FenlaNia.frmETS_Profile(Line(), App.StringTable.GetString(43445))
         App.WindowInterop.ProfileForm = f

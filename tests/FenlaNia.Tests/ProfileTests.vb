@@ -21,29 +21,9 @@ Public Class ProfileTests
         End Try
     End Sub
 
-    ''' <summary>A map (set as the extension's application) holding a 10 x 10 grid of cell size 10
-    ''' at the origin with z = x + 2y at every cell centre, named "plane", and a TIN "tin" of the
-    ''' same plane's corners.</summary>
+    ''' <summary>The map over the plane z = x + 2y (TestSetup.MapWithPlane) in this class's folder.</summary>
     Private Function MapWithPlane() As IMap
-        Dim sb As New Text.StringBuilder("ncols 10" & vbLf & "nrows 10" & vbLf & "xllcorner 0" & vbLf & "yllcorner 0" & vbLf & "cellsize 10" & vbLf & "NODATA_value -9999" & vbLf)
-        For r As Integer = 0 To 9
-            Dim y As Double = 95 - r * 10
-            sb.AppendLine(String.Join(" ", Enumerable.Range(0, 10).Select(Function(c) (5 + c * 10 + 2 * y).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
-        Next
-        Dim grid As String = IO.Path.Combine(m_dir, "plane.asc")
-        IO.File.WriteAllText(grid, sb.ToString())
-        Dim tin As String = IO.Path.Combine(m_dir, "tin")
-        ESRI.ArcGIS.Geodatabase.TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
-        Dim app As New MxApplication()
-        Dim map As IMap = CType(app.Document, IMxDocument).FocusMap
-        Dim lg As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(grid)
-        lg.Name = "plane"
-        map.AddLayer(lg)
-        Dim lt As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(tin)
-        lt.Name = "tin"
-        map.AddLayer(lt)
-        FenlaNia.ETHelperFunctions.m_App = app
-        Return map
+        Return TestSetup.MapWithPlane(m_dir)
     End Function
 
     Private Shared Function Line(ParamArray xy() As Double) As IPolyline

@@ -10,11 +10,7 @@ Imports ESRI.ArcGIS.Geometry
 Public Class TinDialogTests
 
     Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "TinDlg_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-
-    Public Sub New()
-        Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("TinDlg_")
 
     Private Function P(ByVal name As String) As String
         Return Path.Combine(m_dir, name)

@@ -1,0 +1,34 @@
+Imports System.IO
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Geodatabase
+
+''' <summary>Setups several test classes share: a temp folder of their own, a map over a plane.</summary>
+Friend Module TestSetup
+
+    ''' <summary>A new folder in the temp folder, named prefix and a short unique part; returns its path.</summary>
+    Public Function NewFolder(ByVal prefix As String) As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
+    End Function
+
+    ''' <summary>A map (set as the extension's application) holding a 10 x 10 grid of cell size 10
+    ''' at the origin with z = x + 2y at every cell centre, named "plane", and a TIN "tin" of the
+    ''' same plane's corners, both written in folder.</summary>
+    Public Function MapWithPlane(ByVal folder As String) As IMap
+        Dim rows As IEnumerable(Of String) = Enumerable.Range(0, 10).Select(Function(r) String.Join(" ", Enumerable.Range(0, 10).Select(Function(c) (5 + c * 10 + 2 * (95 - r * 10)).ToString("0.0", Globalization.CultureInfo.InvariantCulture))))
+        Dim grid As String = TestGrids.WriteAsciiGrid(folder, "plane.asc", String.Join(vbLf, rows))
+        Dim tin As String = Path.Combine(folder, "tin")
+        TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
+        Dim app As New MxApplication()
+        Dim map As IMap = CType(app.Document, IMxDocument).FocusMap
+        Dim lg As ILayer = StandInData.OpenLayer(grid)
+        lg.Name = "plane"
+        map.AddLayer(lg)
+        Dim lt As ILayer = StandInData.OpenLayer(tin)
+        lt.Name = "tin"
+        map.AddLayer(lt)
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+End Module
