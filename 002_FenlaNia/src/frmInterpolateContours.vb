@@ -340,7 +340,7 @@ Public Class frmInterpolateContours
 
                     Dim tinObj As ITin = pTin.Dataset
 
-                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursEsriTin(tinObj, outContFile, cInterval, cBase, tol, doZ, Nothing)
+                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursEsriTin(tinObj, outContFile, cInterval, cBase, tol, False, Nothing, doZ)
                 Case gETTINBREAKAREA
                     Dim pFC As IFeatureLayer = LayerFinder.ET_getLayer(sorcSurface)
 
@@ -350,7 +350,7 @@ Public Class frmInterpolateContours
 
                     ' Point and line layers pass their feature class to the engine rather than a
                     ' TIN dataset.
-                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursETTin(fs, outContFile, cInterval, cBase, tol, doZ, Nothing)
+                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursETTin(fs, outContFile, cInterval, cBase, tol, False, Nothing, doZ)
 
                 Case gETPointType
                     Dim pRaster As IRasterLayer = LayerFinder.ET_GetRasterLayer(sorcSurface)
@@ -386,7 +386,7 @@ Public Class frmInterpolateContours
                         End If
                     End If
 
-                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursRaster(ras, outContFile, cInterval, cBase, tol, doZ, Nothing)
+                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursRaster(ras, outContFile, cInterval, cBase, tol, tol > 0, Nothing, doZ)
             End Select
 
             ' When the engine returns no feature class, the result is reported as a failure and no

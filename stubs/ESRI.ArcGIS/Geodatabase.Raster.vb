@@ -142,6 +142,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim dir As String = System.IO.Path.GetDirectoryName(path)
             If dir <> "" Then System.IO.Directory.CreateDirectory(dir)
             System.IO.File.WriteAllText(path, sb.ToString())
+            If SpatialReference IsNot Nothing Then System.IO.File.WriteAllText(System.IO.Path.ChangeExtension(path, ".prj"), SpatialReferences.ToText(SpatialReference))
         End Sub
 
         Public Function Extent() As IEnvelope

@@ -13,7 +13,7 @@ Partial Public Interface _ETS_Core
     Function VolumeOfRaster(ByVal pRInRst As IRaster, ByVal RDSName As String, ByVal RDSDir As String, ByVal RasterExt As String, ByVal compare_type As String, ByVal surface_level As Double, ByRef strProcMsg As String) As IRasterDataset2
     Function ViewshedRaster(ByVal featureclass As IFeatureClass, ByVal pRaster As IRaster, ByVal rsName As String, ByVal rsPath As String, ByVal rsLayerName As String, ByVal heightValue As String, ByVal minmaxRes As Double, ByVal setRadius As Boolean, ByVal minRadius As Double, ByVal maxRadius As Double, ByVal refractCoef As Double, ByRef errMsg As String) As IRasterDataset
     Function ZonalStatistics(ByVal pInFeatureClass As IFeatureClass, ByVal pRaster As IRaster, ByVal sOutputFC As String, ByVal sParam As String, ByRef sParam2 As String) As IFeatureClass
-    Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String) As IFeatureClass
+    Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass
 End Interface
 
 Partial Public Class ETS_CoreClass
@@ -32,7 +32,7 @@ Partial Public Class ETS_CoreClass
             Dim cutArea, cutVolume, fillArea, fillVolume As Double
             RasterKernelsSurface.CutFillTotals(cf, cutArea, cutVolume, fillArea, fillVolume)
             strOutMessage = String.Format(Globalization.CultureInfo.InvariantCulture, "Cut area {0} volume {1}; fill area {2} volume {3}", cutArea, cutVolume, fillArea, fillVolume)
-            Return EngineDataD2.WriteGrid(cf, strRasterPath, strRasterFile, False)
+            Return EngineDataD1.WriteGrid(cf, strRasterPath, strRasterFile, False, EngineDataD1.SrefOf(surfRaster))
         Catch ex As Exception
             strOutMessage = "CutFillRaster: " & ex.Message
             Return Nothing
@@ -49,7 +49,7 @@ Partial Public Class ETS_CoreClass
             Dim area, volume As Double
             Dim v As KGrid = RasterKernelsSurface.VolumeGrid(EngineDataD2.GridOfRaster(pRInRst), surface_level, compare_type, area, volume)
             strProcMsg = String.Format(Globalization.CultureInfo.InvariantCulture, "Area {0} volume {1}", area, volume)
-            Return EngineDataD2.WriteGrid(v, RDSName, RDSDir, False)
+            Return EngineDataD1.WriteGrid(v, RDSName, RDSDir, False, EngineDataD1.SrefOf(pRInRst))
         Catch ex As Exception
             strProcMsg = "VolumeOfRaster: " & ex.Message
             Return Nothing
@@ -70,7 +70,7 @@ Partial Public Class ETS_CoreClass
             Dim radio As Double = If(maxRadius > 0, maxRadius, 1)
             Dim refraction As Double = 1 - (1 - minRadius) / radio
             Dim v As KGrid = RasterKernelsSurface.ViewshedGrid(EngineDataD2.GridOfRaster(pRaster), observers, refractCoef, minmaxRes, setRadius, refraction, 0, 0)
-            Return EngineDataD2.WriteGrid(v, rsName, rsPath, True)
+            Return EngineDataD1.WriteGrid(v, rsName, rsPath, True, EngineDataD1.SrefOf(pRaster))
         Catch ex As Exception
             errMsg = "ViewshedRaster: " & ex.Message
             Return Nothing
@@ -133,9 +133,10 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPContoursFromRaster.vb and frmInterpolateContours.vb (raster mode):
     ''' contour polylines at dBase + k * dInterval written to the shapefile strOutputContours, the
-    ''' height in field CONTOURHEIGHT (the field the tool declares) and as the vertices' Z.
-    ''' tolerance and bSmooth are taken as given: the lines run through the cell-edge crossings.</summary>
-    Public Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursRaster
+    ''' height in field CONTOURHEIGHT (the field the tool declares) and as the vertices' Z (0 with
+    ''' bForceZ, the dialog's "Force Z to zero"). bSmooth (the tool's smoothing, the dialog's when it
+    ''' gives a tolerance) smooths each line by tolerance passes of corner cutting, at least one.</summary>
+    Public Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursRaster
         Try
             If pRaster Is Nothing Then strMsg = "InterpolateContoursRaster: no input raster" : Return Nothing
             If dInterval <= 0 Then strMsg = "InterpolateContoursRaster: the interval must be greater than 0" : Return Nothing
@@ -146,9 +147,11 @@ Partial Public Class ETS_CoreClass
                 New IField() {EngineDataD2.NewField("CONTOURHEIGHT", esriFieldType.esriFieldTypeDouble)})
             Dim ins As IFeatureCursor = out.Insert(True)
             Dim hIdx As Integer = out.FindField("CONTOURHEIGHT")
+            Dim passes As Integer = If(bSmooth, Math.Max(1, CInt(tolerance)), 0)
             For Each l As KShape In lines
                 Dim buf As IFeatureBuffer = out.CreateFeatureBuffer()
-                buf.Shape = EngineDataD2.PolylineOf(l.Parts(0), l.Value, True)
+                Dim path As KXY() = TinContourKernels.SmoothLine(l.Parts(0).Select(Function(q) New P3(q.X, q.Y, 0)).ToArray(), passes).Select(Function(q) New KXY(q.X, q.Y)).ToArray()
+                buf.Shape = EngineDataD2.PolylineOf(path, If(bForceZ, 0, l.Value), True)
                 buf.Value(hIdx) = l.Value
                 ins.InsertFeature(buf)
             Next

@@ -18,7 +18,7 @@ Partial Public Interface _ETS_Core
     Function EdgesFromETTin(ByVal pInputLayer As IFeatureClass, ByVal strWorkname As String, ByVal bOptimize As Boolean, ByRef strError As String) As IFeatureClass
     Function NodesFromETTin(ByVal pInputFClass As IFeatureClass, ByVal sOutNodesFCLass As String, ByVal bStandAlone As Boolean, ByRef sLogFile As String) As IFeatureClass
     Function PeaksAndSinksFromETTin(ByVal inputFCPoint As IFeatureClass, ByVal outFCName As String, ByVal treatFlatAsAPeak As Boolean, ByVal addXY As Boolean, ByRef message_not_used As String) As IFeatureClass
-    Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String) As IFeatureClass
+    Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass
     Function VolumeOfETTin(ByVal opFeatArea As IFeatureClass, ByVal dZvalue As Double, ByRef dAreaAbove As Double, ByRef dVolumeAbove As Double, ByRef dAreaBelow As Double, ByRef dVolumeBelow As Double, ByRef sInfo As String) As Boolean
     Function VolumeOfPolygonsETTin(ByVal pFeatureClassBase As IFeatureClass, ByVal pFeatureClassSheet As IFeatureClass, ByVal resultLayer As String, ByVal plVertical As Double, ByVal sHc As String, ByRef sOut As String) As IFeatureClass
     Function CutFillETTin(ByVal polygons As IFeatureClass, ByVal tinFC As IFeatureClass, ByVal strOutFeatClass As String, ByVal dLayerHeight As Double, ByVal heightField As String, ByRef strMsg As String) As IFeatureClass
@@ -70,9 +70,12 @@ Partial Public Class ETS_CoreClass
                      End Function, "BuildETTin", outString)
     End Function
 
-    ''' <summary>Called by ETS_GPAnalyzeTIN.vb: per-triangle characteristics.</summary>
+    ''' <summary>Called by ETS_GPAnalyzeTIN.vb and frmAnalizeTINWizard.vb: per-triangle
+    ''' characteristics as EsriTIN2TIN writes them: elevation, slope, aspect, hillshade (lit from
+    ''' azimuth domAngle and altitude zenithAngle) and area, each when its flag is set.</summary>
     Public Function AnalyzeETTin(ByVal tinLayer As IFeatureClass, ByVal sPolygonName As String, ByVal value1 As Boolean, ByVal True3 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal domAngle As Double, ByVal zenithAngle As Double, ByVal True8 As Boolean, ByRef strResultMsg As String) As IFeatureClass Implements _ETS_Core.AnalyzeETTin
-        Return Guard(Function() EngineDataF.AnalyzeTriangles(ETTriangles(tinLayer), EngineDataF.OutputPath(sPolygonName, tinLayer), EngineDataF.SrOf(tinLayer)),
+        Return Guard(Function() TinJobs.TrianglesAsPolygons(ETTriangles(tinLayer), EngineDataF.SrOf(tinLayer), EngineDataF.OutputPath(sPolygonName, tinLayer),
+                                                            value1, True3, True4, True5, domAngle, zenithAngle, True8),
                      "AnalyzeETTin", strResultMsg)
     End Function
 
@@ -113,9 +116,11 @@ Partial Public Class ETS_CoreClass
                      "PeaksAndSinksFromETTin", message_not_used)
     End Function
 
-    ''' <summary>Called by ETS_GPContoursFromPolygonZTIN.vb: contours at dContAttr (the base) + k * dInterval.</summary>
-    Public Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursETTin
-        Return Guard(Function() EngineDataF.ContourLines(ETTriangles(InputTIN), EngineDataF.OutputPath(strOutputContoursName, InputTIN), EngineDataF.SrOf(InputTIN), dInterval, dContAttr, bIndex),
+    ''' <summary>Called by ETS_GPContoursFromPolygonZTIN.vb and frmInterpolateContours.vb: contours at
+    ''' dContAttr (the base) + k * dInterval, index contours when bIndex, smoothed by arg4 passes (the
+    ''' dialog's tolerance; 0 from the tool), Z 0 with bForceZ.</summary>
+    Public Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursETTin
+        Return Guard(Function() EngineDataF.ContourLines(ETTriangles(InputTIN), EngineDataF.OutputPath(strOutputContoursName, InputTIN), EngineDataF.SrOf(InputTIN), dInterval, dContAttr, bIndex, CInt(arg4), bForceZ),
                      "InterpolateContoursETTin", strReturnMessage)
     End Function
 
@@ -161,9 +166,9 @@ Partial Public Class ETS_CoreClass
                      End Function, "VisibilityETTin", oname)
     End Function
 
-    ''' <summary>Called by ETS_GPPolygonToMultipatchPolygonZTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPPolygonToMultipatchPolygonZTIN.vb: as PolygonToMultipatchEsriTin.</summary>
     Public Function PolygonToMultipatchETTin(ByVal inFeatureClass As IFeatureClass, ByVal surfaceFeatureClass As IFeatureClass, ByVal outPutPath As String, ByRef message2 As String) As IFeatureClass Implements _ETS_Core.PolygonToMultipatchETTin
-        Return Guard(Function() EngineDataF.PolygonsToMultipatch(ETTriangles(surfaceFeatureClass), inFeatureClass, EngineDataF.OutputPath(outPutPath, inFeatureClass)),
+        Return Guard(Function() TinJobs.DrapedMultipatch(ETTriangles(surfaceFeatureClass), inFeatureClass, EngineDataF.OutputPath(outPutPath, inFeatureClass)),
                      "PolygonToMultipatchETTin", message2)
     End Function
 

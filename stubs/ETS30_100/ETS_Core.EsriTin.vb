@@ -14,7 +14,7 @@ Partial Public Interface _ETS_Core
     Function EdgesFromEsriTin(ByVal pTin As ITin, ByVal output As String, ByVal bSmooth As Boolean, ByVal EdgeValueStr As String, ByRef errMsg As String) As Object
     Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass
     Function PeaksAndSinksFromEsriTin(ByVal TIN As ITin, ByVal sTempOut As String, ByVal bMaintainCount As Boolean, ByVal bUTF8Encoding As Boolean, ByRef sLogFile As String) As IFeatureClass
-    Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String) As IFeatureClass
+    Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass
     Function VolumeOfEsriTin(ByVal pTin As ITin, ByVal dSurfaceLevel As Double, ByRef dVolumeFill As Double, ByRef dVolumeCut As Double, ByRef dWallArea As Double, ByRef dArea As Double, ByRef sMssg As String) As Boolean
     Function VolumeOfPolygonsEsriTin(ByVal pFeatClass1 As IFeatureClass, ByVal pTin As ITin, ByVal sOutFC As String, ByVal fSrcVal As Double, ByVal sZField As String, ByRef sOutTypeField As String) As IFeatureClass
     Function CutFillEsriTin(ByVal fcInputLayer As IFeatureClass, ByVal tinInput As ITin, ByVal outFeatClass As String, ByVal forceheight As Double, ByVal selDirection As String, ByRef typeOfCut As String) As IFeatureClass
@@ -40,18 +40,20 @@ Partial Public Class ETS_CoreClass
         Return EsriJob(Function() EngineDataF.AspectTriangles(EngineData.TinTriangles(tin), outFeatureCoverName, EngineData.SpatialReferenceOf(tin)), tin, errorReport)
     End Function
 
-    ''' <summary>Called by ETS_GPEdgesEsriTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPEdgesEsriTIN.vb and frmTIN2EdgesNodes.vb: as EdgesFromETTin, bSmooth
+    ''' (the dialog's Z check box) gives each shared edge once.</summary>
     Public Function EdgesFromEsriTin(ByVal pTin As ITin, ByVal output As String, ByVal bSmooth As Boolean, ByVal EdgeValueStr As String, ByRef errMsg As String) As Object Implements _ETS_Core.EdgesFromEsriTin
         ' The stand-in's TINs hold no breaklines: every edge is a regular edge, none hard or soft,
         ' so a type naming hard, soft or both edges selects no edge; any other type (none) takes
         ' every edge, each once.
         Dim typed As Boolean = System.Text.RegularExpressions.Regex.IsMatch(If(EdgeValueStr, ""), "hard|soft|both", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Return EsriJob(Function() EngineDataF.EdgeLines(If(typed, New List(Of P3()), EngineData.TinTriangles(pTin)), output, EngineData.SpatialReferenceOf(pTin), True), pTin, errMsg)
+        Return EsriJob(Function() EngineDataF.EdgeLines(If(typed, New List(Of P3()), EngineData.TinTriangles(pTin)), output, EngineData.SpatialReferenceOf(pTin), bSmooth), pTin, errMsg)
     End Function
 
-    ''' <summary>Called by ETS_GPNodesEsriTIN.vb.</summary>
+    ''' <summary>Called by ETS_GPNodesEsriTIN.vb and frmTIN2EdgesNodes.vb: as NodesFromETTin, boolTest
+    ''' (the dialog's Z check box) gives each node once.</summary>
     Public Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass Implements _ETS_Core.NodesFromEsriTin
-        Return EsriJob(Function() EngineDataF.NodePoints(EngineData.TinTriangles(theTin), outLocationBase, EngineData.SpatialReferenceOf(theTin), True), theTin, outName)
+        Return EsriJob(Function() EngineDataF.NodePoints(EngineData.TinTriangles(theTin), outLocationBase, EngineData.SpatialReferenceOf(theTin), boolTest), theTin, outName)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksEsriTIN.vb.</summary>
@@ -59,9 +61,10 @@ Partial Public Class ETS_CoreClass
         Return EsriJob(Function() EngineDataF.PeakSinkPoints(EngineData.TinTriangles(TIN), sTempOut, EngineData.SpatialReferenceOf(TIN), bMaintainCount, bUTF8Encoding), TIN, sLogFile)
     End Function
 
-    ''' <summary>Called by ETS_GPContoursFromEsriTIN.vb.</summary>
-    Public Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String) As IFeatureClass Implements _ETS_Core.InterpolateContoursEsriTin
-        Return EsriJob(Function() EngineDataF.ContourLines(EngineData.TinTriangles(pTinInLayer), pTriOutputFC, EngineData.SpatialReferenceOf(pTinInLayer), CDbl(pContourInterval), pBaseZ, bCreateSuperelevations), pTinInLayer, strMapUnit)
+    ''' <summary>Called by ETS_GPContoursFromEsriTIN.vb and frmInterpolateContours.vb: as
+    ''' InterpolateContoursETTin, value1 the smoothing passes.</summary>
+    Public Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursEsriTin
+        Return EsriJob(Function() EngineDataF.ContourLines(EngineData.TinTriangles(pTinInLayer), pTriOutputFC, EngineData.SpatialReferenceOf(pTinInLayer), CDbl(pContourInterval), pBaseZ, bCreateSuperelevations, value1, bForceZ), pTinInLayer, strMapUnit)
     End Function
 
     ''' <summary>Called by ETS_GPVolumeOfEsriTIN.vb.</summary>

@@ -48,7 +48,7 @@ Partial Public Class ETS_CoreClass
             Next
         Next
         Try
-            Return EngineDataE.WriteGrid(g, folder, name, whole, EngineData.SpatialReferenceOf(srcData))
+            Return EngineDataD1.WriteGrid(g, folder, name, whole, EngineData.SpatialReferenceOf(srcData))
         Catch ex As Exception
             msg = "cannot write " & System.IO.Path.Combine(folder, name) & ": " & ex.Message
             Return Nothing

@@ -1,7 +1,7 @@
 ' Replacement for the missing core engine assembly ETS30_100: ETS_Core, ETS_CoreClass and _ETS_Core
 ' are one class. Its methods are declared in partial files by job group (ETS_Core.Rasters.vb,
 ' .Analysis.vb, .Features.vb, .ETTin.vb, .EsriTin.vb, .Polylines.vb), each with the
-' signature its callers imply. A method not written yet returns Nothing and says so in its ByRef
+' signature its callers imply. A method that fails returns Nothing with the reason in its ByRef
 ' message.
 
 Imports System.Runtime.InteropServices

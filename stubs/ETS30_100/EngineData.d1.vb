@@ -16,9 +16,9 @@ Friend Module EngineDataD1
     End Function
 
     ''' <summary>Writes a grid as an ASCII grid at folder\name, exactly as the caller names it, and
-    ''' opens it. whole: integer pixel type (values rounded).</summary>
+    ''' opens it. whole: integer pixel type (values rounded). sr is written beside it (.prj).</summary>
     Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
-                              Optional ByVal sr As ISpatialReference = Nothing) As IRasterDataset2
+                              ByVal sr As ISpatialReference) As IRasterDataset2
         If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
         If Not System.IO.Directory.Exists(folder) Then Throw New ArgumentException("no folder " & folder)
         Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,

@@ -32,19 +32,6 @@ Friend Module EngineDataD2
         Return g
     End Function
 
-    ''' <summary>Writes a grid as an ASCII grid at folder\name (".asc" added when the name has no
-    ''' extension) and opens it.</summary>
-    Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean) As IRasterDataset2
-        If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
-        If System.IO.Path.GetExtension(name) = "" Then name &= ".asc"
-        Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,
-                                    .NoData = g.NoData, .Cells = g.Values,
-                                    .PixelType = If(whole, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT)}
-        Dim p As String = System.IO.Path.Combine(folder, name)
-        d.Write(p)
-        Return AsciiGridDataset.Open(p)
-    End Function
-
     ''' <summary>The features of a class as shapes; Value is the number in field valueField (0 when
     ''' no such field or no number).</summary>
     Public Function ShapesOf(ByVal fc As IFeatureClass, ByVal valueField As String) As List(Of KShape)

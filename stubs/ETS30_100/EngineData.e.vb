@@ -88,19 +88,6 @@ Friend Module EngineDataE
         Return g
     End Function
 
-    ''' <summary>Writes a grid as an ASCII grid at folder\name and opens it; whole numbers are kept
-    ''' as an integer raster.</summary>
-    Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
-                              ByVal sr As ISpatialReference) As IRasterDataset2
-        If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
-        Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,
-                                    .NoData = g.NoData, .Cells = g.Values, .SpatialReference = sr,
-                                    .PixelType = If(whole, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT)}
-        Dim p As String = System.IO.Path.Combine(folder, name)
-        d.Write(p)
-        Return AsciiGridDataset.Open(p)
-    End Function
-
     ''' <summary>The geometry with every vertex's Z read from the surface (defaultZ off the surface).</summary>
     Public Function Draped(ByVal g As IGeometry, ByVal surface As KGrid, ByVal defaultZ As Double) As IGeometry
         Dim p As IPoint = TryCast(g, IPoint)

@@ -185,18 +185,6 @@ Friend Module EngineDataF
         Return fc
     End Function
 
-    ''' <summary>Per-triangle characteristics (AnalyzeETTin): id, min and max Z, slope in degrees,
-    ''' aspect, 2D and 3D area.</summary>
-    Public Function AnalyzeTriangles(ByVal tris As IList(Of P3()), ByVal outPath As String, ByVal sr As ISpatialReference) As IFeatureClass
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, sr,
-                                               ("ET_ID", L), ("ET_MinZ", D), ("ET_MaxZ", D), ("ET_Slope", D), ("ET_Aspect", D), ("ET_Area2D", D), ("ET_Area3D", D))
-        WriteRows(fc, tris.Select(Function(t, i)
-                                      Dim c As SurfaceChars = TinKernels.TriangleChars(t)
-                                      Return (PolygonZ({t}), New Object() {i + 1, c.MinZ, c.MaxZ, c.SlopeDegrees, c.Aspect, c.Area2D, c.Area3D})
-                                  End Function))
-        Return fc
-    End Function
-
     ''' <summary>Slope of each triangle (degrees or percent) and its class among the breaks.</summary>
     Public Function SlopeTriangles(ByVal tris As IList(Of P3()), ByVal outPath As String, ByVal sr As ISpatialReference,
                                    ByVal breaks As IList(Of Double), ByVal percent As Boolean) As IFeatureClass
@@ -262,15 +250,19 @@ Friend Module EngineDataF
     End Function
 
     ''' <summary>Contour PolylineZ at base + k * interval with the height (ET_Contour); with index
-    ''' contours every fifth level from the base is marked ET_Index 1.</summary>
+    ''' contours every fifth level from the base is marked ET_Index 1. Each line smoothed by the
+    ''' given passes of corner cutting; its vertices' Z 0 when forceZ, else the height.</summary>
     Public Function ContourLines(ByVal tris As IList(Of P3()), ByVal outPath As String, ByVal sr As ISpatialReference,
-                                 ByVal interval As Double, ByVal baseZ As Double, ByVal index As Boolean) As IFeatureClass
+                                 ByVal interval As Double, ByVal baseZ As Double, ByVal index As Boolean,
+                                 ByVal smoothing As Integer, ByVal forceZ As Boolean) As IFeatureClass
         If Not (interval > 0) Then Throw New ArgumentException("the contour interval must be above 0")
         Dim lines = TinContourKernels.Contours(tris, baseZ, interval)
         Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolyline, sr, ("ET_Contour", D), ("ET_Index", L))
         WriteRows(fc, lines.Select(Function(c)
                                        Dim k As Long = CLng(Math.Round((c.Height - baseZ) / interval))
-                                       Return (PolylineZ({c.Points}), New Object() {c.Height, If(index AndAlso k Mod 5 = 0, 1, 0)})
+                                       Dim pts As P3() = TinContourKernels.SmoothLine(c.Points, smoothing)
+                                       If forceZ Then pts = pts.Select(Function(v) New P3(v.X, v.Y, 0)).ToArray()
+                                       Return (PolylineZ({pts}), New Object() {c.Height, If(index AndAlso k Mod 5 = 0, 1, 0)})
                                    End Function))
         Return fc
     End Function
@@ -326,21 +318,6 @@ Friend Module EngineDataF
                     rows.Add((PolylineZ({part.Points}), New Object() {o.OID, t.OID, If(part.Visible, 1, 0), If(seen, 1, 0)}))
                 Next
             Next
-        Next
-        WriteRows(fc, rows)
-        Return fc
-    End Function
-
-    ''' <summary>Each polygon draped on the TIN as a multipatch of the TIN's triangles cut to it.</summary>
-    Public Function PolygonsToMultipatch(ByVal tris As IList(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String) As IFeatureClass
-        Dim index As New TinIndex(tris)
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryMultiPatch, SrOf(polygons), ("ET_PolyID", L), ("ET_Area3D", D))
-        Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
-        For Each f As IFeature In FeaturesOf(polygons)
-            Dim cut As List(Of P3()) = TinVolumeKernels.DrapePolygon(index, PartsOf(f.Shape))
-            cut = cut.Where(Function(t) Math.Abs(TinKernels.SignedArea2D(t)) > 0.000000001).ToList()
-            If cut.Count = 0 Then Continue For
-            rows.Add((PolygonZ(cut, True), New Object() {f.OID, TinKernels.SurfaceCharsOf(cut).Area3D}))
         Next
         WriteRows(fc, rows)
         Return fc

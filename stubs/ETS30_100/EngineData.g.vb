@@ -1,8 +1,8 @@
 ' Part of the stand-in for the missing engine ETS30_100: the Esri TIN side of the TIN work. An Esri
 ' TIN (the stand-in's TIN folder) gives its triangles as a plain triangle list, so the Esri TIN
-' methods run the same jobs as the ET TIN methods (EngineDataF in EngineData.f.vb). Here only what
-' the Esri TIN methods do beyond those: the volume report of a whole TIN, the triangles with their
-' characteristics (EsriTIN2TIN) and the polygon draped as a multipatch.
+' methods run the same jobs as the ET TIN methods (EngineDataF in EngineData.f.vb). Here the volume
+' report of a whole TIN, the triangles with their characteristics (EsriTIN2TIN, AnalyzeETTin) and the
+' polygon draped as a multipatch (both PolygonToMultipatch methods).
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -35,7 +35,7 @@ Friend Module EngineData
 
 End Module
 
-''' <summary>The Esri TIN jobs not shared with the ET TIN methods, on a plain triangle list.</summary>
+''' <summary>The Esri TIN jobs (some shared with the ET TIN methods), on a plain triangle list.</summary>
 Friend Module TinJobs
 
     Private Const D As esriFieldType = esriFieldType.esriFieldTypeDouble

@@ -188,7 +188,10 @@ Public Class ETTinTests
         Assert.Equal(36.0 * Math.Sqrt(1.01), CDbl(p3("ET_Area3D")), 6)
 
         Assert.Empty(Run(New FenlaNia.ETS_GPPolygonToMultipatchPolygonZTIN, sq, tin, P("mp.shp")))
-        Assert.True(File.Exists(P("mp.shp")))
+        ' Read back: one face, the square draped on the TIN (not the cut triangles), as the Esri TIN version writes it.
+        Dim mp = Rows(P("mp.shp")).Single()
+        Assert.Single(CType(mp.Shape, PartsGeometry).Parts)
+        Assert.Equal({36.0, 0.2, 0.8}, {Math.Round(CDbl(mp.V("ET_Area2D")), 9), Math.Round(CDbl(mp.V("ET_MinZ")), 9), Math.Round(CDbl(mp.V("ET_MaxZ")), 9)})
 
         Dim ln As String = Shapes("ln", esriGeometryType.esriGeometryPolyline, ({New Double() {1, 1, 0, 9, 1, 0}}, 0))
         Assert.Empty(Run(New FenlaNia.ETS_GPFeaturesTo3DPolygonZTIN, ln, tin, P("l3.shp"), "true"))
@@ -293,7 +296,7 @@ Public Class ETTinTests
     End Sub
 
     <Fact>
-    Public Sub ContoursDialogTakesBaseAndIntervalFromTheirBoxes()
+    Public Sub ContoursDialogTakesItsBoxes()
         Dim map = MapWith(BuiltPlaneTin())
         Using f = Dialog("frmInterpolateContours", "TIN")
             Dim lay = CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox)
@@ -301,12 +304,20 @@ Public Class ETTinTests
             lay.SelectedIndex = 0
             CType(Member(f, "BaseTextBox"), System.Windows.Forms.TextBox).Text = "0.1"
             CType(Member(f, "IntervalTextBox"), System.Windows.Forms.TextBox).Text = "0.25"
+            CType(Member(f, "ZCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            CType(Member(f, "SmoothCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            CType(Member(f, "SmoothTextBox"), System.Windows.Forms.TextBox).Text = "2"
             SetOutput(f, "outfc", P("cont.shp"))
             Finish(f, "MainWizard_FinishClick")
         End Using
         ' 0.1, 0.35, 0.6, 0.85: four contours, at x = 1, 3.5, 6, 8.5.
-        Dim heights = Rows(P("cont.shp")).Select(Function(r) Math.Round(CDbl(r.V("ET_Contour")), 9)).OrderBy(Function(h) h).ToArray()
-        Assert.Equal({0.1, 0.35, 0.6, 0.85}, heights)
+        Dim cont = Rows(P("cont.shp"))
+        Assert.Equal({0.1, 0.35, 0.6, 0.85}, cont.Select(Function(r) Math.Round(CDbl(r.V("ET_Contour")), 9)).OrderBy(Function(h) h).ToArray())
+        ' Z forced to 0, no index contours; each line of three vertices (across the diagonal) smoothed twice: six.
+        Dim pts = cont.Select(Function(r) CType(r.Shape, PartsGeometry).Parts.Single()).ToList()
+        Assert.All(pts, Sub(l) Assert.Equal(6, l.Count))
+        Assert.All(pts.SelectMany(Function(l) l), Sub(q) Assert.Equal(0.0, q.Z))
+        Assert.All(cont, Sub(r) Assert.Equal(0, CInt(r.V("ET_Index"))))
         Assert.Equal(2, map.LayerCount)
     End Sub
 
@@ -340,12 +351,18 @@ Public Class ETTinTests
             Assert.Equal({"etin"}, lay.Items.Cast(Of String).ToArray())
             lay.SelectedIndex = 0
             ' The boxes' first texts are hidden texts (StringTable markers): typed as a user does.
-            CType(Member(f, "AzimuthTextBox"), System.Windows.Forms.TextBox).Text = "315"
+            CType(Member(f, "AzimuthTextBox"), System.Windows.Forms.TextBox).Text = "270"
             CType(Member(f, "AltitudeTextBox"), System.Windows.Forms.TextBox).Text = "45"
+            CType(Member(f, "SlopeCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            CType(Member(f, "HillCheckBox"), System.Windows.Forms.CheckBox).Checked = True
             SetOutput(f, "m_FC", P("anal.shp"))
             Finish(f, "MainWizard_FinishClick")
         End Using
-        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
+        Dim slope As Double = Math.Atan(0.1) * 180 / Math.PI
+        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
+        ' Lit from the west, the side it faces, 45 degrees up; only the fields ticked.
+        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(255 * Math.Cos((45 - slope) * Math.PI / 180), CDbl(r.V("ET_Hillsh")), 6))
+        Assert.All(Rows(P("anal.shp")), Sub(r) Assert.False(r.V.ContainsKey("ET_Aspect") OrElse r.V.ContainsKey("ET_MinZ")))
         Assert.Equal(2, map.LayerCount)
     End Sub
 

@@ -99,7 +99,10 @@ Public Class EsriTinTests
         Dim d As String = Folder()
         Dim t As String = Pyramid(d)
         Dim edges As String = IO.Path.Combine(d, "edges.shp")
-        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, edges)))
+        Dim every As String = IO.Path.Combine(d, "every.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, every)))
+        Assert.Equal(12, FeaturesAt(every).Count)       ' flag off: each triangle's three edges
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, edges, "true")))
         Dim e = FeaturesAt(edges)
         ' Four sides on the boundary (one triangle each), four ridges to the top (two each).
         Assert.Equal(8, e.Count)
@@ -109,7 +112,7 @@ Public Class EsriTinTests
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPEdgesEsriTIN, t, hard, Nothing, FenlaNia.ETS_GPEdgesEsriTIN_Names.g_ETS_EdgeMethodHard)))
         Assert.Empty(FeaturesAt(hard))
         Dim nodes As String = IO.Path.Combine(d, "nodes.shp")
-        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPNodesEsriTIN, t, nodes)))
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPNodesEsriTIN, t, nodes, "true")))
         Assert.Equal({0.0, 0, 0, 0, 5}, FeaturesAt(nodes).Select(Function(f) Num(f, "ET_Z")).OrderBy(Function(z) z).ToArray())
         Dim peaks As String = IO.Path.Combine(d, "peaks.shp")
         Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPPeaksAndSinksEsriTIN, t, peaks)))

@@ -85,6 +85,19 @@ Public Class RasterAnalysisTests
             Assert.Equal(z, line.Point(i).X, 9)
             Assert.Equal(z, line.Point(i).Z, 9)
         Next
+        ' Smoothed: the corners cut, more vertices.
+        Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), Path.Combine(m_dir, "smooth.shp"), "10", "0", "true")
+        Assert.True(CType(StandInData.OpenFeatureClass(Path.Combine(m_dir, "smooth.shp")).GetFeature(0).Shape, IPointCollection).PointCount > line.PointCount)
+    End Sub
+
+    <Fact>
+    Public Sub VolumeRasterKeepsTheSurfacesCoordinateSystem()
+        ' The tool and the dialog stop at the hidden name separator; this is the engine call they make.
+        Dim g As String = Grid("utm.asc", "5 15" & vbLf & "5 15")
+        File.WriteAllText(Path.ChangeExtension(g, ".prj"), "PROJCS[""WGS_1984_UTM_Zone_33N"",GEOGCS[""GCS_WGS_1984""],AUTHORITY[""EPSG"",32633]]")
+        Dim out As IRasterDataset2 = New ETS30_100.ETS_CoreClass().VolumeOfRaster(TestGrids.OpenRaster(m_dir, "utm.asc"), m_dir, "vol.asc", "", "greater", 10, "")
+        Assert.True(File.Exists(Path.Combine(m_dir, "vol.prj")))
+        Assert.Equal("WGS_1984_UTM_Zone_33N", CType(out.CreateFullRaster(), ESRI.ArcGIS.DataSourcesRaster.IRasterProps).SpatialReference.Name)
     End Sub
 
     <Fact>
