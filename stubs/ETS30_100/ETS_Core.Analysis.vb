@@ -27,12 +27,12 @@ Partial Public Class ETS_CoreClass
             If inputFeatureClass Is Nothing OrElse surfRaster Is Nothing Then strOutMessage = "CutFillRaster: no pad polygons or no surface" : Return Nothing
             If inputFeatureClass.FindField(strPaddingValue) < 0 Then strOutMessage = "CutFillRaster: no field " & strPaddingValue : Return Nothing
             Dim surface As KGrid = EngineDataD2.GridOfRaster(surfRaster)
-            Dim pads As List(Of KShape) = EngineDataD2.ShapesOf(inputFeatureClass, strPaddingValue)
+            Dim pads As List(Of KShape) = EngineDataE.ShapesOf(inputFeatureClass, strPaddingValue)
             Dim cf As KGrid = RasterKernelsSurface.CutFillGrid(surface, pads)
             Dim cutArea, cutVolume, fillArea, fillVolume As Double
             RasterKernelsSurface.CutFillTotals(cf, cutArea, cutVolume, fillArea, fillVolume)
             strOutMessage = String.Format(Globalization.CultureInfo.InvariantCulture, "Cut area {0} volume {1}; fill area {2} volume {3}", cutArea, cutVolume, fillArea, fillVolume)
-            Return EngineDataD1.WriteGrid(cf, strRasterPath, strRasterFile, False, EngineDataD1.SrefOf(surfRaster))
+            Return EngineDataD1.WriteGrid(cf, strRasterPath, strRasterFile, False, EngineData.SpatialReferenceOf(surfRaster))
         Catch ex As Exception
             strOutMessage = "CutFillRaster: " & ex.Message
             Return Nothing
@@ -49,7 +49,7 @@ Partial Public Class ETS_CoreClass
             Dim area, volume As Double
             Dim v As KGrid = RasterKernelsSurface.VolumeGrid(EngineDataD2.GridOfRaster(pRInRst), surface_level, compare_type, area, volume)
             strProcMsg = String.Format(Globalization.CultureInfo.InvariantCulture, "Area {0} volume {1}", area, volume)
-            Return EngineDataD1.WriteGrid(v, RDSName, RDSDir, False, EngineDataD1.SrefOf(pRInRst))
+            Return EngineDataD1.WriteGrid(v, RDSName, RDSDir, False, EngineData.SpatialReferenceOf(pRInRst))
         Catch ex As Exception
             strProcMsg = "VolumeOfRaster: " & ex.Message
             Return Nothing
@@ -66,11 +66,12 @@ Partial Public Class ETS_CoreClass
         ' none), refractCoef the target offset. Each cell: how many observers see it.
         Try
             If featureclass Is Nothing OrElse pRaster Is Nothing Then errMsg = "ViewshedRaster: no observers or no surface" : Return Nothing
-            Dim observers As List(Of KShape) = EngineDataD2.ShapesOf(featureclass, heightValue)
+            Dim observers As List(Of KShape) = EngineDataE.ShapesOf(featureclass, heightValue)
+            If String.IsNullOrEmpty(heightValue) OrElse featureclass.FindField(heightValue) < 0 Then observers.ForEach(Sub(o) o.Value = 0)
             Dim radio As Double = If(maxRadius > 0, maxRadius, 1)
             Dim refraction As Double = 1 - (1 - minRadius) / radio
             Dim v As KGrid = RasterKernelsSurface.ViewshedGrid(EngineDataD2.GridOfRaster(pRaster), observers, refractCoef, minmaxRes, setRadius, refraction, 0, 0)
-            Return EngineDataD1.WriteGrid(v, rsName, rsPath, True, EngineDataD1.SrefOf(pRaster))
+            Return EngineDataD1.WriteGrid(v, rsName, rsPath, True, EngineData.SpatialReferenceOf(pRaster))
         Catch ex As Exception
             errMsg = "ViewshedRaster: " & ex.Message
             Return Nothing
@@ -87,7 +88,7 @@ Partial Public Class ETS_CoreClass
         Try
             If pInFeatureClass Is Nothing OrElse pRaster Is Nothing Then sParam2 = "ZonalStatistics: no zones or no value raster" : Return Nothing
             Dim values As KGrid = EngineDataD2.GridOfRaster(pRaster)
-            Dim zones As List(Of KShape) = EngineDataD2.ShapesOf(pInFeatureClass, Nothing)
+            Dim zones As List(Of KShape) = EngineDataE.ShapesOf(pInFeatureClass, Nothing)
             Dim stats As List(Of RasterKernelsSurface.KZoneStats) = RasterKernelsSurface.ZonalStats(values, zones)
             Dim names() As String = {"_MIN", "_MAX", "_RNG", "_AVG", "_SUM", "_VAR", "_STD", "_MED", "_PRC", "_MAJ", "_MNT"}
             Dim extra As New List(Of IField)

@@ -66,7 +66,7 @@ Partial Public Class ETS_CoreClass
                          Next
                          Dim tris As List(Of P3()) = TinKernels.BuildTin(pts)
                          If tris.Count = 0 Then Throw New ArgumentException("fewer than three distinct points with heights")
-                         Return EngineDataF.WriteTriangles(tris, EngineDataF.OutputPath(sName, inputFeatureLayer), EngineDataF.SrOf(inputFeatureLayer))
+                         Return EngineDataF.WriteTriangles(tris, EngineDataF.OutputPath(sName, inputFeatureLayer), EngineData.SpatialReferenceOf(inputFeatureLayer))
                      End Function, "BuildETTin", outString)
     End Function
 
@@ -74,7 +74,7 @@ Partial Public Class ETS_CoreClass
     ''' characteristics as EsriTIN2TIN writes them: elevation, slope, aspect, hillshade (lit from
     ''' azimuth domAngle and altitude zenithAngle) and area, each when its flag is set.</summary>
     Public Function AnalyzeETTin(ByVal tinLayer As IFeatureClass, ByVal sPolygonName As String, ByVal value1 As Boolean, ByVal True3 As Boolean, ByVal True4 As Boolean, ByVal True5 As Boolean, ByVal domAngle As Double, ByVal zenithAngle As Double, ByVal True8 As Boolean, ByRef strResultMsg As String) As IFeatureClass Implements _ETS_Core.AnalyzeETTin
-        Return Guard(Function() TinJobs.TrianglesAsPolygons(ETTriangles(tinLayer), EngineDataF.SrOf(tinLayer), EngineDataF.OutputPath(sPolygonName, tinLayer),
+        Return Guard(Function() TinJobs.TrianglesAsPolygons(ETTriangles(tinLayer), EngineData.SpatialReferenceOf(tinLayer), EngineDataF.OutputPath(sPolygonName, tinLayer),
                                                             value1, True3, True4, True5, domAngle, zenithAngle, True8),
                      "AnalyzeETTin", strResultMsg)
     End Function
@@ -87,32 +87,32 @@ Partial Public Class ETS_CoreClass
                          If TypeOf vClassbreaks Is System.Collections.IEnumerable AndAlso Not TypeOf vClassbreaks Is String Then
                              breaks = CType(vClassbreaks, System.Collections.IEnumerable).Cast(Of Object)().Select(Function(o) CDbl(o)).OrderBy(Function(b) b).ToList()
                          End If
-                         Return EngineDataF.SlopeTriangles(ETTriangles(ipFClass), EngineDataF.OutputPath(strOutFClass, ipFClass), EngineDataF.SrOf(ipFClass), breaks, blnSlopePercent)
+                         Return EngineDataF.SlopeTriangles(ETTriangles(ipFClass), EngineDataF.OutputPath(strOutFClass, ipFClass), EngineData.SpatialReferenceOf(ipFClass), breaks, blnSlopePercent)
                      End Function, "SlopeFromETTin", strPath)
     End Function
 
     ''' <summary>Called by ETS_GPAspectFromPolygonZTIN.vb: aspect per triangle.</summary>
     Public Function AspectFromETTin(ByVal fcInTin As IFeatureClass, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass Implements _ETS_Core.AspectFromETTin
-        Return Guard(Function() EngineDataF.AspectTriangles(ETTriangles(fcInTin), EngineDataF.OutputPath(outFeatureCoverName, fcInTin), EngineDataF.SrOf(fcInTin)),
+        Return Guard(Function() EngineDataF.AspectTriangles(ETTriangles(fcInTin), EngineDataF.OutputPath(outFeatureCoverName, fcInTin), EngineData.SpatialReferenceOf(fcInTin)),
                      "AspectFromETTin", errorReport)
     End Function
 
     ''' <summary>Called by ETS_GPEdgesPolygonZTIN.vb: the edges; optimized, each shared edge once.</summary>
     Public Function EdgesFromETTin(ByVal pInputLayer As IFeatureClass, ByVal strWorkname As String, ByVal bOptimize As Boolean, ByRef strError As String) As IFeatureClass Implements _ETS_Core.EdgesFromETTin
-        Return Guard(Function() EngineDataF.EdgeLines(ETTriangles(pInputLayer), EngineDataF.OutputPath(strWorkname, pInputLayer), EngineDataF.SrOf(pInputLayer), bOptimize),
+        Return Guard(Function() EngineDataF.EdgeLines(ETTriangles(pInputLayer), EngineDataF.OutputPath(strWorkname, pInputLayer), EngineData.SpatialReferenceOf(pInputLayer), bOptimize),
                      "EdgesFromETTin", strError)
     End Function
 
     ''' <summary>Called by ETS_GPNodesPolygonZTIN.vb: the nodes; standalone, each node once (not
     ''' once for every triangle that holds it).</summary>
     Public Function NodesFromETTin(ByVal pInputFClass As IFeatureClass, ByVal sOutNodesFCLass As String, ByVal bStandAlone As Boolean, ByRef sLogFile As String) As IFeatureClass Implements _ETS_Core.NodesFromETTin
-        Return Guard(Function() EngineDataF.NodePoints(ETTriangles(pInputFClass), EngineDataF.OutputPath(sOutNodesFCLass, pInputFClass), EngineDataF.SrOf(pInputFClass), bStandAlone),
+        Return Guard(Function() EngineDataF.NodePoints(ETTriangles(pInputFClass), EngineDataF.OutputPath(sOutNodesFCLass, pInputFClass), EngineData.SpatialReferenceOf(pInputFClass), bStandAlone),
                      "NodesFromETTin", sLogFile)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksPolygonZTIN.vb.</summary>
     Public Function PeaksAndSinksFromETTin(ByVal inputFCPoint As IFeatureClass, ByVal outFCName As String, ByVal treatFlatAsAPeak As Boolean, ByVal addXY As Boolean, ByRef message_not_used As String) As IFeatureClass Implements _ETS_Core.PeaksAndSinksFromETTin
-        Return Guard(Function() EngineDataF.PeakSinkPoints(ETTriangles(inputFCPoint), EngineDataF.OutputPath(outFCName, inputFCPoint), EngineDataF.SrOf(inputFCPoint), treatFlatAsAPeak, addXY),
+        Return Guard(Function() EngineDataF.PeakSinkPoints(ETTriangles(inputFCPoint), EngineDataF.OutputPath(outFCName, inputFCPoint), EngineData.SpatialReferenceOf(inputFCPoint), treatFlatAsAPeak, addXY),
                      "PeaksAndSinksFromETTin", message_not_used)
     End Function
 
@@ -120,7 +120,7 @@ Partial Public Class ETS_CoreClass
     ''' dContAttr (the base) + k * dInterval, index contours when bIndex, smoothed by arg4 passes (the
     ''' dialog's tolerance; 0 from the tool), Z 0 with bForceZ.</summary>
     Public Function InterpolateContoursETTin(ByVal InputTIN As IFeatureClass, ByVal strOutputContoursName As String, ByVal dInterval As Double, ByVal dContAttr As Double, ByVal arg4 As Object, ByVal bIndex As Boolean, ByRef strReturnMessage As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursETTin
-        Return Guard(Function() EngineDataF.ContourLines(ETTriangles(InputTIN), EngineDataF.OutputPath(strOutputContoursName, InputTIN), EngineDataF.SrOf(InputTIN), dInterval, dContAttr, bIndex, CInt(arg4), bForceZ),
+        Return Guard(Function() EngineDataF.ContourLines(ETTriangles(InputTIN), EngineDataF.OutputPath(strOutputContoursName, InputTIN), EngineData.SpatialReferenceOf(InputTIN), dInterval, dContAttr, bIndex, CInt(arg4), bForceZ),
                      "InterpolateContoursETTin", strReturnMessage)
     End Function
 

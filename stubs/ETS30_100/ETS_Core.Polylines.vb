@@ -38,10 +38,10 @@ Partial Public Class ETS_CoreClass
         If iHeight < 0 Then sMessage = "The height field " & sHeightField & " is not in the input." : Return Nothing
         If dTolerance < 0 Then sMessage = "The gap tolerance is negative." : Return Nothing
         Dim lines As New List(Of (Height As Double, Points As P3()))
-        For Each f As IFeature In EngineDataH.AllFeatures(pContourFC)
+        For Each f As IFeature In EngineDataF.FeaturesOf(pContourFC)
             Dim v As Object = f.Value(iHeight)
             If v Is Nothing OrElse v Is DBNull.Value Then Continue For
-            For Each part As P3() In EngineDataH.PartsOf(f.Shape)
+            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
                 lines.Add((CDbl(v), part))
             Next
         Next
@@ -58,9 +58,9 @@ Partial Public Class ETS_CoreClass
     Private Shared Function CopyLines(ByVal fc As IFeatureClass, ByVal sOutputPath As String, ByVal clean As Func(Of P3(), P3()), ByRef sMessage As String) As IFeatureClass
         Dim out = EngineDataH.CreateOutput(sOutputPath, fc, fc.ShapeType, sMessage)
         If out Is Nothing Then Return Nothing
-        For Each f As IFeature In EngineDataH.AllFeatures(fc)
+        For Each f As IFeature In EngineDataF.FeaturesOf(fc)
             Dim parts As New List(Of P3())
-            For Each part As P3() In EngineDataH.PartsOf(f.Shape)
+            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
                 parts.Add(clean(part))
             Next
             out.Add(EngineDataH.MakeShape(fc.ShapeType, parts, out.SpatialReference), f)
@@ -109,8 +109,8 @@ Partial Public Class ETS_CoreClass
             pts = EngineDataH.CreateOutput(sIntersectPath, Nothing, esriGeometryType.esriGeometryPoint, sMessage, "SRCID:L", "CLSFROM:L", "CLSTO:L")
             If pts Is Nothing Then Return Nothing
         End If
-        For Each f As IFeature In EngineDataH.AllFeatures(pInputFC)
-            For Each part As P3() In EngineDataH.PartsOf(f.Shape)
+        For Each f As IFeature In EngineDataF.FeaturesOf(pInputFC)
+            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
                 Dim pieces = PolylineKernels.SplitBySlope(part, breaks, percent, dNoData, 2)
                 For i As Integer = 0 To pieces.Count - 1
                     out.Add(EngineDataH.MakeShape(esriGeometryType.esriGeometryPolyline, {pieces(i).Points}, out.SpatialReference), f,
@@ -135,7 +135,7 @@ Partial Public Class ETS_CoreClass
     Public Function PolylineZCharacteristics(ByVal pInputFC As IFeatureClass, ByVal value1 As Boolean, ByVal pOutputFC As String, ByVal pUseZ As Integer, ByVal pNumOfLen As Integer, ByVal pthreshold As Double, ByRef pOutFile As String) As IFeatureClass Implements _ETS_Core.PolylineZCharacteristics
         If Not CheckZLines(pInputFC, pOutFile) Then Return Nothing
         If pUseZ < 0 OrElse pUseZ > 15 OrElse pNumOfLen < 0 OrElse pNumOfLen > 15 Then pOutFile = "The number of decimals lies outside 0 to 15." : Return Nothing
-        Dim feats As List(Of IFeature) = EngineDataH.AllFeatures(pInputFC).ToList()
+        Dim feats As List(Of IFeature) = EngineDataF.FeaturesOf(pInputFC).ToList()
         Dim target As String = pOutputFC
         If String.IsNullOrEmpty(target) AndAlso Not value1 Then
             Dim ds As IDataset = CType(pInputFC, IDataset)
@@ -150,7 +150,7 @@ Partial Public Class ETS_CoreClass
         Dim rl As Func(Of Double, Object) = Function(v) If(Double.IsNaN(v), DBNull.Value, CObj(Math.Round(v, pNumOfLen)))
         For Each f As IFeature In feats
             Dim all As New List(Of P3)
-            For Each part As P3() In EngineDataH.PartsOf(f.Shape)
+            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
                 all.AddRange(part)
             Next
             Dim c As LineChars = PolylineKernels.LineCharacteristics(all, pthreshold)
@@ -188,9 +188,9 @@ Partial Public Class ETS_CoreClass
         End If
         Dim out = EngineDataH.CreateOutput(sOutputFeat, multipatchClass, esriGeometryType.esriGeometryPolygon, msgSTR)
         If out Is Nothing Then Return Nothing
-        For Each f As IFeature In EngineDataH.AllFeatures(multipatchClass)
+        For Each f As IFeature In EngineDataF.FeaturesOf(multipatchClass)
             Dim tris As New List(Of P3())
-            For Each face As P3() In EngineDataH.PartsOf(f.Shape)
+            For Each face As P3() In EngineDataF.PartsOf(f.Shape)
                 Dim n As Integer = face.Length
                 If n > 1 AndAlso face(0).X = face(n - 1).X AndAlso face(0).Y = face(n - 1).Y AndAlso face(0).Z = face(n - 1).Z Then n -= 1
                 For i As Integer = 1 To n - 2

@@ -71,7 +71,7 @@ Partial Public Class ETS_CoreClass
             If g Is Nothing Then msg = ": no input raster" : Return Nothing
             Dim o As KGrid = kernel(g)
             If o Is Nothing Then msg = ": no cell of the input is left" : Return Nothing
-            Return EngineDataD1.WriteGrid(o, folder, name, whole, EngineDataD1.SrefOf(r))
+            Return EngineDataD1.WriteGrid(o, folder, name, whole, EngineData.SpatialReferenceOf(r))
         Catch ex As Exception
             msg = ": " & ex.Message
             Return Nothing

@@ -1,6 +1,7 @@
 ' Stand-in engine internals (not part of the original product): moves data between the
 ' ArcObjects stand-in (rasters as ASCII grids, feature classes as shapefiles) and the plain KGrid /
-' KShape values the kernels work on. Used by the engine methods of ETS_Core.Rasters.vb.
+' KShape values the kernels work on. Used by the engine methods of ETS_Core.Rasters.vb; every engine
+' method that writes a raster writes it through WriteGrid.
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -27,12 +28,6 @@ Friend Module EngineDataD1
         Dim p As String = System.IO.Path.Combine(folder, name)
         d.Write(p)
         Return AsciiGridDataset.Open(p)
-    End Function
-
-    ''' <summary>The spatial reference of a raster, Nothing when it has none.</summary>
-    Public Function SrefOf(ByVal r As IRaster) As ISpatialReference
-        Dim props As IRasterProps = TryCast(r, IRasterProps)
-        Return If(props Is Nothing, Nothing, props.SpatialReference)
     End Function
 
     ''' <summary>The polygons of a feature class as shapes (rings as parts); other shapes are skipped.</summary>

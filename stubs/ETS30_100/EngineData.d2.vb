@@ -1,6 +1,7 @@
 ' Stand-in engine internals (not part of the original product): moves data between the
 ' ArcObjects stand-in (rasters as ASCII grids, feature classes as shapefiles) and the plain arrays
-' the kernels work on. Used by the engine methods of ETS_Core.Analysis.vb.
+' the kernels work on. Used by the engine methods of ETS_Core.Analysis.vb; every engine method that
+' writes a feature class creates it through NewFeatureClass.
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -30,39 +31,6 @@ Friend Module EngineDataD2
             Next
         Next
         Return g
-    End Function
-
-    ''' <summary>The features of a class as shapes; Value is the number in field valueField (0 when
-    ''' no such field or no number).</summary>
-    Public Function ShapesOf(ByVal fc As IFeatureClass, ByVal valueField As String) As List(Of KShape)
-        Dim res As New List(Of KShape)
-        Dim idx As Integer = If(String.IsNullOrEmpty(valueField), -1, fc.FindField(valueField))
-        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
-        Dim f As IFeature = cur.NextFeature()
-        While f IsNot Nothing
-            Dim v As Double = 0
-            If idx >= 0 AndAlso IsNumeric(f.Value(idx)) Then v = CDbl(f.Value(idx))
-            res.Add(ShapeOf(f.Shape, v))
-            f = cur.NextFeature()
-        End While
-        Return res
-    End Function
-
-    Public Function ShapeOf(ByVal g As IGeometry, ByVal value As Double) As KShape
-        If TypeOf g Is IPoint Then
-            Dim p As IPoint = CType(g, IPoint)
-            Return New KShape(KShapeKind.Point, value, New KXY() {New KXY(p.X, p.Y)})
-        End If
-        Dim kind As KShapeKind = If(g.GeometryType = esriGeometryType.esriGeometryPolygon, KShapeKind.Polygon,
-                                    If(g.GeometryType = esriGeometryType.esriGeometryPolyline, KShapeKind.Polyline, KShapeKind.Point))
-        Dim s As New KShape(kind, value)
-        Dim pg As PartsGeometry = TryCast(g, PartsGeometry)
-        If pg IsNot Nothing Then
-            For Each part As List(Of IPoint) In pg.Parts
-                s.Parts.Add(part.Select(Function(q) New KXY(q.X, q.Y)).ToArray())
-            Next
-        End If
-        Return s
     End Function
 
     ''' <summary>A new shapefile feature class at a full path (".shp" added when missing): shape

@@ -23,13 +23,13 @@ Friend Module EngineDataE
             If f.Shape IsNot Nothing Then
                 Dim s As KShape = ShapeOf(f.Shape)
                 If vi >= 0 Then
-                    s.Value = NumberOf(f.Value(vi), 0)
+                    s.Value = EngineDataF.NumberOf(f, valueField, 0)
                 Else
                     Dim z As Double = FirstZ(f.Shape)
                     s.Value = If(Double.IsNaN(z), f.OID, z)
                 End If
-                If wi >= 0 Then s.Weight = NumberOf(f.Value(wi), 0)
-                If pi >= 0 Then s.Priority = NumberOf(f.Value(pi), 0)
+                If wi >= 0 Then s.Weight = EngineDataF.NumberOf(f, weightField, 0)
+                If pi >= 0 Then s.Priority = EngineDataF.NumberOf(f, priorityField, 0)
                 res.Add(s)
             End If
             f = cur.NextFeature()
@@ -40,11 +40,6 @@ Friend Module EngineDataE
     Private Function FieldIndex(ByVal fc As IFeatureClass, ByVal name As String) As Integer
         If String.IsNullOrEmpty(name) Then Return -1
         Return fc.FindField(name)
-    End Function
-
-    Private Function NumberOf(ByVal v As Object, ByVal dflt As Double) As Double
-        If v Is Nothing OrElse v Is DBNull.Value OrElse Not IsNumeric(v) Then Return dflt
-        Return CDbl(v)
     End Function
 
     ''' <summary>Z of the first vertex of a Z-aware geometry; NaN when it has none.</summary>

@@ -51,12 +51,6 @@ Friend Module EngineDataF
         Return TinKernels.TrianglesFromRings(rings)
     End Function
 
-    ''' <summary>The spatial reference of a class (Nothing when it has none).</summary>
-    Public Function SrOf(ByVal fc As IFeatureClass) As ISpatialReference
-        Dim gd As IGeoDataset = TryCast(fc, IGeoDataset)
-        Return If(gd Is Nothing, Nothing, gd.SpatialReference)
-    End Function
-
     ''' <summary>The number in a field of a feature, or the default when there is no such field or no number.</summary>
     Public Function NumberOf(ByVal f As IFeature, ByVal field As String, ByVal dflt As Double) As Double
         If String.IsNullOrEmpty(field) Then Return dflt
@@ -80,33 +74,13 @@ Friend Module EngineDataF
         Return System.IO.Path.Combine(folder, name)
     End Function
 
-    ''' <summary>A new shapefile feature class at a full path (".shp" added when missing) with the
-    ''' shape field and the given fields (name, type); an existing one is replaced.</summary>
+    ''' <summary>A new Z-aware shapefile feature class (EngineDataD2.NewFeatureClass) with the given
+    ''' fields (name, type), in a folder that exists.</summary>
     Public Function CreateOutput(ByVal fullPath As String, ByVal geomType As esriGeometryType, ByVal sr As ISpatialReference,
                                  ByVal ParamArray fields() As (Name As String, Type As esriFieldType)) As IFeatureClass
-        If String.IsNullOrEmpty(fullPath) Then Throw New ArgumentException("no output feature class path given")
-        Dim folder As String = System.IO.Path.GetDirectoryName(fullPath)
-        Dim name As String = System.IO.Path.GetFileName(fullPath)
-        If Not name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name &= ".shp"
-        If String.IsNullOrEmpty(folder) OrElse Not System.IO.Directory.Exists(folder) Then Throw New ArgumentException("no such output folder: " & folder)
-        Dim existing As String = System.IO.Path.Combine(folder, name)
-        If System.IO.File.Exists(existing) Then StandInData.DeletePath(existing)
-        Dim flds As IFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
-        Dim oid As IFieldEdit = New Field
-        oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID
-        flds.AddField(oid)
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = geomType : gd.HasZ_2 = True : gd.SpatialReference_2 = sr
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
-        flds.AddField(shp)
-        For Each fd In fields
-            Dim f As IFieldEdit = New Field
-            f.Name_2 = fd.Name : f.Type_2 = fd.Type
-            If fd.Type = esriFieldType.esriFieldTypeString Then f.Length_2 = 50
-            flds.AddField(f)
-        Next
-        Return CType(New FolderWorkspace(folder), IFeatureWorkspace).CreateFeatureClass(name, flds, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim folder As String = If(String.IsNullOrEmpty(fullPath), "", System.IO.Path.GetDirectoryName(fullPath))
+        If folder = "" OrElse Not System.IO.Directory.Exists(folder) Then Throw New ArgumentException("no such output folder: " & folder)
+        Return EngineDataD2.NewFeatureClass(fullPath, geomType, True, sr, fields.Select(Function(fd) EngineDataD2.NewField(fd.Name, fd.Type)).ToList())
     End Function
 
     ''' <summary>Writes the rows (shape, values in the order of the fields after the shape) and saves.</summary>
@@ -274,9 +248,9 @@ Friend Module EngineDataF
         Dim index As New TinIndex(tris)
         Dim fc As IFeatureClass
         If cutFill Then
-            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_Cut", D), ("ET_Fill", D), ("ET_Net", D), ("ET_Area2D", D))
+            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, EngineData.SpatialReferenceOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_Cut", D), ("ET_Fill", D), ("ET_Net", D), ("ET_Area2D", D))
         Else
-            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_VolAbv", D), ("ET_VolBlw", D), ("ET_Area3D", D), ("ET_Area2D", D))
+            fc = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, EngineData.SpatialReferenceOf(polygons), ("ET_PolyID", L), ("ET_Level", D), ("ET_VolAbv", D), ("ET_VolBlw", D), ("ET_Area3D", D), ("ET_Area2D", D))
         End If
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f As IFeature In FeaturesOf(polygons)
@@ -301,7 +275,7 @@ Friend Module EngineDataF
                                ByVal outPath As String, ByVal observerField As String, ByVal targetField As String,
                                ByVal useCurvature As Boolean, ByVal refraction As Double, ByVal radiusFactor As Double) As IFeatureClass
         Dim index As New TinIndex(tris)
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolyline, SrOf(observers),
+        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolyline, EngineData.SpatialReferenceOf(observers),
                                                ("ET_ObsID", L), ("ET_TrgID", L), ("ET_Visible", L), ("ET_TrgSeen", L))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         Dim tgts As List(Of IFeature) = FeaturesOf(targets)
@@ -327,7 +301,7 @@ Friend Module EngineDataF
     ''' 3D perimeter (the boundary draped), slope and aspect of the mean plane.</summary>
     Public Function Polygon3DChars(ByVal tris As IList(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String) As IFeatureClass
         Dim index As New TinIndex(tris)
-        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, SrOf(polygons),
+        Dim fc As IFeatureClass = CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, EngineData.SpatialReferenceOf(polygons),
                                                ("ET_PolyID", L), ("ET_MinZ", D), ("ET_MaxZ", D), ("ET_MeanZ", D), ("ET_Area2D", D), ("ET_Area3D", D),
                                                ("ET_Perim3D", D), ("ET_Slope", D), ("ET_Aspect", D))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
@@ -355,7 +329,7 @@ Friend Module EngineDataF
     Public Function FeaturesTo3D(ByVal tris As IList(Of P3()), ByVal input As IFeatureClass, ByVal outPath As String, ByVal ownVerticesOnly As Boolean) As IFeatureClass
         Dim index As New TinIndex(tris)
         Dim gt As esriGeometryType = input.ShapeType
-        Dim fc As IFeatureClass = CreateOutput(outPath, gt, SrOf(input), ("ET_FID", L), ("ET_Z", D), ("ET_Len3D", D))
+        Dim fc As IFeatureClass = CreateOutput(outPath, gt, EngineData.SpatialReferenceOf(input), ("ET_FID", L), ("ET_Z", D), ("ET_Len3D", D))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f As IFeature In FeaturesOf(input)
             Dim parts As List(Of P3()) = PartsOf(f.Shape)

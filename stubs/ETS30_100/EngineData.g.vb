@@ -97,7 +97,7 @@ Friend Module TinJobs
     Public Function DrapedMultipatch(ByVal tris As List(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String) As IFeatureClass
         If tris.Count = 0 Then Throw New ArgumentException("the TIN has no triangles")
         Dim index As New TinIndex(tris)
-        Dim fc = EngineDataF.CreateOutput(outPath, esriGeometryType.esriGeometryMultiPatch, EngineDataF.SrOf(polygons),
+        Dim fc = EngineDataF.CreateOutput(outPath, esriGeometryType.esriGeometryMultiPatch, EngineData.SpatialReferenceOf(polygons),
                                           ("ET_PolyID", esriFieldType.esriFieldTypeInteger), ("ET_Area2D", D), ("ET_Area3D", D), ("ET_MinZ", D), ("ET_MaxZ", D), ("ET_MeanZ", D))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
         For Each f In EngineDataF.FeaturesOf(polygons)

@@ -1,6 +1,6 @@
 ' Part of the stand-in for the missing engine ETS30_100: moves features between the ArcObjects
-' stand-in (shapefile feature classes) and the kernels' plain P3 arrays: shapes to parts of P3 and
-' back, and new output feature classes at a path the caller names, with the input's attributes.
+' stand-in (shapefile feature classes) and the kernels' plain P3 arrays: P3 parts back to shapes, and
+' new output feature classes at a path the caller names, with the input's attributes.
 
 Imports System.Collections.Generic
 Imports ESRI.ArcGIS.esriSystem
@@ -8,21 +8,6 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
 Friend Module EngineDataH
-
-    ''' <summary>The parts (paths, rings, patches) of a shape as P3 arrays (a missing Z is NaN).</summary>
-    Public Function PartsOf(ByVal g As IGeometry) As List(Of P3())
-        Dim result As New List(Of P3())
-        Dim pg As PartsGeometry = TryCast(g, PartsGeometry)
-        If pg Is Nothing Then Return result
-        For Each part As List(Of IPoint) In pg.Parts
-            Dim pts(part.Count - 1) As P3
-            For i As Integer = 0 To part.Count - 1
-                pts(i) = New P3(part(i).X, part(i).Y, part(i).Z)
-            Next
-            result.Add(pts)
-        Next
-        Return result
-    End Function
 
     ''' <summary>A Z-aware shape of the given type made of parts of P3.</summary>
     Public Function MakeShape(ByVal geomType As esriGeometryType, ByVal parts As IEnumerable(Of P3()), ByVal sr As ISpatialReference) As IGeometry
@@ -110,20 +95,11 @@ Friend Module EngineDataH
         Dim dir As String = System.IO.Path.GetDirectoryName(path)
         If String.IsNullOrEmpty(dir) Then sMessage = "No folder was named for " & path : Return Nothing
         Dim out As New OutputClass
-        Dim fields As IFieldsEdit = New Fields
-        Dim oid As IFieldEdit = New Field
-        oid.Name_2 = "FID" : oid.Type_2 = esriFieldType.esriFieldTypeOID
-        fields.AddField(CType(oid, IField))
-        Dim gd As IGeometryDefEdit = New GeometryDef
-        gd.GeometryType_2 = geomType
-        gd.HasZ_2 = True
+        Dim fields As New List(Of IField)
         If template IsNot Nothing Then
             Dim tgd As IGeometryDef = GeometryDefOf(template)
-            If tgd IsNot Nothing Then gd.SpatialReference_2 = tgd.SpatialReference : out.SpatialReference = tgd.SpatialReference
+            If tgd IsNot Nothing Then out.SpatialReference = tgd.SpatialReference
         End If
-        Dim shp As IFieldEdit = New Field
-        shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = CType(gd, IGeometryDef)
-        fields.AddField(CType(shp, IField))
         Dim names As New List(Of String)
         If template IsNot Nothing Then
             For i As Integer = 0 To template.Fields.FieldCount - 1
@@ -132,38 +108,20 @@ Friend Module EngineDataH
                 Dim nf As IFieldEdit = New Field
                 nf.Name_2 = f.Name : nf.Type_2 = f.Type : nf.Length_2 = f.Length
                 out.CopiedFrom.Add(i)
-                out.CopiedTo.Add(fields.FieldCount)
-                fields.AddField(CType(nf, IField))
+                out.CopiedTo.Add(fields.Count + 2)
+                fields.Add(CType(nf, IField))
                 names.Add(f.Name.ToUpperInvariant())
             Next
         End If
         For Each spec As String In extra
             Dim parts() As String = spec.Split(":"c)
             If names.Contains(parts(0).ToUpperInvariant()) Then Continue For
-            Dim nf As IFieldEdit = New Field
-            nf.Name_2 = parts(0)
-            Select Case parts(1)
-                Case "L" : nf.Type_2 = esriFieldType.esriFieldTypeInteger
-                Case "S" : nf.Type_2 = esriFieldType.esriFieldTypeString : nf.Length_2 = 50
-                Case Else : nf.Type_2 = esriFieldType.esriFieldTypeDouble
-            End Select
-            fields.AddField(CType(nf, IField))
+            fields.Add(EngineDataD2.NewField(parts(0), If(parts(1) = "L", esriFieldType.esriFieldTypeInteger, If(parts(1) = "S", esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeDouble))))
             names.Add(parts(0).ToUpperInvariant())
         Next
-        Dim ws As IFeatureWorkspace = New FolderWorkspace(dir)
-        out.FeatureClass = ws.CreateFeatureClass(System.IO.Path.GetFileName(path), CType(fields, IFields), Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        out.FeatureClass = EngineDataD2.NewFeatureClass(path, geomType, True, out.SpatialReference, fields)
         out.Cursor = out.FeatureClass.Insert(True)
         Return out
-    End Function
-
-    ''' <summary>Every feature of a feature class, in order.</summary>
-    Public Iterator Function AllFeatures(ByVal fc As IFeatureClass) As IEnumerable(Of IFeature)
-        Dim cur As IFeatureCursor = fc.Search(Nothing, False)
-        Dim f As IFeature = cur.NextFeature()
-        Do While f IsNot Nothing
-            Yield f
-            f = cur.NextFeature()
-        Loop
     End Function
 
 End Module
