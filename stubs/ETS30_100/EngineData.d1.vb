@@ -1,6 +1,7 @@
 ' Stand-in engine internals (not part of the original product): moves data between the
 ' ArcObjects stand-in (rasters as ASCII grids, feature classes as shapefiles) and the plain KGrid /
-' KShape values the kernels work on. Used by the engine methods of ETS_Core.Rasters.vb.
+' KShape values the kernels work on. Used by the engine methods of ETS_Core.Rasters.vb; every engine
+' method that writes a raster writes it through WriteGrid.
 
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
@@ -16,9 +17,9 @@ Friend Module EngineDataD1
     End Function
 
     ''' <summary>Writes a grid as an ASCII grid at folder\name, exactly as the caller names it, and
-    ''' opens it. whole: integer pixel type (values rounded).</summary>
+    ''' opens it. whole: integer pixel type (values rounded). sr is written beside it (.prj).</summary>
     Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
-                              Optional ByVal sr As ISpatialReference = Nothing) As IRasterDataset2
+                              ByVal sr As ISpatialReference) As IRasterDataset2
         If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
         If Not System.IO.Directory.Exists(folder) Then Throw New ArgumentException("no folder " & folder)
         Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,
@@ -27,12 +28,6 @@ Friend Module EngineDataD1
         Dim p As String = System.IO.Path.Combine(folder, name)
         d.Write(p)
         Return AsciiGridDataset.Open(p)
-    End Function
-
-    ''' <summary>The spatial reference of a raster, Nothing when it has none.</summary>
-    Public Function SrefOf(ByVal r As IRaster) As ISpatialReference
-        Dim props As IRasterProps = TryCast(r, IRasterProps)
-        Return If(props Is Nothing, Nothing, props.SpatialReference)
     End Function
 
     ''' <summary>The polygons of a feature class as shapes (rings as parts); other shapes are skipped.</summary>

@@ -23,13 +23,13 @@ Friend Module EngineDataE
             If f.Shape IsNot Nothing Then
                 Dim s As KShape = ShapeOf(f.Shape)
                 If vi >= 0 Then
-                    s.Value = NumberOf(f.Value(vi), 0)
+                    s.Value = EngineDataF.NumberOf(f, valueField, 0)
                 Else
                     Dim z As Double = FirstZ(f.Shape)
                     s.Value = If(Double.IsNaN(z), f.OID, z)
                 End If
-                If wi >= 0 Then s.Weight = NumberOf(f.Value(wi), 0)
-                If pi >= 0 Then s.Priority = NumberOf(f.Value(pi), 0)
+                If wi >= 0 Then s.Weight = EngineDataF.NumberOf(f, weightField, 0)
+                If pi >= 0 Then s.Priority = EngineDataF.NumberOf(f, priorityField, 0)
                 res.Add(s)
             End If
             f = cur.NextFeature()
@@ -40,11 +40,6 @@ Friend Module EngineDataE
     Private Function FieldIndex(ByVal fc As IFeatureClass, ByVal name As String) As Integer
         If String.IsNullOrEmpty(name) Then Return -1
         Return fc.FindField(name)
-    End Function
-
-    Private Function NumberOf(ByVal v As Object, ByVal dflt As Double) As Double
-        If v Is Nothing OrElse v Is DBNull.Value OrElse Not IsNumeric(v) Then Return dflt
-        Return CDbl(v)
     End Function
 
     ''' <summary>Z of the first vertex of a Z-aware geometry; NaN when it has none.</summary>
@@ -86,19 +81,6 @@ Friend Module EngineDataE
         Dim g As KGrid = KGrid.ForExtent(x0, y0, x1, y1, cellSize, -9999, snap)
         If g Is Nothing Then msg = "the features lie outside the snap raster"
         Return g
-    End Function
-
-    ''' <summary>Writes a grid as an ASCII grid at folder\name and opens it; whole numbers are kept
-    ''' as an integer raster.</summary>
-    Public Function WriteGrid(ByVal g As KGrid, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
-                              ByVal sr As ISpatialReference) As IRasterDataset2
-        If String.IsNullOrEmpty(folder) OrElse String.IsNullOrEmpty(name) Then Throw New ArgumentException("no output raster path given")
-        Dim d As New GridData With {.NCols = g.NCols, .NRows = g.NRows, .XLL = g.XLL, .YLL = g.YLL, .CellSize = g.CellSize,
-                                    .NoData = g.NoData, .Cells = g.Values, .SpatialReference = sr,
-                                    .PixelType = If(whole, rstPixelType.PT_LONG, rstPixelType.PT_FLOAT)}
-        Dim p As String = System.IO.Path.Combine(folder, name)
-        d.Write(p)
-        Return AsciiGridDataset.Open(p)
     End Function
 
     ''' <summary>The geometry with every vertex's Z read from the surface (defaultZ off the surface).</summary>
