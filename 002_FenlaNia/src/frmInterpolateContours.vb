@@ -386,7 +386,7 @@ Public Class frmInterpolateContours
                         End If
                     End If
 
-                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursRaster(ras, outContFile, cInterval, cBase, tol, tol > 0, Nothing, doZ)
+                    varResultContour = WindowInterop.CoreEngine.InterpolateContoursRaster(ras, outContFile, cInterval, cBase, tol, False, Nothing, doZ)
             End Select
 
             ' When the engine returns no feature class, the result is reported as a failure and no
