@@ -903,6 +903,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
                     m.ErrorCode = 2
                     m.Description = def.DisplayName & ": dataset " & value.GetAsText() & " does not exist or is not supported"
                 ElseIf def.Domain IsNot Nothing AndAlso def.Direction = esriGPParameterDirection.esriGPParameterDirectionInput Then
+                    TypeFieldFromDependency(value, def, paramInfo, paramvalues)
                     m = CType(def.Domain.MemberOf(value), GPMessage)
                 ElseIf def.Direction = esriGPParameterDirection.esriGPParameterDirectionOutput AndAlso TypeOf value Is DataElementBase AndAlso Exists(value) AndAlso (settings Is Nothing OrElse Not settings.OverwriteOutput) Then
                     m.Type = esriGPMessageType.esriGPMessageTypeError
@@ -913,6 +914,22 @@ Namespace ESRI.ArcGIS.Geoprocessing
             Next
             Return msgs
         End Function
+
+        ''' <summary>A field value takes its type from the field of that name in the feature class
+        ''' of the parameter it depends on, as ArcGIS fills it.</summary>
+        Private Sub TypeFieldFromDependency(value As IGPValue, def As IGPParameter, paramInfo As IArray, paramvalues As IArray)
+            If Not TypeOf value Is IFieldEdit Then Return
+            For d As Integer = 0 To def.ParameterDependencies.Count - 1
+                For j As Integer = 0 To Math.Min(paramInfo.Count, paramvalues.Count) - 1
+                    If CType(paramInfo.Element(j), IGPParameter).Name <> CStr(def.ParameterDependencies.Element(d)) Then Continue For
+                    Dim fc As IFeatureClass = Nothing
+                    DecodeFeatureLayer(UnpackGPValue(paramvalues.Element(j)), fc, Nothing)
+                    If fc Is Nothing Then Continue For
+                    Dim i As Integer = fc.FindField(value.GetAsText())
+                    CType(value, IFieldEdit).Type_2 = If(i >= 0, fc.Fields.Field(i).Type, esriFieldType.esriFieldTypeString)
+                Next
+            Next
+        End Sub
 
         Public Function Exists(value As IGPValue) As Boolean Implements IGPUtilities.Exists
             Dim de As DataElementBase = TryCast(value, DataElementBase)

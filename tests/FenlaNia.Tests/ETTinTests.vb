@@ -97,6 +97,31 @@ Public Class ETTinTests
         Assert.Equal(4.0, tris.Max(Function(r) CDbl(r.V("ET_MaxZ"))))
     End Sub
 
+    ''' <summary>A field given as text takes its type from the field of that name in the layer its
+    ''' parameter depends on: the numeric field H passes Validate, the text field NAME does not.</summary>
+    <Fact>
+    Public Sub FieldParametersTakeTheTypeOfTheirLayersField()
+        Dim pt As New ESRI.ArcGIS.Geometry.Point With {.X = 1, .Y = 5, .Z = 0, .ZAware = True}
+        Dim pts As String = TestShapes.WriteShapefile(m_dir, "pts", esriGeometryType.esriGeometryPoint, True, {("H", esriFieldType.esriFieldTypeDouble), ("NAME", esriFieldType.esriFieldTypeString)}, {pt, 1.0, "a"})
+        Dim sq As String = TestShapes.WriteShapefile(m_dir, "sqf", esriGeometryType.esriGeometryPolygon, False, {("H", esriFieldType.esriFieldTypeDouble), ("NAME", esriFieldType.esriFieldTypeString)}, {TestShapes.Rectangle(0, 0, 5, 10), 0.0, "a"})
+        For Each fld As String In {"H", "NAME"}
+            Assert.Equal(fld = "NAME", FieldRefused(New FenlaNia.ETS_GPBuildTIN, 2, pts, P("ET_MaxZ.shp"), fld))
+            Assert.Equal(fld = "NAME", FieldRefused(New FenlaNia.ETS_GPVisibilityPolygonZTIN, 4, pts, pts, PlaneTin(), P("vis.shp"), fld, "H", "false"))
+            Assert.Equal(fld = "NAME", FieldRefused(New FenlaNia.ETS_GPVolumeOfPolygonsPolygonZTIN, 3, sq, PlaneTin(), P("vp.shp"), fld, "3"))
+            Assert.Equal(fld = "NAME", FieldRefused(New FenlaNia.ETS_GPCutFillPolygonZTIN, 3, sq, PlaneTin(), P("KDAAS_null.shp"), fld, "1"))
+        Next
+    End Sub
+
+    ''' <summary>Whether Validate refuses parameter index of the tool filled from the texts.</summary>
+    Private Shared Function FieldRefused(ByVal tool As IGPFunction, ByVal index As Integer, ByVal ParamArray values() As String) As Boolean
+        Dim pars As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            Dim par As IGPParameter = CType(pars.Element(i), IGPParameter)
+            CType(par, IGPParameterEdit).Value = par.DataType.CreateValue(values(i))
+        Next
+        Return tool.Validate(pars, True, New GPEnvironmentManager With {.OverwriteOutput = True}).GetMessage(index).IsError()
+    End Function
+
     <Fact>
     Public Sub AnalyzeSlopeAndAspectGiveEachTrianglesPlane()
         Dim tin As String = PlaneTin()
