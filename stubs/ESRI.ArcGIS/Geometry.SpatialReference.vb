@@ -70,8 +70,13 @@ Namespace ESRI.ArcGIS.Geometry
         Private m_domain() As Double = {-1.0E+15, 1.0E+15, -1.0E+15, 1.0E+15}
         Public Property Name As String = "Unknown" Implements ISpatialReference.Name
         Public Property WktText As String = ""
+        ''' <summary>The code of the system's own AUTHORITY in the WKT; 0 where it has none.</summary>
         Public ReadOnly Property FactoryCode As Integer Implements ISpatialReference.FactoryCode
             Get
+                For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(WktText, "AUTHORITY\[\s*""[^""]*""\s*,\s*""?(\d+)""?\s*\]", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim before As String = WktText.Substring(0, m.Index)
+                    If before.Count(Function(c) c = "["c) - before.Count(Function(c) c = "]"c) = 1 Then Return CInt(m.Groups(1).Value)
+                Next
                 Return 0
             End Get
         End Property

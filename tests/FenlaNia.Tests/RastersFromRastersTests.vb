@@ -185,7 +185,11 @@ Public Class RastersFromRastersTests
     ''' stops at the hidden name separator and writes nothing.</summary>
     <Fact>
     Public Sub ConstantDialogTakesExtentAndReferenceFromTheChosenLayer()
-        MapWith(Rectangle("box", 0, 0, 20, 30))
+        Dim map = MapWith(Rectangle("box", 0, 0, 20, 30))
+        ' A layer in another coordinate system (its .prj's AUTHORITY code) is not listed.
+        Dim ft As String = Rectangle("ft", 0, 0, 5, 5)
+        File.WriteAllText(Path.ChangeExtension(ft, ".prj"), "PROJCS[""NAD83 / New York Long Island (ftUS)"",GEOGCS[""NAD83""],UNIT[""US survey foot"",0.3048006096012192],AUTHORITY[""EPSG"",""2263""]]")
+        map.AddLayer(StandInData.OpenLayer(ft))
         Dim msgs As List(Of String) = Nothing
         Dim o As String = Path.Combine(m_dir, "c.asc")
         Using f As Form = Dialog("frmETG_ConstantRandom", msgs, "GC")
