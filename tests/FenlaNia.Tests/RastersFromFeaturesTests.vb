@@ -245,6 +245,7 @@ Public Class RastersFromFeaturesTests
         l1.Parts.Add(New List(Of IPoint) From {Pt(0, 0), Pt(20, 0)})
         Shapes("cont.shp", esriGeometryType.esriGeometryPolyline, {l1, 0.0, 1.0})
         Dim pts As String = Path.Combine(m_dir, "pts.shp"), outR As String = Path.Combine(m_dir, "out.asc")
+        Dim ipts As String = TestShapes.WriteShapefile(m_dir, "ipts", esriGeometryType.esriGeometryPoint, False, {("H", esriFieldType.esriFieldTypeInteger), ("W", esriFieldType.esriFieldTypeInteger)}, {Pt(0, 0), 1, 1}, {Pt(40, 20), 2, 4})
         Dim cases As New List(Of Tuple(Of IGPFunction, String(), String)) From {
             Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPFeaturesToRaster, {pts, outR, "@H", "x", "@W"}, "1 3"),
             Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPContourToRaster, {Path.Combine(m_dir, "cont.shp"), outR, "@H", "x"}, "1 3"),
@@ -252,7 +253,7 @@ Public Class RastersFromFeaturesTests
             Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPEUCDirection, {pts, outR, "x"}, "1 2"),
             Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPVoronoi, {pts, outR, "@H", "x"}, "1 2 3"),   ' its zones take whole-number fields only
             Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPCostDistanceSource, {pts, outR, "@H", "x", "10"}, "1 3"),
-            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPWeightedVoronoi, {pts, outR, "#W", "#H", "x", "10"}, "1 4")}
+            Tuple.Create(Of IGPFunction, String(), String)(New FenlaNia.ETS_GPWeightedVoronoi, {ipts, outR, "#W", "#H", "x", "10"}, "1 4")}
         For Each c In cases
             Dim validation As IGPMessages = Nothing
             Dim parameters As IArray = c.Item1.ParameterInfo
