@@ -131,7 +131,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
 
     ''' <summary>A cursor over the features that pass a filter (where clause "FIELD = value" or a
-    ''' spatial filter by envelope), or an insert cursor.</summary>
+    ''' spatial filter), or an insert cursor.</summary>
     Public Class StandInFeatureCursor
         Implements IFeatureCursor
         Private ReadOnly m_fc As ShapefileFeatureClass
@@ -372,7 +372,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         ''' <summary>The features that pass the filter: a where clause "FIELD = value" (or
-        ''' "FIELD &gt; value" etc.) and a spatial filter's envelope.</summary>
+        ''' "FIELD &gt; value" etc.) and a spatial filter's relation.</summary>
         Friend Function Select_(ByVal filter As IQueryFilter) As List(Of StandInFeature)
             Dim result As New List(Of StandInFeature)
             For Each f In Features

@@ -188,15 +188,35 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Select
         End Function
 
+        ''' <summary>Whether the filter's geometry q stands in the relation asked to the shape s, as
+        ''' ArcObjects reads it (Within: q within s; Contains: q contains s); the envelope and
+        ''' undefined relations ask no more than the envelope test.</summary>
+        Private Function Related(ByVal q As IGeometry, ByVal s As IGeometry, ByVal rel As esriSpatialRelEnum) As Boolean
+            Dim e As IEnvelope = TryCast(q, IEnvelope)
+            Dim a = If(e Is Nothing, ToNts(q, q.GeometryType), New NetTopologySuite.Geometries.GeometryFactory().ToGeometry(New NetTopologySuite.Geometries.Envelope(e.XMin, e.XMax, e.YMin, e.YMax)))
+            Dim b = ToNts(s, s.GeometryType)
+            If a Is Nothing OrElse b Is Nothing Then Return True
+            Select Case rel
+                Case esriSpatialRelEnum.esriSpatialRelIntersects : Return a.Intersects(b)
+                Case esriSpatialRelEnum.esriSpatialRelTouches : Return a.Touches(b)
+                Case esriSpatialRelEnum.esriSpatialRelOverlaps : Return a.Overlaps(b)
+                Case esriSpatialRelEnum.esriSpatialRelCrosses : Return a.Crosses(b)
+                Case esriSpatialRelEnum.esriSpatialRelWithin : Return a.Within(b)
+                Case esriSpatialRelEnum.esriSpatialRelContains : Return a.Contains(b)
+            End Select
+            Return True
+        End Function
+
         ''' <summary>Whether a feature passes a filter: a where clause of one comparison
-        ''' ("FIELD op value", op one of = &lt;&gt; &lt; &gt; &lt;= &gt;=) and a spatial filter
-        ''' tested by envelope overlap.</summary>
+        ''' ("FIELD op value", op one of = &lt;&gt; &lt; &gt; &lt;= &gt;=) and a spatial filter's
+        ''' relation to the filter geometry.</summary>
         Friend Function Passes(ByVal f As StandInFeature, ByVal filter As IQueryFilter) As Boolean
             If filter Is Nothing Then Return True
             Dim sf As ISpatialFilter = TryCast(filter, ISpatialFilter)
             If sf IsNot Nothing AndAlso sf.Geometry IsNot Nothing AndAlso f.Shape IsNot Nothing Then
                 Dim a As IEnvelope = sf.Geometry.Envelope, b As IEnvelope = f.Shape.Envelope
                 If a.XMax < b.XMin OrElse b.XMax < a.XMin OrElse a.YMax < b.YMin OrElse b.YMax < a.YMin Then Return False
+                If Not Related(sf.Geometry, f.Shape, sf.SpatialRel) Then Return False
             End If
             Dim w As String = If(filter.WhereClause, "").Trim()
             If w = "" Then Return True

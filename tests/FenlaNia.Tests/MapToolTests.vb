@@ -361,4 +361,27 @@ Public Class MapToolTests
         CloseProfile()
     End Sub
 
+    ''' <summary>On an ET TIN (a PolygonZ layer, one triangle a polygon) a click inside a triangle
+    ''' profiles that triangle's outline, not its neighbour's of the same envelope.</summary>
+    <Fact>
+    Public Sub AClickInsideATriangleOfAPolygonZLayerProfilesThatTriangle()
+        Dim map As IMap = MapWithPlane()
+        CloseProfile()
+        Dim rows As New List(Of Object())
+        For Each xy As Double() In {New Double() {10, 10, 60, 10, 60, 60}, New Double() {10, 10, 60, 60, 10, 60}}
+            Dim pg As New Polygon
+            pg.Parts.Add(Enumerable.Range(0, 3).Select(Function(i) CType(New Point With {.X = xy(2 * i), .Y = xy(2 * i + 1), .Z = 1}, IPoint)).ToList())
+            rows.Add({pg})
+        Next
+        map.AddLayer(ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(TestShapes.WriteShapefile(m_dir, "ettin", esriGeometryType.esriGeometryPolygon, True, {}, rows.ToArray())))
+        App.WindowInterop.ProfileName = "ettin"
+        Dim tool As New FenlaNia.ETS_ProfileFeature()
+        tool.OnCreate(m_app)
+        tool.OnClick()
+        Click(tool, 20, 50)
+        Dim pc As IPointCollection = CType(App.WindowInterop.ProfileForm.pPolyline, IPointCollection)
+        Assert.Contains(Enumerable.Range(0, pc.PointCount), Function(i) pc.Point(i).X = 10 AndAlso pc.Point(i).Y = 60)
+        CloseProfile()
+    End Sub
+
 End Class
