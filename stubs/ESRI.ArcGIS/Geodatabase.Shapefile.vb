@@ -1,5 +1,6 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects): feature classes kept as shapefiles in a folder
-' workspace, read and written with NetTopologySuite.IO.Esri.Shapefile (Z values kept).
+' workspace, read and written with NetTopologySuite.IO.Esri.Shapefile (Z values kept); multipatches
+' keep their MultiPatch shape type, whose records the stand-in turns and reads itself.
 
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
@@ -249,8 +250,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim shp As New Field
             shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
             fields.AddField(shp)
-            Dim feats() As NetTopologySuite.Features.Feature = Shapefile.ReadAllFeatures(path)
-            Using reader = Shapefile.OpenRead(path)
+            Dim feats() As NetTopologySuite.Features.Feature = If(shapeType = NetTopologySuite.IO.Esri.ShapeType.MultiPatch, ReadMultiPatches(path), Shapefile.ReadAllFeatures(path))
+            Using reader As New NetTopologySuite.IO.Esri.Dbf.DbfReader(System.IO.Path.ChangeExtension(path, ".dbf"))
                 For Each df As NetTopologySuite.IO.Esri.Dbf.Fields.DbfField In reader.Fields
                     Dim f As New Field
                     f.Name_2 = df.Name
@@ -271,7 +272,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim fc As New ShapefileFeatureClass(path, fields, "Shape")
             For Each nf In feats
                 Dim f As New StandInFeature(fc)
-                f.Shape = StandInData.FromNts(nf.Geometry, hasZ)
+                f.Shape = StandInData.FromNts(nf.Geometry, hasZ, gd.GeometryType = esriGeometryType.esriGeometryMultiPatch)
                 If f.Shape IsNot Nothing Then f.Shape.SpatialReference = gd.SpatialReference
                 For i As Integer = 0 To fields.FieldCount - 1
                     Dim n As String = fields.Field(i).Name
@@ -330,7 +331,80 @@ Namespace ESRI.ArcGIS.Geodatabase
                     w.Write()
                 Next
             End Using
+            If ShapeType = esriGeometryType.esriGeometryMultiPatch Then WriteAsMultiPatch(Path)
         End Sub
+
+        Private Shared Function BigEndian(ByVal b() As Byte, ByVal p As Integer) As Integer
+            Return CInt(b(p)) << 24 Or CInt(b(p + 1)) << 16 Or CInt(b(p + 2)) << 8 Or b(p + 3)
+        End Function
+
+        Private Shared Function BigEndian(ByVal v As Integer) As Byte()
+            Dim r() As Byte = BitConverter.GetBytes(v)
+            System.Array.Reverse(r)
+            Return r
+        End Function
+
+        ''' <summary>Makes the PolygonZ shapefile the package wrote at path a MultiPatch one, as the
+        ''' package writes no multipatches: shape type 31, and after each record's part starts the
+        ''' part types (each ring an outer ring); the index follows the longer records.</summary>
+        Private Shared Sub WriteAsMultiPatch(ByVal path As String)
+            Dim src() As Byte = System.IO.File.ReadAllBytes(path)
+            Dim shx As String = System.IO.Path.ChangeExtension(path, ".shx")
+            Dim index() As Byte = System.IO.File.ReadAllBytes(shx)
+            Using o As New System.IO.MemoryStream, w As New System.IO.BinaryWriter(o)
+                w.Write(src, 0, 100)
+                Dim pos As Integer = 100
+                For rec As Integer = 0 To (index.Length - 100) \ 8 - 1
+                    Dim c As Integer = pos + 8, words As Integer = BigEndian(src, pos + 4)
+                    Dim np As Integer = If(BitConverter.ToInt32(src, c) = 0, 0, BitConverter.ToInt32(src, c + 36))
+                    System.Array.Copy(BigEndian(CInt(o.Position \ 2)), 0, index, 100 + 8 * rec, 4)
+                    System.Array.Copy(BigEndian(words + 2 * np), 0, index, 104 + 8 * rec, 4)
+                    w.Write(src, pos, 4) : w.Write(BigEndian(words + 2 * np))
+                    If np = 0 Then
+                        w.Write(src, c, words * 2)
+                    Else
+                        w.Write(31) : w.Write(src, c + 4, 40 + 4 * np)
+                        For k As Integer = 1 To np
+                            w.Write(2)
+                        Next
+                        w.Write(src, c + 44 + 4 * np, words * 2 - 44 - 4 * np)
+                    End If
+                    pos = c + words * 2
+                Next
+                Dim shp() As Byte = o.ToArray()
+                System.Array.Copy(BigEndian(shp.Length \ 2), 0, shp, 24, 4)
+                System.Array.Copy(BitConverter.GetBytes(31), 0, shp, 32, 4)
+                System.Array.Copy(BitConverter.GetBytes(31), 0, index, 32, 4)
+                System.IO.File.WriteAllBytes(path, shp)
+                System.IO.File.WriteAllBytes(shx, index)
+            End Using
+        End Sub
+
+        ''' <summary>The features of a MultiPatch shapefile, which the package does not read: each
+        ''' part of a record a polygon of its own (x, y, z), with the record's attributes.</summary>
+        Private Shared Function ReadMultiPatches(ByVal path As String) As NetTopologySuite.Features.Feature()
+            Dim b() As Byte = System.IO.File.ReadAllBytes(path)
+            Dim gf As New NetTopologySuite.Geometries.GeometryFactory
+            Dim feats As New List(Of NetTopologySuite.Features.Feature)
+            Using dbf As New NetTopologySuite.IO.Esri.Dbf.DbfReader(System.IO.Path.ChangeExtension(path, ".dbf"))
+                Dim pos As Integer = 100
+                Dim attrs As NetTopologySuite.Features.IAttributesTable = Nothing, deleted As Boolean
+                While pos < b.Length AndAlso dbf.Read(attrs, deleted)
+                    Dim c As Integer = pos + 8
+                    Dim g As NetTopologySuite.Geometries.Geometry = Nothing
+                    If BitConverter.ToInt32(b, c) = 31 Then
+                        Dim np As Integer = BitConverter.ToInt32(b, c + 36), n As Integer = BitConverter.ToInt32(b, c + 40)
+                        Dim starts = Enumerable.Range(0, np).Select(Function(k) BitConverter.ToInt32(b, c + 44 + 4 * k)).Concat({n}).ToArray()
+                        Dim xy As Integer = c + 44 + 8 * np, z As Integer = xy + 16 * n + 16
+                        g = gf.CreateMultiPolygon(Enumerable.Range(0, np).Select(Function(k) gf.CreatePolygon(Enumerable.Range(starts(k), starts(k + 1) - starts(k)).Select(Function(i) CType(New NetTopologySuite.Geometries.CoordinateZ(BitConverter.ToDouble(b, xy + 16 * i), BitConverter.ToDouble(b, xy + 16 * i + 8), BitConverter.ToDouble(b, z + 8 * i)), NetTopologySuite.Geometries.Coordinate)).ToArray())).ToArray())
+                    End If
+                    feats.Add(New NetTopologySuite.Features.Feature(g, attrs))
+                    attrs = Nothing
+                    pos = c + BigEndian(b, pos + 4) * 2
+                End While
+            End Using
+            Return feats.ToArray()
+        End Function
 
         Public ReadOnly Property Fields As IFields Implements IClass.Fields
             Get

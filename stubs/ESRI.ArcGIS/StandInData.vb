@@ -117,7 +117,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Case esriGeometryType.esriGeometryPoint : Return If(hasZ, ShapeType.PointZM, ShapeType.Point)
                 Case esriGeometryType.esriGeometryMultipoint : Return If(hasZ, ShapeType.MultiPointZM, ShapeType.MultiPoint)
                 Case esriGeometryType.esriGeometryPolyline : Return If(hasZ, ShapeType.PolyLineZM, ShapeType.PolyLine)
-                Case esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryMultiPatch : Return If(hasZ, ShapeType.PolygonZM, ShapeType.Polygon)
+                Case esriGeometryType.esriGeometryPolygon : Return If(hasZ, ShapeType.PolygonZM, ShapeType.Polygon)
+                Case esriGeometryType.esriGeometryMultiPatch : Return ShapeType.PolygonZM  ' made a MultiPatch file once written
             End Select
             Return ShapeType.NullShape
         End Function
@@ -130,15 +131,16 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return p
         End Function
 
-        ''' <summary>A NetTopologySuite geometry as a stand-in geometry (Z kept).</summary>
-        Public Function FromNts(ByVal g As NetTopologySuite.Geometries.Geometry, ByVal hasZ As Boolean) As IGeometry
+        ''' <summary>A NetTopologySuite geometry as a stand-in geometry (Z kept); polygons as a
+        ''' multipatch when patch.</summary>
+        Public Function FromNts(ByVal g As NetTopologySuite.Geometries.Geometry, ByVal hasZ As Boolean, Optional ByVal patch As Boolean = False) As IGeometry
             If g Is Nothing Then Return Nothing
             If TypeOf g Is NetTopologySuite.Geometries.Point Then
                 Return Pt(g.Coordinate, hasZ)
             End If
             Dim result As PartsGeometry
             If TypeOf g Is NetTopologySuite.Geometries.Polygon OrElse TypeOf g Is NetTopologySuite.Geometries.MultiPolygon Then
-                result = New Polygon
+                result = If(patch, CType(New MultiPatch, PartsGeometry), New Polygon)
                 For i As Integer = 0 To g.NumGeometries - 1
                     Dim poly = CType(g.GetGeometryN(i), NetTopologySuite.Geometries.Polygon)
                     result.Parts.Add(poly.ExteriorRing.Coordinates.Select(Function(c) Pt(c, hasZ)).ToList())

@@ -216,8 +216,7 @@ Public Class PolylineZTests
 
     <Fact>
     Public Sub MultipatchToPolygonGivesTheFootprintWithZ()
-        ' A square roof face rising from Z 0 on its west edge to 10 on its east edge. (The
-        ' stand-in keeps multipatches as polygon shapefiles, whose parts may not share edges.)
+        ' A square roof face rising from Z 0 on its west edge to 10 on its east edge.
         Dim src As String = MakeShapefile("roof", esriGeometryType.esriGeometryMultiPatch, True,
                                           (1.0, {New Double() {0, 0, 0, 0, 10, 0, 10, 10, 10, 10, 0, 10}}))
         Dim pars As IArray = Nothing

@@ -84,11 +84,16 @@ Public Class TinDialogTests
         Return msg
     End Function
 
-    ''' <summary>Opens frmMultipatchToFromPolygon in a mode as the launcher does ("=" keys are plain).</summary>
+    ''' <summary>Opens frmMultipatchToFromPolygon in a mode as the launcher does ("=" keys are plain).
+    ''' A message box it opens (no input layer) is closed at once.</summary>
     Private Shared Function Dialog(ByVal mode As String) As Form
-        Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia.frmMultipatchToFromPolygon", True), {mode}), Form)
-        f.Show()
-        Return f
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(w) w.Modal).ToList().ForEach(Sub(w) w.Close())
+            t.Start()
+            Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia.frmMultipatchToFromPolygon", True), {mode}), Form)
+            f.Show()
+            Return f
+        End Using
     End Function
 
     Private Shared Function Rows(ByVal file As String) As List(Of IFeature)
@@ -118,7 +123,7 @@ Public Class TinDialogTests
         End Using
         Assert.Equal(FenlaNia.ETMessages.ET_LOG_SUCCESS, msg)
         Dim r = Rows(P("patch.shp")).Single()
-        ' The added layer holds multipatches (the stand-in's shapefile keeps their faces as polygon Z).
+        ' The added layer holds multipatches.
         Dim added = Enumerable.Range(0, map.LayerCount).Select(Function(i) map.Layer(i)).Single(Function(l) l.Name = "patch")
         Assert.Equal(esriGeometryType.esriGeometryMultiPatch, CType(added, ESRI.ArcGIS.Carto.IFeatureLayer).FeatureClass.ShapeType)
         Assert.Equal(36 * Math.Sqrt(2), Num(r, "ET_Area3D"), 6)
@@ -140,11 +145,13 @@ Public Class TinDialogTests
 
     <Fact>
     Public Sub MultipatchToPolygonDialogWritesTheFootprint()
-        Dim map = MapWith(Square(), PlaneTin())
+        MapWith(Square(), PlaneTin())
         Using f = Dialog("tinpatch")
             Combo(f, "cmbLay").SelectedIndex = 0 : Combo(f, "cmbTINLay").SelectedIndex = 0
             Finish(f, "m_FCdetails", P("patch.shp"), "cmdFinish_Click")
         End Using
+        ' The multipatches as a map loads them from disk.
+        Dim map = MapWith(P("patch.shp"))
         Using f = Dialog("mptpol")
             Assert.Equal({"patch"}, Combo(f, "cmbLay").Items.Cast(Of String).ToArray())
             Combo(f, "cmbLay").SelectedIndex = 0
@@ -153,7 +160,7 @@ Public Class TinDialogTests
         Dim r = Rows(P("foot.shp")).Single()
         Assert.Equal(esriGeometryType.esriGeometryPolygon, r.Shape.GeometryType)
         Assert.Equal(36.0, CType(r.Shape, IArea).Area, 6)
-        Assert.Equal(4, map.LayerCount)
+        Assert.Equal(2, map.LayerCount)
     End Sub
 
     <Fact>
