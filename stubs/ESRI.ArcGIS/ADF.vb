@@ -16,7 +16,6 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
         Protected m_toolTip As String
         Protected m_name As String
         Protected m_enabled As Boolean = True
-        Protected m_checked As Boolean
         Protected m_helpFile As String
         Protected m_helpID As Integer
         Protected m_bitmap As System.Drawing.Bitmap
@@ -30,11 +29,6 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
                 Return m_enabled
             End Get
         End Property
-        Public Overridable ReadOnly Property Checked() As Boolean Implements ICommand.Checked
-            Get
-                Return m_checked
-            End Get
-        End Property
         Public Overridable ReadOnly Property Name() As String Implements ICommand.Name
             Get
                 Return m_name
@@ -43,21 +37,6 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
         Public Overridable ReadOnly Property Caption() As String Implements ICommand.Caption
             Get
                 Return m_caption
-            End Get
-        End Property
-        Public Overridable ReadOnly Property Tooltip() As String Implements ICommand.Tooltip
-            Get
-                Return m_toolTip
-            End Get
-        End Property
-        Public Overridable ReadOnly Property Message() As String Implements ICommand.Message
-            Get
-                Return m_message
-            End Get
-        End Property
-        Public Overridable ReadOnly Property Category() As String Implements ICommand.Category
-            Get
-                Return m_category
             End Get
         End Property
     End Class
@@ -70,12 +49,6 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
 
         Protected m_cursor As System.Windows.Forms.Cursor
 
-        Public Overridable ReadOnly Property Cursor() As Integer Implements ITool.Cursor
-            Get
-                If m_cursor Is Nothing Then Return 0
-                Return m_cursor.Handle.ToInt32()
-            End Get
-        End Property
         Public Overridable Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements ITool.OnMouseDown
         End Sub
         Public Overridable Sub OnMouseMove(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer) Implements ITool.OnMouseMove
@@ -86,11 +59,6 @@ Namespace ESRI.ArcGIS.ADF.BaseClasses
         End Sub
         Public Overridable Sub OnKeyDown(ByVal keyCode As Integer, ByVal Shift As Integer) Implements ITool.OnKeyDown
         End Sub
-        Public Overridable Sub OnKeyUp(ByVal keyCode As Integer, ByVal Shift As Integer) Implements ITool.OnKeyUp
-        End Sub
-        Public Overridable Function OnContextMenu(ByVal X As Integer, ByVal Y As Integer) As Boolean Implements ITool.OnContextMenu
-            Return False
-        End Function
         Public Overridable Sub Refresh(ByVal hDC As Integer) Implements ITool.Refresh
         End Sub
         Public Overridable Function Deactivate() As Boolean Implements ITool.Deactivate

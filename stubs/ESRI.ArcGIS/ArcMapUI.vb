@@ -62,11 +62,6 @@ Namespace ESRI.ArcGIS.ArcMapUI
         ''' <summary>The table of contents is not drawn here.</summary>
         Public Sub UpdateContents() Implements IMxDocument.UpdateContents
         End Sub
-        Public ReadOnly Property Title() As String Implements IDocument.Title
-            Get
-                Return m_map.Name
-            End Get
-        End Property
     End Class
 
     ''' <summary>The map application in memory: a document and a main window handle (none here).</summary>
@@ -83,11 +78,6 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Public ReadOnly Property hWnd() As Integer Implements IApplication.hWnd
             Get
                 Return 0
-            End Get
-        End Property
-        Public ReadOnly Property Caption() As String Implements IApplication.Caption
-            Get
-                Return "ArcMap"
             End Get
         End Property
         Private ReadOnly m_editor As New ESRI.ArcGIS.Editor.Editor()

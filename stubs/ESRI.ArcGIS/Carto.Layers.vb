@@ -12,7 +12,6 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface ILayer
         Property Name() As String
         Property Visible() As Boolean
-        ReadOnly Property AreaOfInterest() As IEnvelope
         ReadOnly Property Valid() As Boolean
     End Interface
 
@@ -26,11 +25,8 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IRasterLayer
         Inherits ILayer
         Sub CreateFromDataset(ByVal rasterDataset As IRasterDataset)
-        Sub CreateFromRaster(ByVal raster As IRaster)
         ReadOnly Property Raster() As IRaster
         ReadOnly Property FilePath() As String
-        ReadOnly Property RowCount() As Integer
-        ReadOnly Property ColumnCount() As Integer
     End Interface
 
     Public Interface ITinLayer
@@ -43,11 +39,6 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Name As String = "" Implements ILayer.Name
         Public Property Visible As Boolean = True Implements ILayer.Visible
         Protected MustOverride ReadOnly Property Data As Object
-        Public ReadOnly Property AreaOfInterest As IEnvelope Implements ILayer.AreaOfInterest
-            Get
-                Return Extent
-            End Get
-        End Property
         Public ReadOnly Property Valid As Boolean Implements ILayer.Valid
             Get
                 Return Data IsNot Nothing
@@ -77,21 +68,10 @@ Namespace ESRI.ArcGIS.Carto
                 Return If(d Is Nothing, Name, d.BrowseName)
             End Get
         End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Dim d As IDataset = TryCast(Data, IDataset)
-                Return If(d Is Nothing, "", d.Category)
-            End Get
-        End Property
         Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
             Get
                 Dim d As IDataset = TryCast(Data, IDataset)
                 Return If(d Is Nothing, Nothing, d.Workspace)
-            End Get
-        End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
             End Get
         End Property
         Public Function CanDelete() As Boolean Implements IDataset.CanDelete
@@ -112,10 +92,6 @@ Namespace ESRI.ArcGIS.Carto
         End Property
     End Class
 
-    Public Class FeatureLayerClass
-        Inherits FeatureLayer
-    End Class
-
     Public Class RasterLayer
         Inherits LayerBase
         Implements IRasterLayer
@@ -124,9 +100,6 @@ Namespace ESRI.ArcGIS.Carto
             m_raster = rasterDataset.CreateDefaultRaster()
             Dim d As IDataset = TryCast(rasterDataset, IDataset)
             If d IsNot Nothing AndAlso Name = "" Then Name = d.Name
-        End Sub
-        Public Sub CreateFromRaster(raster As IRaster) Implements IRasterLayer.CreateFromRaster
-            m_raster = raster
         End Sub
         Public ReadOnly Property Raster As IRaster Implements IRasterLayer.Raster
             Get
@@ -140,27 +113,11 @@ Namespace ESRI.ArcGIS.Carto
                 Return If(g Is Nothing, "", g.Path)
             End Get
         End Property
-        Public ReadOnly Property RowCount As Integer Implements IRasterLayer.RowCount
-            Get
-                Dim p As DataSourcesRaster.IRasterProps = TryCast(m_raster, DataSourcesRaster.IRasterProps)
-                Return If(p Is Nothing, 0, p.Height)
-            End Get
-        End Property
-        Public ReadOnly Property ColumnCount As Integer Implements IRasterLayer.ColumnCount
-            Get
-                Dim p As DataSourcesRaster.IRasterProps = TryCast(m_raster, DataSourcesRaster.IRasterProps)
-                Return If(p Is Nothing, 0, p.Width)
-            End Get
-        End Property
         Protected Overrides ReadOnly Property Data As Object
             Get
                 Return m_raster
             End Get
         End Property
-    End Class
-
-    Public Class RasterLayerClass
-        Inherits RasterLayer
     End Class
 
     Public Class TinLayer
@@ -172,10 +129,6 @@ Namespace ESRI.ArcGIS.Carto
                 Return Dataset
             End Get
         End Property
-    End Class
-
-    Public Class TinLayerClass
-        Inherits TinLayer
     End Class
 
 End Namespace

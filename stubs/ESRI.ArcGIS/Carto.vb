@@ -46,8 +46,6 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IGraphicsContainer
         Sub AddElement(ByVal Element As IElement, ByVal zorder As Integer)
         Sub DeleteElement(ByVal Element As IElement)
-        Sub DeleteAllElements()
-        Sub UpdateElement(ByVal Element As IElement)
         Sub Reset()
         Function [Next]() As IElement
         Function LocateElements(ByVal Point As IPoint, ByVal Tolerance As Double) As IEnumElement
@@ -56,8 +54,6 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>A view that draws: the map (data view) or the page layout.</summary>
     Public Interface IActiveView
         Property Extent() As IEnvelope
-        ReadOnly Property FocusMap() As IMap
-        ReadOnly Property GraphicsContainer() As IGraphicsContainer
         ReadOnly Property ScreenDisplay() As ESRI.ArcGIS.Display.IScreenDisplay
         Sub Refresh()
         Sub PartialRefresh(ByVal phase As esriViewDrawPhase, ByVal data As Object, ByVal envelope As IEnvelope)
@@ -65,14 +61,12 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>A map: its name, spatial reference and layers.</summary>
     Public Interface IMap
-        Property Name() As String
         Property SpatialReference() As ISpatialReference
         ReadOnly Property LayerCount() As Integer
         ReadOnly Property Layer(ByVal index As Integer) As ILayer
         ReadOnly Property Layers(Optional ByVal uid As ESRI.ArcGIS.esriSystem.UID = Nothing, Optional ByVal recursive As Boolean = False) As IEnumLayer
         Sub AddLayer(ByVal Layer As ILayer)
         Sub DeleteLayer(ByVal Layer As ILayer)
-        Sub ClearLayers()
     End Interface
 
     ''' <summary>The page layout of a map document.</summary>
@@ -127,13 +121,6 @@ Namespace ESRI.ArcGIS.Carto
             m_selected.Remove(Element)
             If m_elements.Remove(Element) Then RaiseDeleted(Element)
         End Sub
-        Public Sub DeleteAllElements() Implements IGraphicsContainer.DeleteAllElements
-            m_elements.Clear()
-        End Sub
-        ''' <summary>Elements are kept by reference, so a change is already in place.</summary>
-        Public Sub UpdateElement(ByVal Element As IElement) Implements IGraphicsContainer.UpdateElement
-            RaiseUpdated(Element)
-        End Sub
         Public Sub Reset() Implements IGraphicsContainer.Reset
             m_pos = 0
         End Sub
@@ -169,19 +156,10 @@ Namespace ESRI.ArcGIS.Carto
         Implements IMap, IActiveView, IStandaloneTableCollection
 
         Private ReadOnly m_layers As New List(Of ILayer)
-        Private m_name As String = "Layers"
         Private m_sref As ISpatialReference
         Private m_extent As IEnvelope
         Private ReadOnly m_display As New ESRI.ArcGIS.Display.ScreenDisplay()
 
-        Public Property Name() As String Implements IMap.Name
-            Get
-                Return m_name
-            End Get
-            Set(ByVal value As String)
-                m_name = value
-            End Set
-        End Property
         Public Property SpatialReference() As ISpatialReference Implements IMap.SpatialReference
             Get
                 Return m_sref
@@ -243,9 +221,6 @@ Namespace ESRI.ArcGIS.Carto
         Public Sub DeleteLayer(ByVal Layer As ILayer) Implements IMap.DeleteLayer
             If m_layers.Remove(Layer) Then RaiseItemDeleted(Layer)
         End Sub
-        Public Sub ClearLayers() Implements IMap.ClearLayers
-            m_layers.Clear()
-        End Sub
 
         Public Property Extent() As IEnvelope Implements IActiveView.Extent
             Get
@@ -254,16 +229,6 @@ Namespace ESRI.ArcGIS.Carto
             Set(ByVal value As IEnvelope)
                 m_extent = value
             End Set
-        End Property
-        Private ReadOnly Property View_FocusMap() As IMap Implements IActiveView.FocusMap
-            Get
-                Return Me
-            End Get
-        End Property
-        Public ReadOnly Property GraphicsContainer() As IGraphicsContainer Implements IActiveView.GraphicsContainer
-            Get
-                Return Me
-            End Get
         End Property
         Public ReadOnly Property ScreenDisplay() As ESRI.ArcGIS.Display.IScreenDisplay Implements IActiveView.ScreenDisplay
             Get
@@ -314,16 +279,6 @@ Namespace ESRI.ArcGIS.Carto
             Set(ByVal value As IEnvelope)
                 m_extent = value
             End Set
-        End Property
-        Public ReadOnly Property FocusMap() As IMap Implements IActiveView.FocusMap
-            Get
-                Return m_map
-            End Get
-        End Property
-        Public ReadOnly Property GraphicsContainer() As IGraphicsContainer Implements IActiveView.GraphicsContainer
-            Get
-                Return Me
-            End Get
         End Property
         Public ReadOnly Property ScreenDisplay() As ESRI.ArcGIS.Display.IScreenDisplay Implements IActiveView.ScreenDisplay
             Get

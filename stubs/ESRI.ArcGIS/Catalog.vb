@@ -29,7 +29,7 @@ Namespace ESRI.ArcGIS.Catalog
         End Property
         Public ReadOnly Property InternalObjectName As ESRI.ArcGIS.esriSystem.IName Implements IGxObject.InternalObjectName
             Get
-                Return New ESRI.ArcGIS.Geodatabase.DatasetName(System.IO.Path.GetDirectoryName(FullName), System.IO.Path.GetFileName(FullName))
+                Return New ESRI.ArcGIS.Geodatabase.DatasetName(System.IO.Path.GetFileName(FullName))
             End Get
         End Property
         ''' <summary>As a selection of one object.</summary>

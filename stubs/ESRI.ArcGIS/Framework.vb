@@ -5,19 +5,16 @@ Namespace ESRI.ArcGIS.Framework
 
     ''' <summary>The document open in an application.</summary>
     Public Interface IDocument
-        ReadOnly Property Title() As String
     End Interface
 
     ''' <summary>An extension loaded by the application.</summary>
     Public Interface IExtension
-        ReadOnly Property Name() As String
     End Interface
 
     ''' <summary>The running application: its main window and its document.</summary>
     Public Interface IApplication
         ReadOnly Property Document() As IDocument
         ReadOnly Property hWnd() As Integer
-        ReadOnly Property Caption() As String
         Function FindExtensionByCLSID(ByVal extensionCLSID As ESRI.ArcGIS.esriSystem.UID) As IExtension
     End Interface
 

@@ -15,7 +15,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
     Public Interface IEnumDatasetName
         Function [Next]() As IDatasetName
-        Sub Reset()
     End Interface
     Public Interface IFeatureWorkspaceManage
         Function CanDelete(ByVal aName As ESRI.ArcGIS.esriSystem.IName) As Boolean
@@ -56,25 +55,13 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
     End Class
 
-    ''' <summary>A dataset's name in a folder workspace: the folder and the dataset's name.</summary>
+    ''' <summary>A dataset's name in a folder workspace.</summary>
     Public Class DatasetName
         Implements IDatasetName, IName
-        Private ReadOnly m_folder As String
-        Public Sub New(ByVal folder As String, ByVal name As String)
-            m_folder = folder : Me.Name = name
+        Public Sub New(ByVal name As String)
+            Me.Name = name
         End Sub
         Public Property Name As String Implements IDatasetName.Name
-        Public Property NameString As String Implements IName.NameString
-            Get
-                Return System.IO.Path.Combine(m_folder, Name)
-            End Get
-            Set(value As String)
-                Name = System.IO.Path.GetFileName(value)
-            End Set
-        End Property
-        Public Function Open() As Object Implements IName.Open
-            Return StandInData.OpenPath(NameString, StandInData.KindOf(NameString))
-        End Function
     End Class
 
     Public Class EnumDatasetName
@@ -89,9 +76,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_index += 1
             Return m_names(m_index - 1)
         End Function
-        Public Sub Reset() Implements IEnumDatasetName.Reset
-            m_index = 0
-        End Sub
     End Class
 
     Partial Public Class FolderWorkspace
@@ -106,7 +90,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     If {".shx", ".dbf", ".prj", ".cpg", ".xml"}.Contains(ext) Then Continue For
                     Dim kind As esriDatasetType = StandInData.KindOf(f)
                     If kind <> esriDatasetType.esriDTAny AndAlso (DatasetType = esriDatasetType.esriDTAny OrElse DatasetType = kind) Then
-                        names.Add(New DatasetName(PathName, System.IO.Path.GetFileNameWithoutExtension(f)))
+                        names.Add(New DatasetName(System.IO.Path.GetFileNameWithoutExtension(f)))
                     End If
                 Next
                 Return New EnumDatasetName(names)

@@ -44,10 +44,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
     End Class
 
-    Public Class DblPnt
-        Inherits Pnt
-    End Class
-
     Public Interface IPixelBlock
         ReadOnly Property Width() As Integer
         ReadOnly Property Height() As Integer
@@ -61,7 +57,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IRasterDataset
         Function CreateDefaultRaster() As IRaster
-        ReadOnly Property Format() As String
     End Interface
 
     Public Interface IRasterDataset2
@@ -212,15 +207,14 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>A raster dataset on an ASCII grid file. It is also its own full raster, band and
     ''' raw pixels: reads come from the cells in memory, writes go to the cells and the file.</summary>
     Public Class AsciiGridDataset
+        Inherits FileDataset
         Implements IRasterDataset2, IRaster, IRasterProps, IRasterBandCollection, IRasterBand, IRawPixels,
-            IRasterEdit, IGeoDataset, IDataset, IRasterPyramid2, IRasterStatistics
-        Friend ReadOnly Path As String
+            IRasterEdit, IGeoDataset, IRasterPyramid2, IRasterStatistics
         Friend Grid As GridData
         Private m_pyramids As Boolean
-        Private m_statsDone As Boolean
 
         Friend Sub New(ByVal path As String, ByVal grid As GridData)
-            Me.Path = path : Me.Grid = grid
+            MyBase.New(path) : Me.Grid = grid
         End Sub
 
         Public Shared Function Open(ByVal path As String) As AsciiGridDataset
@@ -234,11 +228,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function CreateFullRaster() As IRaster Implements IRasterDataset2.CreateFullRaster
             Return Me
         End Function
-        Public ReadOnly Property Format As String Implements IRasterDataset.Format
-            Get
-                Return "AAIGrid"
-            End Get
-        End Property
 
         Public Function CreatePixelBlock(size As IPnt) As IPixelBlock Implements IRaster.CreatePixelBlock
             Return New PixelBlock(CInt(size.X), CInt(size.Y), 1, Grid.PixelType)
@@ -323,13 +312,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Grid.SpatialReference = value
             End Set
         End Property
-        Public ReadOnly Property LowerLeft As IPoint Implements IRasterProps.LowerLeft
-            Get
-                Dim p As New Point
-                p.PutCoords(Grid.XLL, Grid.YLL)
-                Return p
-            End Get
-        End Property
 
         Public ReadOnly Property Count As Integer Implements IRasterBandCollection.Count
             Get
@@ -346,7 +328,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
         Public Sub ComputeStatsAndHist() Implements IRasterBand.ComputeStatsAndHist
-            m_statsDone = True
         End Sub
 
         Private Iterator Function Valid() As IEnumerable(Of Double)
@@ -366,53 +347,14 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return If(Valid().Any(), Valid().Max(), 0)
             End Get
         End Property
-        Public ReadOnly Property Mean As Double Implements IRasterStatistics.Mean
-            Get
-                Return If(Valid().Any(), Valid().Average(), 0)
-            End Get
-        End Property
-        Public ReadOnly Property StandardDeviation As Double Implements IRasterStatistics.StandardDeviation
-            Get
-                If Not Valid().Any() Then Return 0
-                Dim m As Double = Mean
-                Return Math.Sqrt(Valid().Select(Function(v) (v - m) ^ 2).Average())
-            End Get
-        End Property
         Public Sub Recalculate() Implements IRasterStatistics.Recalculate
-            m_statsDone = True
         End Sub
 
-        Public ReadOnly Property Name As String Implements IDataset.Name
-            Get
-                Return System.IO.Path.GetFileName(Path)
-            End Get
-        End Property
-        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
-            Get
-                Return Name
-            End Get
-        End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Return "Raster Dataset"
-            End Get
-        End Property
-        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
+        Public Overrides ReadOnly Property Workspace As IWorkspace
             Get
                 Return New RasterFolderWorkspace(System.IO.Path.GetDirectoryName(Path))
             End Get
         End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
-            Return True
-        End Function
-        Public Sub Delete() Implements IDataset.Delete
-            StandInData.DeletePath(Path)
-        End Sub
 
         Public ReadOnly Property Present As Boolean Implements IRasterPyramid.Present
             Get
@@ -470,14 +412,11 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
         ReadOnly Property MeanCellSize() As Geodatabase.IPnt
         Property Extent() As IEnvelope
         Property SpatialReference() As ISpatialReference
-        ReadOnly Property LowerLeft() As IPoint
     End Interface
 
     Public Interface IRasterStatistics
         ReadOnly Property Minimum() As Double
         ReadOnly Property Maximum() As Double
-        ReadOnly Property Mean() As Double
-        ReadOnly Property StandardDeviation() As Double
         Sub Recalculate()
     End Interface
 
@@ -528,13 +467,6 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
         Public Function Open(ConnectionProperties As esriSystem.IPropertySet, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.Open
             Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
         End Function
-        Public Function IsWorkspace(fileName As String) As Boolean Implements Geodatabase.IWorkspaceFactory.IsWorkspace
-            Return System.IO.Directory.Exists(fileName)
-        End Function
-    End Class
-
-    Public Class RasterWorkspaceFactoryClass
-        Inherits RasterWorkspaceFactory
     End Class
 
 End Namespace

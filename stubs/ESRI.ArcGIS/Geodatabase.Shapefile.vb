@@ -21,21 +21,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return m_path
             End Get
         End Property
-        Public ReadOnly Property Type As esriWorkspaceType Implements IWorkspace.Type
-            Get
-                Return esriWorkspaceType.esriFileSystemWorkspace
-            End Get
-        End Property
-        Public ReadOnly Property WorkspaceFactory As IWorkspaceFactory Implements IWorkspace.WorkspaceFactory
-            Get
-                Return New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
-            End Get
-        End Property
-        Public Function OpenFeatureClass(name As String) As IFeatureClass Implements IFeatureWorkspace.OpenFeatureClass
-            Dim fc As IFeatureClass = StandInData.OpenFeatureClass(System.IO.Path.Combine(m_path, name))
-            If fc Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Feature class " & name & " not found in " & m_path)
-            Return fc
-        End Function
         Public Function CreateFeatureClass(name As String, fields As IFields, CLSID As UID, EXTCLSID As UID, featureType As esriFeatureType, shapeFieldName As String, configKeyword As String) As IFeatureClass Implements IFeatureWorkspace.CreateFeatureClass
             Dim path As String = System.IO.Path.Combine(m_path, name)
             If Not path.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then path &= ".shp"
@@ -53,19 +38,9 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return Name
             End Get
         End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Return "Folder"
-            End Get
-        End Property
         Private ReadOnly Property IDataset_Workspace As IWorkspace Implements IDataset.Workspace
             Get
                 Return Me
-            End Get
-        End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
             End Get
         End Property
         Public Function CanDelete() As Boolean Implements IDataset.CanDelete
@@ -117,17 +92,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return If(Shape Is Nothing, Nothing, CType(CType(Shape, IClone).Clone(), IGeometry))
             End Get
         End Property
-        Public ReadOnly Property Extent As IEnvelope Implements IFeature.Extent
-            Get
-                Return If(Shape Is Nothing, New Envelope, Shape.Envelope)
-            End Get
-        End Property
         Public Sub Store() Implements IRow.Store
             Owner.StoreFeature(Me)
-        End Sub
-        Public Sub Delete() Implements IRow.Delete
-            Owner.Features.Remove(Me)
-            Owner.Save()
         End Sub
     End Class
 
@@ -155,13 +121,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_fc.MarkUnsaved()
             Return f.OID
         End Function
-        Public Sub UpdateFeature(feature As IFeature) Implements IFeatureCursor.UpdateFeature
-            m_fc.Save()
-        End Sub
-        Public Sub DeleteFeature() Implements IFeatureCursor.DeleteFeature
-            If m_pos > 0 Then m_fc.Features.Remove(m_items(m_pos - 1))
-            m_fc.Save()
-        End Sub
         Public Sub Flush() Implements IFeatureCursor.Flush
             m_fc.Save()
         End Sub
@@ -169,8 +128,8 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>A feature class stored as a shapefile.</summary>
     Public Class ShapefileFeatureClass
-        Implements IFeatureClass, ITable, IDataset, IGeoDataset
-        Friend ReadOnly Path As String
+        Inherits FileDataset
+        Implements IFeatureClass, ITable, IGeoDataset
         Private ReadOnly m_fields As IFields
         Friend Features As New List(Of StandInFeature)
         Private m_nextOid As Integer
@@ -180,7 +139,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>A new, empty feature class with the given fields (an OID field is added when missing).</summary>
         Friend Sub New(ByVal path As String, ByVal fields As IFields, ByVal shapeFieldName As String)
-            Me.Path = path
+            MyBase.New(path)
             m_fields = fields
             ShapeIndex = -1
             For i As Integer = 0 To fields.FieldCount - 1
@@ -188,12 +147,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 If fields.Field(i).Type = esriFieldType.esriFieldTypeOID Then OidIndex = i
             Next
         End Sub
-
-        Public ReadOnly Property GeometryDef As IGeometryDef
-            Get
-                Return m_geomDef
-            End Get
-        End Property
 
         Friend Sub AddFeature(f As StandInFeature)
             f.m_oid = m_nextOid
@@ -414,16 +367,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function FindField(name As String) As Integer Implements IClass.FindField
             Return m_fields.FindField(name)
         End Function
-        Public ReadOnly Property HasOID As Boolean Implements IClass.HasOID
-            Get
-                Return OidIndex >= 0
-            End Get
-        End Property
-        Public ReadOnly Property OIDFieldName As String Implements IClass.OIDFieldName
-            Get
-                Return If(OidIndex >= 0, m_fields.Field(OidIndex).Name, "")
-            End Get
-        End Property
         Public ReadOnly Property AliasName As String Implements IObjectClass.AliasName
             Get
                 Return Name
@@ -457,13 +400,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function FeatureCount(filter As IQueryFilter) As Integer Implements IFeatureClass.FeatureCount
             Return Select_(filter).Count
         End Function
-        Public Function RowCount(filter As IQueryFilter) As Integer Implements ITable.RowCount
-            Return FeatureCount(filter)
-        End Function
         Public Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
-            Return New StandInFeatureCursor(Me, Select_(filter))
-        End Function
-        Public Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
             Return New StandInFeatureCursor(Me, Select_(filter))
         End Function
         Public Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
@@ -480,37 +417,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function GetFeature(ID As Integer) As IFeature Implements IFeatureClass.GetFeature
             Return Features.FirstOrDefault(Function(f) f.OID = ID)
         End Function
-        Public ReadOnly Property Name As String Implements IDataset.Name
+        Public Overrides ReadOnly Property Name As String
             Get
                 Return System.IO.Path.GetFileNameWithoutExtension(Path)
             End Get
         End Property
-        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
-            Get
-                Return Name
-            End Get
-        End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Return "Shapefile Feature Class"
-            End Get
-        End Property
-        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
-            Get
-                Return New FolderWorkspace(System.IO.Path.GetDirectoryName(Path))
-            End Get
-        End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
-            Return True
-        End Function
-        Public Sub Delete() Implements IDataset.Delete
-            StandInData.DeletePath(Path)
-        End Sub
         Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
             Get
                 Dim e As New Envelope
@@ -541,9 +452,6 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         ''' <summary>Opens the folder named by the connection's DATABASE property.</summary>
         Public Function Open(ConnectionProperties As esriSystem.IPropertySet, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.Open
             Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
-        End Function
-        Public Function IsWorkspace(fileName As String) As Boolean Implements Geodatabase.IWorkspaceFactory.IsWorkspace
-            Return System.IO.Directory.Exists(fileName)
         End Function
     End Class
 

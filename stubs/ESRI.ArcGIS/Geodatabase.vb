@@ -37,12 +37,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         esriSpatialRelRelation = 9
     End Enum
 
-    Public Enum esriWorkspaceType
-        esriFileSystemWorkspace = 0
-        esriLocalDatabaseWorkspace = 1
-        esriRemoteDatabaseWorkspace = 2
-    End Enum
-
     Public Interface IGeometryDef
         ReadOnly Property GeometryType() As esriGeometryType
         ReadOnly Property HasZ() As Boolean
@@ -56,8 +50,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         WriteOnly Property HasZ_2() As Boolean
         WriteOnly Property HasM_2() As Boolean
         WriteOnly Property SpatialReference_2() As ISpatialReference
-        WriteOnly Property GridCount_2() As Integer
-        WriteOnly Property GridSize_2(ByVal index As Integer) As Double
     End Interface
 
     Public Class GeometryDef
@@ -105,35 +97,15 @@ Namespace ESRI.ArcGIS.Geodatabase
                 m_sr = v
             End Set
         End Property
-        Public WriteOnly Property GridCount_2 As Integer Implements IGeometryDefEdit.GridCount_2
-            Set(v As Integer)
-            End Set
-        End Property
-        Public WriteOnly Property GridSize_2(index As Integer) As Double Implements IGeometryDefEdit.GridSize_2
-            Set(v As Double)
-            End Set
-        End Property
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
         End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Return other Is Me
-        End Function
-    End Class
-
-    Public Class GeometryDefClass
-        Inherits GeometryDef
     End Class
 
     Public Interface IField
         ReadOnly Property Name() As String
-        ReadOnly Property AliasName() As String
         ReadOnly Property Type() As esriFieldType
         ReadOnly Property Length() As Integer
-        ReadOnly Property Precision() As Integer
-        ReadOnly Property Scale() As Integer
-        ReadOnly Property Editable() As Boolean
-        ReadOnly Property IsNullable() As Boolean
         ReadOnly Property GeometryDef() As IGeometryDef
     End Interface
 
@@ -145,10 +117,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         WriteOnly Property AliasName_2() As String
         WriteOnly Property Type_2() As esriFieldType
         WriteOnly Property Length_2() As Integer
-        WriteOnly Property Precision_2() As Integer
-        WriteOnly Property Scale_2() As Integer
-        WriteOnly Property Editable_2() As Boolean
-        WriteOnly Property IsNullable_2() As Boolean
         WriteOnly Property GeometryDef_2() As IGeometryDef
     End Interface
 
@@ -156,12 +124,8 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class Field
         Inherits GPValueBase
         Implements IFieldEdit
-        Private m_alias As String
         Private m_type As esriFieldType = esriFieldType.esriFieldTypeString
         Private m_length As Integer
-        Private m_precision, m_scale As Integer
-        Private m_editable As Boolean = True
-        Private m_nullable As Boolean = True
         Private m_geomDef As IGeometryDef
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
@@ -173,11 +137,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return m_text
             End Get
         End Property
-        Public ReadOnly Property AliasName As String Implements IField.AliasName
-            Get
-                Return If(m_alias, m_text)
-            End Get
-        End Property
         Public ReadOnly Property Type As esriFieldType Implements IField.Type
             Get
                 Return m_type
@@ -186,26 +145,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public ReadOnly Property Length As Integer Implements IField.Length
             Get
                 Return m_length
-            End Get
-        End Property
-        Public ReadOnly Property Precision As Integer Implements IField.Precision
-            Get
-                Return m_precision
-            End Get
-        End Property
-        Public ReadOnly Property Scale As Integer Implements IField.Scale
-            Get
-                Return m_scale
-            End Get
-        End Property
-        Public ReadOnly Property Editable As Boolean Implements IField.Editable
-            Get
-                Return m_editable
-            End Get
-        End Property
-        Public ReadOnly Property IsNullable As Boolean Implements IField.IsNullable
-            Get
-                Return m_nullable
             End Get
         End Property
         Public ReadOnly Property GeometryDef As IGeometryDef Implements IField.GeometryDef
@@ -236,7 +175,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         Public WriteOnly Property AliasName_2 As String Implements IFieldEdit.AliasName_2
             Set(v As String)
-                m_alias = v
             End Set
         End Property
         Public WriteOnly Property Type_2 As esriFieldType Implements IFieldEdit.Type_2
@@ -247,26 +185,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public WriteOnly Property Length_2 As Integer Implements IFieldEdit.Length_2
             Set(v As Integer)
                 m_length = v
-            End Set
-        End Property
-        Public WriteOnly Property Precision_2 As Integer Implements IFieldEdit.Precision_2
-            Set(v As Integer)
-                m_precision = v
-            End Set
-        End Property
-        Public WriteOnly Property Scale_2 As Integer Implements IFieldEdit.Scale_2
-            Set(v As Integer)
-                m_scale = v
-            End Set
-        End Property
-        Public WriteOnly Property Editable_2 As Boolean Implements IFieldEdit.Editable_2
-            Set(v As Boolean)
-                m_editable = v
-            End Set
-        End Property
-        Public WriteOnly Property IsNullable_2 As Boolean Implements IFieldEdit.IsNullable_2
-            Set(v As Boolean)
-                m_nullable = v
             End Set
         End Property
         Public WriteOnly Property GeometryDef_2 As IGeometryDef Implements IFieldEdit.GeometryDef_2
@@ -305,9 +223,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IFieldsEdit
         Inherits IFields
         Sub AddField(ByVal field As IField)
-        WriteOnly Property FieldCount_2() As Integer
-        WriteOnly Property Field_2(ByVal index As Integer) As IField
-        Sub DeleteAllFields()
     End Interface
 
     Public Class Fields
@@ -332,31 +247,10 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub AddField(field As IField) Implements IFieldsEdit.AddField
             m_fields.Add(field)
         End Sub
-        Public WriteOnly Property FieldCount_2 As Integer Implements IFieldsEdit.FieldCount_2
-            Set(v As Integer)
-                While m_fields.Count < v
-                    m_fields.Add(Nothing)
-                End While
-            End Set
-        End Property
-        Public WriteOnly Property Field_2(index As Integer) As IField Implements IFieldsEdit.Field_2
-            Set(v As IField)
-                While m_fields.Count <= index
-                    m_fields.Add(Nothing)
-                End While
-                m_fields(index) = v
-            End Set
-        End Property
-        Public Sub DeleteAllFields() Implements IFieldsEdit.DeleteAllFields
-            m_fields.Clear()
-        End Sub
         Public Function Clone() As IClone Implements IClone.Clone
             Dim c As New Fields
             c.m_fields = m_fields.Select(Function(f) If(TypeOf f Is IClone, CType(CType(f, IClone).Clone(), IField), f)).ToList()
             Return c
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Return other Is Me
         End Function
     End Class
 
@@ -366,14 +260,11 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IWorkspace
         ReadOnly Property PathName() As String
-        ReadOnly Property Type() As esriWorkspaceType
-        ReadOnly Property WorkspaceFactory() As IWorkspaceFactory
         ReadOnly Property DatasetNames(ByVal DatasetType As esriDatasetType) As IEnumDatasetName
     End Interface
 
     Public Interface IWorkspaceFactory
         Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As IWorkspace
-        Function IsWorkspace(ByVal fileName As String) As Boolean
         Function Open(ByVal ConnectionProperties As IPropertySet, ByVal hWnd As Integer) As IWorkspace
     End Interface
 
@@ -384,12 +275,41 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IDataset
         ReadOnly Property Name() As String
         ReadOnly Property BrowseName() As String
-        ReadOnly Property Category() As String
         ReadOnly Property Workspace() As IWorkspace
-        ReadOnly Property FullName() As IName
         Function CanDelete() As Boolean
         Sub Delete()
     End Interface
+
+    ''' <summary>IDataset of the data kept at a path (a grid, a shapefile, a TIN folder): named by
+    ''' its file or folder, in the folder workspace around it, deleted with its files.</summary>
+    Public MustInherit Class FileDataset
+        Implements IDataset
+        Friend ReadOnly Path As String
+        Protected Sub New(ByVal path As String)
+            Me.Path = path
+        End Sub
+        Public Overridable ReadOnly Property Name As String Implements IDataset.Name
+            Get
+                Return System.IO.Path.GetFileName(Path.TrimEnd("/"c, "\"c))
+            End Get
+        End Property
+        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
+            Get
+                Return Name
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
+            Get
+                Return New FolderWorkspace(System.IO.Path.GetDirectoryName(Path.TrimEnd("/"c, "\"c)))
+            End Get
+        End Property
+        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
+            Return True
+        End Function
+        Public Sub Delete() Implements IDataset.Delete
+            StandInData.DeletePath(Path)
+        End Sub
+    End Class
 
     Public Interface IGeoDataset
         ReadOnly Property Extent() As IEnvelope
@@ -397,13 +317,11 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IFeatureWorkspace
-        Function OpenFeatureClass(ByVal name As String) As IFeatureClass
         Function CreateFeatureClass(ByVal name As String, ByVal fields As IFields, ByVal CLSID As UID, ByVal EXTCLSID As UID, ByVal featureType As esriFeatureType, ByVal shapeFieldName As String, ByVal configKeyword As String) As IFeatureClass
     End Interface
 
     Public Interface IQueryFilter
         Property WhereClause() As String
-        Property SubFields() As String
     End Interface
 
     Public Interface IQueryFilter2
@@ -421,11 +339,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class QueryFilter
         Implements IQueryFilter2
         Public Property WhereClause As String = "" Implements IQueryFilter.WhereClause
-        Public Property SubFields As String = "*" Implements IQueryFilter.SubFields
-    End Class
-
-    Public Class QueryFilterClass
-        Inherits QueryFilter
     End Class
 
     Public Class SpatialFilter
@@ -434,15 +347,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property Geometry As IGeometry Implements ISpatialFilter.Geometry
         Public Property GeometryField As String = "Shape" Implements ISpatialFilter.GeometryField
         Public Property SpatialRel As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects Implements ISpatialFilter.SpatialRel
-        ''' <summary>Plain: nothing is reprojected, so the output reference is only kept.</summary>
+        ''' <summary>Plain: nothing is reprojected.</summary>
         Public Sub set_OutputSpatialReference(ByVal FieldName As String, ByVal OutputSpatialReference As ISpatialReference) Implements ISpatialFilter.set_OutputSpatialReference
-            m_outputReference = OutputSpatialReference
         End Sub
-        Private m_outputReference As ISpatialReference
-    End Class
-
-    Public Class SpatialFilterClass
-        Inherits SpatialFilter
     End Class
 
     Public Interface IRow
@@ -450,14 +357,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         ReadOnly Property Fields() As IFields
         ReadOnly Property OID() As Integer
         Sub Store()
-        Sub Delete()
     End Interface
 
     Public Interface IFeature
         Inherits IRow
         Property Shape() As IGeometry
         ReadOnly Property ShapeCopy() As IGeometry
-        ReadOnly Property Extent() As IEnvelope
     End Interface
 
     Public Interface IFeatureBuffer
@@ -468,16 +373,12 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IFeatureCursor
         Function NextFeature() As IFeature
         Function InsertFeature(ByVal buffer As IFeatureBuffer) As Object
-        Sub UpdateFeature(ByVal feature As IFeature)
-        Sub DeleteFeature()
         Sub Flush()
     End Interface
 
     Public Interface IClass
         ReadOnly Property Fields() As IFields
         Function FindField(ByVal name As String) As Integer
-        ReadOnly Property HasOID() As Boolean
-        ReadOnly Property OIDFieldName() As String
     End Interface
 
     Public Interface IObjectClass
@@ -487,7 +388,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface ITable
         Inherits IClass
-        Function RowCount(ByVal filter As IQueryFilter) As Integer
     End Interface
 
     Public Interface IFeatureClass
@@ -497,7 +397,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         ReadOnly Property FeatureType() As esriFeatureType
         Function FeatureCount(ByVal filter As IQueryFilter) As Integer
         Function Search(ByVal filter As IQueryFilter, ByVal Recycling As Boolean) As IFeatureCursor
-        Function Update(ByVal filter As IQueryFilter, ByVal Recycling As Boolean) As IFeatureCursor
         Function Insert(ByVal useBuffering As Boolean) As IFeatureCursor
         Function CreateFeature() As IFeature
         Function CreateFeatureBuffer() As IFeatureBuffer

@@ -36,8 +36,6 @@ Namespace ESRI.ArcGIS.Geometry
     Public Interface ISpatialReference
         Property Name() As String
         ReadOnly Property FactoryCode() As Integer
-        Sub SetDomain(ByVal XMin As Double, ByVal XMax As Double, ByVal YMin As Double, ByVal YMax As Double)
-        Sub GetDomain(ByRef XMin As Double, ByRef XMax As Double, ByRef YMin As Double, ByRef YMax As Double)
     End Interface
 
     Public Interface ISpatialReference2
@@ -60,14 +58,9 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits ISpatialReference2
     End Interface
 
-    Public Interface IESRISpatialReferenceGEN
-        ReadOnly Property Wkt() As String
-    End Interface
-
     ''' <summary>A spatial reference kept as its name and its WKT text (when known).</summary>
     Public MustInherit Class SpatialReferenceBase
-        Implements ISpatialReference2, IESRISpatialReferenceGEN, IClone
-        Private m_domain() As Double = {-1.0E+15, 1.0E+15, -1.0E+15, 1.0E+15}
+        Implements ISpatialReference2, IClone
         Public Property Name As String = "Unknown" Implements ISpatialReference.Name
         Public Property WktText As String = ""
         ''' <summary>The code of the system's own AUTHORITY in the WKT; 0 where it has none.</summary>
@@ -80,23 +73,8 @@ Namespace ESRI.ArcGIS.Geometry
                 Return 0
             End Get
         End Property
-        Public Sub SetDomain(XMin As Double, XMax As Double, YMin As Double, YMax As Double) Implements ISpatialReference.SetDomain
-            m_domain = {XMin, XMax, YMin, YMax}
-        End Sub
-        Public Sub GetDomain(ByRef XMin As Double, ByRef XMax As Double, ByRef YMin As Double, ByRef YMax As Double) Implements ISpatialReference.GetDomain
-            XMin = m_domain(0) : XMax = m_domain(1) : YMin = m_domain(2) : YMax = m_domain(3)
-        End Sub
-        Public ReadOnly Property Wkt As String Implements IESRISpatialReferenceGEN.Wkt
-            Get
-                Return WktText
-            End Get
-        End Property
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Dim s As SpatialReferenceBase = TryCast(other, SpatialReferenceBase)
-            Return s IsNot Nothing AndAlso s.GetType() Is Me.GetType() AndAlso s.Name = Name
         End Function
     End Class
 

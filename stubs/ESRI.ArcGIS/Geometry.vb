@@ -34,10 +34,6 @@ Namespace ESRI.ArcGIS.Geometry
         Property ZAware() As Boolean
     End Interface
 
-    Public Interface IMAware
-        Property MAware() As Boolean
-    End Interface
-
     Public Interface IPoint
         Inherits IGeometry
         Property X() As Double
@@ -66,7 +62,6 @@ Namespace ESRI.ArcGIS.Geometry
         ReadOnly Property PointCount() As Integer
         ReadOnly Property Point(ByVal i As Integer) As IPoint
         Sub AddPoint(ByVal inPoint As IPoint, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing)
-        Sub UpdatePoint(ByVal i As Integer, ByVal p As IPoint)
     End Interface
 
     Public Interface IGeometryCollection
@@ -94,16 +89,8 @@ Namespace ESRI.ArcGIS.Geometry
         ReadOnly Property Area() As Double
     End Interface
 
-    Public Interface IMultipoint
-        Inherits IGeometry
-    End Interface
-
-    Public Interface IMultiPatch
-        Inherits IGeometry
-    End Interface
-
     Public Class Point
-        Implements IPoint, IZAware, IMAware, IClone
+        Implements IPoint, IZAware, IClone
         Public Property X As Double Implements IPoint.X
         Public Property Y As Double Implements IPoint.Y
         Public Property Z As Double = Double.NaN Implements IPoint.Z
@@ -137,13 +124,8 @@ Namespace ESRI.ArcGIS.Geometry
             SpatialReference = newReferenceSystem
         End Sub
         Public Property ZAware As Boolean Implements IZAware.ZAware
-        Public Property MAware As Boolean Implements IMAware.MAware
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Dim p As IPoint = TryCast(other, IPoint)
-            Return p IsNot Nothing AndAlso p.X = X AndAlso p.Y = Y
         End Function
     End Class
 
@@ -226,19 +208,11 @@ Namespace ESRI.ArcGIS.Geometry
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
         End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Dim e As IEnvelope = TryCast(other, IEnvelope)
-            Return e IsNot Nothing AndAlso e.XMin = XMin AndAlso e.YMin = YMin AndAlso e.XMax = XMax AndAlso e.YMax = YMax
-        End Function
-    End Class
-
-    Public Class EnvelopeClass
-        Inherits Envelope
     End Class
 
     ''' <summary>The common part of polylines, polygons, multipoints and multipatches: parts of points.</summary>
     Public MustInherit Class PartsGeometry
-        Implements IGeometry, IPointCollection, IGeometryCollection, IZAware, IMAware, IClone
+        Implements IGeometry, IPointCollection, IGeometryCollection, IZAware, IClone
         ''' <summary>The parts (paths, rings, patches), each a list of points.</summary>
         Public Parts As New List(Of List(Of IPoint))
         Public MustOverride ReadOnly Property GeometryType As esriGeometryType Implements IGeometry.GeometryType
@@ -289,12 +263,6 @@ Namespace ESRI.ArcGIS.Geometry
             If Parts.Count = 0 Then Parts.Add(New List(Of IPoint))
             Parts(Parts.Count - 1).Add(CType(CType(inPoint, IClone).Clone(), IPoint))
         End Sub
-        Public Sub UpdatePoint(i As Integer, p As IPoint) Implements IPointCollection.UpdatePoint
-            For Each part In Parts
-                If i < part.Count Then part(i) = p : Return
-                i -= part.Count
-            Next
-        End Sub
         Public ReadOnly Property GeometryCount As Integer Implements IGeometryCollection.GeometryCount
             Get
                 Return Parts.Count
@@ -308,14 +276,10 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
         Public Property ZAware As Boolean Implements IZAware.ZAware
-        Public Property MAware As Boolean Implements IMAware.MAware
         Public Function Clone() As IClone Implements IClone.Clone
             Dim c As PartsGeometry = CType(MemberwiseClone(), PartsGeometry)
             c.Parts = Parts.Select(Function(part) part.Select(Function(p) CType(CType(p, IClone).Clone(), IPoint)).ToList()).ToList()
             Return c
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Return other Is Me
         End Function
         ''' <summary>Length of all parts in the XY plane.</summary>
         Protected Function PartsLength() As Double
@@ -406,13 +370,8 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
     End Class
 
-    Public Class PolygonClass
-        Inherits Polygon
-    End Class
-
     Public Class Multipoint
         Inherits PartsGeometry
-        Implements IMultipoint
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
                 Return esriGeometryType.esriGeometryMultipoint
@@ -420,22 +379,13 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
     End Class
 
-    Public Class MultipointClass
-        Inherits Multipoint
-    End Class
-
     Public Class MultiPatch
         Inherits PartsGeometry
-        Implements IMultiPatch
         Public Overrides ReadOnly Property GeometryType As esriGeometryType
             Get
                 Return esriGeometryType.esriGeometryMultiPatch
             End Get
         End Property
-    End Class
-
-    Public Class MultiPatchClass
-        Inherits MultiPatch
     End Class
 
 End Namespace

@@ -9,15 +9,10 @@ Imports ESRI.ArcGIS.Geometry
 Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IDataElement
-        Property Name() As String
-        Property CatalogPath() As String
-        Property Type() As String
-        Property Children() As IArray
     End Interface
 
     Public Interface IDEDataset
         Property DatasetType() As esriDatasetType
-        Property CanVersion() As Boolean
     End Interface
 
     Public Interface IDEGeoDataset
@@ -33,7 +28,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IDEFeatureClass
         Property ShapeType() As esriGeometryType
-        Property ShapeFieldName() As String
         Property FeatureType() As esriFeatureType
     End Interface
 
@@ -72,38 +66,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements IDataElement, IDEDataset, IDEGeoDataset
         Private m_extent As IEnvelope
         Private m_sref As ISpatialReference
-        Private m_type As String
         Protected MustOverride ReadOnly Property Kind As esriDatasetType
         ''' <summary>The data at the path opened, or Nothing; used for what was not set.</summary>
         Protected Overridable Function OpenData() As Object
             Return StandInData.OpenPath(GetAsText(), Kind)
         End Function
-        Public Property Name As String Implements IDataElement.Name
-            Get
-                Return System.IO.Path.GetFileName(GetAsText().Replace("\"c, "/"c))
-            End Get
-            Set(value As String)
-                Dim dir As String = System.IO.Path.GetDirectoryName(GetAsText().Replace("\"c, "/"c))
-                SetAsText(If(String.IsNullOrEmpty(dir), value, System.IO.Path.Combine(dir, value)))
-            End Set
-        End Property
-        Public Property CatalogPath As String Implements IDataElement.CatalogPath
-            Get
-                Return GetAsText()
-            End Get
-            Set(value As String)
-                SetAsText(value)
-            End Set
-        End Property
-        Public Property Type As String Implements IDataElement.Type
-            Get
-                Return If(m_type, DataType.Name)
-            End Get
-            Set(value As String)
-                m_type = value
-            End Set
-        End Property
-        Public Property Children As IArray Implements IDataElement.Children
         Public Property DatasetType As esriDatasetType Implements IDEDataset.DatasetType
             Get
                 Return Kind
@@ -111,7 +78,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             Set(value As esriDatasetType)
             End Set
         End Property
-        Public Property CanVersion As Boolean Implements IDEDataset.CanVersion
         Public Property Extent As IEnvelope Implements IDEGeoDataset.Extent
             Get
                 If m_extent IsNot Nothing Then Return m_extent
@@ -139,7 +105,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Implements IDETable, IDEFeatureClass
         Private m_fields As IFields
         Private m_shapeType As esriGeometryType = esriGeometryType.esriGeometryNull
-        Private m_shapeField As String
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New DEFeatureClassType
@@ -172,14 +137,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 m_shapeType = value
             End Set
         End Property
-        Public Property ShapeFieldName As String Implements IDEFeatureClass.ShapeFieldName
-            Get
-                Return If(m_shapeField, "Shape")
-            End Get
-            Set(value As String)
-                m_shapeField = value
-            End Set
-        End Property
         Public Property FeatureType As esriFeatureType = esriFeatureType.esriFTSimple Implements IDEFeatureClass.FeatureType
         Public Overrides Function Clone() As IClone
             Dim c As DEFeatureClass = CType(MyBase.Clone(), DEFeatureClass)
@@ -197,11 +154,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "DEFeatureClass"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Feature Class"
             End Get
         End Property
         Protected Overrides Function NewValue() As IGPValue
@@ -251,11 +203,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return "DERasterDataset"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Raster Dataset"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New DERasterDataset
         End Function
@@ -269,14 +216,9 @@ End Namespace
 
 Namespace ESRI.ArcGIS.DataSourcesFile
 
-    Public Interface IDETin
-        Property NodeCount() As Integer
-    End Interface
-
     ''' <summary>An Esri TIN named by its folder.</summary>
     Public Class DETin
         Inherits Geodatabase.DataElementBase
-        Implements IDETin
         Public Overrides ReadOnly Property DataType As Geodatabase.IGPDataType
             Get
                 Return New DETinType
@@ -287,7 +229,6 @@ Namespace ESRI.ArcGIS.DataSourcesFile
                 Return Geodatabase.esriDatasetType.esriDTTin
             End Get
         End Property
-        Public Property NodeCount As Integer Implements IDETin.NodeCount
     End Class
 
     Public Class DETinClass
@@ -299,11 +240,6 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "DETin"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "TIN"
             End Get
         End Property
         Protected Overrides Function NewValue() As Geodatabase.IGPValue

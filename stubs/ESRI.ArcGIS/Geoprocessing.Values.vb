@@ -25,8 +25,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property Description() As String
         Property ErrorCode() As Integer
         Function IsError() As Boolean
-        Function IsWarning() As Boolean
-        Function IsInformational() As Boolean
     End Interface
 
     Public Class GPMessage
@@ -37,26 +35,12 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function IsError() As Boolean Implements IGPMessage.IsError
             Return Type = esriGPMessageType.esriGPMessageTypeError OrElse Type = esriGPMessageType.esriGPMessageTypeAbort
         End Function
-        Public Function IsWarning() As Boolean Implements IGPMessage.IsWarning
-            Return Type = esriGPMessageType.esriGPMessageTypeWarning
-        End Function
-        Public Function IsInformational() As Boolean Implements IGPMessage.IsInformational
-            Return Type = esriGPMessageType.esriGPMessageTypeInformative
-        End Function
         Public Function Clone() As IClone Implements IClone.Clone
             Return New GPMessage With {.Type = Type, .Description = Description, .ErrorCode = ErrorCode}
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Dim m As GPMessage = TryCast(other, GPMessage)
-            Return m IsNot Nothing AndAlso m.Type = Type AndAlso m.Description = Description
         End Function
         Public Overrides Function ToString() As String
             Return Description
         End Function
-    End Class
-
-    Public Class GPMessageClass
-        Inherits GPMessage
     End Class
 
     ''' <summary>A list of messages; Validate gives one per parameter, in parameter order.</summary>
@@ -65,15 +49,10 @@ Namespace ESRI.ArcGIS.Geodatabase
         ReadOnly Property Count() As Integer
         Function GetMessage(ByVal index As Integer) As IGPMessage
         Sub Add(ByVal message As IGPMessage)
-        Sub AddMessage(ByVal message As String)
         Sub AddWarning(ByVal message As String)
         Sub AddError(ByVal errorCode As Integer, ByVal message As String)
-        Sub AddAbort(ByVal message As String)
         Sub ReplaceError(ByVal index As Integer, ByVal errorCode As Integer, ByVal message As String)
         Sub ReplaceWarning(ByVal index As Integer, ByVal message As String)
-        Sub ReplaceMessage(ByVal index As Integer, ByVal message As IGPMessage)
-        Sub Clear()
-        ReadOnly Property MaxSeverity() As esriGPMessageType
     End Interface
 
     Public Class GPMessages
@@ -94,17 +73,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private Sub Put(ByVal t As esriGPMessageType, ByVal code As Integer, ByVal text As String)
             m_list.Add(New GPMessage With {.Type = t, .ErrorCode = code, .Description = text})
         End Sub
-        Public Sub AddMessage(message As String) Implements IGPMessages.AddMessage
-            Put(esriGPMessageType.esriGPMessageTypeInformative, 0, message)
-        End Sub
         Public Sub AddWarning(message As String) Implements IGPMessages.AddWarning
             Put(esriGPMessageType.esriGPMessageTypeWarning, 0, message)
         End Sub
         Public Sub AddError(errorCode As Integer, message As String) Implements IGPMessages.AddError
             Put(esriGPMessageType.esriGPMessageTypeError, errorCode, message)
-        End Sub
-        Public Sub AddAbort(message As String) Implements IGPMessages.AddAbort
-            Put(esriGPMessageType.esriGPMessageTypeAbort, 0, message)
         End Sub
         Private Sub SetAt(index As Integer, m As IGPMessage)
             While m_list.Count <= index
@@ -118,22 +91,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub ReplaceWarning(index As Integer, message As String) Implements IGPMessages.ReplaceWarning
             SetAt(index, New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeWarning, .Description = message})
         End Sub
-        Public Sub ReplaceMessage(index As Integer, message As IGPMessage) Implements IGPMessages.ReplaceMessage
-            SetAt(index, message)
-        End Sub
-        Public Sub Clear() Implements IGPMessages.Clear
-            m_list.Clear()
-        End Sub
-        Public ReadOnly Property MaxSeverity As esriGPMessageType Implements IGPMessages.MaxSeverity
-            Get
-                Dim worst As esriGPMessageType = esriGPMessageType.esriGPMessageTypeInformative
-                For Each m As IGPMessage In m_list
-                    If m.IsError() Then Return esriGPMessageType.esriGPMessageTypeError
-                    If m.IsWarning() Then worst = esriGPMessageType.esriGPMessageTypeWarning
-                Next
-                Return worst
-            End Get
-        End Property
     End Class
 
     Public Class GPMessagesClass
@@ -143,9 +100,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>A geoprocessing data type; Name is the type's name as ESRI documents it.</summary>
     Public Interface IGPDataType
         ReadOnly Property Name() As String
-        ReadOnly Property DisplayName() As String
         Function CreateValue(ByVal text As String) As IGPValue
-        Function ValidateValue(ByVal value As IGPValue) As IGPMessage
     End Interface
 
     ''' <summary>A geoprocessing value, kept as text.</summary>
@@ -160,19 +115,12 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>A model variable holding a value (not made here; callers test for it).</summary>
     Public Interface IGPVariable
         Property Value() As IGPValue
-        Property DataType() As IGPDataType
-        Property Derived() As Boolean
     End Interface
 
     ''' <summary>The common part of every data type of the stand-in.</summary>
     Public MustInherit Class GPDataTypeBase
         Implements IGPDataType, IClone
         Public MustOverride ReadOnly Property Name As String Implements IGPDataType.Name
-        Public Overridable ReadOnly Property DisplayName As String Implements IGPDataType.DisplayName
-            Get
-                Return Name
-            End Get
-        End Property
         Protected MustOverride Function NewValue() As IGPValue
         Public Function CreateValue(text As String) As IGPValue Implements IGPDataType.CreateValue
             Dim v As IGPValue = NewValue()
@@ -180,21 +128,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             If m IsNot Nothing AndAlso m.IsError() Then Return Nothing
             Return v
         End Function
-        Public Overridable Function ValidateValue(value As IGPValue) As IGPMessage Implements IGPDataType.ValidateValue
-            Dim m As New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeInformative}
-            Dim b As GPValueBase = TryCast(value, GPValueBase)
-            If b IsNot Nothing AndAlso b.TextError IsNot Nothing Then
-                m.Type = esriGPMessageType.esriGPMessageTypeError
-                m.ErrorCode = 2
-                m.Description = b.TextError
-            End If
-            Return m
-        End Function
         Public Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
-        End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Return other IsNot Nothing AndAlso other.GetType() Is Me.GetType()
         End Function
     End Class
 
@@ -236,10 +171,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Overridable Function Clone() As IClone Implements IClone.Clone
             Return CType(MemberwiseClone(), IClone)
         End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Dim v As IGPValue = TryCast(other, IGPValue)
-            Return v IsNot Nothing AndAlso v.DataType.Name = DataType.Name AndAlso v.GetAsText() = GetAsText()
-        End Function
         Public Overrides Function ToString() As String
             Return GetAsText()
         End Function
@@ -251,12 +182,10 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property DisplayName() As String
         Property Category() As String
         Property Description() As String
-        Property Factory() As ESRI.ArcGIS.Geoprocessing.IGPFunctionFactory
     End Interface
 
     Public Interface IEnumGPName
         Function [Next]() As IGPName
-        Sub Reset()
     End Interface
 
     Public Class EnumGPName
@@ -268,9 +197,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_pos += 1
             Return CType(Element(m_pos - 1), IGPName)
         End Function
-        Public Sub Reset() Implements IEnumGPName.Reset
-            m_pos = 0
-        End Sub
     End Class
 
     ''' <summary>A domain limits the values a parameter takes.</summary>
@@ -282,10 +208,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits IGPDomain
         Sub AddCode(ByVal value As IGPValue, ByVal name As String)
         Sub AddStringCode(ByVal value As String, ByVal name As String)
-        ReadOnly Property CodeCount() As Integer
-        ReadOnly Property Value(ByVal index As Integer) As IGPValue
-        ReadOnly Property Name(ByVal index As Integer) As String
-        Sub Empty()
     End Interface
 
 End Namespace

@@ -34,60 +34,24 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Function GetFunctionNames() As IEnumGPName
     End Interface
 
-    Public Interface IGPFunctionName
-        Property MinimumProduct() As Integer
-        Property HelpContext() As Integer
-        Property HelpFile() As String
-    End Interface
-
-    ''' <summary>The name of one tool of a factory; opening it asks the factory for the tool.</summary>
+    ''' <summary>The name of one tool of a factory.</summary>
     Public Class GPFunctionName
-        Implements IGPName, IName, IGPFunctionName
+        Implements IGPName, IName
         Public Property Name As String Implements IGPName.Name
         Public Property DisplayName As String Implements IGPName.DisplayName
         Public Property Category As String Implements IGPName.Category
         Public Property Description As String Implements IGPName.Description
-        Public Property Factory As IGPFunctionFactory Implements IGPName.Factory
-        Public Property MinimumProduct As Integer Implements IGPFunctionName.MinimumProduct
-        Public Property HelpContext As Integer Implements IGPFunctionName.HelpContext
-        Public Property HelpFile As String Implements IGPFunctionName.HelpFile
-        Public Property NameString As String Implements IName.NameString
-            Get
-                Return Name
-            End Get
-            Set(value As String)
-                Name = value
-            End Set
-        End Property
-        Public Function Open() As Object Implements IName.Open
-            If Factory Is Nothing Then Return Nothing
-            Return Factory.GetFunction(Name)
-        End Function
     End Class
-
-    Public Class GPFunctionNameClass
-        Inherits GPFunctionName
-    End Class
-
-    Public Interface IGPEnvironment
-        Property Name() As String
-        Property Value() As IGPValue
-    End Interface
 
     Public Interface IEnumGPEnvironment
-        Function [Next]() As IGPEnvironment
-        Sub Reset()
     End Interface
 
     Public Interface IGPEnvironmentManager
-        Function FindEnvironment(ByVal name As String) As IGPEnvironment
-        Function GetEnvironments() As IArray
     End Interface
 
     Public Interface IGeoProcessorSettings
         Property OverwriteOutput() As Boolean
         Property AddOutputsToMap() As Boolean
-        Property TemporaryMapLayers() As Boolean
     End Interface
 
     Public Interface IGeoProcessorSettings2
@@ -97,20 +61,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
     ''' <summary>The environment a tool runs in: named settings and the overwrite switch.</summary>
     Public Class GPEnvironmentManager
         Implements IGPEnvironmentManager, IGeoProcessorSettings2
-        Private ReadOnly m_envs As New ESRI.ArcGIS.esriSystem.Array
-        Public Function FindEnvironment(name As String) As IGPEnvironment Implements IGPEnvironmentManager.FindEnvironment
-            For i As Integer = 0 To m_envs.Count - 1
-                Dim e As IGPEnvironment = CType(m_envs.Element(i), IGPEnvironment)
-                If String.Equals(e.Name, name, StringComparison.OrdinalIgnoreCase) Then Return e
-            Next
-            Return Nothing
-        End Function
-        Public Function GetEnvironments() As IArray Implements IGPEnvironmentManager.GetEnvironments
-            Return m_envs
-        End Function
         Public Property OverwriteOutput As Boolean Implements IGeoProcessorSettings.OverwriteOutput
         Public Property AddOutputsToMap As Boolean = True Implements IGeoProcessorSettings.AddOutputsToMap
-        Public Property TemporaryMapLayers As Boolean Implements IGeoProcessorSettings.TemporaryMapLayers
     End Class
 
     Public Enum esriGPParameterDirection
@@ -180,9 +132,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
             If v IsNot Nothing Then c.Value = CType(v.Clone(), IGPValue)
             Return c
         End Function
-        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
-            Return other Is Me
-        End Function
     End Class
 
     Public Class GPParameterClass
@@ -191,13 +140,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
 #Region "Simple values"
 
-    Public Interface IGPDouble
-        Property Value() As Double
-    End Interface
-
     Public Class GPDouble
         Inherits GPValueBase
-        Implements IGPDouble
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New GPDoubleType
@@ -208,16 +152,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
             If Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) OrElse Double.TryParse(text, d) Then Return ""
             Return "Invalid value type for parameter: " & text & " is not a number"
         End Function
-        Public Property Value As Double Implements IGPDouble.Value
-            Get
-                Dim d As Double
-                If Not Double.TryParse(m_text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then Double.TryParse(m_text, d)
-                Return d
-            End Get
-            Set(v As Double)
-                SetAsText(v.ToString("R", Globalization.CultureInfo.InvariantCulture))
-            End Set
-        End Property
     End Class
 
     Public Class GPDoubleClass
@@ -231,11 +165,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return "GPDouble"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Double"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New GPDouble
         End Function
@@ -245,13 +174,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPDoubleType
     End Class
 
-    Public Interface IGPLong
-        Property Value() As Integer
-    End Interface
-
     Public Class GPLong
         Inherits GPValueBase
-        Implements IGPLong
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New GPLongType
@@ -262,16 +186,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
             If Integer.TryParse(text, n) Then Return ""
             Return "Invalid value type for parameter: " & text & " is not a whole number"
         End Function
-        Public Property Value As Integer Implements IGPLong.Value
-            Get
-                Dim n As Integer
-                Integer.TryParse(m_text, n)
-                Return n
-            End Get
-            Set(v As Integer)
-                SetAsText(v.ToString())
-            End Set
-        End Property
     End Class
 
     Public Class GPLongClass
@@ -283,11 +197,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "GPLong"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Long"
             End Get
         End Property
         Protected Overrides Function NewValue() As IGPValue
@@ -342,11 +251,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return "GPBoolean"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Boolean"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New GPBoolean
         End Function
@@ -356,25 +260,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits GPBooleanType
     End Class
 
-    Public Interface IGPString
-        Property Value() As String
-    End Interface
-
     Public Class GPString
         Inherits GPValueBase
-        Implements IGPString
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New GPStringType
             End Get
-        End Property
-        Public Property Value As String Implements IGPString.Value
-            Get
-                Return m_text
-            End Get
-            Set(v As String)
-                SetAsText(v)
-            End Set
         End Property
     End Class
 
@@ -387,11 +278,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "GPString"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "String"
             End Get
         End Property
         Protected Overrides Function NewValue() As IGPValue
@@ -457,11 +343,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return "GPEnvelope"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Envelope"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New GPEnvelope
         End Function
@@ -506,11 +387,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return "GPSpatialReference"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Spatial Reference"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New GPSpatialReference
         End Function
@@ -545,12 +421,8 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits DataElementBase
     End Class
 
-    Public Interface IGPFeatureLayer
-    End Interface
-
     Public Class GPFeatureLayer
         Inherits GPLayerBase
-        Implements IGPFeatureLayer
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New GPFeatureLayerType
@@ -578,11 +450,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return "GPFeatureLayer"
             End Get
         End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Feature Layer"
-            End Get
-        End Property
         Protected Overrides Function NewValue() As IGPValue
             Return New GPFeatureLayer
         End Function
@@ -606,20 +473,11 @@ Namespace ESRI.ArcGIS.Geoprocessing
         End Property
     End Class
 
-    Public Class GPRasterLayerClass
-        Inherits GPRasterLayer
-    End Class
-
     Public Class GPRasterLayerType
         Inherits GPDataTypeBase
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "GPRasterLayer"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "Raster Layer"
             End Get
         End Property
         Protected Overrides Function NewValue() As IGPValue
@@ -645,20 +503,11 @@ Namespace ESRI.ArcGIS.Geoprocessing
         End Property
     End Class
 
-    Public Class GPTinLayerClass
-        Inherits GPTinLayer
-    End Class
-
     Public Class GPTinLayerType
         Inherits GPDataTypeBase
         Public Overrides ReadOnly Property Name As String
             Get
                 Return "GPTinLayer"
-            End Get
-        End Property
-        Public Overrides ReadOnly Property DisplayName As String
-            Get
-                Return "TIN Layer"
             End Get
         End Property
         Protected Overrides Function NewValue() As IGPValue
@@ -677,7 +526,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
     Public Interface IGPFeatureClassDomain
         Inherits IGPDomain
         Sub AddType(ByVal shapeType As esriGeometryType)
-        Sub AddFeatureType(ByVal featureType As esriFeatureType)
     End Interface
 
     ''' <summary>Feature classes (or layers) of the listed geometry types only.</summary>
@@ -686,8 +534,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Private ReadOnly m_types As New List(Of esriGeometryType)
         Public Sub AddType(shapeType As esriGeometryType) Implements IGPFeatureClassDomain.AddType
             m_types.Add(shapeType)
-        End Sub
-        Public Sub AddFeatureType(featureType As esriFeatureType) Implements IGPFeatureClassDomain.AddFeatureType
         End Sub
         Public Function MemberOf(value As IGPValue) As IGPMessage Implements IGPDomain.MemberOf
             Dim m As New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeInformative}
@@ -747,25 +593,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
             s.SetAsText(value)
             AddCode(s, name)
         End Sub
-        Public ReadOnly Property CodeCount As Integer Implements IGPCodedValueDomain.CodeCount
-            Get
-                Return m_values.Count
-            End Get
-        End Property
-        Public ReadOnly Property Value(index As Integer) As IGPValue Implements IGPCodedValueDomain.Value
-            Get
-                Return m_values(index)
-            End Get
-        End Property
-        Public ReadOnly Property Name(index As Integer) As String Implements IGPCodedValueDomain.Name
-            Get
-                Return m_names(index)
-            End Get
-        End Property
-        Public Sub Empty() Implements IGPCodedValueDomain.Empty
-            m_values.Clear()
-            m_names.Clear()
-        End Sub
         Public Function MemberOf(value As IGPValue) As IGPMessage Implements IGPDomain.MemberOf
             Dim m As New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeInformative}
             Dim t As String = value.GetAsText()
@@ -785,8 +612,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
     Public Interface IGPNumericDomain
         Inherits IGPDomain
-        Property MinValue() As Double
-        Property MaxValue() As Double
         Property AllowEmpty() As Boolean
         Property LowLimit() As Double
         Property LowLimitInclusive() As Boolean
@@ -798,22 +623,6 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Implements IGPNumericDomain
         Private m_min As Double = Double.NegativeInfinity
         Private m_max As Double = Double.PositiveInfinity
-        Public Property MinValue As Double Implements IGPNumericDomain.MinValue
-            Get
-                Return m_min
-            End Get
-            Set(v As Double)
-                m_min = v
-            End Set
-        End Property
-        Public Property MaxValue As Double Implements IGPNumericDomain.MaxValue
-            Get
-                Return m_max
-            End Get
-            Set(v As Double)
-                m_max = v
-            End Set
-        End Property
         Public Property AllowEmpty As Boolean Implements IGPNumericDomain.AllowEmpty
         Public Property LowLimit As Double Implements IGPNumericDomain.LowLimit
             Get

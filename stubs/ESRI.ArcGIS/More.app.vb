@@ -108,7 +108,6 @@ Namespace ESRI.ArcGIS.Display
     ''' <summary>A cancel tracker: Continue is True until Cancel is called.</summary>
     Public Class CancelTracker
         Inherits TrackCancel
-        Public Property CheckTime As Integer
     End Class
 
 End Namespace
@@ -122,8 +121,6 @@ Namespace ESRI.ArcGIS.esriSystem
         Property Position() As Integer
         Property Message() As String
         Sub [Step]()
-        Sub Show()
-        Sub Hide()
     End Interface
 
     Partial Public Interface ITrackCancel
@@ -151,7 +148,6 @@ Namespace ESRI.ArcGIS.Framework
         Property Title() As String
         Property Animation() As esriProgressAnimationTypes
         Sub HideDialog()
-        Sub ShowDialog()
     End Interface
 
     Public Interface IProgressDialogFactory
@@ -173,13 +169,7 @@ Namespace ESRI.ArcGIS.Framework
         Public Sub [Step]() Implements IStepProgressor.Step
             Position = Math.Min(MaxRange, Position + StepValue)
         End Sub
-        Public Sub Show() Implements IStepProgressor.Show
-        End Sub
-        Public Sub Hide() Implements IStepProgressor.Hide
-        End Sub
         Public Sub HideDialog() Implements IProgressDialog2.HideDialog
-        End Sub
-        Public Sub ShowDialog() Implements IProgressDialog2.ShowDialog
         End Sub
     End Class
 

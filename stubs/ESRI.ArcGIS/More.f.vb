@@ -20,7 +20,6 @@ Namespace ESRI.ArcGIS.Carto
         Property UseDefaultSymbol() As Boolean
         Sub AddValue(ByVal value As String, ByVal heading As String, ByVal symbol As ESRI.ArcGIS.Display.ISymbol)
         Property Label(ByVal key As String) As String
-        ReadOnly Property ValueCount() As Integer
     End Interface
 
     Public Class UniqueValueRenderer
@@ -58,11 +57,6 @@ Namespace ESRI.ArcGIS.Carto
             Set(v As String)
                 m_labels(key) = v
             End Set
-        End Property
-        Public ReadOnly Property ValueCount As Integer Implements IUniqueValueRenderer.ValueCount
-            Get
-                Return m_values.Count
-            End Get
         End Property
     End Class
 

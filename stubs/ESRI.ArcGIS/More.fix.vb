@@ -195,9 +195,6 @@ Namespace ESRI.ArcGIS.Carto
             If TypeOf Geometry Is ESRI.ArcGIS.esriSystem.IClone Then c.Geometry = CType(CType(Geometry, ESRI.ArcGIS.esriSystem.IClone).Clone(), ESRI.ArcGIS.Geometry.IGeometry)
             Return c
         End Function
-        Public Function IsEqual(ByVal other As ESRI.ArcGIS.esriSystem.IClone) As Boolean Implements ESRI.ArcGIS.esriSystem.IClone.IsEqual
-            Return other Is Me
-        End Function
     End Class
 
     Public Interface IMarkerElement
@@ -253,7 +250,6 @@ Namespace ESRI.ArcGIS.Carto
     Partial Public Interface IGroupElement
         Sub AddElement(ByVal Element As IElement)
         ReadOnly Property ElementCount() As Integer
-        ReadOnly Property Element(ByVal index As Integer) As IElement
     End Interface
     ''' <summary>Elements kept together; its geometry is the envelope of theirs.</summary>
     Public Class GroupElement
@@ -269,11 +265,6 @@ Namespace ESRI.ArcGIS.Carto
         Public ReadOnly Property ElementCount As Integer Implements IGroupElement.ElementCount
             Get
                 Return m_members.Count
-            End Get
-        End Property
-        Public ReadOnly Property Element(ByVal index As Integer) As IElement Implements IGroupElement.Element
-            Get
-                Return m_members(index)
             End Get
         End Property
         Public Overrides Property Geometry As ESRI.ArcGIS.Geometry.IGeometry

@@ -29,9 +29,6 @@ Namespace ESRI.ArcGIS.Carto
         Protected Sub RaiseDeleted(ByVal e As IElement)
             RaiseEvent ElementDeleted(e)
         End Sub
-        Protected Sub RaiseUpdated(ByVal e As IElement)
-            RaiseEvent ElementUpdated(e)
-        End Sub
     End Class
 
     ''' <summary>The map's own graphics layer (the map is its graphics container).</summary>
@@ -46,7 +43,6 @@ Namespace ESRI.ArcGIS.Carto
         Public Event ItemAdded As IActiveViewEvents_ItemAddedEventHandler Implements IActiveViewEvents_Event.ItemAdded
         Public Event ItemDeleted As IActiveViewEvents_ItemDeletedEventHandler Implements IActiveViewEvents_Event.ItemDeleted
         Public Event ItemReordered As IActiveViewEvents_ItemReorderedEventHandler Implements IActiveViewEvents_Event.ItemReordered
-        Public Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler Implements IActiveViewEvents_Event.ContentsChanged
         Public Event LayerNameChanged As IMapEvents_LayerNameChangedEventHandler Implements IMapEvents_Event.LayerNameChanged
         Private Sub RaiseItemAdded(ByVal Item As Object)
             RaiseEvent ItemAdded(Item)
@@ -69,14 +65,12 @@ Namespace ESRI.ArcGIS.Carto
     Public Delegate Sub IActiveViewEvents_ItemAddedEventHandler(ByVal Item As Object)
     Public Delegate Sub IActiveViewEvents_ItemDeletedEventHandler(ByVal Item As Object)
     Public Delegate Sub IActiveViewEvents_ItemReorderedEventHandler(ByVal Item As Object, ByVal toIndex As Integer)
-    Public Delegate Sub IActiveViewEvents_ContentsChangedEventHandler()
 
     ''' <summary>Layers added to, deleted from and moved in the view.</summary>
     Public Interface IActiveViewEvents_Event
         Event ItemAdded As IActiveViewEvents_ItemAddedEventHandler
         Event ItemDeleted As IActiveViewEvents_ItemDeletedEventHandler
         Event ItemReordered As IActiveViewEvents_ItemReorderedEventHandler
-        Event ContentsChanged As IActiveViewEvents_ContentsChangedEventHandler
     End Interface
 
     Public Delegate Sub IMapEvents_LayerNameChangedEventHandler(ByVal Layer As Object)
@@ -92,7 +86,6 @@ Namespace ESRI.ArcGIS.ArcMapUI
 
     Public Delegate Sub IDocumentEvents_NewDocumentEventHandler()
     Public Delegate Sub IDocumentEvents_OpenDocumentEventHandler()
-    Public Delegate Function IDocumentEvents_BeforeCloseDocumentEventHandler() As Boolean
 
     ''' <summary>A document opened or made new.</summary>
     Public Interface IDocumentEvents_Event
@@ -112,11 +105,6 @@ Namespace ESRI.ArcGIS.Editor
     ''' the application's editor extension.</summary>
     Partial Public Class Editor
         Implements ESRI.ArcGIS.Framework.IExtension
-        Public ReadOnly Property Name As String Implements ESRI.ArcGIS.Framework.IExtension.Name
-            Get
-                Return "ESRI Object Editor"
-            End Get
-        End Property
         Public Event OnCurrentLayerChanged As IEditEvents_OnCurrentLayerChangedEventHandler
         Public Event OnStartEditing As IEditEvents_OnStartEditingEventHandler
         Public Event OnStopEditing As IEditEvents_OnStopEditingEventHandler
@@ -387,7 +375,6 @@ Namespace ESRI.ArcGIS.Carto
         Sub SelectElement(ByVal Element As IElement)
         Sub UnselectAllElements()
         ReadOnly Property ElementSelectionCount() As Integer
-        ReadOnly Property SelectedElements() As IEnumElement
     End Interface
 
     Partial Public Class GraphicsList
@@ -402,11 +389,6 @@ Namespace ESRI.ArcGIS.Carto
         Public ReadOnly Property ElementSelectionCount As Integer Implements IGraphicsContainerSelect.ElementSelectionCount
             Get
                 Return m_selected.Count
-            End Get
-        End Property
-        Public ReadOnly Property SelectedElements As IEnumElement Implements IGraphicsContainerSelect.SelectedElements
-            Get
-                Return New ListEnum(m_selected.ToList())
             End Get
         End Property
     End Class

@@ -124,13 +124,11 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IPage
         Property Units() As ESRI.ArcGIS.esriSystem.esriUnits
         ReadOnly Property Width() As Double
-        ReadOnly Property Height() As Double
     End Interface
     Public Class Page
         Implements IPage
         Public Property Units As ESRI.ArcGIS.esriSystem.esriUnits = ESRI.ArcGIS.esriSystem.esriUnits.esriInches Implements IPage.Units
         Public ReadOnly Property Width As Double = 8.5 Implements IPage.Width
-        Public ReadOnly Property Height As Double = 11 Implements IPage.Height
     End Class
 
     Partial Public Interface IPageLayout

@@ -127,7 +127,6 @@ Namespace ESRI.ArcGIS.Geometry
     Public Interface ILine
         ReadOnly Property FromPoint() As IPoint
         ReadOnly Property ToPoint() As IPoint
-        ReadOnly Property Length() As Double
         Sub PutCoords(ByVal from As IPoint, ByVal [to] As IPoint)
     End Interface
 
@@ -142,11 +141,6 @@ Namespace ESRI.ArcGIS.Geometry
         Public ReadOnly Property ToPoint As IPoint Implements ILine.ToPoint
             Get
                 Return m_to
-            End Get
-        End Property
-        Public ReadOnly Property Length As Double Implements ILine.Length
-            Get
-                Return Math.Sqrt((m_to.X - m_from.X) ^ 2 + (m_to.Y - m_from.Y) ^ 2)
             End Get
         End Property
         Public Sub PutCoords(from As IPoint, [to] As IPoint) Implements ILine.PutCoords

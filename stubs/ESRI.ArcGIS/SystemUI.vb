@@ -14,33 +14,25 @@ Namespace ESRI.ArcGIS.SystemUI
     ''' state, and clicks it.</summary>
     Public Interface ICommand
         ReadOnly Property Enabled() As Boolean
-        ReadOnly Property Checked() As Boolean
         ReadOnly Property Name() As String
         ReadOnly Property Caption() As String
-        ReadOnly Property Tooltip() As String
-        ReadOnly Property Message() As String
-        ReadOnly Property Category() As String
         Sub OnCreate(ByVal hook As Object)
         Sub OnClick()
     End Interface
 
     ''' <summary>A map tool: gets the mouse and keys while it is the current tool.</summary>
     Public Interface ITool
-        ReadOnly Property Cursor() As Integer
         Sub OnMouseDown(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer)
         Sub OnMouseMove(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer)
         Sub OnMouseUp(ByVal button As Integer, ByVal shift As Integer, ByVal x As Integer, ByVal y As Integer)
         Sub OnDblClick()
         Sub OnKeyDown(ByVal keyCode As Integer, ByVal shift As Integer)
-        Sub OnKeyUp(ByVal keyCode As Integer, ByVal shift As Integer)
-        Function OnContextMenu(ByVal x As Integer, ByVal y As Integer) As Boolean
         Sub Refresh(ByVal hdc As Integer)
         Function Deactivate() As Boolean
     End Interface
 
     ''' <summary>Told when a tool control gets the focus, so it can report that it is done.</summary>
     Public Interface ICompletionNotify
-        Sub SetComplete()
     End Interface
 
     ''' <summary>A command that puts its own window (hWnd) on a toolbar instead of a button.</summary>

@@ -6,27 +6,17 @@ Namespace ESRI.ArcGIS.esriSystem
     ''' <summary>A unique identifier of a COM class or interface, by GUID or ProgId.</summary>
     Public Interface IUID
         Property Value() As Object
-        Property SubType() As Integer
     End Interface
 
     Public Class UID
         Implements IUID
         Private m_value As Object
-        Private m_subType As Integer
         Public Property Value() As Object Implements IUID.Value
             Get
                 Return m_value
             End Get
             Set(ByVal v As Object)
                 m_value = v
-            End Set
-        End Property
-        Public Property SubType() As Integer Implements IUID.SubType
-            Get
-                Return m_subType
-            End Get
-            Set(ByVal v As Integer)
-                m_subType = v
             End Set
         End Property
     End Class
@@ -40,9 +30,6 @@ Namespace ESRI.ArcGIS.esriSystem
         ReadOnly Property Count() As Integer
         ReadOnly Property Element(ByVal index As Integer) As Object
         Sub Add(ByVal unk As Object)
-        Sub Insert(ByVal index As Integer, ByVal unk As Object)
-        Sub Remove(ByVal index As Integer)
-        Sub RemoveAll()
     End Interface
 
     Public Class Array
@@ -61,15 +48,6 @@ Namespace ESRI.ArcGIS.esriSystem
         Public Sub Add(ByVal unk As Object) Implements IArray.Add
             m_items.Add(unk)
         End Sub
-        Public Sub Insert(ByVal index As Integer, ByVal unk As Object) Implements IArray.Insert
-            m_items.Insert(index, unk)
-        End Sub
-        Public Sub Remove(ByVal index As Integer) Implements IArray.Remove
-            m_items.RemoveAt(index)
-        End Sub
-        Public Sub RemoveAll() Implements IArray.RemoveAll
-            m_items.Clear()
-        End Sub
     End Class
 
     Public Class ArrayClass
@@ -78,23 +56,16 @@ Namespace ESRI.ArcGIS.esriSystem
 
     ''' <summary>A name object: a light reference that opens the object it names.</summary>
     Public Interface IName
-        Property NameString() As String
-        Function Open() As Object
     End Interface
 
     ''' <summary>An object that can copy itself.</summary>
     Public Interface IClone
         Function Clone() As IClone
-        Function IsEqual(ByVal other As IClone) As Boolean
     End Interface
 
     ''' <summary>Lets a long operation be cancelled; here nothing cancels unless Cancel is called.</summary>
     Public Interface ITrackCancel
         Function [Continue]() As Boolean
-        Sub Cancel()
-        Property CancelOnClick() As Boolean
-        Property CancelOnKeyPress() As Boolean
-        Property Progressor() As Object
     End Interface
 
     Public Class TrackCancel
@@ -103,12 +74,6 @@ Namespace ESRI.ArcGIS.esriSystem
         Public Function [Continue]() As Boolean Implements ITrackCancel.Continue
             Return Not m_cancelled
         End Function
-        Public Sub Cancel() Implements ITrackCancel.Cancel
-            m_cancelled = True
-        End Sub
-        Public Property CancelOnClick As Boolean Implements ITrackCancel.CancelOnClick
-        Public Property CancelOnKeyPress As Boolean Implements ITrackCancel.CancelOnKeyPress
-        Public Property Progressor As Object Implements ITrackCancel.Progressor
     End Class
 
 End Namespace
