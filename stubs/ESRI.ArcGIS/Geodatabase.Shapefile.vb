@@ -1,5 +1,6 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects): feature classes kept as shapefiles in a folder
-' workspace, read and written with NetTopologySuite.IO.Esri.Shapefile (Z values kept).
+' workspace, read and written with NetTopologySuite.IO.Esri.Shapefile (Z values kept); multipatches
+' keep their MultiPatch shape type, whose records the stand-in turns and reads itself.
 
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
@@ -20,21 +21,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return m_path
             End Get
         End Property
-        Public ReadOnly Property Type As esriWorkspaceType Implements IWorkspace.Type
-            Get
-                Return esriWorkspaceType.esriFileSystemWorkspace
-            End Get
-        End Property
-        Public ReadOnly Property WorkspaceFactory As IWorkspaceFactory Implements IWorkspace.WorkspaceFactory
-            Get
-                Return New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
-            End Get
-        End Property
-        Public Function OpenFeatureClass(name As String) As IFeatureClass Implements IFeatureWorkspace.OpenFeatureClass
-            Dim fc As IFeatureClass = StandInData.OpenFeatureClass(System.IO.Path.Combine(m_path, name))
-            If fc Is Nothing Then Throw New System.Runtime.InteropServices.COMException("Feature class " & name & " not found in " & m_path)
-            Return fc
-        End Function
         Public Function CreateFeatureClass(name As String, fields As IFields, CLSID As UID, EXTCLSID As UID, featureType As esriFeatureType, shapeFieldName As String, configKeyword As String) As IFeatureClass Implements IFeatureWorkspace.CreateFeatureClass
             Dim path As String = System.IO.Path.Combine(m_path, name)
             If Not path.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then path &= ".shp"
@@ -52,19 +38,9 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return Name
             End Get
         End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Return "Folder"
-            End Get
-        End Property
         Private ReadOnly Property IDataset_Workspace As IWorkspace Implements IDataset.Workspace
             Get
                 Return Me
-            End Get
-        End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
             End Get
         End Property
         Public Function CanDelete() As Boolean Implements IDataset.CanDelete
@@ -116,22 +92,13 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Return If(Shape Is Nothing, Nothing, CType(CType(Shape, IClone).Clone(), IGeometry))
             End Get
         End Property
-        Public ReadOnly Property Extent As IEnvelope Implements IFeature.Extent
-            Get
-                Return If(Shape Is Nothing, New Envelope, Shape.Envelope)
-            End Get
-        End Property
         Public Sub Store() Implements IRow.Store
             Owner.StoreFeature(Me)
-        End Sub
-        Public Sub Delete() Implements IRow.Delete
-            Owner.Features.Remove(Me)
-            Owner.Save()
         End Sub
     End Class
 
     ''' <summary>A cursor over the features that pass a filter (where clause "FIELD = value" or a
-    ''' spatial filter by envelope), or an insert cursor.</summary>
+    ''' spatial filter), or an insert cursor.</summary>
     Public Class StandInFeatureCursor
         Implements IFeatureCursor
         Private ReadOnly m_fc As ShapefileFeatureClass
@@ -154,13 +121,6 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_fc.MarkUnsaved()
             Return f.OID
         End Function
-        Public Sub UpdateFeature(feature As IFeature) Implements IFeatureCursor.UpdateFeature
-            m_fc.Save()
-        End Sub
-        Public Sub DeleteFeature() Implements IFeatureCursor.DeleteFeature
-            If m_pos > 0 Then m_fc.Features.Remove(m_items(m_pos - 1))
-            m_fc.Save()
-        End Sub
         Public Sub Flush() Implements IFeatureCursor.Flush
             m_fc.Save()
         End Sub
@@ -168,8 +128,8 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>A feature class stored as a shapefile.</summary>
     Public Class ShapefileFeatureClass
-        Implements IFeatureClass, ITable, IDataset, IGeoDataset
-        Friend ReadOnly Path As String
+        Inherits FileDataset
+        Implements IFeatureClass, ITable, IGeoDataset
         Private ReadOnly m_fields As IFields
         Friend Features As New List(Of StandInFeature)
         Private m_nextOid As Integer
@@ -179,7 +139,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>A new, empty feature class with the given fields (an OID field is added when missing).</summary>
         Friend Sub New(ByVal path As String, ByVal fields As IFields, ByVal shapeFieldName As String)
-            Me.Path = path
+            MyBase.New(path)
             m_fields = fields
             ShapeIndex = -1
             For i As Integer = 0 To fields.FieldCount - 1
@@ -187,12 +147,6 @@ Namespace ESRI.ArcGIS.Geodatabase
                 If fields.Field(i).Type = esriFieldType.esriFieldTypeOID Then OidIndex = i
             Next
         End Sub
-
-        Public ReadOnly Property GeometryDef As IGeometryDef
-            Get
-                Return m_geomDef
-            End Get
-        End Property
 
         Friend Sub AddFeature(f As StandInFeature)
             f.m_oid = m_nextOid
@@ -249,8 +203,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim shp As New Field
             shp.Name_2 = "Shape" : shp.Type_2 = esriFieldType.esriFieldTypeGeometry : shp.GeometryDef_2 = gd
             fields.AddField(shp)
-            Dim feats() As NetTopologySuite.Features.Feature = Shapefile.ReadAllFeatures(path)
-            Using reader = Shapefile.OpenRead(path)
+            Dim feats() As NetTopologySuite.Features.Feature = If(shapeType = NetTopologySuite.IO.Esri.ShapeType.MultiPatch, ReadMultiPatches(path), Shapefile.ReadAllFeatures(path))
+            Using reader As New NetTopologySuite.IO.Esri.Dbf.DbfReader(System.IO.Path.ChangeExtension(path, ".dbf"))
                 For Each df As NetTopologySuite.IO.Esri.Dbf.Fields.DbfField In reader.Fields
                     Dim f As New Field
                     f.Name_2 = df.Name
@@ -271,7 +225,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim fc As New ShapefileFeatureClass(path, fields, "Shape")
             For Each nf In feats
                 Dim f As New StandInFeature(fc)
-                f.Shape = StandInData.FromNts(nf.Geometry, hasZ)
+                f.Shape = StandInData.FromNts(nf.Geometry, hasZ, gd.GeometryType = esriGeometryType.esriGeometryMultiPatch)
                 If f.Shape IsNot Nothing Then f.Shape.SpatialReference = gd.SpatialReference
                 For i As Integer = 0 To fields.FieldCount - 1
                     Dim n As String = fields.Field(i).Name
@@ -330,7 +284,80 @@ Namespace ESRI.ArcGIS.Geodatabase
                     w.Write()
                 Next
             End Using
+            If ShapeType = esriGeometryType.esriGeometryMultiPatch Then WriteAsMultiPatch(Path)
         End Sub
+
+        Private Shared Function BigEndian(ByVal b() As Byte, ByVal p As Integer) As Integer
+            Return CInt(b(p)) << 24 Or CInt(b(p + 1)) << 16 Or CInt(b(p + 2)) << 8 Or b(p + 3)
+        End Function
+
+        Private Shared Function BigEndian(ByVal v As Integer) As Byte()
+            Dim r() As Byte = BitConverter.GetBytes(v)
+            System.Array.Reverse(r)
+            Return r
+        End Function
+
+        ''' <summary>Makes the PolygonZ shapefile the package wrote at path a MultiPatch one, as the
+        ''' package writes no multipatches: shape type 31, and after each record's part starts the
+        ''' part types (each ring an outer ring); the index follows the longer records.</summary>
+        Private Shared Sub WriteAsMultiPatch(ByVal path As String)
+            Dim src() As Byte = System.IO.File.ReadAllBytes(path)
+            Dim shx As String = System.IO.Path.ChangeExtension(path, ".shx")
+            Dim index() As Byte = System.IO.File.ReadAllBytes(shx)
+            Using o As New System.IO.MemoryStream, w As New System.IO.BinaryWriter(o)
+                w.Write(src, 0, 100)
+                Dim pos As Integer = 100
+                For rec As Integer = 0 To (index.Length - 100) \ 8 - 1
+                    Dim c As Integer = pos + 8, words As Integer = BigEndian(src, pos + 4)
+                    Dim np As Integer = If(BitConverter.ToInt32(src, c) = 0, 0, BitConverter.ToInt32(src, c + 36))
+                    System.Array.Copy(BigEndian(CInt(o.Position \ 2)), 0, index, 100 + 8 * rec, 4)
+                    System.Array.Copy(BigEndian(words + 2 * np), 0, index, 104 + 8 * rec, 4)
+                    w.Write(src, pos, 4) : w.Write(BigEndian(words + 2 * np))
+                    If np = 0 Then
+                        w.Write(src, c, words * 2)
+                    Else
+                        w.Write(31) : w.Write(src, c + 4, 40 + 4 * np)
+                        For k As Integer = 1 To np
+                            w.Write(2)
+                        Next
+                        w.Write(src, c + 44 + 4 * np, words * 2 - 44 - 4 * np)
+                    End If
+                    pos = c + words * 2
+                Next
+                Dim shp() As Byte = o.ToArray()
+                System.Array.Copy(BigEndian(shp.Length \ 2), 0, shp, 24, 4)
+                System.Array.Copy(BitConverter.GetBytes(31), 0, shp, 32, 4)
+                System.Array.Copy(BitConverter.GetBytes(31), 0, index, 32, 4)
+                System.IO.File.WriteAllBytes(path, shp)
+                System.IO.File.WriteAllBytes(shx, index)
+            End Using
+        End Sub
+
+        ''' <summary>The features of a MultiPatch shapefile, which the package does not read: each
+        ''' part of a record a polygon of its own (x, y, z), with the record's attributes.</summary>
+        Private Shared Function ReadMultiPatches(ByVal path As String) As NetTopologySuite.Features.Feature()
+            Dim b() As Byte = System.IO.File.ReadAllBytes(path)
+            Dim gf As New NetTopologySuite.Geometries.GeometryFactory
+            Dim feats As New List(Of NetTopologySuite.Features.Feature)
+            Using dbf As New NetTopologySuite.IO.Esri.Dbf.DbfReader(System.IO.Path.ChangeExtension(path, ".dbf"))
+                Dim pos As Integer = 100
+                Dim attrs As NetTopologySuite.Features.IAttributesTable = Nothing, deleted As Boolean
+                While pos < b.Length AndAlso dbf.Read(attrs, deleted)
+                    Dim c As Integer = pos + 8
+                    Dim g As NetTopologySuite.Geometries.Geometry = Nothing
+                    If BitConverter.ToInt32(b, c) = 31 Then
+                        Dim np As Integer = BitConverter.ToInt32(b, c + 36), n As Integer = BitConverter.ToInt32(b, c + 40)
+                        Dim starts = Enumerable.Range(0, np).Select(Function(k) BitConverter.ToInt32(b, c + 44 + 4 * k)).Concat({n}).ToArray()
+                        Dim xy As Integer = c + 44 + 8 * np, z As Integer = xy + 16 * n + 16
+                        g = gf.CreateMultiPolygon(Enumerable.Range(0, np).Select(Function(k) gf.CreatePolygon(Enumerable.Range(starts(k), starts(k + 1) - starts(k)).Select(Function(i) CType(New NetTopologySuite.Geometries.CoordinateZ(BitConverter.ToDouble(b, xy + 16 * i), BitConverter.ToDouble(b, xy + 16 * i + 8), BitConverter.ToDouble(b, z + 8 * i)), NetTopologySuite.Geometries.Coordinate)).ToArray())).ToArray())
+                    End If
+                    feats.Add(New NetTopologySuite.Features.Feature(g, attrs))
+                    attrs = Nothing
+                    pos = c + BigEndian(b, pos + 4) * 2
+                End While
+            End Using
+            Return feats.ToArray()
+        End Function
 
         Public ReadOnly Property Fields As IFields Implements IClass.Fields
             Get
@@ -340,16 +367,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function FindField(name As String) As Integer Implements IClass.FindField
             Return m_fields.FindField(name)
         End Function
-        Public ReadOnly Property HasOID As Boolean Implements IClass.HasOID
-            Get
-                Return OidIndex >= 0
-            End Get
-        End Property
-        Public ReadOnly Property OIDFieldName As String Implements IClass.OIDFieldName
-            Get
-                Return If(OidIndex >= 0, m_fields.Field(OidIndex).Name, "")
-            End Get
-        End Property
         Public ReadOnly Property AliasName As String Implements IObjectClass.AliasName
             Get
                 Return Name
@@ -372,7 +389,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         ''' <summary>The features that pass the filter: a where clause "FIELD = value" (or
-        ''' "FIELD &gt; value" etc.) and a spatial filter's envelope.</summary>
+        ''' "FIELD &gt; value" etc.) and a spatial filter's relation.</summary>
         Friend Function Select_(ByVal filter As IQueryFilter) As List(Of StandInFeature)
             Dim result As New List(Of StandInFeature)
             For Each f In Features
@@ -383,13 +400,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function FeatureCount(filter As IQueryFilter) As Integer Implements IFeatureClass.FeatureCount
             Return Select_(filter).Count
         End Function
-        Public Function RowCount(filter As IQueryFilter) As Integer Implements ITable.RowCount
-            Return FeatureCount(filter)
-        End Function
         Public Function Search(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Search
-            Return New StandInFeatureCursor(Me, Select_(filter))
-        End Function
-        Public Function Update(filter As IQueryFilter, Recycling As Boolean) As IFeatureCursor Implements IFeatureClass.Update
             Return New StandInFeatureCursor(Me, Select_(filter))
         End Function
         Public Function Insert(useBuffering As Boolean) As IFeatureCursor Implements IFeatureClass.Insert
@@ -406,37 +417,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Function GetFeature(ID As Integer) As IFeature Implements IFeatureClass.GetFeature
             Return Features.FirstOrDefault(Function(f) f.OID = ID)
         End Function
-        Public ReadOnly Property Name As String Implements IDataset.Name
+        Public Overrides ReadOnly Property Name As String
             Get
                 Return System.IO.Path.GetFileNameWithoutExtension(Path)
             End Get
         End Property
-        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
-            Get
-                Return Name
-            End Get
-        End Property
-        Public ReadOnly Property Category As String Implements IDataset.Category
-            Get
-                Return "Shapefile Feature Class"
-            End Get
-        End Property
-        Public ReadOnly Property Workspace As IWorkspace Implements IDataset.Workspace
-            Get
-                Return New FolderWorkspace(System.IO.Path.GetDirectoryName(Path))
-            End Get
-        End Property
-        Public ReadOnly Property FullName As IName Implements IDataset.FullName
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
-            Return True
-        End Function
-        Public Sub Delete() Implements IDataset.Delete
-            StandInData.DeletePath(Path)
-        End Sub
         Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
             Get
                 Dim e As New Envelope
@@ -467,9 +452,6 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         ''' <summary>Opens the folder named by the connection's DATABASE property.</summary>
         Public Function Open(ConnectionProperties As esriSystem.IPropertySet, hWnd As Integer) As Geodatabase.IWorkspace Implements Geodatabase.IWorkspaceFactory.Open
             Return OpenFromFile(CStr(ConnectionProperties.GetProperty("DATABASE")), hWnd)
-        End Function
-        Public Function IsWorkspace(fileName As String) As Boolean Implements Geodatabase.IWorkspaceFactory.IsWorkspace
-            Return System.IO.Directory.Exists(fileName)
         End Function
     End Class
 

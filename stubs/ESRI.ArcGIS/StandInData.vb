@@ -117,7 +117,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Case esriGeometryType.esriGeometryPoint : Return If(hasZ, ShapeType.PointZM, ShapeType.Point)
                 Case esriGeometryType.esriGeometryMultipoint : Return If(hasZ, ShapeType.MultiPointZM, ShapeType.MultiPoint)
                 Case esriGeometryType.esriGeometryPolyline : Return If(hasZ, ShapeType.PolyLineZM, ShapeType.PolyLine)
-                Case esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryMultiPatch : Return If(hasZ, ShapeType.PolygonZM, ShapeType.Polygon)
+                Case esriGeometryType.esriGeometryPolygon : Return If(hasZ, ShapeType.PolygonZM, ShapeType.Polygon)
+                Case esriGeometryType.esriGeometryMultiPatch : Return ShapeType.PolygonZM  ' made a MultiPatch file once written
             End Select
             Return ShapeType.NullShape
         End Function
@@ -130,15 +131,16 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return p
         End Function
 
-        ''' <summary>A NetTopologySuite geometry as a stand-in geometry (Z kept).</summary>
-        Public Function FromNts(ByVal g As NetTopologySuite.Geometries.Geometry, ByVal hasZ As Boolean) As IGeometry
+        ''' <summary>A NetTopologySuite geometry as a stand-in geometry (Z kept); polygons as a
+        ''' multipatch when patch.</summary>
+        Public Function FromNts(ByVal g As NetTopologySuite.Geometries.Geometry, ByVal hasZ As Boolean, Optional ByVal patch As Boolean = False) As IGeometry
             If g Is Nothing Then Return Nothing
             If TypeOf g Is NetTopologySuite.Geometries.Point Then
                 Return Pt(g.Coordinate, hasZ)
             End If
             Dim result As PartsGeometry
             If TypeOf g Is NetTopologySuite.Geometries.Polygon OrElse TypeOf g Is NetTopologySuite.Geometries.MultiPolygon Then
-                result = New Polygon
+                result = If(patch, CType(New MultiPatch, PartsGeometry), New Polygon)
                 For i As Integer = 0 To g.NumGeometries - 1
                     Dim poly = CType(g.GetGeometryN(i), NetTopologySuite.Geometries.Polygon)
                     result.Parts.Add(poly.ExteriorRing.Coordinates.Select(Function(c) Pt(c, hasZ)).ToList())
@@ -188,15 +190,35 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Select
         End Function
 
+        ''' <summary>Whether the filter's geometry q stands in the relation asked to the shape s, as
+        ''' ArcObjects reads it (Within: q within s; Contains: q contains s); the envelope and
+        ''' undefined relations ask no more than the envelope test.</summary>
+        Private Function Related(ByVal q As IGeometry, ByVal s As IGeometry, ByVal rel As esriSpatialRelEnum) As Boolean
+            Dim e As IEnvelope = TryCast(q, IEnvelope)
+            Dim a = If(e Is Nothing, ToNts(q, q.GeometryType), New NetTopologySuite.Geometries.GeometryFactory().ToGeometry(New NetTopologySuite.Geometries.Envelope(e.XMin, e.XMax, e.YMin, e.YMax)))
+            Dim b = ToNts(s, s.GeometryType)
+            If a Is Nothing OrElse b Is Nothing Then Return True
+            Select Case rel
+                Case esriSpatialRelEnum.esriSpatialRelIntersects : Return a.Intersects(b)
+                Case esriSpatialRelEnum.esriSpatialRelTouches : Return a.Touches(b)
+                Case esriSpatialRelEnum.esriSpatialRelOverlaps : Return a.Overlaps(b)
+                Case esriSpatialRelEnum.esriSpatialRelCrosses : Return a.Crosses(b)
+                Case esriSpatialRelEnum.esriSpatialRelWithin : Return a.Within(b)
+                Case esriSpatialRelEnum.esriSpatialRelContains : Return a.Contains(b)
+            End Select
+            Return True
+        End Function
+
         ''' <summary>Whether a feature passes a filter: a where clause of one comparison
-        ''' ("FIELD op value", op one of = &lt;&gt; &lt; &gt; &lt;= &gt;=) and a spatial filter
-        ''' tested by envelope overlap.</summary>
+        ''' ("FIELD op value", op one of = &lt;&gt; &lt; &gt; &lt;= &gt;=) and a spatial filter's
+        ''' relation to the filter geometry.</summary>
         Friend Function Passes(ByVal f As StandInFeature, ByVal filter As IQueryFilter) As Boolean
             If filter Is Nothing Then Return True
             Dim sf As ISpatialFilter = TryCast(filter, ISpatialFilter)
             If sf IsNot Nothing AndAlso sf.Geometry IsNot Nothing AndAlso f.Shape IsNot Nothing Then
                 Dim a As IEnvelope = sf.Geometry.Envelope, b As IEnvelope = f.Shape.Envelope
                 If a.XMax < b.XMin OrElse b.XMax < a.XMin OrElse a.YMax < b.YMin OrElse b.YMax < a.YMin Then Return False
+                If Not Related(sf.Geometry, f.Shape, sf.SpatialRel) Then Return False
             End If
             Dim w As String = If(filter.WhereClause, "").Trim()
             If w = "" Then Return True
