@@ -90,10 +90,8 @@ Friend Module TinJobs
     End Function
 
     ''' <summary>Each polygon draped on the TIN as a multipatch, with the 3D characteristics of the
-    ''' TIN's triangles cut to it (ET_Area2D, ET_Area3D, ET_MinZ, ET_MaxZ, ET_MeanZ). A shapefile
-    ''' keeps a multipatch as a PolygonZ, and rings that touch (the cut triangles) do not read back
-    ''' from one: the patch keeps the polygon's rings, each draped on the TIN with a vertex wherever
-    ''' it crosses a triangle edge.</summary>
+    ''' TIN's triangles cut to it (ET_Area2D, ET_Area3D, ET_MinZ, ET_MaxZ, ET_MeanZ). The patch keeps
+    ''' the polygon's rings, each draped on the TIN with a vertex wherever it crosses a triangle edge.</summary>
     Public Function DrapedMultipatch(ByVal tris As List(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String) As IFeatureClass
         If tris.Count = 0 Then Throw New ArgumentException("the TIN has no triangles")
         Dim index As New TinIndex(tris)
