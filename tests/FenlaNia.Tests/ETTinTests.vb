@@ -272,21 +272,6 @@ Public Class ETTinTests
         form.GetType().GetField(field, Inst).SetValue(form, d)
     End Sub
 
-    ''' <summary>Calls the dialog's Finish handler and returns the result window's message (the window is closed).</summary>
-    Private Shared Function Finish(ByVal form As System.Windows.Forms.Form, ByVal handler As String) As String
-        Dim msg As String = Nothing
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each w As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
-                                   If TypeOf w Is App.ResultForm Then msg = CType(w, App.ResultForm).txtViolMessage.Text : w.Close()
-                               Next
-                           End Sub
-        t.Start()
-        form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing)
-        t.Stop()
-        Return msg
-    End Function
-
     Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
         Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
         f.Show()
@@ -310,7 +295,7 @@ Public Class ETTinTests
             lay.SelectedIndex = 0
             CType(Member(f, "ZCheckBox"), System.Windows.Forms.CheckBox).Checked = True
             SetOutput(f, "m_ResultFCDetails", P("edges.shp"))
-            Finish(f, "Wizard1_FinishClick")
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Assert.Equal(5, Rows(P("edges.shp")).Count)
         Assert.Equal(2, map.LayerCount)
@@ -329,7 +314,7 @@ Public Class ETTinTests
             CType(Member(f, "SmoothCheckBox"), System.Windows.Forms.CheckBox).Checked = True
             CType(Member(f, "SmoothTextBox"), System.Windows.Forms.TextBox).Text = "2"
             SetOutput(f, "outfc", P("cont.shp"))
-            Finish(f, "MainWizard_FinishClick")
+            FinishDialog(f, "MainWizard_FinishClick")
         End Using
         ' 0.1, 0.35, 0.6, 0.85: four contours, at x = 1, 3.5, 6, 8.5.
         Dim cont = Rows(P("cont.shp"))
@@ -356,7 +341,7 @@ Public Class ETTinTests
             CType(Member(f, "VerticesCheckBox"), System.Windows.Forms.CheckBox).Checked = False
             CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = "1"
             SetOutput(f, "FCdt", P("cutfill.shp"))
-            Finish(f, "FinishClickButtonWizard")
+            FinishDialog(f, "FinishClickButtonWizard")
         End Using
         Dim cf = Rows(P("cutfill.shp"))(0).V
         Assert.Equal(37.5, CDbl(cf("ET_Fill")), 6)
@@ -374,7 +359,7 @@ Public Class ETTinTests
             CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox).SelectedItem = "ln"
             surf.SelectedIndex = 0
             SetOutput(f, "FC_Details", P("l3d.shp"))
-            Finish(f, "MainWizard_FinishClick")
+            FinishDialog(f, "MainWizard_FinishClick")
         End Using
         Dim zs = CType(Rows(P("l3d.shp"))(0).Shape, PartsGeometry).Parts(0).Select(Function(q) Math.Round(q.Z, 9))
         Assert.Equal({0.0, 0.5, 0.9}, zs)
@@ -394,7 +379,7 @@ Public Class ETTinTests
             CType(Member(f, "SlopeCheckBox"), System.Windows.Forms.CheckBox).Checked = True
             CType(Member(f, "HillCheckBox"), System.Windows.Forms.CheckBox).Checked = True
             SetOutput(f, "m_FC", P("anal.shp"))
-            Finish(f, "MainWizard_FinishClick")
+            FinishDialog(f, "MainWizard_FinishClick")
         End Using
         Dim slope As Double = Math.Atan(0.1) * 180 / Math.PI
         Assert.All(Rows(P("anal.shp")), Sub(r) Assert.Equal(slope, CDbl(r.V("ET_Slope")), 6))
@@ -416,7 +401,7 @@ Public Class ETTinTests
             CType(Member(f, "DegreesOption"), System.Windows.Forms.RadioButton).Checked = True
             CType(Member(f, "PercentOption"), System.Windows.Forms.RadioButton).Checked = False
             SetOutput(f, "m_FCDetails", P("slope.shp"))
-            msg = Finish(f, "MainWizard_FinishClick")
+            msg = FinishDialog(f, "MainWizard_FinishClick")
         End Using
         Assert.All(Rows(P("slope.shp")), Sub(r) Assert.Equal(Math.Atan(0.1) * 180 / Math.PI, CDbl(r.V("ET_Slope")), 6))
         Assert.Equal(2, map.LayerCount)
@@ -436,7 +421,7 @@ Public Class ETTinTests
                 lay.SelectedItem = tv.Item1
                 CType(Member(f, "LevelTextBox"), System.Windows.Forms.TextBox).Text = tv.Item2
                 CType(Member(f, "txtResult"), System.Windows.Forms.TextBox).Text = P("vol.txt")
-                Finish(f, "SetupWizard_FinishClick")
+                FinishDialog(f, "SetupWizard_FinishClick")
             End Using
         Next
         Dim lines = File.ReadAllLines(P("vol.txt"))
@@ -457,7 +442,7 @@ Public Class ETTinTests
             lay.SelectedIndex = 0
             CType(Member(f, "cmbZ"), System.Windows.Forms.ComboBox).SelectedItem = "H"
             SetOutput(f, "m_CurrentResultFC", P("built.shp"))
-            Finish(f, "MainWizard_FinishClick")
+            FinishDialog(f, "MainWizard_FinishClick")
         End Using
         Dim tri = Rows(P("built.shp")).Single()
         Assert.Equal({5.0, 7.0}, {CDbl(tri.V("ET_MinZ")), CDbl(tri.V("ET_MaxZ"))})
@@ -483,7 +468,7 @@ Public Class ETTinTests
             CType(Member(f, "cmbObserverOffset"), System.Windows.Forms.ComboBox).Text = "H"
             CType(Member(f, "cmbTargetOffset"), System.Windows.Forms.ComboBox).Text = "H"
             SetOutput(f, "m_FCDetails", P("sight.shp"))
-            Finish(f, "Wizard1_FinishClick")
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Dim vis = Rows(P("sight.shp"))
         Assert.Contains(vis, Function(r) CInt(r.V("ET_Visible")) = 1)

@@ -242,16 +242,7 @@ Public Class EsriTinTests
             fcOut.fullName = out
             f.GetType().GetField("fcOut", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, fcOut)
             CType(Member(f, "SlopeCheckBox"), CheckBox).Checked = True
-            ' The result window is modal: close it as soon as it shows.
-            Using closer As New Timer With {.Interval = 50}
-                AddHandler closer.Tick, Sub()
-                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                If TypeOf w Is App.ResultForm Then w.Close()
-                                            Next
-                                        End Sub
-                closer.Start()
-                f.GetType().GetMethod("Wizard1_FinishClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
-            End Using
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Assert.Equal(2, map.LayerCount)
         Assert.All(FeaturesAt(out), Sub(r) Assert.Equal(45, Num(r, "ET_Slope"), 6))
@@ -277,15 +268,7 @@ Public Class EsriTinTests
             CType(Member(f, "PercentOption"), RadioButton).Checked = False
             f.GetType().GetField("m_FCDetails", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(f, New FenlaNia.ETHelperFunctions.FCdetails With {
                 .fullName = out, .baseName = "slope", .locationPath = d, .classReplace = False})
-            Using closer As New Timer With {.Interval = 50}
-                AddHandler closer.Tick, Sub()
-                                            For Each w As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                If TypeOf w Is App.ResultForm Then w.Close()
-                                            Next
-                                        End Sub
-                closer.Start()
-                f.GetType().GetMethod("MainWizard_FinishClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
-            End Using
+            FinishDialog(f, "MainWizard_FinishClick")
         End Using
         Assert.Equal({45.0, 45.0}, FeaturesAt(out).Select(Function(r) Math.Round(Num(r, "ET_Slope"), 6)))
     End Sub

@@ -257,19 +257,6 @@ Public Class PolylineZTests
         form.GetType().GetField(field, Inst).SetValue(form, d)
     End Sub
 
-    ''' <summary>Calls the dialog's Finish handler; the result window it shows is closed at once.</summary>
-    Private Shared Sub Finish(ByVal form As Form, ByVal handler As String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If TypeOf w Is App.ResultForm Then w.Close()
-                               Next
-                           End Sub
-        t.Start()
-        form.GetType().GetMethod(handler, Inst).Invoke(form, Nothing)
-        t.Stop()
-    End Sub
-
     Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As Form
         Dim f As Form = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), Form)
         f.Show()
@@ -286,7 +273,7 @@ Public Class PolylineZTests
             lay.SelectedIndex = 0
             CType(Member(f, "OffsetTextBox"), TextBox).Text = "-4"
             SetOutput(f, "m_ClassDetails", P("down.shp"))
-            Finish(f, "Wizard1_FinishClick")
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Assert.Equal({6.0, 16.0}, Zs(Read(P("down.shp"))(0).Parts(0)))
         Assert.Equal(2, map.LayerCount)
@@ -302,7 +289,7 @@ Public Class PolylineZTests
             CType(Member(f, "_opPercent"), RadioButton).Checked = False
             CType(Member(f, "_txtNodata2"), TextBox).Text = "-9999"
             SetOutput(f, "OutFC", P("clean.shp"))
-            Finish(f, "Wizard1_FinishClick")
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Assert.Equal({0.0, 1.0, -9999.0, 3.0, 4.0}, Zs(Read(P("clean.shp"))(0).Parts(0)))
         Assert.Equal(2, map.LayerCount)
@@ -320,7 +307,7 @@ Public Class PolylineZTests
             CType(Member(f, "VCheckBox"), CheckBox).Checked = True
             SetOutput(f, "pFCResultShape", P("slopes.shp"))
             SetOutput(f, "pFCV", P("vertices.shp"))
-            Finish(f, "frmETS_PolylineZSlope_FinishButtonClick")
+            FinishDialog(f, "frmETS_PolylineZSlope_FinishButtonClick")
         End Using
         Assert.Equal({0, 2, 0}, Read(P("slopes.shp")).Select(Function(x) CInt(x.Values("SLPCLSSD"))).ToArray())
         Assert.Equal(2, Read(P("vertices.shp")).Count)
@@ -336,7 +323,7 @@ Public Class PolylineZTests
             CType(Member(f, "AngleValueBox"), TextBox).Text = "1"
             CType(Member(f, "NewShapeOption"), RadioButton).Checked = True
             SetOutput(f, "wizFC", P("chars.shp"))
-            Finish(f, "Wizard1_FinishClick")
+            FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Dim v = Read(P("chars.shp"))(0).Values
         Assert.Equal({5.0, 13.0, 67.4}, {CDbl(v("LEN2D")), CDbl(v("LEN3D")), CDbl(v("SLOPE"))})
@@ -355,7 +342,7 @@ Public Class PolylineZTests
             fields.SelectedIndex = fields.Items.IndexOf("ELEV")
             CType(Member(f, "ToleranceTextBox"), TextBox).Text = "1"
             SetOutput(f, "m_Fc", P("joined.shp"))
-            Finish(f, "eWizOutF2btL_FinishClick")
+            FinishDialog(f, "eWizOutF2btL_FinishClick")
         End Using
         Assert.Equal(4, Read(P("joined.shp")).Single().Parts(0).Count)
         Assert.Equal(2, map.LayerCount)

@@ -11,6 +11,22 @@ Friend Module TestSetup
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
     End Function
 
+    ''' <summary>Calls the dialog's Finish handler (a method of the form, public or not) and returns
+    ''' the message of the result window it shows, which is closed at once.</summary>
+    Public Function FinishDialog(ByVal form As System.Windows.Forms.Form, ByVal handler As String) As String
+        Dim msg As String = Nothing
+        Using t As New System.Windows.Forms.Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   For Each w As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
+                                       If TypeOf w Is App.ResultForm Then msg = CType(w, App.ResultForm).dwf.Text : w.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            form.GetType().GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).Invoke(form, Nothing)
+        End Using
+        Return msg
+    End Function
+
     ''' <summary>A map (set as the extension's application) holding a 10 x 10 grid of cell size 10
     ''' at the origin with z = x + 2y at every cell centre, named "plane", and a TIN "tin" of the
     ''' same plane's corners, both written in folder.</summary>

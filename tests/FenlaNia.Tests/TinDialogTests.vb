@@ -67,17 +67,7 @@ Public Class TinDialogTests
         Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = file, .baseName = Path.GetFileNameWithoutExtension(file),
                                                                  .locationPath = Path.GetDirectoryName(file), .classReplace = False}
         f.GetType().GetField(field, Inst).SetValue(f, d)
-        Dim msg As String = Nothing
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each w As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If TypeOf w Is App.ResultForm Then msg = CType(w, App.ResultForm).dwf.Text : w.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            f.GetType().GetMethod(handler, Inst).Invoke(f, Nothing)
-        End Using
-        Return msg
+        Return FinishDialog(f, handler)
     End Function
 
     ''' <summary>Opens frmMultipatchToFromPolygon in a mode as the launcher does ("=" keys are plain).
