@@ -179,8 +179,8 @@ Partial Public Class ETS_CoreClass
     End Function
 
     ''' <summary>Called by ETS_GPMultipatchToPolygon.vb and frmMultipatchToFromPolygon.vb: the
-    ''' footprint of each multipatch (the 2D union of its faces, each face split into a fan of
-    ''' triangles) as a polygon with Z, keeping the multipatch's attributes.</summary>
+    ''' footprint of each multipatch (the 2D union of its faces, each face triangulated in plan, so
+    ''' a concave face keeps its shape) as a polygon with Z, keeping the multipatch's attributes.</summary>
     Public Function MultipatchToPolygon(ByVal multipatchClass As IFeatureClass, ByVal sOutputFeat As String, ByRef msgSTR As String) As IFeatureClass Implements _ETS_Core.MultipatchToPolygon
         If multipatchClass Is Nothing Then msgSTR = "No input feature class." : Return Nothing
         If multipatchClass.ShapeType <> esriGeometryType.esriGeometryMultiPatch AndAlso multipatchClass.ShapeType <> esriGeometryType.esriGeometryPolygon Then
@@ -193,8 +193,12 @@ Partial Public Class ETS_CoreClass
             For Each face As P3() In EngineDataF.PartsOf(f.Shape)
                 Dim n As Integer = face.Length
                 If n > 1 AndAlso face(0).X = face(n - 1).X AndAlso face(0).Y = face(n - 1).Y AndAlso face(0).Z = face(n - 1).Z Then n -= 1
-                For i As Integer = 1 To n - 2
-                    tris.Add({face(0), face(i), face(i + 1)})
+                If n < 3 Then Continue For
+                Dim plan As NetTopologySuite.Geometries.Geometry = New NetTopologySuite.Geometries.GeometryFactory().CreatePolygon(face.Take(n).Concat({face(0)}).Select(Function(v) CType(New NetTopologySuite.Geometries.CoordinateZ(v.X, v.Y, v.Z), NetTopologySuite.Geometries.Coordinate)).ToArray())
+                If Not plan.IsValid Then plan = plan.Buffer(0)
+                Dim pieces = NetTopologySuite.Triangulate.Polygon.PolygonTriangulator.Triangulate(plan)
+                For i As Integer = 0 To pieces.NumGeometries - 1
+                    tris.Add(pieces.GetGeometryN(i).Coordinates.Take(3).Select(Function(c) New P3(c.X, c.Y, c.Z)).ToArray())
                 Next
             Next
             For Each poly As List(Of P3()) In TinVolumeKernels.Footprint(tris)

@@ -212,9 +212,9 @@ Public Class PolylineZTests
 
     <Fact>
     Public Sub MultipatchToPolygonGivesTheFootprintWithZ()
-        ' A square roof face rising from Z 0 on its west edge to 10 on its east edge.
+        ' A U-shaped roof face (a 3 x 7 notch cut from the top of a 9 x 10 square) rising with X.
         Dim src As String = MakeShapefile("roof", esriGeometryType.esriGeometryMultiPatch, True,
-                                          (1.0, {New Double() {0, 0, 0, 0, 10, 0, 10, 10, 10, 10, 0, 10}}))
+                                          (1.0, {New Double() {0, 0, 0, 0, 10, 0, 3, 10, 3, 3, 3, 3, 6, 3, 6, 6, 10, 6, 9, 10, 9, 9, 0, 9}}))
         Dim pars As IArray = Nothing
         Dim msgs = Run(New FenlaNia.ETS_GPMultipatchToPolygon, pars, src, P("foot"))
         Assert.Equal("", Errors(msgs))
@@ -223,8 +223,8 @@ Public Class PolylineZTests
         Dim out = Read(P("foot"))
         Assert.Single(out)
         Dim ring = out(0).Parts(0)
-        Assert.Equal(100.0, Math.Abs(CType(StandInData.OpenFeatureClass(P("foot")).GetFeature(0).Shape, IArea).Area))
-        Assert.Equal(5, ring.Count)
+        Assert.Equal(69.0, Math.Abs(CType(StandInData.OpenFeatureClass(P("foot")).GetFeature(0).Shape, IArea).Area))
+        Assert.Equal(9, ring.Count)
         Assert.All(ring, Sub(q) Assert.Equal(q.X, q.Z))
         Assert.Equal(1.0, CDbl(out(0).Values("ELEV")))
     End Sub
