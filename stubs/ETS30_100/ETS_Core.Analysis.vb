@@ -135,8 +135,8 @@ Partial Public Class ETS_CoreClass
     ''' <summary>Called by ETS_GPContoursFromRaster.vb and frmInterpolateContours.vb (raster mode):
     ''' contour polylines at dBase + k * dInterval written to the shapefile strOutputContours, the
     ''' height in field CONTOURHEIGHT (the field the tool declares) and as the vertices' Z (0 with
-    ''' bForceZ, the dialog's "Force Z to zero"). bSmooth (the tool's smoothing, the dialog's when it
-    ''' gives a tolerance) smooths each line by tolerance passes of corner cutting, at least one.</summary>
+    ''' bForceZ, the dialog's "Force Z to zero"). Each line is smoothed by tolerance passes of corner
+    ''' cutting (the dialog's tolerance; 0 from the tool), at least one with bSmooth (the tool's smoothing).</summary>
     Public Function InterpolateContoursRaster(ByVal pRaster As IRaster, ByVal strOutputContours As String, ByVal dInterval As Double, ByVal dBase As Double, ByVal tolerance As Object, ByVal bSmooth As Boolean, ByRef strMsg As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursRaster
         Try
             If pRaster Is Nothing Then strMsg = "InterpolateContoursRaster: no input raster" : Return Nothing
@@ -148,7 +148,7 @@ Partial Public Class ETS_CoreClass
                 New IField() {EngineDataD2.NewField("CONTOURHEIGHT", esriFieldType.esriFieldTypeDouble)})
             Dim ins As IFeatureCursor = out.Insert(True)
             Dim hIdx As Integer = out.FindField("CONTOURHEIGHT")
-            Dim passes As Integer = If(bSmooth, Math.Max(1, CInt(tolerance)), 0)
+            Dim passes As Integer = If(bSmooth, Math.Max(1, CInt(tolerance)), CInt(tolerance))
             For Each l As KShape In lines
                 Dim buf As IFeatureBuffer = out.CreateFeatureBuffer()
                 Dim path As KXY() = TinContourKernels.SmoothLine(l.Parts(0).Select(Function(q) New P3(q.X, q.Y, 0)).ToArray(), passes).Select(Function(q) New KXY(q.X, q.Y)).ToArray()
