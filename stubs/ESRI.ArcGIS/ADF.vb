@@ -167,11 +167,6 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
         Inherits ComponentCategory
     End Class
 
-    ''' <summary>ArcMap extensions.</summary>
-    Public NotInheritable Class MxExtension
-        Inherits ComponentCategory
-    End Class
-
     ''' <summary>Geoprocessing function factories.</summary>
     Public NotInheritable Class GPFunctionFactories
         Inherits ComponentCategory

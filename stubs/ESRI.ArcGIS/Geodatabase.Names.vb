@@ -97,7 +97,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Public Function CanDelete(ByVal aName As IName) As Boolean Implements IFeatureWorkspaceManage.CanDelete
+        Public Overloads Function CanDelete(ByVal aName As IName) As Boolean Implements IFeatureWorkspaceManage.CanDelete
             Return True
         End Function
 

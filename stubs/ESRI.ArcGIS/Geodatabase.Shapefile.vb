@@ -11,9 +11,11 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>A folder of shapefiles (and of ASCII grids and TIN folders).</summary>
     Public Class FolderWorkspace
-        Implements IWorkspace, IFeatureWorkspace, IDataset
+        Inherits FileDataset
+        Implements IWorkspace, IFeatureWorkspace
         Private ReadOnly m_path As String
         Public Sub New(ByVal path As String)
+            MyBase.New(path)
             m_path = path
         End Sub
         Public ReadOnly Property PathName As String Implements IWorkspace.PathName
@@ -28,26 +30,11 @@ Namespace ESRI.ArcGIS.Geodatabase
             fc.Save()
             Return fc
         End Function
-        Public ReadOnly Property Name As String Implements IDataset.Name
-            Get
-                Return System.IO.Path.GetFileName(m_path)
-            End Get
-        End Property
-        Public ReadOnly Property BrowseName As String Implements IDataset.BrowseName
-            Get
-                Return Name
-            End Get
-        End Property
-        Private ReadOnly Property IDataset_Workspace As IWorkspace Implements IDataset.Workspace
+        Public Overrides ReadOnly Property Workspace As IWorkspace
             Get
                 Return Me
             End Get
         End Property
-        Public Function CanDelete() As Boolean Implements IDataset.CanDelete
-            Return False
-        End Function
-        Public Sub Delete() Implements IDataset.Delete
-        End Sub
     End Class
 
     ''' <summary>One feature: a geometry and its attribute values, in field order.</summary>

@@ -280,7 +280,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub Delete()
     End Interface
 
-    ''' <summary>IDataset of the data kept at a path (a grid, a shapefile, a TIN folder): named by
+    ''' <summary>IDataset of the data kept at a path (a grid, a shapefile, a TIN folder, a folder of them): named by
     ''' its file or folder, in the folder workspace around it, deleted with its files.</summary>
     Public MustInherit Class FileDataset
         Implements IDataset

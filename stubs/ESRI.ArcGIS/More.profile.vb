@@ -33,18 +33,14 @@ End Namespace
 
 Namespace ESRI.ArcGIS.DataSourcesRaster
 
-    Public Interface IRasterSurface
-        Sub PutRaster(ByVal raster As Geodatabase.IRaster, ByVal bandIndex As Integer)
-    End Interface
-
     ''' <summary>
     ''' A raster as a surface: heights interpolated bilinearly between cell centres; NaN outside the
     ''' grid or next to a NoData cell. Near the grid's edge the nearest cell centres are used.
     ''' </summary>
     Public Class RasterSurface
-        Implements IRasterSurface, Geodatabase.ISurface
+        Implements Geodatabase.ISurface
         Private m_grid As Geodatabase.GridData
-        Public Sub PutRaster(raster As Geodatabase.IRaster, bandIndex As Integer) Implements IRasterSurface.PutRaster
+        Public Sub PutRaster(raster As Geodatabase.IRaster, bandIndex As Integer)
             m_grid = CType(raster, Geodatabase.AsciiGridDataset).Grid
         End Sub
         Public Function GetElevation(point As IPoint) As Double Implements Geodatabase.ISurface.GetElevation
