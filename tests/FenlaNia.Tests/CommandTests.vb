@@ -2,7 +2,8 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Linq
 
-''' <summary>The ArcMap commands' jobs: the log window, the settings, the licence checks, the menu.</summary>
+''' <summary>The ArcMap commands' jobs: the log window, the settings, the licence checks, the menu,
+''' the windows the commands open and the toolbar.</summary>
 Public Class CommandTests
 
     Private Shared Function LogText(ByVal form As Form) As String
@@ -77,6 +78,63 @@ Public Class CommandTests
         menu.GetItemInfo(1, item)
         Assert.Equal("FenlaNia.ETSLog", item.ID)
         Assert.True(item.Group)
+    End Sub
+
+    ''' <summary>Clicks the command as ArcMap does; its modal window is handed to check, then closed
+    ''' (and any message box it opens). The type of the window shown.</summary>
+    Private Shared Function ClickShows(ByVal cmd As ESRI.ArcGIS.ADF.BaseClasses.BaseCommand, Optional ByVal check As Action(Of Form) = Nothing) As Type
+        Dim shown As Type = Nothing
+        cmd.OnCreate(New ESRI.ArcGIS.ArcMapUI.MxApplication())
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   For Each w As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                       If shown Is Nothing Then
+                                           shown = w.GetType()
+                                           If check IsNot Nothing Then check(w)
+                                           w.Close()
+                                       ElseIf w.GetType() IsNot shown Then
+                                           w.Close()   ' a message box the window opened
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            cmd.OnClick()
+        End Using
+        Return shown
+    End Function
+
+    <Theory>
+    <InlineData(GetType(FenlaNia.ETSAbout), GetType(App.AboutForm))>
+    <InlineData(GetType(FenlaNia.ETSRequest), GetType(App.SurfaceForm))>
+    <InlineData(GetType(FenlaNia.ETSRasterCalc), GetType(FenlaNia.frmETG_RasterCalc))>
+    Public Sub CommandOpensItsWindow(ByVal command As Type, ByVal window As Type)
+        Assert.Equal(window, ClickShows(CType(Activator.CreateInstance(command), ESRI.ArcGIS.ADF.BaseClasses.BaseCommand)))
+    End Sub
+
+    ''' <summary>The about window shows the licence server's answer in place of a licensee, and no key
+    ''' typed in the licence window registers.</summary>
+    <Fact>
+    Public Sub NoLicenseeIsShownAndNoKeyRegisters()
+        Dim answer As String = "", company As String = ""
+        Assert.False(New ETS30_100.STE_GenFRClass().IsLicensed(answer, company))
+        ClickShows(New FenlaNia.ETSAbout(), Sub(w) Assert.Equal(answer, CType(w, App.AboutForm).lblName.Text))
+        Dim status As String = Nothing
+        ClickShows(New FenlaNia.ETSRegister(), Sub(w)
+                                                    Dim reg = CType(w, App.LicenseForm)
+                                                    reg.txtKey.Text = "AAAA-BBBB-CCCC-DDDD"
+                                                    reg.AcceptButton.PerformClick()
+                                                    status = reg.lblStatus.Text
+                                                End Sub)
+        Assert.StartsWith("Not registered", status)
+    End Sub
+
+    ''' <summary>The toolbar's last item is the data-request command, by the name that command gives itself.</summary>
+    <Fact>
+    Public Sub ToolbarEndsWithTheDataRequestCommand()
+        Dim bar As ESRI.ArcGIS.SystemUI.IToolBarDef = New FenlaNia.FenlaNiaToolbar3()
+        Dim item As New ItemDef()
+        bar.GetItemInfo(bar.ItemCount - 1, item)
+        Assert.Equal(New FenlaNia.ETSRequest().Name, item.ID)
     End Sub
 
     Private Class ItemDef

@@ -91,6 +91,20 @@ Public Class RasterAnalysisTests
     End Sub
 
     <Fact>
+    Public Sub ViewshedHidesTheCellsBehindAWall()
+        ' The tool and the dialog stop at the hidden name separator; this is the engine call they make.
+        ' One row of cells 10 wide, a wall 50 high in the middle; the observer stands 2 above the first cell.
+        Dim g As String = Grid("wall.asc", "0 0 50 0 0")
+        Dim obs As String = TestShapes.WriteShapefile(m_dir, "obs", esriGeometryType.esriGeometryPoint, False, {("OFFSET", esriFieldType.esriFieldTypeDouble)},
+                                                      {New Point With {.X = 5, .Y = 5}, 2.0})
+        Dim errMsg As String = ""
+        Dim out As IRasterDataset = New ETS30_100.ETS_CoreClass().ViewshedRaster(StandInData.OpenFeatureClass(obs), TestGrids.OpenRaster(m_dir, "wall.asc"),
+                                                                                  m_dir, "vis.asc", "", "OFFSET", 0, False, 0, 1, 0, errMsg)
+        Assert.True(out IsNot Nothing, errMsg)
+        Assert.Equal("1 1 1 0 0", File.ReadAllLines(Path.Combine(m_dir, "vis.asc")).Last().Trim())
+    End Sub
+
+    <Fact>
     Public Sub VolumeRasterKeepsTheSurfacesCoordinateSystem()
         ' The tool and the dialog stop at the hidden name separator; this is the engine call they make.
         Dim g As String = Grid("utm.asc", "5 15" & vbLf & "5 15")
