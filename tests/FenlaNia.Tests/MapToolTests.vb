@@ -376,7 +376,7 @@ Public Class MapToolTests
             rows.Add({pg})
         Next
         map.AddLayer(ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(TestShapes.WriteShapefile(m_dir, "ettin", esriGeometryType.esriGeometryPolygon, True, {}, rows.ToArray())))
-        App.WindowInterop.ProfileName = "ettin"
+        Chooser().SelectedItem = "ettin"
         Dim tool As New FenlaNia.ETS_ProfileFeature()
         tool.OnCreate(m_app)
         tool.OnClick()
