@@ -218,7 +218,8 @@ Public Class PolylineZTests
         Dim pars As IArray = Nothing
         Dim msgs = Run(New FenlaNia.ETS_GPMultipatchToPolygon, pars, src, P("foot"))
         Assert.Equal("", Errors(msgs))
-        ' Validated again, the tool's own check of the output reports that it exists now.
+        ' Validate, past the input's unpacking, reaches the output name, which it compares with hidden ids
+        ' (a stop README names); Execute above ran all the same.
         Assert.Contains(App.StringTable.sw(30458), Errors(New FenlaNia.ETS_GPMultipatchToPolygon().Validate(pars, True, New GPEnvironmentManager)))
         Dim out = Read(P("foot"))
         Assert.Single(out)
