@@ -182,7 +182,14 @@ Namespace ESRI.ArcGIS.Geodatabase
                                                                                        If Not cs(0).Equals2D(cs(cs.Count - 1)) Then cs.Add(cs(0).Copy())
                                                                                        Return gf.CreateLinearRing(cs.ToArray())
                                                                                    End Function).ToList()
-                    Return gf.CreateMultiPolygon(rings.Select(Function(r) gf.CreatePolygon(r)).ToArray())
+                    If t = esriGeometryType.esriGeometryMultiPatch Then Return gf.CreateMultiPolygon(rings.Select(Function(r) gf.CreatePolygon(r)).ToArray())
+                    ' A polygon's ring that lies inside a larger ring is a hole of it.
+                    Dim shells As New List(Of (Shell As NetTopologySuite.Geometries.LinearRing, Holes As List(Of NetTopologySuite.Geometries.LinearRing)))
+                    For Each r In rings.OrderByDescending(Function(x) gf.CreatePolygon(x).Area)
+                        Dim host = shells.FirstOrDefault(Function(sh) gf.CreatePolygon(sh.Shell).Contains(r))
+                        If host.Shell Is Nothing Then shells.Add((r, New List(Of NetTopologySuite.Geometries.LinearRing))) Else host.Holes.Add(r)
+                    Next
+                    Return gf.CreateMultiPolygon(shells.Select(Function(sh) gf.CreatePolygon(sh.Shell, sh.Holes.ToArray())).ToArray())
                 Case esriGeometryType.esriGeometryMultipoint
                     Return gf.CreateMultiPointFromCoords(pg.Parts.SelectMany(Function(pp) pp).Select(Function(q) Co(q)).ToArray())
                 Case Else

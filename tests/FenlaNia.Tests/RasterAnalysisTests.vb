@@ -138,6 +138,16 @@ Public Class RasterAnalysisTests
         Assert.Equal({2.5, 2.0}, Rows(fc, "DEM_RS_AVG").Select(Function(v) CDbl(v)).ToArray())
         Assert.Equal({10.0, 4.0}, Rows(fc, "DEM_RS_SUM").Select(Function(v) CDbl(v)).ToArray())
         Assert.Equal({1.25, 1.0}, Rows(fc, "DEM_RS_VAR").Select(Function(v) CDbl(v)).ToArray())
+        ' A zone with a hole over the centre cell of a 3 x 3 grid: the hole's cell is left out, and
+        ' the zone is written with its hole.
+        Dim g3 As String = Grid("v3.asc", "1 2 3" & vbLf & "4 5 6" & vbLf & "7 8 9")
+        Dim donut As Polygon = TestShapes.Rectangle(0, 0, 30, 30)
+        donut.Parts.Add(TestShapes.Rectangle(10, 10, 20, 20).Parts(0))
+        Dim ring As String = TestShapes.WriteShapefile(m_dir, "ring", esriGeometryType.esriGeometryPolygon, False, {("LEVEL", esriFieldType.esriFieldTypeDouble)}, {donut, 0.0})
+        Run(New FenlaNia.ETS_GPZonalStatistics, ring, RasterValue(g3), Path.Combine(m_dir, "MIN3.shp"), "DEM")
+        Dim fc3 As IFeatureClass = StandInData.OpenFeatureClass(Path.Combine(m_dir, "MIN3.shp"))
+        Assert.Equal({40.0}, Rows(fc3, "DEM_RS_SUM").Select(Function(v) CDbl(v)).ToArray())
+        Assert.Equal(800, CType(fc3.GetFeature(0).Shape, IArea).Area, 6)
     End Sub
 
     ''' <summary>Raster A is a model's intermediate (not written yet): an existing raster is opened only
