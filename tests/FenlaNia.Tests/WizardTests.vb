@@ -96,4 +96,23 @@ Public Class WizardTests
         End Using
     End Sub
 
+    ''' <summary>At design time the wizard's designer adds a page with its first verb and removes the
+    ''' selected page with its second.</summary>
+    <Fact>
+    Public Sub DesignerVerbsAddAndRemovePages()
+        Using surface As New System.ComponentModel.Design.DesignSurface(GetType(Form))
+            Dim host = CType(surface.GetService(GetType(System.ComponentModel.Design.IDesignerHost)), System.ComponentModel.Design.IDesignerHost)
+            Dim wiz = CType(host.CreateComponent(GetType(Wizard)), Wizard)
+            Dim verbs = host.GetDesigner(wiz).Verbs
+            verbs(0).Invoke()
+            verbs(0).Invoke()
+            Assert.Equal(2, wiz.Pages.Count)
+            Dim second As WizardPage = wiz.Pages(1)
+            wiz.cmdNext.PerformClick()   ' the designer lets the Next button be clicked
+            verbs(1).Invoke()
+            Assert.Equal(1, wiz.Pages.Count)
+            Assert.False(wiz.Pages.Contains(second))
+        End Using
+    End Sub
+
 End Class
