@@ -250,33 +250,11 @@ Public Class ETTinTests
 
     Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
 
-    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
-        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
-        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
-        For Each file As String In paths
-            map.AddLayer(StandInData.OpenLayer(file))
-        Next
-        FenlaNia.ETHelperFunctions.m_App = app
-        Return map
-    End Function
-
-    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
-        Dim pi = o.GetType().GetProperty(name, Inst)
-        If pi IsNot Nothing Then Return pi.GetValue(o)
-        Return o.GetType().GetField(name, Inst).GetValue(o)
-    End Function
-
     Private Shared Sub SetOutput(ByVal form As Object, ByVal field As String, ByVal file As String)
         Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = file, .baseName = Path.GetFileNameWithoutExtension(file),
                                                                  .locationPath = Path.GetDirectoryName(file), .classReplace = False}
         form.GetType().GetField(field, Inst).SetValue(form, d)
     End Sub
-
-    Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
-        Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
-        f.Show()
-        Return f
-    End Function
 
     ''' <summary>An ET TIN built by the Build TIN tool from the corners of the plane z = x / 10.</summary>
     Private Function BuiltPlaneTin() As String

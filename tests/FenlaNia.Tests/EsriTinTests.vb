@@ -219,12 +219,6 @@ Public Class EsriTinTests
         Assert.StartsWith(App.StringTable.sw(86510), Errors(Run(New FenlaNia.ETS_GPEsriTINToRaster, t, ras, "2")))
         Assert.False(IO.File.Exists(ras))
     End Sub
-    Private Shared Function Member(ByVal form As Object, ByVal name As String) As Object
-        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-        Dim p = form.GetType().GetProperty(name, flags)
-        If p IsNot Nothing Then Return p.GetValue(form)
-        Return form.GetType().GetField(name, flags).GetValue(form)
-    End Function
 
     <Fact>
     Public Sub EsriTinToPolygonZDialogAddsTheTrianglesToTheMap()

@@ -233,36 +233,13 @@ Public Class PolylineZTests
     ' ---- Dialogs: opened as the launcher opens them, with the layers in the map; the output
     ' ---- location set as its chooser sets it, then Finish; the result window is closed.
 
-    ''' <summary>The map of a stand-in application holding the layers, as the host builds it.</summary>
-    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
-        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
-        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
-        For Each path As String In paths
-            map.AddLayer(StandInData.OpenLayer(path))
-        Next
-        FenlaNia.ETHelperFunctions.m_App = app
-        Return map
-    End Function
-
     Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-
-    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
-        Dim pi = o.GetType().GetProperty(name, Inst)
-        If pi IsNot Nothing Then Return pi.GetValue(o)
-        Return o.GetType().GetField(name, Inst).GetValue(o)
-    End Function
 
     Private Shared Sub SetOutput(ByVal form As Object, ByVal field As String, ByVal path As String)
         Dim d As New FenlaNia.ETHelperFunctions.FCdetails With {.fullName = path, .baseName = IO.Path.GetFileNameWithoutExtension(path),
                                                                  .locationPath = IO.Path.GetDirectoryName(path), .classReplace = False}
         form.GetType().GetField(field, Inst).SetValue(form, d)
     End Sub
-
-    Private Shared Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As Form
-        Dim f As Form = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), Form)
-        f.Show()
-        Return f
-    End Function
 
     <Fact>
     Public Sub OffsetDialogListsZLayersAndAddsTheShiftedLayer()

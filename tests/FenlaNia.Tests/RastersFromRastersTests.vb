@@ -144,12 +144,6 @@ Public Class RastersFromRastersTests
         Return map
     End Function
 
-    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
-        Dim pi = o.GetType().GetProperty(name, Inst)
-        If pi IsNot Nothing Then Return pi.GetValue(o)
-        Return o.GetType().GetField(name, Inst).GetValue(o)
-    End Function
-
     Private Shared Function Items(ByVal f As Form, ByVal combo As String) As String()
         Return CType(Member(f, combo), ComboBox).Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
     End Function

@@ -11,6 +11,32 @@ Friend Module TestSetup
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
     End Function
 
+    ''' <summary>A map (set as the extension's application) of one layer a path, in order.</summary>
+    Public Function MapWith(ByVal ParamArray paths() As String) As IMap
+        Dim app As New MxApplication()
+        Dim map As IMap = CType(app.Document, IMxDocument).FocusMap
+        For Each file As String In paths
+            map.AddLayer(StandInData.OpenLayer(file))
+        Next
+        FenlaNia.ETHelperFunctions.m_App = app
+        Return map
+    End Function
+
+    ''' <summary>A property or field of a form, public or not, by name.</summary>
+    Public Function Member(ByVal o As Object, ByVal name As String) As Object
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim pi = o.GetType().GetProperty(name, flags)
+        If pi IsNot Nothing Then Return pi.GetValue(o)
+        Return o.GetType().GetField(name, flags).GetValue(o)
+    End Function
+
+    ''' <summary>Opens the dialog of that name with the launcher's arguments, as the launcher does.</summary>
+    Public Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
+        Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
+        f.Show()
+        Return f
+    End Function
+
     ''' <summary>Calls the dialog's Finish handler (a method of the form, public or not) and returns
     ''' the message of the result window it shows, which is closed at once.</summary>
     Public Function FinishDialog(ByVal form As System.Windows.Forms.Form, ByVal handler As String) As String

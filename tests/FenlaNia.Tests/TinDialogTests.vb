@@ -48,16 +48,6 @@ Public Class TinDialogTests
         Return TestShapes.WriteShapefile(m_dir, "poly.shp", esriGeometryType.esriGeometryPolygon, False, {}, New Object() {TestShapes.Rectangle(2, 2, 8, 8)})
     End Function
 
-    Private Shared Function MapWith(ByVal ParamArray paths() As String) As ESRI.ArcGIS.Carto.IMap
-        Dim app As New ESRI.ArcGIS.ArcMapUI.MxApplication()
-        Dim map As ESRI.ArcGIS.Carto.IMap = CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap
-        For Each file As String In paths
-            map.AddLayer(StandInData.OpenLayer(file))
-        Next
-        FenlaNia.ETHelperFunctions.m_App = app
-        Return map
-    End Function
-
     Private Shared Function Combo(ByVal f As Form, ByVal name As String) As ComboBox
         Return CType(f.GetType().GetProperty(name, Inst).GetValue(f), ComboBox)
     End Function
