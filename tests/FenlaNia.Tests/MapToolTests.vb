@@ -9,11 +9,10 @@ Imports ESRI.ArcGIS.SystemUI
 Public Class MapToolTests
     Implements IDisposable
 
-    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "map_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("map_")
     Private m_app As MxApplication
 
     Public Sub New()
-        IO.Directory.CreateDirectory(m_dir)
         App.WindowInterop.ProfileName = String.Empty
     End Sub
 
@@ -37,16 +36,10 @@ Public Class MapToolTests
         Return l
     End Function
 
-    ''' <summary>A map with the grid "plane" and the TIN "tin".</summary>
+    ''' <summary>A map with the grid "plane" and the TIN "tin" (TestSetup.MapWithPlane).</summary>
     Private Function MapWithPlane() As IMap
-        Dim tin As String = IO.Path.Combine(m_dir, "tin")
-        ESRI.ArcGIS.Geodatabase.TinFolder.Write(tin, {New Double() {0, 0, 0}, New Double() {100, 0, 100}, New Double() {0, 100, 200}, New Double() {100, 100, 300}})
-        m_app = New MxApplication()
-        Dim map As IMap = CType(m_app.Document, IMxDocument).FocusMap
-        map.AddLayer(Grid("plane"))
-        Dim lt As ILayer = ESRI.ArcGIS.Geodatabase.StandInData.OpenLayer(tin)
-        lt.Name = "tin"
-        map.AddLayer(lt)
+        Dim map As IMap = TestSetup.MapWithPlane(m_dir)
+        m_app = CType(FenlaNia.ETHelperFunctions.m_App, MxApplication)
         Return map
     End Function
 

@@ -8,12 +8,8 @@ Imports FenlaNia.ZalsaZo
 Public Class ProfileDialogTests
     Implements IDisposable
 
-    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdlg_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("pdlg_")
     Private Const Inst As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-
-    Public Sub New()
-        IO.Directory.CreateDirectory(m_dir)
-    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try

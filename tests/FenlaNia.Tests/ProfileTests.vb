@@ -8,11 +8,7 @@ Imports System.Windows.Forms
 Public Class ProfileTests
     Implements IDisposable
 
-    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "prof_" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        IO.Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("prof_")
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try

@@ -8,11 +8,7 @@ Imports ESRI.ArcGIS.Geoprocessing
 ''' IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder.</summary>
 Public Class RasterAnalysisTests
 
-    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RasterAnalysisTests_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-
-    Public Sub New()
-        Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("RasterAnalysisTests_")
 
     ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
     Private Function Grid(ByVal name As String, ByVal rows As String) As String

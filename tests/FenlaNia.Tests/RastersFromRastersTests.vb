@@ -11,11 +11,7 @@ Imports ESRI.ArcGIS.Geoprocessing
 <Collection("RastersFromRasters")>
 Public Class RastersFromRastersTests
 
-    Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "RastersFromRasters_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-
-    Public Sub New()
-        Directory.CreateDirectory(m_dir)
-    End Sub
+    Private ReadOnly m_dir As String = TestSetup.NewFolder("RastersFromRasters_")
 
     ''' <summary>An ASCII grid, cell size 10, lower-left corner at the origin.</summary>
     Private Function Grid(ByVal name As String, ByVal rows As String) As String
