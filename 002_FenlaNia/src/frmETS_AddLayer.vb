@@ -286,7 +286,7 @@ Public Class frmETS_AddLayer
         End If
     End Sub
 
-    Private Sub DisplayTypeCombo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DisplayTypeCombo.TextChanged
+    Private Sub DisplayTypeCombo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DisplayTypeCombo.TextChanged, DisplayTypeCombo.SelectedIndexChanged
         ' AddButton reads displayType to pick the kind of definition to build.
         displayType = DisplayTypeCombo.Text
 
@@ -324,7 +324,7 @@ Public Class frmETS_AddLayer
     ''' Same steps as DisplayTypeCombo_TextChanged. A record type change also resets the definition
     ''' list.
     ''' </summary>
-    Private Sub RecordTypeCombo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecordTypeCombo.TextChanged
+    Private Sub RecordTypeCombo_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecordTypeCombo.TextChanged, RecordTypeCombo.SelectedIndexChanged
         'modifying the number of fields available for the user depending on the display
         If DisplayTypeCombo.Text = StringTable.GetStringSYS(41292) Or DisplayTypeCombo.Text = StringTable.GetStringSYS(41301) Then
             If RecordTypeCombo.Text = StringTable.GetStringSYS(50835) Or RecordTypeCombo.Text = StringTable.GetStringSYS(50854) Then

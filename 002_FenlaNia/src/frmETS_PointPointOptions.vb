@@ -203,10 +203,10 @@ Public Class frmETS_PointPointOptions
         End Try
     End Sub
     ''' <summary>
-    ''' Fires on every text change, including the one set in the constructor. Every definition gets
+    ''' Fires on every text change and pick, including the text set in the constructor. Every definition gets
     ''' the new type and a rebuilt preview image, so the Symbol column matches the graph type.
     ''' </summary>
-    Private Sub changeGraphType(ByVal sender As Object, ByVal e As EventArgs) Handles GraphTypeCombo.TextChanged
+    Private Sub changeGraphType(ByVal sender As Object, ByVal e As EventArgs) Handles GraphTypeCombo.TextChanged, GraphTypeCombo.SelectedIndexChanged
         Dim tmpProfile As ZalsaZo.pPoint = pPlugin.cControl.ColProfiles.Item(ProfileName)
         objType = GraphTypeCombo.Text
         'update the stored definitionlist with the proper symbology

@@ -124,17 +124,19 @@ Public Class ProfileDialogTests
     End Sub
 
     <Fact>
-    Public Sub AddingAPointLayerListsItsFieldsAndProposesAPointDisplay()
+    Public Sub AddingAPointLayerListsItsFieldsAndAddsItAsAPointProfile()
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
             AddWells()
             Dim a As FenlaNia.frmETS_AddLayer = Nothing, fields() As String = Nothing
             Dim drive As EventHandler = Sub()
                 a = Windows.Forms.Application.OpenForms.OfType(Of FenlaNia.frmETS_AddLayer)().FirstOrDefault()
                 If a Is Nothing OrElse fields IsNot Nothing OrElse Not a.Visible Then Return
-                a.cmbLay.Text = "wells"
-                Raise(a, "cmbLay_SelectedIndexChanged")
+                a.cmbLay.SelectedIndex = 0
                 fields = a.FieldListCombo.Items.Cast(Of String)().ToArray()
-                a.Close()
+                a.cmbSurface.SelectedItem = "plane"
+                a.FieldListCombo.SelectedItem = "NAME"
+                a.BufferTextBox.Text = "10"
+                a.GetType().GetMethod("AddWizard_FinishClick", Inst).Invoke(a, Nothing)
             End Sub
             AddHandler Windows.Forms.Application.Idle, drive
             ' The window's Add Layer action lists the map's feature layers for the dialog.
@@ -145,11 +147,15 @@ Public Class ProfileDialogTests
             Assert.Equal({"DEPTH"}, a.FieldsCombo.Items.Cast(Of String)().ToArray())
             Assert.Equal(App.StringTable.GetStringSYS(41281), a.DisplayTypeCombo.Text)
             Assert.Single(a.defList)
+            ' The profile it adds is drawn as points: the well 5 off the line at station 30.
+            Dim pp As pPoint = CType(f.cControl.ColProfiles("wells"), pPoint)
+            Assert.Equal(App.StringTable.GetStringSYS(41281), pp.Type)
+            Assert.Equal(30.0F, Assert.Single(pp.pointList).Station, 3)
         End Using
     End Sub
 
     <Fact>
-    Public Sub PointOptionsWithAWiderBufferTakeInTheWellBesideTheLine()
+    Public Sub PointOptionsWithAWiderBufferAndLinesTakeInTheWellBesideTheLineAsALine()
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
             AddWells()
             Dim pp As New pPoint("wells") With {.Type = App.StringTable.sw(41281), .Surface = "plane", .Buffer = 1}
@@ -157,10 +163,12 @@ Public Class ProfileDialogTests
             Using o As New FenlaNia.frmETS_PointPointOptions(f, "wells")
                 o.BufferBox.Text = "10"
                 o.SurfaceCombo.Text = "tin"
+                o.GraphTypeCombo.SelectedItem = App.StringTable.sw(41292)
                 Raise(o, "applySymbology")
             End Using
             ' The well lies 5 off the line at station 30; the surface there is z = 50 + 2 * 35.
             Assert.Equal("tin", pp.Surface)
+            Assert.Equal(App.StringTable.sw(41292), pp.Type)
             Dim sp As sPoint = Assert.Single(pp.pointList)
             Assert.Equal(30.0F, sp.Station, 3)
             Assert.Equal(120.0F, sp.bHeight, 3)

@@ -68,7 +68,7 @@ Namespace Global.App
     ' dialog's "every surface" entry.
     Public Module ProfileStatsNames
         Public Const ET_STATISTICS As String = "Statistics"
-        Public Const ET_STF_DIST_LONG As String = "Elevation change"
+        Public Const ET_STF_DIST_LONG As String = "Horizontal distance"
         Public Const ET_FLOW_DIST_TXT As String = "Slope distance"
         Public Const ET_STF_MINZ_TXT As String = "Minimum elevation"
         Public Const ET_STF_MAXZ_TXT As String = "Maximum elevation"
