@@ -21,24 +21,10 @@ Public Class RasterAnalysisTests
                                          rects.Select(Function(r) New Object() {TestShapes.Rectangle(r(0), r(1), r(2), r(3)), r(4)}).ToArray())
     End Function
 
-    ''' <summary>A raster given by its path, as a raster dataset value (a raster opened through a map
-    ''' layer stops at the hidden separator of the raster-name check).</summary>
-    Private Shared Function RasterValue(ByVal path As String) As IGPValue
-        Return New DERasterDatasetType().CreateValue(path)
-    End Function
-
-    ''' <summary>Fills the tool's parameters (text, or a value as it is), then Validate and Execute;
+    ''' <summary>Fills the tool's parameters (TestSetup.FillParameters), then Validate and Execute;
     ''' the error messages of both.</summary>
     Private Shared Function Run(ByVal tool As IGPFunction, ByVal ParamArray values() As Object) As List(Of String)
-        Dim params As IArray = tool.ParameterInfo
-        For i As Integer = 0 To values.Length - 1
-            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
-            If TypeOf values(i) Is IGPValue Then
-                p.Value = CType(values(i), IGPValue)
-            ElseIf values(i) IsNot Nothing Then
-                p.Value = p.DataType.CreateValue(CStr(values(i)))
-            End If
-        Next
+        Dim params As IArray = TestSetup.FillParameters(tool, values)
         Dim env As New GPEnvironmentManager
         Dim res As New List(Of String)
         Dim v As IGPMessages = tool.Validate(params, True, env)
@@ -69,7 +55,7 @@ Public Class RasterAnalysisTests
         ' run north-south at x = 10, 20, 30.
         Dim g As String = Grid("plane.asc", "5 15 25 35" & vbLf & "5 15 25 35" & vbLf & "5 15 25 35")
         Dim outFc As String = Path.Combine(m_dir, "cont.shp")
-        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), outFc, "10", "0", "false")
+        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, TestSetup.RasterValue(g), outFc, "10", "0", "false")
         Dim fc As IFeatureClass = StandInData.OpenFeatureClass(outFc)
         Assert.NotNull(fc)
         Dim heights As List(Of Object) = Rows(fc, "CONTOURHEI")
@@ -82,7 +68,7 @@ Public Class RasterAnalysisTests
             Assert.Equal(z, line.Point(i).Z, 9)
         Next
         ' Smoothed: the corners cut, more vertices.
-        Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), Path.Combine(m_dir, "smooth.shp"), "10", "0", "true")
+        Run(New FenlaNia.ETS_GPContoursFromRaster, TestSetup.RasterValue(g), Path.Combine(m_dir, "smooth.shp"), "10", "0", "true")
         Assert.True(CType(StandInData.OpenFeatureClass(Path.Combine(m_dir, "smooth.shp")).GetFeature(0).Shape, IPointCollection).PointCount > line.PointCount)
     End Sub
 
@@ -113,7 +99,7 @@ Public Class RasterAnalysisTests
     <Fact>
     Public Sub ContoursFromRasterAcceptBaseZeroAndRefuseANoughtInterval()
         Dim g As String = Grid("p2.asc", "5 15" & vbLf & "5 15")
-        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, RasterValue(g), Path.Combine(m_dir, "c0.shp"), "0", "0", "false")
+        Dim errs As List(Of String) = Run(New FenlaNia.ETS_GPContoursFromRaster, TestSetup.RasterValue(g), Path.Combine(m_dir, "c0.shp"), "0", "0", "false")
         Assert.Contains(errs, Function(e) e.Contains("Contour Interval must be greater than 0"))
         Assert.DoesNotContain(errs, Function(e) e.Contains("Base Contour"))
         Assert.Contains(errs, Function(e) e.Contains("the interval must be greater than 0"))
@@ -126,7 +112,7 @@ Public Class RasterAnalysisTests
         ' Zone 1 covers all four cells, zone 2 the western column (1 and 3).
         Dim zones As String = Rectangles("zones", New Double() {0, 0, 20, 20, 0}, New Double() {0, 0, 10, 20, 0})
         Dim outFc As String = Path.Combine(m_dir, "MIN.shp")
-        Run(New FenlaNia.ETS_GPZonalStatistics, zones, RasterValue(g), outFc, "DEM")
+        Run(New FenlaNia.ETS_GPZonalStatistics, zones, TestSetup.RasterValue(g), outFc, "DEM")
         Dim fc As IFeatureClass = StandInData.OpenFeatureClass(outFc)
         Assert.NotNull(fc)
         Assert.Equal({1.0, 1.0}, Rows(fc, "DEM_RS_MIN").Select(Function(v) CDbl(v)).ToArray())
@@ -140,7 +126,7 @@ Public Class RasterAnalysisTests
         Dim donut As Polygon = TestShapes.Rectangle(0, 0, 30, 30)
         donut.Parts.Add(TestShapes.Rectangle(10, 10, 20, 20).Parts(0))
         Dim ring As String = TestShapes.WriteShapefile(m_dir, "ring", esriGeometryType.esriGeometryPolygon, False, {("LEVEL", esriFieldType.esriFieldTypeDouble)}, {donut, 0.0})
-        Run(New FenlaNia.ETS_GPZonalStatistics, ring, RasterValue(g3), Path.Combine(m_dir, "MIN3.shp"), "DEM")
+        Run(New FenlaNia.ETS_GPZonalStatistics, ring, TestSetup.RasterValue(g3), Path.Combine(m_dir, "MIN3.shp"), "DEM")
         Dim fc3 As IFeatureClass = StandInData.OpenFeatureClass(Path.Combine(m_dir, "MIN3.shp"))
         Assert.Equal({40.0}, Rows(fc3, "DEM_RS_SUM").Select(Function(v) CDbl(v)).ToArray())
         Assert.Equal(800, CType(fc3.GetFeature(0).Shape, IArea).Area, 6)
@@ -158,7 +144,7 @@ Public Class RasterAnalysisTests
         Dim params As IArray = tool.ParameterInfo
         Dim exprIndex As Integer = params.Count - 1
         Dim p0 As IGPParameterEdit = CType(params.Element(0), IGPParameterEdit)
-        p0.Value = RasterValue(a)
+        p0.Value = TestSetup.RasterValue(a)
         Dim pe As IGPParameterEdit = CType(params.Element(exprIndex), IGPParameterEdit)
         pe.Value = pe.DataType.CreateValue(nameA & " * 2 + 1")
         Dim m As IGPMessages = tool.Validate(params, True, New GPEnvironmentManager)

@@ -23,22 +23,10 @@ Public Class RastersFromRastersTests
         Return TestShapes.WriteShapefile(m_dir, name, esriGeometryType.esriGeometryPolygon, False, {}, New Object() {TestShapes.Rectangle(x0, y0, x1, y1)})
     End Function
 
-    Private Shared Function RasterValue(ByVal path As String) As IGPValue
-        Return New DERasterDatasetType().CreateValue(path)
-    End Function
-
-    ''' <summary>Fills the tool's parameters (text, or a value as it is), then Validate and (unless
+    ''' <summary>Fills the tool's parameters (TestSetup.FillParameters), then Validate and (unless
     ''' validateOnly) Execute; the messages of Validate by parameter index and the errors of Execute.</summary>
     Private Shared Function Run(ByVal tool As IGPFunction, ByRef validation As IGPMessages, ByVal validateOnly As Boolean, ByVal ParamArray values() As Object) As List(Of String)
-        Dim params As IArray = tool.ParameterInfo
-        For i As Integer = 0 To values.Length - 1
-            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
-            If TypeOf values(i) Is IGPValue Then
-                p.Value = CType(values(i), IGPValue)
-            ElseIf values(i) IsNot Nothing Then
-                p.Value = p.DataType.CreateValue(CStr(values(i)))
-            End If
-        Next
+        Dim params As IArray = TestSetup.FillParameters(tool, values)
         Dim env As New GPEnvironmentManager
         validation = tool.Validate(params, True, env)
         Dim res As New List(Of String)
@@ -76,7 +64,7 @@ Public Class RastersFromRastersTests
     <InlineData("RasterCutFill")>
     <InlineData("RasterVolume")>
     Public Sub EachToolStopsAtTheHiddenNameSeparator(ByVal job As String)
-        Dim dem As IGPValue = RasterValue(Grid("dem.asc", "5 15 25" & vbLf & "5 15 25" & vbLf & "5 15 25"))
+        Dim dem As IGPValue = TestSetup.RasterValue(Grid("dem.asc", "5 15 25" & vbLf & "5 15 25" & vbLf & "5 15 25"))
         Dim o As String = Path.Combine(m_dir, "out.asc")
         Dim errs As List(Of String)
         Select Case job
@@ -103,9 +91,9 @@ Public Class RastersFromRastersTests
     <Fact>
     Public Sub AspectTakesWholeNumberGridsAndRefusesFloats()
         Dim v As IGPMessages = Nothing
-        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, TestSetup.RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
         Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
-        Run(New FenlaNia.ETS_GPRasterAspect, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Run(New FenlaNia.ETS_GPRasterAspect, v, True, TestSetup.RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
         Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
         Assert.Contains("must be byte, short or int pixel type", v.GetMessage(0).Description)
     End Sub
@@ -115,9 +103,9 @@ Public Class RastersFromRastersTests
     <Fact>
     Public Sub CleanBoundariesTakesFloatGridsAndRefusesWholeNumbers()
         Dim v As IGPMessages = Nothing
-        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, TestSetup.RasterValue(Grid("f.asc", "1.5 2" & vbLf & "3 4")))
         Assert.NotEqual(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
-        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
+        Run(New FenlaNia.ETS_GPCleanBoundaries, v, True, TestSetup.RasterValue(Grid("i.asc", "1 2" & vbLf & "3 4")))
         Assert.Contains("must be floating point", v.GetMessage(0).Description)
         Assert.Equal(esriGPMessageType.esriGPMessageTypeError, v.GetMessage(0).Type)
     End Sub

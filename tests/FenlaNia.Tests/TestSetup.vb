@@ -2,13 +2,36 @@ Imports System.IO
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.esriSystem
 
-''' <summary>Setups several test classes share: a temp folder of their own, a map over a plane.</summary>
+''' <summary>Setups several test classes share: a temp folder of their own, a map over a plane, a GP tool's parameters.</summary>
 Friend Module TestSetup
 
     ''' <summary>A new folder in the temp folder, named prefix and a short unique part; returns its path.</summary>
     Public Function NewFolder(ByVal prefix As String) As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
+    End Function
+
+    ''' <summary>A raster given by its path, as a raster dataset value (a raster opened through a map
+    ''' layer stops at the hidden separator of the raster-name check).</summary>
+    Public Function RasterValue(ByVal path As String) As IGPValue
+        Return New DERasterDatasetType().CreateValue(path)
+    End Function
+
+    ''' <summary>Fills the tool's parameters in order (text, or a value as it is; Nothing leaves one
+    ''' unset) and returns them.</summary>
+    Public Function FillParameters(ByVal tool As IGPFunction, ByVal values() As Object) As IArray
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To values.Length - 1
+            Dim p As IGPParameterEdit = CType(params.Element(i), IGPParameterEdit)
+            If TypeOf values(i) Is IGPValue Then
+                p.Value = CType(values(i), IGPValue)
+            ElseIf values(i) IsNot Nothing Then
+                p.Value = p.DataType.CreateValue(CStr(values(i)))
+            End If
+        Next
+        Return params
     End Function
 
     ''' <summary>A map (set as the extension's application) of one layer a path, in order.</summary>
