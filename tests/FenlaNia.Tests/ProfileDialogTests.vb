@@ -150,8 +150,38 @@ Public Class ProfileDialogTests
             ' The profile it adds is drawn as points: the well 5 off the line at station 30.
             Dim pp As pPoint = CType(f.cControl.ColProfiles("wells"), pPoint)
             Assert.Equal(App.StringTable.GetStringSYS(41281), pp.Type)
-            Assert.Equal(30.0F, Assert.Single(pp.pointList).Station, 3)
+            Dim sp As sPoint = Assert.Single(pp.pointList)
+            Assert.Equal(30.0F, sp.Station, 3)
+            ' It carries the category entry's field, which styles it from the definitions.
+            Assert.Equal(App.StringTable.GetStringSYS(51009), sp.pCategory)
         End Using
+    End Sub
+
+    ''' <summary>Wells P1 at (50, 35) on ground 120 and P2 at (70, 30) on ground 130, with DEPTH
+    ''' 12.5 and none, and SAND 2 and 4, within 10 of the line, read by each record type.</summary>
+    <Fact>
+    Public Sub PointFieldsAreReadAsDepthsStackedThicknessesOrElevations()
+        TestSetup.MapWithPlane(m_dir)
+        Dim p1 As IPoint = New ESRI.ArcGIS.Geometry.Point, p2 As IPoint = New ESRI.ArcGIS.Geometry.Point
+        p1.PutCoords(50, 35)
+        p2.PutCoords(70, 30)
+        AddPointLayer("wells", False, {("DEPTH", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble), ("SAND", ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)}, New Object() {p1, 12.5, 2.0}, New Object() {p2, Nothing, 4.0})
+        Dim S As Func(Of Integer, String) = AddressOf App.StringTable.GetStringSYS
+        Dim defs = Function(names As String()) names.Select(Function(n) New graphDefinition(n, S(41301), n)).ToList()
+        Dim heights = Function(l As List(Of sPoint)) l.Select(Function(p) (p.Station, p.pHeight, p.bHeight, p.pCategory)).ToArray()
+        Const None As Single = -1000000000.0F
+        Dim noData As String = App.StringTable.sw(42507)
+        ' A depth field as bars runs from the ground down by the depth; P2's missing depth is no data.
+        Assert.Equal({(30.0F, 120.0F, 107.5F, "DEPTH"), (50.0F, None, None, noData)},
+                     heights(App.SurfaceLayerHelpers.ET_fillPointProfile(Line(), "wells", "plane", "", 10, S(41301), S(50835), False, defs({"DEPTH"}))))
+        ' Stacked, SAND starts where DEPTH ended; below P2's missing depth it starts at the ground.
+        Assert.Equal({(30.0F, 120.0F, 107.5F, "DEPTH"), (30.0F, 107.5F, 105.5F, "SAND"), (50.0F, None, None, noData), (50.0F, 130.0F, 126.0F, "SAND")},
+                     heights(App.SurfaceLayerHelpers.ET_fillPointProfile(Line(), "wells", "plane", "", 10, S(41301), S(50835), True, defs({"DEPTH", "SAND"}))))
+        ' As an elevation, SAND is the height itself; as a height above, it adds to the point's top.
+        Assert.Equal({(30.0F, 2.0F, 120.0F, "SAND"), (50.0F, 4.0F, 130.0F, "SAND")},
+                     heights(App.SurfaceLayerHelpers.ET_fillPointProfile(Line(), "wells", "plane", "", 10, S(41281), S(50865), False, defs({"SAND"}))))
+        Assert.Equal({(30.0F, 122.0F, 120.0F, "SAND"), (50.0F, 134.0F, 130.0F, "SAND")},
+                     heights(App.SurfaceLayerHelpers.ET_fillPointProfile(Line(), "wells", "plane", "", 10, S(41281), S(50854), False, defs({"SAND"}))))
     End Sub
 
     <Fact>
@@ -159,6 +189,7 @@ Public Class ProfileDialogTests
         Using f As FenlaNia.frmETS_Profile = OpenWindow()
             AddWells()
             Dim pp As New pPoint("wells") With {.Type = App.StringTable.sw(41281), .Surface = "plane", .Buffer = 1}
+            pp.definitionList.Add(New graphDefinition(App.StringTable.GetStringSYS(51009), pp.Type, "wells"))
             f.cControl.addProfile(pp)
             Using o As New FenlaNia.frmETS_PointPointOptions(f, "wells")
                 o.BufferBox.Text = "10"

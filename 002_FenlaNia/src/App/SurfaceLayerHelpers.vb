@@ -339,9 +339,16 @@ Module SurfaceLayerHelpers
     End Function
 
     ''' <summary>
-    ''' The points of a point layer within buffer of the line, in station order: bHeight is the
-    ''' surface's height there (none without a surface), pHeight the point's own Z, or the surface
-    ''' height when the point has none. Description is the value in nameField.
+    ''' The points of a point layer within buffer of the line, in station order, one entry per
+    ''' definition in defList's order, with pCategory the definition's pField. Ground is the
+    ''' surface's height at the point (none without a surface), top the point's own Z or else the
+    ''' ground. The category entry (51009) is the point itself: pHeight top, bHeight ground. A field
+    ''' definition turns the feature's value v into a height h from a base: with record type 50835
+    ''' h = base - v, with 50854 h = base + v, with any other h = v. The base is top, or, when
+    ''' stacked, where the point's previous field entry ended. Points display puts the entry at h
+    ''' (pHeight h, bHeight ground); Lines and Bars run from the base (pHeight) to h (bHeight). A
+    ''' null value gives no heights and the no-data category (42507). Description is the value in
+    ''' nameField.
     ''' </summary>
     Public Function ET_fillPointProfile(ByVal pPolyline As IPolyline, ByVal layerName As String, ByVal surfName As String, ByVal nameField As String, ByVal buffer As Single, ByVal dType As String, ByVal elevationType As String, ByVal bStacked As Boolean, ByVal defList As List(Of FenlaNia.ZalsaZo.graphDefinition)) As List(Of FenlaNia.ZalsaZo.sPoint)
         Dim result As New List(Of FenlaNia.ZalsaZo.sPoint)
@@ -360,19 +367,52 @@ Module SurfaceLayerHelpers
                     Dim dist As Double, station As Double
                     Nearest(line, pt.X, pt.Y, station, dist)
                     If dist <= buffer Then
-                        Dim sp As New FenlaNia.ZalsaZo.sPoint
-                        sp.Station = CSng(station)
                         Dim zs As Double = If(surf Is Nothing, Double.NaN, surf(pt.X, pt.Y))
-                        sp.bHeight = If(Double.IsNaN(zs), NO_HEIGHT, CSng(zs))
-                        sp.pHeight = If(Double.IsNaN(pt.Z), sp.bHeight, CSng(pt.Z))
-                        sp.Description = If(fieldIx > -1, Convert.ToString(pF.Value(fieldIx)), String.Empty)
-                        sp.pCategory = String.Empty
-                        result.Add(sp)
+                        Dim ground As Single = If(Double.IsNaN(zs), NO_HEIGHT, CSng(zs))
+                        Dim top As Single = If(Double.IsNaN(pt.Z), ground, CSng(pt.Z))
+                        Dim fromH As Single = top
+                        For Each def As FenlaNia.ZalsaZo.graphDefinition In defList
+                            Dim sp As New FenlaNia.ZalsaZo.sPoint
+                            sp.Station = CSng(station)
+                            sp.Description = If(fieldIx > -1, Convert.ToString(pF.Value(fieldIx)), String.Empty)
+                            sp.pCategory = def.pField
+                            If def.pField = StringTable.GetStringSYS(51009) Then
+                                sp.pHeight = top
+                                sp.bHeight = ground
+                            Else
+                                Dim v As Object = pF.Value(pFC.FindField(def.pField))
+                                If v Is Nothing OrElse IsDBNull(v) Then
+                                    sp.pHeight = NO_HEIGHT
+                                    sp.bHeight = NO_HEIGHT
+                                    sp.pCategory = StringTable.sw(42507)
+                                Else
+                                    Dim base As Single = If(bStacked, fromH, top)
+                                    Dim h As Single
+                                    If elevationType = StringTable.GetStringSYS(50835) Then
+                                        h = If(base = NO_HEIGHT, NO_HEIGHT, base - CSng(v))
+                                    ElseIf elevationType = StringTable.GetStringSYS(50854) Then
+                                        h = If(base = NO_HEIGHT, NO_HEIGHT, base + CSng(v))
+                                    Else
+                                        h = CSng(v)
+                                    End If
+                                    If dType = StringTable.GetStringSYS(41281) Then
+                                        sp.pHeight = h
+                                        sp.bHeight = ground
+                                    Else
+                                        sp.pHeight = base
+                                        sp.bHeight = h
+                                    End If
+                                    fromH = h
+                                End If
+                            End If
+                            result.Add(sp)
+                        Next
                     End If
                 End If
                 pF = cursor.NextFeature
             End While
-            result.Sort(Function(a, b) a.Station.CompareTo(b.Station))
+            ' A stable sort, so a point's entries keep the definitions' order.
+            result = result.OrderBy(Function(a) a.Station).ToList()
         Catch ex As Exception
             LogFile.ET_WriteLogEntry("Error: " & ex.Message & SpatialFunctions.ET_GetVerString(), "SurfaceLayerHelpers.ET_fillPointProfile", False)
         End Try
