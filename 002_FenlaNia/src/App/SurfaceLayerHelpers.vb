@@ -371,10 +371,11 @@ Module SurfaceLayerHelpers
                         Dim ground As Single = If(Double.IsNaN(zs), NO_HEIGHT, CSng(zs))
                         Dim top As Single = If(Double.IsNaN(pt.Z), ground, CSng(pt.Z))
                         Dim fromH As Single = top
+                        Dim desc As String = If(fieldIx > -1, Convert.ToString(pF.Value(fieldIx)), String.Empty)
                         For Each def As FenlaNia.ZalsaZo.graphDefinition In defList
                             Dim sp As New FenlaNia.ZalsaZo.sPoint
                             sp.Station = CSng(station)
-                            sp.Description = If(fieldIx > -1, Convert.ToString(pF.Value(fieldIx)), String.Empty)
+                            sp.Description = desc
                             sp.pCategory = def.pField
                             If def.pField = StringTable.GetStringSYS(51009) Then
                                 sp.pHeight = top
