@@ -173,7 +173,7 @@ Namespace BrightIdeasSoftware
             End If
         End Sub
 
-        Public Sub RefreshObject(ByVal model As Object)
+        Public Overridable Sub RefreshObject(ByVal model As Object)
             For Each item As ListViewItem In Items
                 Dim oi As OLVListItem = TryCast(item, OLVListItem)
                 If oi IsNot Nothing AndAlso oi.RowObject Is model Then FillItem(oi)
@@ -419,6 +419,11 @@ Namespace BrightIdeasSoftware
             For Each child As Object In children
                 AddBranch(rows, child, model, depth + 1)
             Next
+        End Sub
+
+        ''' <summary>Rebuilds the rows, so that the model's branch asks ChildrenGetter again.</summary>
+        Public Overrides Sub RefreshObject(ByVal model As Object)
+            BuildList()
         End Sub
 
         Protected Overrides Function IndentOf(ByVal model As Object) As Integer

@@ -191,10 +191,13 @@ Public Class ProfileDialogTests
             Dim pp As New pPoint("wells") With {.Type = App.StringTable.sw(41281), .Surface = "plane", .Buffer = 1}
             pp.definitionList.Add(New graphDefinition(App.StringTable.GetStringSYS(51009), pp.Type, "wells"))
             f.cControl.addProfile(pp)
+            ' The tree takes the new profile as the window does when it is activated.
+            f.ProfileTreeList.Roots = f.cControl.colNames
             Using o As New FenlaNia.frmETS_PointPointOptions(f, "wells")
                 o.BufferBox.Text = "10"
                 o.SurfaceCombo.Text = "tin"
                 o.GraphTypeCombo.SelectedItem = App.StringTable.sw(41292)
+                CType(o.DefinitionListView.Objects(0), graphDefinition).pColor = Drawing.Color.Blue
                 Raise(o, "applySymbology")
             End Using
             ' The well lies 5 off the line at station 30; the surface there is z = 50 + 2 * 35.
@@ -204,6 +207,9 @@ Public Class ProfileDialogTests
             Assert.Equal(30.0F, sp.Station, 3)
             Assert.Equal(120.0F, sp.bHeight, 3)
             Assert.Equal(120.0, pp.MaxHeight, 3)
+            ' The tree's row under the profile shows the definition's new colour.
+            Dim row = f.ProfileTreeList.Items.Cast(Of BrightIdeasSoftware.OLVListItem)().Single(Function(i) f.ProfileTreeList.GetParent(i.RowObject) Is f.cControl.colNames(0))
+            Assert.Equal(Drawing.Color.Blue.ToArgb(), CType(f.ProfileTreeList.SmallImageList.Images(row.ImageKey), Drawing.Bitmap).GetPixel(8, 8).ToArgb())
         End Using
     End Sub
 
