@@ -50,7 +50,7 @@ Partial Public Class Wizard
 
                 'test that the property has a valid index
                 'get the control, make sure this is a valid index
-                m_lStartItem = Pages.Count
+                m_lStartItem = Pages.Count - 1
 
             End If
 
@@ -383,6 +383,11 @@ Partial Public Class Wizard
             If Not SelPage Is Nothing Then
                 Me.Controls.Remove(SelPage)
             End If
+
+            If m_lCurrentItem > Pages.Count - 1 Then
+                m_lCurrentItem = Math.Max(Pages.Count - 1, 0)
+            End If
+            SetPageProperties()
 
             ' Refresh repaints at once rather than queueing the repaint, so the removed page
             ' disappears immediately.
