@@ -164,11 +164,13 @@ Public Class WizardDesigner : Inherits System.Windows.Forms.Design.ControlDesign
     ''' <param name="e"></param>
     Friend Sub OnAddPage(ByVal sender As Object, ByVal e As EventArgs)
 
+        Dim oTransaction As System.ComponentModel.Design.DesignerTransaction = Nothing
+
         Try
 
             Dim oDesignerHost As System.ComponentModel.Design.IDesignerHost = GetService(GetType(IDesignerHost))
             Dim oIComponentChangeService As System.ComponentModel.Design.IComponentChangeService = GetService(GetType(IComponentChangeService))
-            Dim oTransaction As System.ComponentModel.Design.DesignerTransaction = oDesignerHost.CreateTransaction(ResStrings.DESIGNERTRANSACTION_ADDPAGE)
+            oTransaction = oDesignerHost.CreateTransaction(ResStrings.DESIGNERTRANSACTION_ADDPAGE)
 
             ' Raised before Pages changes so undo and serialization can record the prior state;
             ' OnComponentChanged closes the pair.
@@ -203,6 +205,7 @@ Public Class WizardDesigner : Inherits System.Windows.Forms.Design.ControlDesign
 
         Catch oEx As Exception
 
+            If oTransaction IsNot Nothing Then oTransaction.Cancel()
             Throw oEx
 
         End Try
@@ -216,6 +219,8 @@ Public Class WizardDesigner : Inherits System.Windows.Forms.Design.ControlDesign
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Friend Sub OnRemovePage(ByVal sender As Object, ByVal e As EventArgs)
+
+        Dim oDesignerTransaction As System.ComponentModel.Design.DesignerTransaction = Nothing
 
         Try
 
@@ -232,7 +237,7 @@ Public Class WizardDesigner : Inherits System.Windows.Forms.Design.ControlDesign
 
             ' The transaction opens only after the empty-selection check, so the early exit leaves
             ' none open.
-            Dim oDesignerTransaction As System.ComponentModel.Design.DesignerTransaction = oIDesignerHost.CreateTransaction(ResStrings.DESIGNERTRANSACTION_REMOVEPAGE)
+            oDesignerTransaction = oIDesignerHost.CreateTransaction(ResStrings.DESIGNERTRANSACTION_REMOVEPAGE)
 
             ' notify component change service that we are about to change a component, raises the ComponentChanging event
             oIComponentChangeService.OnComponentChanging(designerWizard, Nothing)
@@ -253,6 +258,7 @@ Public Class WizardDesigner : Inherits System.Windows.Forms.Design.ControlDesign
             End If
 
         Catch oEx As Exception
+            If oDesignerTransaction IsNot Nothing Then oDesignerTransaction.Cancel()
             ' Errors here are shown as messages, not rethrown. An empty Pages collection gets the
             ' fixed no-page message.
             If (designerWizard.Pages.Count <= 0) Then
