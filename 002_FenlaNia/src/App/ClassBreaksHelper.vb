@@ -30,7 +30,7 @@ Module ClassBreaksHelper
     Public Function ET_ClassBreaksFromFile(ByVal sInFileName As String, ByVal bPer As Boolean) As Object
         'use the VB runtime to read in a file of class breaks
         Dim fileClsBrk As FileInfo
-        Dim fFileReader As StreamReader
+        Dim fFileReader As StreamReader = Nothing
         Dim sBuff As String
         Dim fPrev As Double
         Dim fMax As Double
@@ -108,6 +108,8 @@ Module ClassBreaksHelper
         Catch ex As Exception
             ET_WriteLogEntry(Err.Description & ET_GetVerString(), "modClassBreaks", False)
             ET_ClassBreaksFromFile = Nothing
+        Finally
+            If fFileReader IsNot Nothing Then fFileReader.Close()
         End Try
 
     End Function
