@@ -480,7 +480,9 @@ Module GraphicElementHelpers
 
                 pGraphicsCont.AddElement(pEle, 0)
 
-                ' Only the polyline's own envelope is redrawn, not the whole view.
+                ' Only the polyline element's drawn bounds are redrawn, not the whole view.
+                pENV = New Envelope
+                pEle.QueryBounds(pAv.ScreenDisplay, pENV)
                 pAv.PartialRefresh(esriViewDrawPhase.esriViewGraphics, Nothing, pENV)
 
             End If
@@ -736,7 +738,9 @@ Module GraphicElementHelpers
                     ' later matches stay.
                     If bLast = True Then
                         If bDone = False Then
-                            pENV.Union(pElement.Geometry.Envelope())
+                            Dim pEnvLast As IEnvelope = New Envelope
+                            pElement.QueryBounds(pDisp, pEnvLast)
+                            pENV.Union(pEnvLast)
                             pGC.DeleteElement(pElement)
                             bDone = True
                         End If
