@@ -1180,7 +1180,7 @@ NextLayer:
             pFeatureLayer = pEnumLayer.Next
             While Not pFeatureLayer Is Nothing
                 If pFeatureLayer.Valid Then
-                    If TypeOf pFeatureLayer Is IFeatureLayer Then
+                    If TypeOf pFeatureLayer Is IFeatureLayer AndAlso pFeatureLayer.Name = sName Then
                         Return gETPolylineType 'esriGeometryPolyline
                     End If
                 End If
