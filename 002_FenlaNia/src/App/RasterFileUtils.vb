@@ -148,8 +148,8 @@ Namespace Global.App
                     Return String.Empty
                 End If
             Catch
-                ' Any exception returns an empty name and leaves sMessage as it was before the
-                ' failure.
+                ' Any exception returns an empty name and sets sMessage to the error description.
+                sMessage = Err.Description
                 Return String.Empty
             Finally
                 pDlg = Nothing
