@@ -60,8 +60,8 @@ Module RegistryConfig
         TmpVal = ""
         i = 0
         x = RegOpenKeyEx(hKey, sKey, 0, 1, phkResult)
-        ' A nonzero result from RegOpenKeyEx skips the loop. A nonzero result from RegEnumValue
-        ' ends it, including when the index runs past the last value.
+        ' A nonzero result from RegOpenKeyEx skips the loop. A nonzero result from RegEnumValue,
+        ' other than more-data, ends it, including when the index runs past the last value.
         Do While x = 0 And Not bFound
 
             '------------------------------------------------------------
@@ -71,8 +71,8 @@ Module RegistryConfig
             '------------------------------------------------------------
             tmpName = Space(255)
             ' On input the sizes give the 255-character buffer capacity, and on return they hold
-            ' the actual lengths. A name or value too large for the buffers makes the call return
-            ' nonzero and ends the search.
+            ' the actual lengths. A name or value too large for the buffers is skipped and the
+            ' search goes on.
             KeyValSize = Len(tmpName)
             KeyValData = Space(255)
             KeyValDataSize = Len(KeyValData)
@@ -89,8 +89,10 @@ Module RegistryConfig
                     bFound = True
                     ' For string values the returned data size counts the terminating null, so one
                     ' character is dropped: "abc" comes back with size 4.
-                    TmpVal = Left(KeyValData, KeyValDataSize - 1)
+                    TmpVal = Left(KeyValData, Math.Max(KeyValDataSize - 1, 0))
                 End If
+            ElseIf x = 234 Then
+                x = 0
             End If
 
             i = i + 1
@@ -135,7 +137,7 @@ Module RegistryConfig
                 rdir = New DirectoryInfo(ipath)
 
                 If Not rdir.Exists() Then
-                    rdir.CreateSubdirectory("Valvilor Technologies")
+                    rdir.Create()
                 End If
 
                 rdir = New DirectoryInfo(ipath)
@@ -148,7 +150,7 @@ Module RegistryConfig
                 rdir = New DirectoryInfo(ipath)
                 ipath = ipath & "\Config"
 
-                If Not rdir.Exists() Then
+                If Not Directory.Exists(ipath) Then
                     rdir.CreateSubdirectory("Config")
                 End If
 
