@@ -343,7 +343,7 @@ Partial Module SpatialFunctions
         pNumDecSep = System.Globalization.CultureInfo.CurrentCulture
 
         sDispName = pNumDecSep.DisplayName    'name of culture (i.e. English (United Kingdom))
-        chDecSep = pNumDecSep.NumberFormat.CurrencyDecimalSeparator.Chars(0) 'Decimal Separator (i.e. ,)
+        chDecSep = pNumDecSep.NumberFormat.NumberDecimalSeparator.Chars(0) 'Decimal Separator (i.e. ,)
 
         ' True means reject, as in ET_CheckInteger. The decimal separator is additionally accepted
         ' while the resulting text stays numeric.
@@ -365,9 +365,8 @@ Partial Module SpatialFunctions
         pNumDecSep = System.Globalization.CultureInfo.CurrentCulture
 
         sDispName = pNumDecSep.DisplayName 'name of culture (i.e. English (United Kingdom))
-        ' The separator comes from the culture's currency format, not its number format, and only
-        ' its first character is used.
-        chDecSep = pNumDecSep.NumberFormat.CurrencyDecimalSeparator.Chars(0) 'Decimal Separator (i.e. ,)
+        ' Only the first character of the culture's number decimal separator is used.
+        chDecSep = pNumDecSep.NumberFormat.NumberDecimalSeparator.Chars(0) 'Decimal Separator (i.e. ,)
 
         Return chDecSep
     End Function
@@ -687,29 +686,29 @@ Partial Module SpatialFunctions
             pLU = pGCS.CoordinateUnit
             dUnitIn = pLU.MetersPerUnit
             ' The input unit is squared to get square meters per square input unit. For example, a
-            ' 2 m unit gives 4, which with a denominator of 100 gives 0.04.
+            ' 2 m unit gives 4, which with a denominator of 10000 gives 0.0004.
             dUnitInSqr = dUnitIn ^ 2
             ' sUnitOut must match a case label exactly, including its leading space. Any other
             ' text returns the neutral factor 1.
             Select Case sUnitOut
                 Case " akry"
-                    dDenom = 1
-                Case " Metry ?tvere?n?"
-                    dDenom = 1000000.0#
-                Case " Mile ?tvere?n? Americk?"
-                    dDenom = 10000
-                Case " Palce ?tvere?n?"
-                    dDenom = 0.09290304
-                Case " Yardy ?tvere?n?"
-                    dDenom = 2589988.11
-                Case "Stopy ?tvere?n? Am?ri?ansk?"
                     dDenom = 4046.856
-                Case " Akr ?rovest?"
+                Case " Metry ?tvere?n?"
+                    dDenom = 1
+                Case " Mile ?tvere?n? Americk?"
+                    dDenom = 2589988.11
+                Case " Palce ?tvere?n?"
+                    dDenom = 0.00064516
+                Case " Yardy ?tvere?n?"
                     dDenom = 0.83612736#
+                Case "Stopy ?tvere?n? Am?ri?ansk?"
+                    dDenom = 0.09290304
+                Case " Akr ?rovest?"
+                    dDenom = 4046.8726
                 Case " Kilometry ?tvere?n?"
-                    dDenom = 1000.0#
+                    dDenom = 1000000.0#
                 Case " Hektary"
-                    dDenom = 100.0#
+                    dDenom = 10000.0#
                 Case Else
                     Return 1
             End Select
