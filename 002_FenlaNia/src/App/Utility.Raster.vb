@@ -477,7 +477,7 @@ Module GridUtilities
                 pPointBS.X = BlSiX
                 pPointBS.Y = BlSIy
                 'work out blocks in dataset
-                iBlocks = CInt(Math.Round(iCols / BlSiX + 0.49) * Math.Round(iRows / BlSIy + 0.49))
+                iBlocks = CInt(Math.Ceiling(iCols / BlSiX) * Math.Ceiling(iRows / BlSIy))
 
                 ' Lets pending window messages run before this band's progress dialog is created.
                 System.Windows.Forms.Application.DoEvents()
@@ -485,6 +485,7 @@ Module GridUtilities
                     pTrackCan = New Display.CancelTracker()
                     pTrackCan.CheckTime = 10
 
+                    If pProgDlg IsNot Nothing Then pProgDlg.HideDialog()
                     pPBF = New ArcF.ProgressDialogFactory
                     ' A new dialog and tracker are made for every band, and the range is that
                     ' band's block count, so the bar restarts for each band.
@@ -628,7 +629,7 @@ Module GridUtilities
                                         End If
                                         pPB_Val.SetValue(CSng(dcellVal), Xcount, Ycount)
                                     ElseIf sOutType = My.Resources.Floating_Point_Double Then
-                                        If dcellVal < -3.4028235E+38 Or dcellVal > 3.4028235E+38 Then
+                                        If dcellVal < Double.MinValue Or dcellVal > Double.MaxValue Then
                                             dcellVal = dNoDataOut
                                             pPB_Val.SetValue(CDbl(dcellVal), Xcount, Ycount)
                                             Continue For
@@ -684,6 +685,7 @@ Module GridUtilities
 
                 'release cache for that raster
                 pRawPixelsOut.ReturnCache(pVal)
+                pVal = Nothing
 
                 'compute raster statistics for the band in out-raster
                 lTotal = 8
@@ -721,12 +723,14 @@ Module GridUtilities
             pPointO = Nothing
             pPointBS = Nothing
             pPB_BS = Nothing
+            If pVal IsNot Nothing Then pRawPixelsOut.ReturnCache(pVal)
             pVal = Nothing
             pBCOut = Nothing
             pRBDataset = Nothing
             pStats = Nothing
             pRawPixelsOut = Nothing
             pPBF = Nothing
+            If pProgDlg IsNot Nothing Then pProgDlg.HideDialog()
             pProgDlg = Nothing
             pStepProg = Nothing
             pTrackCan = Nothing
@@ -940,7 +944,7 @@ Module GridUtilities
         ' The sign is dropped, so -125 and 125 give the same offset. With 10-unit cells, 125 has
         ' remainder 5, which is not above half a cell, so the result is CInt(12.5) = 12.
         dReal = Math.Abs(dReal)
-        If (dReal Mod dCell) > (dCell * 0.5) Then lOffset = CInt(dReal / dCell) + 1 Else lOffset = CInt(dReal / dCell)
+        If (dReal Mod dCell) > (dCell * 0.5) Then lOffset = CInt(Math.Floor(dReal / dCell)) + 1 Else lOffset = CInt(dReal / dCell)
         Return lOffset
 
     End Function
