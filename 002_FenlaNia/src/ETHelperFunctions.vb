@@ -104,7 +104,7 @@ Public Module ETHelperFunctions
     Public Function ET_CheckOutput(ByRef checkFC As FCdetails, ByRef sMessage As String) As Boolean
 
         ' ## Check for write permission to output folder
-        Select Case ET_IsFolderWriteble(checkFC.locationPath)
+        Select Case ET_IsFolderWriteble(checkFC.fullName)
             Case True
             Case Else
                 sMessage = "ArcGIS does not have permission to write to the specified location." & vbNewLine & "Please choose another location for the output data."
@@ -167,8 +167,8 @@ Public Module ETHelperFunctions
             pDoc = pApp.Document
             pMap = pDoc.FocusMap
 
-            ' With no layers this returns False before the stand-alone tables are looked at.
-            If pMap.LayerCount = 0 Then Return False
+            ' With no layers and no stand-alone tables this returns False at once.
+            If pMap.LayerCount = 0 And CType(pMap, IStandaloneTableCollection).StandaloneTableCount = 0 Then Return False
 
             ' ## Search the Map for existing layer(s) with the same name and avoid making duplicates
             pUID.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}" ' IFeatureLayer UID
@@ -188,7 +188,7 @@ Public Module ETHelperFunctions
 
                     ' baseName is compared, not className, so a shapefile output is matched
                     ' without its ".shp" extension.
-                    If UCase(pGxWS.PathName) = UCase(checkFC.locationPath) And _
+                    If pGxWS IsNot Nothing AndAlso UCase(pGxWS.PathName) = UCase(checkFC.locationPath) And _
                         UCase(pGxDataset.BrowseName) = UCase(checkFC.baseName) Then
 
                         Return True
@@ -206,7 +206,7 @@ Public Module ETHelperFunctions
                 pStandAloneTable = pStandAloneTableColl.StandaloneTable(i)
                 pGxDataset = pStandAloneTable
                 pGxWS = pGxDataset.Workspace
-                If UCase(pGxWS.PathName) = UCase(checkFC.locationPath) And _
+                If pGxWS IsNot Nothing AndAlso UCase(pGxWS.PathName) = UCase(checkFC.locationPath) And _
                     UCase(pGxDataset.BrowseName) = UCase(checkFC.baseName) Then
 
                     Return True
@@ -218,6 +218,7 @@ Public Module ETHelperFunctions
 
         Catch
 
+            Return True
 
         End Try
 
@@ -583,9 +584,8 @@ Public Module ETHelperFunctions
                 pDSName = pEnumDSName.Next
             Loop
 
-            ' Finishing the loop always gives True, whether or not a matching dataset was found or
-            ' CanDelete allowed it. Only an exception gives False.
-            ET_DeleteFC = True
+            ' The result after the loop comes from the last matching dataset, and stays False
+            ' when no dataset matched.
 
         Catch ex As Exception
             Dim smsg As MsgBoxResult = MsgBox("ERROR Deleting the FC: " & sPath & "\" & sName & " " & ex.Message)
@@ -717,7 +717,7 @@ Public Module ETHelperFunctions
 
                         ' A shapefile with the typed name would share its .dbf file with the
                         ' table, so the choice is refused.
-                        If My.Computer.FileSystem.FileExists(mFCstructure.locationPath & "\" & mFCstructure.className & ".shp") Then
+                        If My.Computer.FileSystem.FileExists(mFCstructure.locationPath & "\" & mFCstructure.baseName & ".shp") Then
                             Dim myMsg As String = "The Feature Class already exists in the folder you've selected as an ArcGIS Shapefile." & vbNewLine & _
                                                     "If you want to export a compact CSV file it must be initiated from a table in the File Geodatabase or a Personal Geodatabase,"
                             MsgBox(myMsg, myStyle, myTitle)
