@@ -77,8 +77,10 @@ Imports App
         ' The assembly path is quoted so that a path with spaces reaches regasm as one argument.
         args = "/tlb:FenlaNia.tlb /codebase """ & assemblyPath & """"
 
-        ' Process.Start returns without waiting, so Install can finish before regasm does.
-        Dim instCheck As Process = Diagnostics.Process.Start(regasmexe, args)
+        ' Install waits for regasm to exit before it returns.
+        Using instCheck As Process = Diagnostics.Process.Start(regasmexe, args)
+            instCheck.WaitForExit()
+        End Using
     End Sub
 
     ''' <summary>
