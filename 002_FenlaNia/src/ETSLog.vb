@@ -89,6 +89,7 @@ Public NotInheritable Class ETSLog
         If Not frmLog Is Nothing And Not frmLog.Disposing Then
             frmLog.ShowDialog()
         End If
+        frmLog.Dispose()
     End Sub
 
 End Class
