@@ -86,6 +86,7 @@ Imports App
             ' ShowDialog blocks until the user closes the form.
             Dim res As DialogResult = frm.ShowDialog
         End If
+        frm.Dispose()
     End Sub
 
 End Class
