@@ -223,10 +223,12 @@ Public NotInheritable Class ETS_DrawVisLine
     Public Overrides Sub OnMouseUp(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
         Try
 
-            ' OnMouseUp expects OnMouseDown to have set the feedback. Stopping it first removes
-            ' the rubber line even when a later check exits.
+            ' A release without a press (the second release of a double click) has no feedback
+            ' and is ignored. Stopping it first removes the rubber line even when a later check exits.
+            If m_pFeedback Is Nothing Then Exit Sub
             m_pFeedback.MoveTo(m_pDispTrans.ToMapPoint(X, Y))
             m_pFeedback.Stop()
+            m_pFeedback = Nothing
 
             'Make sure line is within the TIN
             Dim pLine As IPolyline
