@@ -106,7 +106,8 @@ Public NotInheritable Class ETS_DrawVisObserver
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
             ' Control for enabling or grayed
-            m_App = CType(ETHelperFunctions.m_App, IApplication)
+            If ETHelperFunctions.m_App IsNot Nothing Then m_App = CType(ETHelperFunctions.m_App, IApplication)
+            If m_App Is Nothing Then Return False
             m_Document = CType(m_App.Document, IMxDocument)
             m_pActiveView = m_Document.ActiveView
             If TypeOf m_pActiveView Is IMap Then
