@@ -475,6 +475,7 @@ Public Class ETS_GPAnalyzeTIN
                     m_gpUtilities.Delete(m_inValue)
                 Else
                     message.AddError(2, sPolygonName & ET_Global.ReadOnlyConstants.cETAnalPolygonNameAlreadyExistsError)
+                    Exit Try
                 End If
             End If
 
