@@ -295,6 +295,7 @@ Public Class ETS_GPAspectFromEsriTIN
                     m_gpUtilities.Delete(m_inputInTin)
                 Else
                     message.AddError(2, outFeatureCoverName & My.Resources.Strings.ET_ErrorOutputAlreadyExisted)
+                    Return
                 End If
             End If
 
@@ -310,7 +311,7 @@ Public Class ETS_GPAspectFromEsriTIN
             If outFeatureCover Is Nothing Then
                 message.AddError(2, My.Resources.Strings.GPAsFrErrExecFailed & DisplayName & errorReport)
                 LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogEnd, DisplayName, True)
-                LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogFinished, My.Resources.Strings.ET_GeneralSucceeded, False)
+                LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogFinished, My.Resources.Strings.GPAsFrErrExecFailed, False)
                 Return
             End If
             LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogSucceeded, DisplayName, True)
