@@ -294,6 +294,7 @@ Public Class ETS_GPAspectFromPolygonZTIN
                     m_gpUtilities.Delete(m_inputInTin)
                 Else
                     message.AddError(2, outFeatureCoverName & My.Resources.Strings.ET_ErrorOutputAlreadyExisted)
+                    Return
                 End If
             End If
 
@@ -311,7 +312,7 @@ Public Class ETS_GPAspectFromPolygonZTIN
             If outTheme Is Nothing Then
                 message.AddError(2, My.Resources.Strings.GPasFrErrExecFailed & DisplayName & errorReport)
                 LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogEnd, DisplayName, True)
-                LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogFinished, My.Resources.Strings.ET_GeneralSucceeded, False)
+                LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogFinished, My.Resources.Strings.GPasFrErrExecFailed & DisplayName & errorReport, False)
                 Return
             End If
             LogFile.ET_WriteLogEntry(My.Resources.Strings.ET_LogSucceeded, DisplayName, True)
