@@ -378,6 +378,7 @@ Public Class ETS_GPBuildTIN : Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
                     pGPutil.Delete(Me.pValue)
                 Else
                     message.AddError(2, sName & " Output feature class name already exists and this object does not allow overwrite.")
+                    Exit Sub
                 End If
             End If
 
