@@ -330,6 +330,7 @@ Public Class ETS_GPChangeRasterType
                 inputraster = inputDataset.CreateFullRaster()
             Else
                 message.AddError(2, Param.Name & " - no valid raster layer !")
+                Exit Sub
             End If
 
             Param = m_Parameters.Element(1)
@@ -371,6 +372,9 @@ Public Class ETS_GPChangeRasterType
                 Case Else
                     message.AddError(2, outputstring)
             End Select
+            If outputstring <> StringTable.sw(30084) Then
+                Exit Sub
+            End If
 
             Param = m_Parameters.Element(2)
             m_InputValue = Param.Value
