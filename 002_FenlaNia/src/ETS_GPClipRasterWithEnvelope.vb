@@ -253,6 +253,7 @@ Public Class ETS_GPClipRasterWithEnvelope
                             End If
 
                             rasterErrorMessage = RasterHelpers.ETG_GetPixelType(inputRaster, pixelType)
+                            If inputRaster IsNot Nothing Then theSRef = DirectCast(inputRaster, ESRI.ArcGIS.DataSourcesRaster.IRasterProps).SpatialReference
 
                             Select Case pixelType
                                 ' A pixel type of 99 from ETG_GetPixelType is reported as an error
@@ -339,7 +340,11 @@ Public Class ETS_GPClipRasterWithEnvelope
                                 'the datatype from input features is set.  Make sure that the extent envelop tool has
                                 'default values now.
 
+                                Dim earlierMessages As ESRI.ArcGIS.Geodatabase.IGPMessages = theGpMessages
                                 theGpMessages = m_gpUtils.InternalValidate(m_paramInfoArray, paramvalues, updateValues, True, envMgr)
+                                For k As Integer = 0 To i - 1
+                                    theGpMessages.Replace(k, earlierMessages.GetMessage(k))
+                                Next
                                 If SpatialFunctions.ET_CompareSrefs(theSRef, geoDataset.SpatialReference) Then
                                     ' good to go.
                                 Else
@@ -363,7 +368,11 @@ Public Class ETS_GPClipRasterWithEnvelope
                                 gpEnvelope2.Extent = _inputDataset.Extent
                                 Dim aGPValue As ESRI.ArcGIS.Geodatabase.IGPValue = gpEnvelope2
                                 m_gpUtils.PackGPValue(aGPValue, extentParam)
+                                Dim earlierMessages As ESRI.ArcGIS.Geodatabase.IGPMessages = theGpMessages
                                 theGpMessages = m_gpUtils.InternalValidate(m_paramInfoArray, paramvalues, updateValues, True, envMgr)
+                                For k As Integer = 0 To i - 1
+                                    theGpMessages.Replace(k, earlierMessages.GetMessage(k))
+                                Next
                                 If SpatialFunctions.ET_CompareSrefs(theSRef, _inputDataset.SpatialReference) Then
                                     ' good to go.
                                 Else
@@ -528,7 +537,7 @@ Public Class ETS_GPClipRasterWithEnvelope
 
             Dim NewRasterDataset As IRasterDataset2 = Nothing
 
-            Dim ChangeDatatype As IRasterDataset2
+            Dim ChangeDatatype As IRasterDataset2 = Nothing
 
             Dim pyramidsExts As ESRI.ArcGIS.DataSourcesRaster.IRasterPyramid2
             Dim pyramids As ESRI.ArcGIS.DataSourcesRaster.IRasterPyramid
@@ -542,15 +551,15 @@ Public Class ETS_GPClipRasterWithEnvelope
                     ChangeDatatype = GridUtilities.ETG_ChangeDataType(inputRaster, tempCacheDirectory, tempRasterName, "tempiblue", StringTable.GetString(30923), False, False, DisplayName, "Int")
                     ' redefine inputs.
                     inputRaster = Nothing
-                    ' The full raster is taken from the converted dataset before the temporary
-                    ' dataset is deleted.
+                    ' The full raster is taken from the converted dataset, and the temporary
+                    ' dataset is deleted after the clip.
                     inputRaster = ChangeDatatype.CreateFullRaster
-                    passed = RasterFileUtils.ETG_DeleteTempRaster(ChangeDatatype)
                 End If
             End If
 
             ' process:find clip area
             NewRasterDataset = WindowInterop.CoreEngine.ClipRasterWithEnvelope(inputRaster, theClipEnvelope, outputWorkspace, outputname, errormessage, messagelevel)
+            If ChangeDatatype IsNot Nothing Then passed = RasterFileUtils.ETG_DeleteTempRaster(ChangeDatatype)
 
             ' A failed clip adds an error, writes the exit log lines and returns before pyramids
             ' are built.
