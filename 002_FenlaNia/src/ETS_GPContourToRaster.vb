@@ -363,6 +363,7 @@ Public Class ETS_GPContourToRaster
          ElseIf Not strValidOutputRaster = "Valid" Then
             message.AddError(2, strValidOutputRaster)
          End If
+         If Not strValidOutputRaster = "Valid" Then Exit Sub
 
          pParam = m_paramvarray.Element(2)
          m_cash = pParam.Value
