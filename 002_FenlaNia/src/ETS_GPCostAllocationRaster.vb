@@ -441,12 +441,14 @@ Public Class ETS_GPCostAllocationRaster
                     If pExistingDS Is Nothing Then
                         sOutMessage = "Failed to delete existing output raster dataset: " & sPath
                         message.AddError(2, sOutMessage)
+                        Exit Sub
                     Else
                         ' Output DataSet already exists, delete the dataset
                         bReturn = RasterFileUtils.ETG_DeleteTempRaster(pExistingDS)
                         If Not bReturn Then
                             sOutMessage = "Failed to delete existing output raster dataset: " & sPath
                             message.AddError(2, sOutMessage)
+                            Exit Sub
                         Else
                             ' After a successful delete, the state is set to the same value as a
                             ' valid new name.
