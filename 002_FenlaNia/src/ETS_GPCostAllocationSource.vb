@@ -479,6 +479,9 @@ Public Class ETS_GPCostAllocationSource : Implements IGPFunction
                 Case Else
                     message.AddError(2, pExistInfo)
             End Select
+            If pExistInfo <> ETG_RC_Info.ETG_ISOK Then
+                Exit Sub
+            End If
             ' Value_Field
             gpParameter = CType(paramvalues.Element(2), IGPParameter)
             pGPValue = CType(gpParameter.Value, IGPValue)
