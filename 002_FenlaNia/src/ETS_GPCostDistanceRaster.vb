@@ -415,12 +415,14 @@ Public Class ETS_GPCostDistanceRaster
                 If pOutRasterDS Is Nothing Then
                     vstr1 = StringTable.sw(30255) & sGridname
                     message.AddError(2, vstr1)
+                    Exit Sub
                 Else
                     'Delete the grid
                     vDeleteOutputName = RasterFileUtils.ETG_DeleteTempRaster(pOutRasterDS)
                     If vDeleteOutputName = False Then
                         vstr1 = StringTable.sw(30255) & sGridname
                         message.AddError(2, vstr1)
+                        Exit Sub
                     Else
                         ' After a successful delete, the result is reset to the no-error
                         ' value.
@@ -429,6 +431,7 @@ Public Class ETS_GPCostDistanceRaster
                 End If
             Else
                 message.AddError(2, vstr1)
+                Exit Sub
             End If
 
             param = CType(pParams.Element(3), IGPParameter)
