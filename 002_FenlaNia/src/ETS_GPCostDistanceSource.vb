@@ -382,8 +382,8 @@ Public Class ETS_GPCostDistanceSource
 
             ' Get the Input Raster Name                         
             sExcept = RasterFileUtils.ETG_IsValidRasterName(sInputRaster, sLongFileName2, sWorkSpace2, sBandNum2, bValid2, True)
-            ' An error added in this Select does not end the sub. The value field, distance and
-            ' cell size are still read and CostDistanceSource is still called.
+            ' An error added in this Select ends the sub after the Select, so CostDistanceSource
+            ' is not called.
             Select Case sExcept
 
                 Case gc_sRasNameOK
@@ -419,6 +419,7 @@ Public Class ETS_GPCostDistanceSource
                 Case Else
                     message.AddError(2, sExcept)
             End Select
+            If sExcept <> gc_sRasNameOK Then Exit Sub
 
             '******************* Process Value field ****************
             pParameter = pParameterInfoArray.Element(2)
