@@ -370,9 +370,9 @@ Public Class ETS_GPCutFillEsriTIN
             If WindowInterop.CoreEngine Is Nothing Then
                 WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
             End If
-            ' From here on m_paramvalues holds the runtime values, not the definitions Validate
-            ' built.
-            m_paramvalues = paramvalues
+            ' From here on the local m_paramvalues holds the runtime values. The definitions
+            ' Validate built stay in the field.
+            Dim m_paramvalues As IArray = paramvalues
             param = CType(m_paramvalues.Element(0), IGPParameter)
             m_value = param.Value
             ' Each value is unpacked when it is a variable, so values bound in a model are read
@@ -389,17 +389,22 @@ Public Class ETS_GPCutFillEsriTIN
                 m_value = arcGIS.UnpackGPValue(m_value)
             End If
             ' A TIN is opened directly from a dataset value or taken from a TIN layer's Dataset.
-            ' Any other type adds an error and tinInput stays Nothing.
+            ' Any other type, or a dataset value that does not exist, adds an error and the tool
+            ' stops.
             If m_value.DataType.Name = StringTable.GetString(28804) Then
                 If arcGIS.Exists(m_value) Then
                     Dim itemds As IDataset = arcGIS.OpenDataset(m_value)
                     tinInput = CType(itemds, ITin)
+                Else
+                    message.AddError(2, param.Name & StringTable.GetString(29011))
+                    Exit Sub
                 End If
             ElseIf m_value.DataType.Name = StringTable.GetString(28783) Then
                 Dim tinLayer As ITinLayer = CType(arcGIS.DecodeLayer(m_value), ITinLayer)
                 tinInput = tinLayer.Dataset
             Else
                 message.AddError(2, param.Name & StringTable.GetString(29011))
+                Exit Sub
             End If
 
 
@@ -413,13 +418,14 @@ Public Class ETS_GPCutFillEsriTIN
 
             Dim gpEnvMgr As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when the environment allows overwriting.
-            ' Otherwise an error is added.
+            ' Otherwise an error is added and the tool stops.
             If arcGIS.Exists(m_value) Then
                 If gpEnvMgr.OverwriteOutput = True Then
                     message.AddWarning(outFeatClass & StringTable.GetString(29070))
                     arcGIS.Delete(m_value)
                 Else
                     message.AddError(2, outFeatClass & StringTable.GetString(29133))
+                    Exit Sub
                 End If
             End If
 
