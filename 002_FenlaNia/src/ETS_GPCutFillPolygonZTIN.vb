@@ -433,6 +433,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                     mipUtils.Delete(ipGPValue)
                 Else
                     message.AddError(2, strOutFeatClass & My.Resources.ResourceManager.GetString("GPFUNCTION_GENERAL_OutDelete_Failure"))
+                    Exit Sub
                 End If
             End If
 
