@@ -354,8 +354,8 @@ Public Class ETS_GPDensity
                 Case StringTable.GetString(30089)
                     Dim outputRasterDS As IRasterDataset = RasterHelpers.ETG_OpenRasterDataset(outputRasterPath, outputRasterName_NoPath)
 
-                    ' Errors added in this block are only recorded in the messages. The steps
-                    ' below still run.
+                    ' Errors added in this block are recorded in the messages and the run stops
+                    ' before Density is called.
                     If outputRasterDS Is Nothing Then
                         outputRasterStatus = StringTable.GetString(30255) & outputRasterName
                         message.AddError(2, outputRasterStatus)
@@ -371,6 +371,9 @@ Public Class ETS_GPDensity
                 Case Else
                     message.AddError(2, outputRasterStatus)
             End Select
+            If outputRasterStatus <> StringTable.GetString(30084) Then
+                Exit Sub
+            End If
 
             'Get the normalization field name
             inputParameter = pParameterArray.Element(2)
