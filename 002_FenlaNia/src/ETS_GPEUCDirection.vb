@@ -325,6 +325,7 @@ Public Class ETS_GPEUCDirection
                 Case Else
                     message.AddError(CInt(esriGPMessageType.esriGPMessageTypeError), sError)
             End Select
+            If sError <> pETSuccess Then Exit Sub
 
             '<<<<<<<<<<<<in_out_cell_size<<<<<<<<<<<<<
             pInGPParam = m_pInParamsArr.Element(2)
