@@ -52,7 +52,7 @@ Public Class ETS_GPEUCDistance
     End Property
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Return My.Application.Info.DirectoryPath & "surface.chm"
+            Return Path.Combine(My.Application.Info.DirectoryPath, "surface.chm")
         End Get
     End Property
     Private ReadOnly Property IGPFunction_MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
@@ -373,6 +373,8 @@ Public Class ETS_GPEUCDistance
                     message.AddError(2, sProjRaster)
 
             End Select
+
+            If sProjRaster <> LocalData.STE_RasterOK Then Exit Sub
 
             pParamInfo = m_pParameters.Element(2)
             m_pParam = pParamInfo.Value
