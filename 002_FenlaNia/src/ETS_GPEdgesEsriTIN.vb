@@ -360,7 +360,12 @@ Public Class ETS_GPEdgesEsriTIN
                     pTin = pTinL.Dataset
                 Case Else
                     message.AddError(2, pGPParam.Name & g_invalidInput)
+                    Exit Sub
             End Select
+            If pTin Is Nothing Then
+                message.AddError(2, pGPParam.Name & g_invalidInput)
+                Exit Sub
+            End If
 
 
             ' Get the output dataset
@@ -380,6 +385,7 @@ Public Class ETS_GPEdgesEsriTIN
                     m_pGPUtil.Delete(m_pGPValue)
                 Else
                     message.AddError(2, output & g_OverwriteErrorMessage)
+                    Exit Sub
                 End If
             End If
 
