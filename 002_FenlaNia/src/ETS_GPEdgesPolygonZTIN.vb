@@ -284,6 +284,7 @@ Public Class ETS_GPEdgesPolygonZTIN
                     pGPUtilities.Delete(pEdgesVar)
                 Else
                     message.AddError(2, strWorkname & StringTable.ETSTextRes(29133))
+                    Exit Sub
                 End If
             End If
 
