@@ -487,6 +487,8 @@ Public Class ETS_GPEraseRasterWithPolygons
 
             End Select
 
+            If sHit <> StringTable.sw(30084) Then Exit Sub
+
             pGPParam = CType(m_ParamArray.Element(2), IGPParameter)
             m_InRasterDEObj = pGPParam.Value
 
@@ -520,7 +522,6 @@ Public Class ETS_GPEraseRasterWithPolygons
                         ' The full raster is taken from the temporary dataset before that dataset
                         ' is passed to ETG_DeleteTempRaster.
                         pInRaster = pTempRasDataset2.CreateFullRaster()
-                        bSuccess = RasterFileUtils.ETG_DeleteTempRaster(pTempRasDataset2)
                     End If
             End Select
 
@@ -529,6 +530,10 @@ Public Class ETS_GPEraseRasterWithPolygons
             pErasedRasterDS = WindowInterop.CoreEngine.EraseRasterWithFeatures(pInRaster, pPolyFC, _
                                                sOutRasterDatasetNameizedOnly, sOutRasterDatasetPath, _
                                                sOutRasterDatasetNameOnly, sOutExistingRaster)
+
+            If pTempRasDataset2 IsNot Nothing Then
+                bSuccess = RasterFileUtils.ETG_DeleteTempRaster(pTempRasDataset2)
+            End If
 
             ' A Nothing result is the only failure signal checked from the erase. The error and
             ' the closing log entries are written, and pyramid building is skipped.
