@@ -214,6 +214,8 @@ Public Class ETS_GPEsriTINToRaster
                                 If pInValueArray.DataType.Name = "DETin" Then
                                     If pGeoProcessor.Exists(pInValueArray) Then
                                         pGeo = pGeoProcessor.OpenDataset(pInValueArray)
+                                    Else
+                                        pGPMsgs.ReplaceError(lErr, 2, pgpParam.Name & " does not exist.")
                                     End If
                                 ElseIf pInValueArray.DataType.Name = "GPTinLayer" Then
                                     Dim pTinLayer As ITinLayer = pGeoProcessor.DecodeLayer(pInValueArray)
@@ -221,8 +223,10 @@ Public Class ETS_GPEsriTINToRaster
                                 Else
                                     pGPMsgs.ReplaceError(lErr, 2, pgpParam.Name & " is not a supported TIN type.")
                                 End If
-                                pEnv = pGeo.Extent
-                                pSpref = pGeo.SpatialReference
+                                If pGeo IsNot Nothing Then
+                                    pEnv = pGeo.Extent
+                                    pSpref = pGeo.SpatialReference
+                                End If
                             Else
                                 ' When the dataset does not exist yet, the extent and spatial
                                 ' reference come from the data element's own description.
@@ -263,10 +267,11 @@ Public Class ETS_GPEsriTINToRaster
                             End With
                             pGeoProcessor.PackGPValue(CType(pGDS, IDataElement), pgpValue)
                         Case 2
-                            ' Only numeric text is checked here. The value is not checked for
-                            ' sign or zero.
+                            ' The text must be numeric and the value greater than zero.
                             If IsNumeric(pInValueArray.GetAsText) = False Then
                                 pGPMsgs.ReplaceError(lErr, 2, pgpParam.Name & " must be a valid number.")
+                            ElseIf CDbl(pInValueArray.GetAsText) <= 0 Then
+                                pGPMsgs.ReplaceError(lErr, 2, pgpParam.Name & " must be greater than zero.")
                             End If
                     End Select
                 End If
@@ -298,6 +303,7 @@ Public Class ETS_GPEsriTINToRaster
         Dim bHasError As Boolean
         Dim sErr As String
         Dim sRasterExten As String
+        Dim bLogOpen As Boolean = False
 
         Try
             ' The core engine is created once and shared through WindowInterop for later runs.
@@ -319,6 +325,8 @@ Public Class ETS_GPEsriTINToRaster
             If pInValueArray.DataType.Name = "DETin" Then
                 If pGeoProcessor.Exists(pInValueArray) Then
                     pTin = pGeoProcessor.OpenDataset(pInValueArray)
+                Else
+                    message.AddError(2, pParam.Name & " does not exist.")
                 End If
             ElseIf pInValueArray.DataType.Name = "GPTinLayer" Then
                 Dim oTinLayer As ITinLayer = pGeoProcessor.DecodeLayer(pInValueArray)
@@ -328,6 +336,7 @@ Public Class ETS_GPEsriTINToRaster
                 'Error
                 message.AddError(2, pParam.Name & " is not a supported input type.")
             End If
+            If pTin Is Nothing Then Exit Sub
 
             'Get the out ds
             pParam = pParamInfo.Element(1)
@@ -366,6 +375,7 @@ Public Class ETS_GPEsriTINToRaster
                 Case Else
                     message.AddError(2, sErr)
             End Select
+            If sErr <> rsValidRasterName Then Exit Sub
 
             'Get the parameter cell size, in distance unit
             pParam = pParamInfo.Element(2)
@@ -381,6 +391,7 @@ Public Class ETS_GPEsriTINToRaster
             ' The log is written in sequence: a process entry, then succeed or failed, then
             ' the end mark. The early exit below writes the same closing pair.
             Call LogFile.ET_WriteLogEntry(cProcess, DisplayName, True)
+            bLogOpen = True
             ' The engine fills sOutRasterExt. It is only used to extend the failure message.
             pRasOut = WindowInterop.CoreEngine.EsriTIN2Raster(pTin, sRasPath, sRasName, sRasterExten, dInCellSize, sOutRasterExt)
             If pRasOut Is Nothing Then
@@ -413,6 +424,10 @@ Public Class ETS_GPEsriTINToRaster
             ' Any exception during execution is reported as one error carrying
             ' Err.Description.
             message.AddError(2, DisplayName & " failed to compute the output raster, " & Err.Description)
+            If bLogOpen Then
+                Call LogFile.ET_WriteLogEntry(cFailed, DisplayName, True)
+                Call LogFile.ET_WriteLogEntry(cEnd, cEndMark, False)
+            End If
         End Try
 
     End Sub
