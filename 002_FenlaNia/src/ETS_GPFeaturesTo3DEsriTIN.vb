@@ -314,6 +314,7 @@ Finish:
                     message.AddWarning(strOutputTin & StringTable.sw(29070))
                     m_pGPUtilities.Delete(m_pArguments)
                 Else : message.AddError(2, strOutputTin & StringTable.sw(29133))
+                    Exit Sub
                 End If
             End If
 
