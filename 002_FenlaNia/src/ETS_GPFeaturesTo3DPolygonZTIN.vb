@@ -369,6 +369,7 @@ Exit_:
                     m_utilities.Delete(gpari)
                 Else
                     message.AddError(2, fileXYZ + StringTable.GetString(29133))
+                    Return
                 End If
             End If
 
