@@ -395,6 +395,7 @@ Public Class ETS_GPFeaturesTo3DRaster
                     m_Utilities.Delete(m_ParamValues) 'delete the shapefile
                 Else
                     message.AddError(2, strOutFeat & ": Output Feature already exists")
+                    Return
                 End If
             End If
 
@@ -440,7 +441,6 @@ Public Class ETS_GPFeaturesTo3DRaster
                     ' The full raster is taken from the temporary dataset before that dataset is
                     ' handed to the delete helper.
                     pInputRaster = aTempGPRaster.CreateFullRaster
-                    finished = RasterFileUtils.ETG_DeleteTempRaster(aTempGPRaster)
                 End If
 
             End If
@@ -449,6 +449,10 @@ Public Class ETS_GPFeaturesTo3DRaster
             ' strOutRasterUsed is filled by the engine and is appended to the error text when the
             ' run fails.
             pOutputFC = WindowInterop.CoreEngine.FeaturesTo3DRaster(pInputFeatures, pInputRaster, strOutFeat, dDefRasterValue, strOutRasterUsed)
+
+            If Not aTempGPRaster Is Nothing Then
+                finished = RasterFileUtils.ETG_DeleteTempRaster(aTempGPRaster)
+            End If
 
             ' A Nothing result from the engine is the only failure signal here. It is logged, and
             ' the same closing log entry is written on both paths.
