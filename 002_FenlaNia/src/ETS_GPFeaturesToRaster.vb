@@ -338,10 +338,11 @@ Public Class ETS_GPFeaturesToRaster
 
                         Case 2
                         Case 3
-                            ' IsNumeric only checks that the text parses, so zero and negative
-                            ' cell sizes pass here.
+                            ' The cell size must parse as a number and be greater than zero.
                             If Not IsNumeric(m_value.GetAsText) Then
                                 GPmessages.ReplaceError(i, esriGPMessageType.esriGPMessageTypeError, pGPParam.Name & ":  Must be numeric")
+                            ElseIf CDbl(m_value.GetAsText) <= 0 Then
+                                GPmessages.ReplaceError(i, esriGPMessageType.esriGPMessageTypeError, pGPParam.Name & ":  Must be greater than zero")
                             End If
 
                         Case 4
@@ -407,8 +408,8 @@ Public Class ETS_GPFeaturesToRaster
 
                 Case StringTable.GetString(30089)
                     ' An existing output is opened and deleted so the new raster can take its
-                    ' name. If opening or deleting fails, an error is added but execution still
-                    ' continues to FeaturesToRaster.
+                    ' name. If opening or deleting fails, an error is added and execution stops
+                    ' before FeaturesToRaster.
                     Dim pRasterDS As IRasterDataset = RasterHelpers.ETG_OpenRasterDataset(strdatadesc, strargdir)
                     If pRasterDS Is Nothing Then
                         strrastercheck = "Cannot open output raster:  " & strOutrasterName
@@ -428,6 +429,9 @@ Public Class ETS_GPFeaturesToRaster
                 Case Else
                     message.AddError(2, strrastercheck)
             End Select
+            If strrastercheck <> StringTable.GetString(30084) Then
+                Exit Sub
+            End If
 
             pGPParam = Me.inputparamvalues.Element(2)
             m_value = pGPParam.Value
