@@ -387,25 +387,6 @@ Public Class ETS_GPIDW
             ' the 30089 outcome the named raster is opened and deleted before the run. Only a
             ' successful delete turns the outcome into a pass.
             sOutValue = RasterFileUtils.ETG_IsValidRasterName(sRasDataset, sLongDatasetName, sFilename, sOutput, bRasterExists, True)
-            Select Case sOutValue
-                Case StringTable.ETS_GetLocString(30084)
-                    'do nothing; test passed
-                Case StringTable.ETS_GetLocString(30089)
-                    pRasterDataset = RasterHelpers.ETG_OpenRasterDataset(sLongDatasetName, sFilename)
-                    If pRasterDataset Is Nothing Then
-                        sOutValue = StringTable.ETS_GetLocString(30255) & sRasDataset
-                        message.AddError(2, sOutValue)
-                    Else
-                        If RasterFileUtils.ETG_DeleteTempRaster(pRasterDataset) = False Then
-                            sOutValue = StringTable.ETS_GetLocString(30255) & sRasDataset
-                            message.AddError(2, sOutValue)
-                        Else
-                            sOutValue = StringTable.ETS_GetLocString(30084)
-                        End If
-                    End If
-                Case Else
-                    message.AddError(2, sOutValue)
-            End Select
             pGPParam = pParamArray.Element(2)
             pVal = pGPParam.Value
             If TypeOf pVal Is IGPVariable Then
@@ -451,6 +432,27 @@ Public Class ETS_GPIDW
             Else
                 dPower = 0
             End If
+
+            Select Case sOutValue
+                Case StringTable.ETS_GetLocString(30084)
+                    'do nothing; test passed
+                Case StringTable.ETS_GetLocString(30089)
+                    pRasterDataset = RasterHelpers.ETG_OpenRasterDataset(sLongDatasetName, sFilename)
+                    If pRasterDataset Is Nothing Then
+                        sOutValue = StringTable.ETS_GetLocString(30255) & sRasDataset
+                        message.AddError(2, sOutValue)
+                    Else
+                        If RasterFileUtils.ETG_DeleteTempRaster(pRasterDataset) = False Then
+                            sOutValue = StringTable.ETS_GetLocString(30255) & sRasDataset
+                            message.AddError(2, sOutValue)
+                        Else
+                            sOutValue = StringTable.ETS_GetLocString(30084)
+                        End If
+                    End If
+                Case Else
+                    message.AddError(2, sOutValue)
+            End Select
+            If sOutValue <> StringTable.ETS_GetLocString(30084) Then Exit Sub
 
             Dim sErrMsg As String = String.Empty
             ' The start entry is written before the core runs, and both the success and failure
