@@ -54,7 +54,7 @@ Public Class ETS_GPNodesPolygonZTIN
 
     Public ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Return My.Application.Info.DirectoryPath + "ETGP.chm"
+            Return Path.Combine(My.Application.Info.DirectoryPath, "ETGP.chm")
         End Get
     End Property
 
@@ -285,6 +285,7 @@ Public Class ETS_GPNodesPolygonZTIN
                     gpUtilities.Delete(gpValue_Input_Polygon)
                 Else
                     message.AddError(2, sOutNodesFCLass + " " + "output feature class Already Exists!,please choose another name or a new geodatabase.")
+                    Exit Sub
                 End If
             End If
             ipGParam = NodesPolygonZ_Params.Element(2)
