@@ -289,7 +289,12 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 					TIN = aGpTinLayer.Dataset()
 				Else
 					message.AddError(2, pInPt.Name & ": Requires a valid Esri TIN file as input.")
+					Return
 				End If
+			End If
+			If TIN Is Nothing Then
+				message.AddError(2, pInPt.Name & ": Requires a valid Esri TIN file as input.")
+				Return
 			End If
 
 			' Set up the output feature class
@@ -309,6 +314,7 @@ Public Class ETS_GPPeaksAndSinksEsriTIN
 					m_gpUtilities.Delete(m_inValue)
 				Else
 					message.AddError(2, sTempOut & ": Output dataset already exists.")
+					Return
 				End If
 			End If
 
