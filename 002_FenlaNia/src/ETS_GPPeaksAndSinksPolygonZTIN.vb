@@ -283,6 +283,7 @@ Public Class ETS_GPPeaksAndSinksPolygonZTIN
                     pGPUtilities.Delete(pEnumGPValue)
                 Else
                     message.AddError(2, outFCName & ET_Description.GP_Error_FC_Exists)
+                    Exit Sub
                 End If
             End If
 
