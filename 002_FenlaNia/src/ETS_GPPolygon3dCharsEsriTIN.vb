@@ -16,8 +16,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
     ''' </summary>
     Private m_value As IGPValue
     ''' <summary>
-    ''' Execute replaces this template with the run's own values, so later Validate calls use those
-    ''' instead of ParameterInfo, because the null check no longer fires.
+    ''' Template parameter information, built from ParameterInfo on the first Validate call.
     ''' </summary>
     Private m_paramvalues As IArray
     Private m_GPUtils As GPUtilities = New GPUtilities()
@@ -226,6 +225,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
                             Dim inParam As IGPParameter = paramvalues.Element(0)
                             Dim inValFC As IGPValue = m_GPUtils.UnpackGPValue(inParam)
                             Dim inDETable As IDETable = m_GPUtils.DecodeDETable(inValFC)
+                            If inDETable Is Nothing Then Continue For
                             Dim inDEFeatureClass As IDEFeatureClass = DirectCast(inDETable, IDEFeatureClass)
 
                             'Get the fields
@@ -338,7 +338,7 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
                 WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
             End If
 
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
 
             'Get parameter 1 Input features
             Dim inFeatureParam As IGPParameter = m_paramvalues.Element(0)
