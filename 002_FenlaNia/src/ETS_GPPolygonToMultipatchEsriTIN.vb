@@ -348,7 +348,12 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
                     pInputTin1 = CType(MyGPutils.DecodeLayer(pGPval), ITinLayer).Dataset
                 Case Else
                     message.AddError(2, ETGPParam.Name & ET_Functions_InputMustBeATin)
+                    Exit Sub
             End Select
+            If pInputTin1 Is Nothing Then
+                message.AddError(2, ETGPParam.Name & ET_Functions_InputMustBeATin)
+                Exit Sub
+            End If
 
             ETGPParam = [paramArray].Element(2)
             pGPval = ETGPParam.Value
@@ -367,6 +372,7 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
                     MyGPutils.Delete(pGPval)
                 Else
                     message.AddError(2, strOutputName & ET_Functions_AlreadyExists)
+                    Exit Sub
                 End If
             End If
 
