@@ -576,6 +576,7 @@ EndSub:
                     Call pUtils.Delete(pVariable)
                 Else
                     message.AddError(2, pOutputFC & FILE_EXISTS_MSG)
+                    Exit Sub
                 End If
             End If
 
