@@ -248,8 +248,10 @@ Public Class ETS_GPRandomRaster
                 m_pGpValue = CType(m_pGPUti.UnpackGPValue(gpParam), IGPValue)
                 pGpMsg = msgs.GetMessage(i)
 
-                ' Empty parameters skip every check below, including the numeric checks.
+                ' Empty parameters skip every check below, including the numeric checks. An empty
+                ' coordinate system still gives an unknown coordinate system.
                 If m_pGpValue.IsEmpty Then
+                    If i = 1 Then pSpatRef = New ESRI.ArcGIS.Geometry.UnknownCoordinateSystemClass
                 Else
                     Select Case i
                         Case 0
@@ -328,8 +330,10 @@ Public Class ETS_GPRandomRaster
                                     m_pGPUti.PackGPValue(pGpValue, pExtentParam)
 
                                     'update CS
+                                    Dim pOutMsg As ESRI.ArcGIS.Geodatabase.IGPMessage = msgs.GetMessage(0)
                                     msgs = m_pGPUti.InternalValidate(m_pParamsArr, paramvalues, _
                                                    updateValues, True, envMgr)
+                                    If pOutMsg.IsError Then msgs.ReplaceError(0, pOutMsg.ErrorCode, pOutMsg.Description)
                                     ' Only a warning: a mismatch between the chosen coordinate
                                     ' system and the reference data does not block the tool.
                                     If (SpatialFunctions.ET_CompareSrefs(pSpatRef, pGeoDs.SpatialReference)) Then
@@ -358,8 +362,10 @@ Public Class ETS_GPRandomRaster
                                 m_pGPUti.PackGPValue(pGpValue, pExtentParam)
 
                                 'update CS
+                                Dim pOutMsg As ESRI.ArcGIS.Geodatabase.IGPMessage = msgs.GetMessage(0)
                                 msgs = m_pGPUti.InternalValidate(m_pParamsArr, paramvalues, _
                                                updateValues, True, envMgr)
+                                If pOutMsg.IsError Then msgs.ReplaceError(0, pOutMsg.ErrorCode, pOutMsg.Description)
                                 If (SpatialFunctions.ET_CompareSrefs(pSpatRef, pTmpDeGeoDs.SpatialReference)) Then
                                 Else
                                     msgs.ReplaceWarning(i, "Output coordinate system may reference data incorrectly.")
@@ -390,9 +396,9 @@ Public Class ETS_GPRandomRaster
                             End If
 
                         Case 4 'cell size
-                            ' Only the numeric form is checked here. Sign and range are not tested
-                            ' for cell size, hill count or height.
+                            ' Cell size, hill count and height must be numeric and greater than 0.
                             If IsNumeric(m_pGpValue.GetAsText) = True Then
+                                If CDbl(m_pGpValue.GetAsText) <= 0 Then msgs.ReplaceError(i, 2, param.DisplayName + " must be greater than 0")
 
                             Else
                                 msgs.ReplaceError(i, 2, (param.Name + " must be numeric"))
@@ -400,6 +406,7 @@ Public Class ETS_GPRandomRaster
 
                         Case 5 'number features
                             If IsNumeric(m_pGpValue.GetAsText) = True Then
+                                If CDbl(m_pGpValue.GetAsText) <= 0 Then msgs.ReplaceError(i, 2, param.DisplayName + " must be greater than 0")
 
                             Else
                                 msgs.ReplaceError(i, 2, (param.Name + " must be numeric"))
@@ -407,6 +414,7 @@ Public Class ETS_GPRandomRaster
 
                         Case 6 'number of classes
                             If IsNumeric(m_pGpValue.GetAsText) = True Then
+                                If CDbl(m_pGpValue.GetAsText) <= 0 Then msgs.ReplaceError(i, 2, param.DisplayName + " must be greater than 0")
 
                             Else
                                 msgs.ReplaceError(i, 2, (param.Name + " must be numeric"))
@@ -501,6 +509,7 @@ Public Class ETS_GPRandomRaster
                 Case Else
                     message.AddError(2, pRasterName)
             End Select
+            If pRasterName <> StringTable.sw(30084) Then Exit Sub
 
             '*********************************
             'SPATIAL REFERENCE
