@@ -294,15 +294,16 @@ Public Class ETS_GPRasterAspect
                 If GridUtilities.ETG_CanChangeType(pInRaster, 0, My.Resources.Floating_Point, 0, 0) Then
                     pTempRaster = GridUtilities.ETG_ChangeDataType(pInRaster, strTempWorkspace, strTempRasterName, My.Resources.Text_Type, My.Resources.Floating_Point, False, False, DisplayName, "")
                     pInRaster = Nothing
-                    ' The full raster is taken from the converted dataset before that dataset is
-                    ' handed to ETG_DeleteTempRaster. The result of the delete is not checked.
+                    ' The full raster is taken from the converted dataset, which is handed to
+                    ' ETG_DeleteTempRaster once the aspect has been computed. The result of the
+                    ' delete is not checked.
                     pInRaster = pTempRaster.CreateFullRaster
-                    blnOK = RasterFileUtils.ETG_DeleteTempRaster(pTempRaster)
                 End If
             End If
             ' strPath2 is filled by AspectRaster and appended to the error message when no dataset
             ' is returned.
             pOutputRasterDS = WindowInterop.CoreEngine.AspectRaster(pInRaster, strDrive, strPath, strRasterName, strPath2)
+            If Not pTempRaster Is Nothing Then blnOK = RasterFileUtils.ETG_DeleteTempRaster(pTempRaster)
             ' On failure the "Failed" and "Finish" entries close the "Start" entry written above,
             ' and no pyramids are built.
             If pOutputRasterDS Is Nothing Then
