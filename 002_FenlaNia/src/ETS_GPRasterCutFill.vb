@@ -429,6 +429,7 @@ Public Class ETS_GPRasterCutFill
                 Case Else
                     message.AddError(2, strcheck)
             End Select
+            If strcheck <> StringTable.sw(30084) Then Exit Sub
 
             ' Padding value 3
             gpParam = m_paramvalues.Element(3)
@@ -461,15 +462,15 @@ Public Class ETS_GPRasterCutFill
                 If GridUtilities.ETG_CanChangeType(surfRaster, 0, StringTable.GetString(35737), 0, 0) Then
                     tempOutRaster = GridUtilities.ETG_ChangeDataType(surfRaster, strReturn, gdbName, "cut_Temp", StringTable.GetString(35737), False, False, Me.DisplayName, StringTable.GetString(30932))
                     surfRaster = Nothing
-                    ' The full raster is taken from the temporary dataset before that dataset is
-                    ' deleted on the next line.
+                    ' The full raster is taken from the temporary dataset, which is deleted once
+                    ' the cut/fill raster has been built.
                     surfRaster = tempOutRaster.CreateFullRaster
-                    bFlag = RasterFileUtils.ETG_DeleteTempRaster(tempOutRaster)
                 End If
             End If
 
             ' Retrieve the raster
             outRaster = WindowInterop.CoreEngine.CutFillRaster(inputFeatureClass, surfRaster, strRasterPath, strRasterFile, strName, strPaddingValue, strOutMessage)
+            If tempOutRaster IsNot Nothing Then bFlag = RasterFileUtils.ETG_DeleteTempRaster(tempOutRaster)
             ' A Nothing result is the only failure signal here. The error and "End" entries are
             ' logged and the sub returns before pyramids are built.
             If outRaster Is Nothing Then
