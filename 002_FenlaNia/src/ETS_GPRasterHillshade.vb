@@ -233,8 +233,8 @@ Public Class ETS_GPRasterHillshade
                                 spatialRef = geoDataset.SpatialReference
                                 Dim pType As String
                                 pType = RasterHelpers.ETG_GetPixelType(raster, pPixelType)
-                                ' Pixel type codes up to 9, and 99, leave the Select here. Any
-                                ' other code reaches the error on the next line.
+                                ' Floating-point codes (above 9, not 99) leave the Select here.
+                                ' Codes up to 9, and 99, reach the error on the next line.
                                 If Not (pPixelType <= 9 Or pPixelType = 99) Then Exit Select
                                 messages.ReplaceError(i1, 2, parameter.Name & StringTable.sw(34167))
                             Else
@@ -386,6 +386,7 @@ Public Class ETS_GPRasterHillshade
                 Case Else
                     message.AddError(2, locDomain)
             End Select
+            If locDomain <> StringTable.sw(30084) Then Exit Sub
 
             'The azimuth
             param = CType(m_Parameters.Element(2), IGPParameter)
@@ -437,8 +438,8 @@ Public Class ETS_GPRasterHillshade
             LogFile.ET_WriteLogEntry(logMsg, IGPFunction_DisplayName, True)
             pInRaster = Nothing
             ' When the input's type has to change, it is copied to a temporary raster of the new
-            ' type. The full raster is taken from that copy before the temporary dataset is
-            ' deleted.
+            ' type. The full raster is taken from that copy, and the temporary dataset is
+            ' deleted once the hillshade has run.
             If GridUtilities.ETG_NeedToChangeType(inputRaster) Then
                 pFilePath = LicenseChecks.cc()
                 pTempName = RasterFileUtils.ETG_GetTempRasterName(StringTable.sw(30896), "")
@@ -446,12 +447,14 @@ Public Class ETS_GPRasterHillshade
                     pInRaster = GridUtilities.ETG_ChangeDataType(inputRaster, pFilePath, pTempName, StringTable.sw(30896), StringTable.sw(35737), False, False, IGPFunction_DisplayName, StringTable.sw(30932))
                     inputRaster = Nothing
                     inputRaster = pInRaster.CreateFullRaster
-                    pTempDeleted = RasterFileUtils.ETG_DeleteTempRaster(pInRaster)
                 End If
             End If
             ' Nothing means the hillshade failed. The error and the failure log entries are
             ' written, and the method returns before building pyramids.
             prRaster = CType(WindowInterop.CoreEngine, ETS30_100._ETS_Core).HillshadeRaster(inputRaster, pName, pATLocation, wksname, dblAzimuth, dblAltitude, ctf3)
+            If pInRaster IsNot Nothing Then
+                pTempDeleted = RasterFileUtils.ETG_DeleteTempRaster(pInRaster)
+            End If
             If prRaster Is Nothing Then
                 message.AddError(2, StringTable.sw(29330) & IGPFunction_DisplayName & ctf3)
                 logMsg = StringTable.sw(29365)
