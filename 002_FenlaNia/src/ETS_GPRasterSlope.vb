@@ -467,6 +467,7 @@ Public Class ETS_GPRasterSlope
             Dim bLogEntry As Boolean = LogFile.ET_WriteLogEntry(_strMsg_Generic_Started, DisplayName, True)
 
             pOutRasterDS = Nothing
+            Dim pTempRasterDS As IRasterDataset2 = Nothing
 
             'Make sure in raster is in correct type
             If GridUtilities.ETG_NeedToChangeType(pInRaster) Then
@@ -482,13 +483,19 @@ Public Class ETS_GPRasterSlope
                     pInRaster = Nothing
                     pInRaster = pOutRasterDS.CreateFullRaster
 
-                    'clean up the temp file
-                    bIsSpatialJoin = RasterFileUtils.ETG_DeleteTempRaster(pOutRasterDS)
+                    'the temp file is cleaned up after the slope step
+                    pTempRasterDS = pOutRasterDS
                 End If
             End If
 
 
             pOutRasterDS = WindowInterop.CoreEngine.SlopeRaster(pInRaster, strFileNameSlopePath, strFileNameSlopeNameShort, strFileNameSlopeName, bAsPercent, strSuffix)
+
+            'clean up the temp file
+            If pTempRasterDS IsNot Nothing Then
+                pInRaster = Nothing
+                bIsSpatialJoin = RasterFileUtils.ETG_DeleteTempRaster(pTempRasterDS)
+            End If
 
             ' A missing result ends the run with an error and closes the log entry, the same way
             ' the success path below does.
