@@ -368,8 +368,8 @@ Public Class ETS_GPReplaceNoData
                   End If
                   ' See if the replace raster extends to the destination dataset otherwise
                   ' issue an error
-                  cTargetIntersectEnvelope.Intersect(cSourceEnvelope)
-                  If cTargetIntersectEnvelope.IsEmpty Then
+                  If cTargetIntersectEnvelope IsNot Nothing Then cTargetIntersectEnvelope.Intersect(cSourceEnvelope)
+                  If cTargetIntersectEnvelope IsNot Nothing AndAlso cTargetIntersectEnvelope.IsEmpty Then
                     CType(cGPMessages, IGPMessages).ReplaceError(nParameter, 2, (cParameterTarget.Name & StringTable.GetString(35417)))
                   End If
             End Select
