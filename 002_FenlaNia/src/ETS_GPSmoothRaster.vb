@@ -359,12 +359,14 @@ Public Class ETS_GPSmoothRaster
                     If pInRaster Is Nothing Then
                         sValidResult = ET_SurfaceString.serg62 & sTag
                         message.AddError(2, sValidResult)
+                        Exit Sub
 
                     Else
                         bSuccess = RasterFileUtils.ETG_DeleteTempRaster(pInRaster)
                         If bSuccess = False Then
                             sValidResult = ET_SurfaceString.serg62 & sTag
                             message.AddError(2, sValidResult)
+                            Exit Sub
                         Else
                             sValidResult = ET_SurfaceString.com23
 
@@ -373,6 +375,7 @@ Public Class ETS_GPSmoothRaster
 
                 Case Else
                     message.AddError(2, sValidResult)
+                    Exit Sub
 
             End Select
 
