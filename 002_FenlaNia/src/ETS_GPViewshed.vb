@@ -442,6 +442,7 @@ Public Class ETS_GPViewshed
                 Case Else
                     message.AddError(2, rsReturn)
             End Select
+            If rsReturn <> ET_OK Then Return
 
             'Get the input parameters: height field, const hgt result, bool radius, min, max rad
             'and refract coef
@@ -531,16 +532,18 @@ Public Class ETS_GPViewshed
                 If GridUtilities.ETG_CanChangeType(pRaster, 0, c_GPFunction.IntDataType, 0, 0) = True Then
                     tmpRaster = GridUtilities.ETG_ChangeDataType(pRaster, tmpPath, tmpName, c_GPFile.HOLD_RASTER_NAME, c_GPFunction.IntDataType, False, False, DisplayName, c_General.FUNCTION_CHANGE_TYPE)
                     pRaster = Nothing
-                    ' The full raster is taken from the temporary dataset before that dataset
-                    ' is passed to the delete call.
+                    ' The full raster is taken from the temporary dataset, which is deleted
+                    ' after the viewshed run.
                     pRaster = tmpRaster.CreateFullRaster
-                    Dim deleteOk As Boolean = RasterFileUtils.ETG_DeleteTempRaster(tmpRaster)
                 End If
             End If
 
 
             pRasterDS = WindowInterop.CoreEngine.ViewshedRaster(featureclass, pRaster, rsName, rsPath, rsLayerName, heightValue, _
                                                         minmaxRes, setRadius, minRadius, maxRadius, refractCoef, errMsg)
+            If tmpRaster IsNot Nothing Then
+                Dim deleteOk As Boolean = RasterFileUtils.ETG_DeleteTempRaster(tmpRaster)
+            End If
             ' On failure, errMsg carries the engine's own text. The run is logged as failed
             ' and the method returns before pyramids are built.
             If pRasterDS Is Nothing Then
