@@ -545,6 +545,7 @@ Public Class ETS_GPVisibilityEsriTIN
                     m_GPUtils.Delete(gpVar)
                 Else
                     message.AddError(2, outputName & "- Output feature class already exists")
+                    Exit Sub
                 End If
             End If
 
