@@ -468,6 +468,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                     pGPUtil.Delete(pValue)
                 Else
                     message.AddError(2, lyrOutput & " already exists in the output workspace.")
+                    Exit Sub
                 End If
             End If
 
