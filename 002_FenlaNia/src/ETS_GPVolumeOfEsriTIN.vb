@@ -271,8 +271,8 @@ Public Class ETS_GPVolumeOfEsriTIN
 
 
             ' Get the parameter values
-            _parameterInfo = paramvalues
-            param = _parameterInfo.Element(0)
+            Dim pParamValues As IArray = paramvalues
+            param = pParamValues.Element(0)
             _gpValue = param.Value
             ' Inside a model the value can arrive as a variable and must be unpacked before its
             ' type is read.
@@ -296,7 +296,7 @@ Public Class ETS_GPVolumeOfEsriTIN
 
             End Select
 
-            param = _parameterInfo.Element(1)
+            param = pParamValues.Element(1)
             _gpValue = param.Value
 
             If TypeOf _gpValue Is IGPVariable Then
@@ -304,7 +304,7 @@ Public Class ETS_GPVolumeOfEsriTIN
             End If
             Dim sFile As String = _gpValue.GetAsText
 
-            param = _parameterInfo.Element(2)
+            param = pParamValues.Element(2)
             _gpValue = param.Value
 
             If TypeOf _gpValue Is IGPVariable Then
