@@ -332,7 +332,7 @@ Public Class ETS_GPVolumeOfPolygonZTIN
 
             Else
                 message.AddError(2, My.Resources.S_09_PFS_Fail & DisplayName & sInfo)
-                LogFile.ET_WriteLogEntry(My.Resources.S_08_HLine, DisplayName, True)
+                LogFile.ET_WriteLogEntry(My.Resources.S_09_PFS_Fail, DisplayName, True)
                 LogFile.ET_WriteLogEntry(My.Resources.S_13_HLine, My.Resources.S_15_Blank, False)
                 Exit Sub
             End If
