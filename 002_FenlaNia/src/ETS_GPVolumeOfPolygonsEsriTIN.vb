@@ -363,7 +363,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
             ' The core engine is created once and shared through WindowInterop.
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
 
-            paramArr = paramvalues
+            Dim paramArr As IArray = paramvalues
             ' Get the Input layer
 
             pParam = paramArr.Element(0)
@@ -408,6 +408,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                     gpUtils.Delete(inParamPolygon)
                 Else
                     message.AddError(2, sOutFC & StringTable.GetString(29133))
+                    Exit Sub
                 End If
 
             End If
