@@ -374,6 +374,7 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                     pGPUtil.Delete(pInVal)
                 Else
                     message.AddError(2, resultLayer & StringTable.sSupport(29133))
+                    Exit Sub
                 End If
             End If
 
