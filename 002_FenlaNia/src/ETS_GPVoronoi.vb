@@ -356,19 +356,19 @@ Public Class ETS_GPVoronoi
                         If (RasterFileUtils.ETG_DeleteTempRaster(pRD) = False) Then
                             m_pResponse = StringTable.sw(30255) & strVoronoiRaster
                             message.AddError(2, m_pResponse)
-                            GoTo JumpVoronoi
+                            Return
                         Else
                             m_pResponse = StringTable.sw(30084)
                         End If
                     Else
                         m_pResponse = StringTable.sw(30255) & strVoronoiRaster
                         message.AddError(2, m_pResponse)
-                        GoTo JumpVoronoi
+                        Return
                     End If
 
                 Case Else
                     message.AddError(2, m_pResponse)
-                    GoTo JumpVoronoi
+                    Return
             End Select
 
 
