@@ -420,18 +420,19 @@ NEXT_PARAMETER:
                 Case "Valid Path" 'path is there but the filename maybe exist
                 Case "Missing Parameter" 'complete path is there
                     ' The existing raster must be opened before it can be deleted. If it cannot be
-                    ' opened, the jump to NEXT_FILTER skips the delete.
+                    ' opened, the run stops before the delete.
                     Dim demraster As IRasterDataset = RasterHelpers.ETG_OpenRasterDataset(filePath, filename)
                     If demraster Is Nothing Then
                         output = ETS_SRFC_OUTFILES & returnmessage
                         message.AddError(2, output)
-                        GoTo NEXT_FILTER
+                        Exit Sub
                     End If
                     'the file exist we need to delete it.
                     doDeleteTempRaster = RasterFileUtils.ETG_DeleteTempRaster(demraster)
                     If doDeleteTempRaster = False Then
                         output = ETS_SRFC_OUTFILES & returnmessage
                         message.AddError(2, output)
+                        Exit Sub
                     Else
                         output = ETS_VALID_PATH
                     End If
