@@ -229,6 +229,7 @@ Public Class ETS_GPZonalStatistics
                     Call pGPUtility.Delete(pInputValue)
                 Else
                     message.AddError(2, sOutputFC & (" already exists !"))
+                    Exit Sub
                 End If
             End If
             ' 4. the statistics type
@@ -247,7 +248,7 @@ Public Class ETS_GPZonalStatistics
             pNewRasterDataset = Nothing
             ' When the pixel type needs changing and ETG_CanChangeType allows it, the raster is
             ' converted into a temporary dataset. A full raster is taken from that dataset, and
-            ' only then is the dataset passed to ETG_DeleteTempRaster. If the change is refused,
+            ' the dataset is passed to ETG_DeleteTempRaster after the statistics run. If the change is refused,
             ' the original raster is used unchanged.
             If ETG_NeedToChangeType(pRaster) Then
 
@@ -261,14 +262,13 @@ Public Class ETS_GPZonalStatistics
                     pRaster = Nothing
 
                     pRaster = pNewRasterDataset.CreateFullRaster
-
-                    bRetVal = ETG_DeleteTempRaster(pNewRasterDataset)
                 End If
 
             End If
 
             ' output feature class ()
             outFeatureClass = CoreEngine.ZonalStatistics(pInFeatureClass, pRaster, sOutputFC, sParam, sParam2)
+            If pNewRasterDataset IsNot Nothing Then bRetVal = ETG_DeleteTempRaster(pNewRasterDataset)
 
             ' A Nothing result counts as failure. sParam2 starts empty and is appended to the
             ' error text after the call. Both branches close the CmdStart log entry with an end
@@ -369,8 +369,8 @@ Public Class ETS_GPZonalStatistics
 
                 pMessage = pGPMessages.GetMessage(pIdx)
 
-                ' Empty values are skipped. Leaving the optional Statistics_Type blank keeps
-                ' whatever prefix pInputField already held.
+                ' Empty values are skipped. The output schema reads Statistics_Type itself, so
+                ' leaving it blank gives an empty prefix.
                 If Not pInputValue.IsEmpty Then
 
                     Select Case pIdx
@@ -500,6 +500,8 @@ Public Class ETS_GPZonalStatistics
                                 ' "ELE_RS" and "DEM" becomes "DEM_RS", giving names such as
                                 ' "DEM_RS_MIN". An empty type leaves the prefix empty, so the
                                 ' fields are named "_MIN", "_MAX" and so on.
+                                pGPParam2 = paramvalues.Element(3)
+                                pInputField = pGPUtility.UnpackGPValue(pGPParam2).GetAsText() 'Statistics_Type
                                 If Len(pInputField) > 3 Then
                                     pInputField = Left(pInputField, 3) + "_RS"
                                 ElseIf Len(pInputField) <> 0 Then
@@ -633,7 +635,7 @@ Public Class ETS_GPZonalStatistics
 
                             ' This text is kept in a field so it lasts between calls. Index 2 is
                             ' handled before index 3 in the same pass, so the output schema built
-                            ' above uses the value stored by the previous call to Validate.
+                            ' above reads the current value itself.
                             pInputField = pInputValue.GetAsText() 'Statistics_Type
 
                             ' Only a warning is raised. The longer text is still accepted and
