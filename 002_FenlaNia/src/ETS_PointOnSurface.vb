@@ -191,6 +191,7 @@ Public NotInheritable Class ETS_PointOnSurface
     ''' <param name="Y">Y (vertical screen coordinate)</param>
     ''' <remarks>usually used by Zoom in, Zoom out and Pan</remarks>
     Public Overrides Sub OnMouseDown(ByVal Button As Integer, ByVal Shift As Integer, ByVal X As Integer, ByVal Y As Integer)
+        Dim bOperationOpen As Boolean = False
         Try
             If WindowInterop.ProfileName = String.Empty Then Return
             Dim pAv As IActiveView
@@ -288,13 +289,17 @@ Public NotInheritable Class ETS_PointOnSurface
                 ' The insert is wrapped in one edit operation, so it appears as a single undoable
                 ' step under the name in string 45380.
                 _pEditor.StartOperation()
+                bOperationOpen = True
                 ' True requests a buffered insert cursor.
                 pFeatureCursor = pFClass.Insert(True)
                 pFeatureBuffer = pFClass.CreateFeatureBuffer
                 pFeatureBuffer.Shape = eventPoint
                 Dim foid As Object
                 foid = pFeatureCursor.InsertFeature(pFeatureBuffer)
+                pFeatureCursor.Flush()
+                SpatialFunctions.ETReleaseObject(CObj(pFeatureCursor))
                 _pEditor.StopOperation(StringTable.ET_StrRes(45380))
+                bOperationOpen = False
                 pIA.Invalidate(CType(esriScreenCache.esriNoScreenCache, Short))
             Else
                 Dim pIA As IInvalidArea = New InvalidArea
@@ -305,6 +310,7 @@ Public NotInheritable Class ETS_PointOnSurface
                 GraphicElementHelpers.ETS_DrawSymbol(eventPoint, StringTable.ET_StrRes(45498))
             End If
         Catch ex As Exception
+            If bOperationOpen Then _pEditor.AbortOperation()
             MsgBox(StringTable.ET_StrRes(45172) & ex.Message)
             Dim add As Boolean = LogFile.ET_WriteLogEntry(ex.Message & SpatialFunctions.ET_GetVerString(), StringTable.ET_StrRes(45521), False)
         Finally
