@@ -197,7 +197,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
                 Case Keys.S
                     ' The S key opens the sampling-distance dialog prefilled with the current
                     ' value, with the meter and minimum-vertex labels hidden.
-                    Dim frmSampleDist As New frmETS_SampleDistance
+                    Using frmSampleDist As New frmETS_SampleDistance
                     frmSampleDist.lblMeter.Visible = False
                     frmSampleDist.lblStaticVertices.Text = ET_Resources.strETS_MinDistance
                     frmSampleDist.lblStaticVertices.Visible = False
@@ -212,6 +212,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
                             AppConfig.Settings.SampleDistance = dNewDist
                         End If
                     End If
+                    End Using
             End Select
         Catch ex As Exception
             Dim strMessage As String = ex.Message & SpatialFunctions.ET_GetVerString()
@@ -360,6 +361,7 @@ Public NotInheritable Class ETS_PolygonOnSurface
 
             ' Finish the sketch
             Dim geometry As ESRI.ArcGIS.Geometry.IGeometry = m_pNewPolyFeedback.Stop()
+            m_pNewPolyFeedback = Nothing
 
             ' Check the return geometry exists
             Dim pTopOp As ITopologicalOperator2
@@ -447,6 +449,9 @@ Public NotInheritable Class ETS_PolygonOnSurface
         Finally
             ' This runs on every exit, including the early Exit Sub paths, so the sketch is always
             ' dropped and the next click starts a new polygon.
+            If Not m_pNewPolyFeedback Is Nothing Then
+                m_pNewPolyFeedback.Stop()
+            End If
             m_pNewPolyFeedback = Nothing
             SpatialFunctions.ETReleaseObject(CObj(m_pMxdoc))
             SpatialFunctions.ETReleaseObject(CObj(m_pMap))
@@ -456,10 +461,13 @@ Public NotInheritable Class ETS_PolygonOnSurface
         Try
             ' Erases the snap agent at its last position before the point is dropped, so no
             ' inverted mark stays on screen.
-            m_pEditor.InvertAgent(m_PLocHelper, 0)
+            If m_pEditor.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then
+                m_pEditor.InvertAgent(m_PLocHelper, 0)
+            End If
             m_PLocHelper = Nothing
             Return MyBase.Deactivate
         Catch ex As Exception
+            Return MyBase.Deactivate
         End Try
     End Function
     Public Overrides Sub Refresh(hDC As Integer)
@@ -468,7 +476,9 @@ Public NotInheritable Class ETS_PolygonOnSurface
 
             ' A repaint clears inverted drawings, so the agent and the unfinished sketch are drawn
             ' again on top of the base refresh.
-            m_pEditor.InvertAgent(m_PLocHelper, 0)
+            If m_pEditor.EditState = ESRI.ArcGIS.Editor.esriEditState.esriStateEditing Then
+                m_pEditor.InvertAgent(m_PLocHelper, 0)
+            End If
 
 
             If Not m_pNewPolyFeedback Is Nothing Then
