@@ -204,7 +204,8 @@ Imports App
         Try
             Select Case keyCode
                 Case System.Windows.Forms.Keys.S
-                    With New frmETS_SampleDistance()
+                    Using dlgSampleDistance As New frmETS_SampleDistance()
+                    With dlgSampleDistance
                         .lblETsurfLayer.Visible = False
                         .lblETSurfPath.Text = ProfileName
                         .lblETSurfPath.Visible = False
@@ -220,6 +221,7 @@ Imports App
                             End If
                         End If
                     End With
+                    End Using
             End Select
         Catch ex As Exception
             Dim errStr As String = ex.Message & ET_GetVerString()
@@ -301,6 +303,7 @@ Imports App
         Dim pFLayer As IFeatureLayer
         Dim pGeoDS As IGeoDataset
         Dim pUID As New UIDClass
+        Dim bOpStarted As Boolean = False
 
         Try
             Select Case ProfileName
@@ -394,6 +397,7 @@ Imports App
                 ' The insert sits between StartOperation and StopOperation so it becomes a single
                 ' undoable edit operation with the given name.
                 m_editor.StartOperation()
+                bOpStarted = True
 
                 With pFC
                     Dim updateCursor As IFeatureCursor = .Insert(True)
@@ -402,9 +406,12 @@ Imports App
                     featBuf.Shape = pPolyline
 
                     updateCursor.InsertFeature(featBuf)
+                    updateCursor.Flush()
+                    SpatialFunctions.ETReleaseObject(CObj(updateCursor))
                 End With
 
                 m_editor.StopOperation(et_msgs.id_64214)
+                bOpStarted = False
 
                 ' All screen caches are invalidated so the new feature is redrawn whichever cache
                 ' its layer draws into.
@@ -422,6 +429,7 @@ Imports App
 
 
         Catch ex As Exception
+            If bOpStarted Then m_editor.AbortOperation()
             MsgBox(et_msgs.id_64207 & ex.Message)
             Dim errStr As String = ex.Message & ET_GetVerString()
             Dim msgNo As String = et_msgs.id_64216
@@ -444,6 +452,7 @@ Imports App
             m_pLastPoint = Nothing
             Return MyBase.Deactivate()
         Catch ex As Exception
+            Return MyBase.Deactivate()
         End Try
     End Function
 
