@@ -108,6 +108,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
         m_Doc = m_application.Document
         pMAp = m_Doc.FocusMap
         Dim v As IActiveView = pMAp
+        Dim fcur As IFeatureCursor = Nothing
         Try
             ' The layer is checked again because the selection can change after Enabled was
             ' evaluated.
@@ -134,7 +135,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
                 Beep()
                 Exit Sub
             End If
-            Dim fcur As IFeatureCursor = SpatialFunctions.ET_FindFeaturesSpatialy(searchEnv, fc, fsr, StringTable.sw(47267))
+            fcur = SpatialFunctions.ET_FindFeaturesSpatialy(searchEnv, fc, fsr, StringTable.sw(47267))
             ' When several features fall inside the box, only the first one is used.
             Dim pFeature As IFeature = fcur.NextFeature
             ' ShapeCopy keeps the later Project call from touching the stored feature's shape.
@@ -184,6 +185,7 @@ Partial Public NotInheritable Class ETS_ProfileFeature
         Finally
             SpatialFunctions.ETReleaseObject(CObj(m_Doc))
             SpatialFunctions.ETReleaseObject(CObj(pMAp))
+            If fcur IsNot Nothing Then SpatialFunctions.ETReleaseObject(CObj(fcur))
         End Try
     End Sub
 
