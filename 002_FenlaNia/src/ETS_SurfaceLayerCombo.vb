@@ -163,7 +163,7 @@ Partial Public NotInheritable Class ETS_SurfaceLayerCombo
 
     Public Overrides ReadOnly Property Enabled() As Boolean
         Get
-            Return True
+            Return MyBase.m_enabled
         End Get
     End Property
 
