@@ -137,24 +137,33 @@ Namespace ZalsaZo
                                 If majorTick.visible Then
                                     ' Ticks hang below pxBottom, and the label placed at the tick
                                     ' end is centred on xc.
-                                    g.DrawLine(majorTick.GetPen(), xc, pane.pxBottom, xc, pane.pxBottom + majorTickLength)
+                                    Using pen As Pen = majorTick.GetPen()
+                                        g.DrawLine(pen, xc, pane.pxBottom, xc, pane.pxBottom + majorTickLength)
+                                    End Using
                                 End If
                                 If majorGrid.visible Then
                                     ' The strict bounds keep grid lines off the pane's edges,
                                     ' while ticks and labels are still drawn there.
                                     If (val > minValue And val < maxValue) Then
-                                        g.DrawLine(majorGrid.GetPen(), xc, pane.pxBottom, xc, pane.pxBottom - pane.paneHeight)
+                                        Using pen As Pen = majorGrid.GetPen()
+                                            g.DrawLine(pen, xc, pane.pxBottom, xc, pane.pxBottom - pane.paneHeight)
+                                        End Using
                                     End If
                                 End If
                                 g.DrawString(val.ToString(sFormat), axizFont, Brush2, xc - (size.Width / 2), pane.pxBottom + majorTickLength)
+                                Brush2.Dispose()
                             Case Else
                                 ' minor tick
                                 If minorTick.visible Then
-                                    g.DrawLine(minorTick.GetPen(), xc, pane.pxBottom, xc, pane.pxBottom + minorTickLength)
+                                    Using pen As Pen = minorTick.GetPen()
+                                        g.DrawLine(pen, xc, pane.pxBottom, xc, pane.pxBottom + minorTickLength)
+                                    End Using
                                 End If
                                 If minorGrid.visible Then
                                     If (val > minValue And val < maxValue) Then
-                                        g.DrawLine(minorGrid.GetPen(), xc, pane.pxBottom, xc, pane.pxBottom - pane.paneHeight)
+                                        Using pen As Pen = minorGrid.GetPen()
+                                            g.DrawLine(pen, xc, pane.pxBottom, xc, pane.pxBottom - pane.paneHeight)
+                                        End Using
                                     End If
                                 End If
                         End Select
@@ -263,22 +272,31 @@ Namespace ZalsaZo
                                 If majorTick.visible Then
                                     ' Ticks extend left of pxLeft, and the label is right-aligned
                                     ' to the tick end and centred on yc.
-                                    g.DrawLine(majorTick.GetPen(), pane.pxLeft, yc, pane.pxLeft - majorTickLength, yc)
+                                    Using pen As Pen = majorTick.GetPen()
+                                        g.DrawLine(pen, pane.pxLeft, yc, pane.pxLeft - majorTickLength, yc)
+                                    End Using
                                 End If
                                 If majorGrid.visible Then
                                     If (val > minValue And val < maxValue) Then
-                                        g.DrawLine(majorGrid.GetPen(), pane.pxLeft, yc, pane.pxLeft + pane.paneWidth, yc)
+                                        Using pen As Pen = majorGrid.GetPen()
+                                            g.DrawLine(pen, pane.pxLeft, yc, pane.pxLeft + pane.paneWidth, yc)
+                                        End Using
                                     End If
                                 End If
                                 g.DrawString(val.ToString(sFormat), axizFont, Brush3, (pane.pxLeft - majorTickLength) - size.Width, yc - (size.Height / 2))
+                                Brush3.Dispose()
                             Case Else
                                 ' minor tick
                                 If minorTick.visible Then
-                                    g.DrawLine(minorTick.GetPen(), pane.pxLeft, yc, pane.pxLeft - minorTickLength, yc)
+                                    Using pen As Pen = minorTick.GetPen()
+                                        g.DrawLine(pen, pane.pxLeft, yc, pane.pxLeft - minorTickLength, yc)
+                                    End Using
                                 End If
                                 If minorGrid.visible Then
                                     If (val > minValue And val < maxValue) Then
-                                        g.DrawLine(minorGrid.GetPen(), pane.pxLeft, yc, pane.pxLeft + pane.paneWidth, yc)
+                                        Using pen As Pen = minorGrid.GetPen()
+                                            g.DrawLine(pen, pane.pxLeft, yc, pane.pxLeft + pane.paneWidth, yc)
+                                        End Using
                                     End If
                                 End If
                         End Select
