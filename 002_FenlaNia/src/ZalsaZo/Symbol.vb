@@ -396,16 +396,21 @@ Namespace ZalsaZo
                                     labelY = pointY + mSize
                                 End If
                                 If mLabelBackDisplay = True Then
-                                    Dim labelBackBrush As Brush = New SolidBrush(mLabelBackground)
-                                    Dim labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
-                                    g.FillRectangle(labelBackBrush, labelX, labelY, strSize.Width, strSize.Height)
-                                    g.DrawRectangle(labelBackPen, labelX, labelY, strSize.Width, strSize.Height)
+                                    Using labelBackBrush As Brush = New SolidBrush(mLabelBackground)
+                                        Using labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
+                                            g.FillRectangle(labelBackBrush, labelX, labelY, strSize.Width, strSize.Height)
+                                            g.DrawRectangle(labelBackPen, labelX, labelY, strSize.Width, strSize.Height)
+                                        End Using
+                                    End Using
                                 End If
-                                Dim labelForeBrush As Brush = New SolidBrush(mLabelColor)
-                                g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                Using labelForeBrush As Brush = New SolidBrush(mLabelColor)
+                                    g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                End Using
                             End If
                         End If
+                        curTransform.Dispose()
                     Next
+                    g.SmoothingMode = oldSmoothMode
                 End If
             Catch ex As Exception
             End Try
@@ -492,13 +497,16 @@ Namespace ZalsaZo
                                     labelY = pointY + mSize
                                 End If
                                 If mLabelBackDisplay = True Then
-                                    Dim labelBackBrush As Brush = New SolidBrush(mLabelBackground)
-                                    Dim labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
-                                    g.FillRectangle(labelBackBrush, labelX, labelY, strSize.Width, strSize.Height)
-                                    g.DrawRectangle(labelBackPen, labelX, labelY, strSize.Width, strSize.Height)
+                                    Using labelBackBrush As Brush = New SolidBrush(mLabelBackground)
+                                        Using labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
+                                            g.FillRectangle(labelBackBrush, labelX, labelY, strSize.Width, strSize.Height)
+                                            g.DrawRectangle(labelBackPen, labelX, labelY, strSize.Width, strSize.Height)
+                                        End Using
+                                    End Using
                                 End If
-                                Dim labelForeBrush As Brush = New SolidBrush(mLabelColor)
-                                g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                Using labelForeBrush As Brush = New SolidBrush(mLabelColor)
+                                    g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                End Using
                             End If
                         Next
                     End Using
@@ -601,33 +609,37 @@ Namespace ZalsaZo
                                             Dim labelX As Single
                                             Dim labelY As Single
                                             'label position
-                                            If mLabelPos = 1 Or mLabelPos = 4 Or mLabelPos = 7 Then
+                                            Dim pos As Integer = mLabelPos Mod 10
+                                            If pos = 1 Or pos = 4 Or pos = 7 Then
                                                 labelX = pointX - mSize - labelSize.Width
-                                            ElseIf mLabelPos = 2 Or mLabelPos = 5 Or mLabelPos = 8 Then
+                                            ElseIf pos = 2 Or pos = 5 Or pos = 8 Then
                                                 labelX = pointX - (labelSize.Width / 2)
-                                            ElseIf mLabelPos = 3 Or mLabelPos = 6 Or mLabelPos = 9 Then
+                                            ElseIf pos = 3 Or pos = 6 Or pos = 9 Then
                                                 labelX = pointX + mSize
                                             End If
-                                            If mLabelPos = 1 Or mLabelPos = 2 Or mLabelPos = 3 Then
+                                            If pos = 1 Or pos = 2 Or pos = 3 Then
                                                 labelY = pointTopY - labelSize.Height
-                                            ElseIf mLabelPos = 4 Or mLabelPos = 5 Or mLabelPos = 6 Then
+                                            ElseIf pos = 4 Or pos = 5 Or pos = 6 Then
                                                 ' Positions 4 to 6 centre the label in the band
                                                 ' between top and bottom. With top 40, bottom 100
                                                 ' and label height 12, pointMiddleDist is 60 and
                                                 ' labelY = 40 + 30 - 6 = 64.
                                                 labelY = pointTopY + pointMiddleDist / 2 - labelSize.Height / 2
-                                            ElseIf mLabelPos = 7 Or mLabelPos = 8 Or mLabelPos = 9 Then
+                                            ElseIf pos = 7 Or pos = 8 Or pos = 9 Then
                                                 labelY = pointBotY
                                             End If
                                             'draw interior and boundary back
                                             If mLabelBackDisplay = True Then
-                                                Dim labelBackBrush As System.Drawing.Brush = New SolidBrush(mLabelBackground)
-                                                Dim labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
-                                                g.FillRectangle(labelBackBrush, labelX, labelY, labelSize.Width, labelSize.Height)
-                                                g.DrawRectangle(labelBackPen, labelX, labelY, labelSize.Width, labelSize.Height)
+                                                Using labelBackBrush As System.Drawing.Brush = New SolidBrush(mLabelBackground)
+                                                    Using labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
+                                                        g.FillRectangle(labelBackBrush, labelX, labelY, labelSize.Width, labelSize.Height)
+                                                        g.DrawRectangle(labelBackPen, labelX, labelY, labelSize.Width, labelSize.Height)
+                                                    End Using
+                                                End Using
                                             End If
-                                            Dim labelForeBrush As System.Drawing.Brush = New SolidBrush(mLabelColor)
-                                            g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                            Using labelForeBrush As System.Drawing.Brush = New SolidBrush(mLabelColor)
+                                                g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                            End Using
                                         End If
                                     Next
                                 End Using
@@ -711,13 +723,16 @@ Namespace ZalsaZo
                                             labelY = pointY
                                         End If
                                         If mLabelBackDisplay = True Then
-                                            Dim labelBackBrush As Brush = New SolidBrush(mLabelBackground)
-                                            Dim labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
-                                            g.FillRectangle(labelBackBrush, labelX, labelY, labelSize.Width, labelSize.Height)
-                                            g.DrawRectangle(labelBackPen, labelX, labelY, labelSize.Width, labelSize.Height)
+                                            Using labelBackBrush As Brush = New SolidBrush(mLabelBackground)
+                                                Using labelBackPen As System.Drawing.Pen = New System.Drawing.Pen(mLabelBorder)
+                                                    g.FillRectangle(labelBackBrush, labelX, labelY, labelSize.Width, labelSize.Height)
+                                                    g.DrawRectangle(labelBackPen, labelX, labelY, labelSize.Width, labelSize.Height)
+                                                End Using
+                                            End Using
                                         End If
-                                        Dim labelForeBrush As Brush = New SolidBrush(mLabelColor)
-                                        g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                        Using labelForeBrush As Brush = New SolidBrush(mLabelColor)
+                                            g.DrawString(labelText, Me.labelFont, labelForeBrush, labelX, labelY)
+                                        End Using
                                     Next
                                 End Using
                             End Using
