@@ -105,7 +105,9 @@ Public Class Title
                 _profileLine.Draw(e.Graphics, r)
             End If
             my_brush = New SolidBrush(_titleColor)
-            e.Graphics.DrawString(_titleText, _titleFont, my_brush, 0, 0)
+            Using my_brush
+                e.Graphics.DrawString(_titleText, _titleFont, my_brush, 0, 0)
+            End Using
         Catch ex As Exception
             'eliminate annoying error from UI display designer
         End Try
