@@ -632,6 +632,7 @@ Partial Public Class chartControl
 
             pTest = chartPane.xMax.ToString("f0")
             ps = grap.MeasureString(pTest, m_xAxis.axizFont)
+            grap.Dispose()
             maxPixels = Math.Max(m_xAxis.majorTickLength, m_xAxis.minorTickLength)
             controlPane.Margin.Bottom = CInt((CInt(ps.Height) + maxPixels + 10) \ 10 + 1) * 10
 
@@ -1491,6 +1492,7 @@ Partial Public Class chartControl
                     grap.SetClip(New RectangleF(CType(m_chartPane.pxLeft + 1, Single), CType(m_chartPane.pxTop, Single), CType(m_chartPane.paneWidth - 1, Single), CType(m_chartPane.paneHeight, Single)))
                     ls.symbol.DrawLabelPoints(grap, labelPs, matrix, chartPane.chartBase, label)
                     grap.ResetClip()
+                    grap.Dispose()
 
                     Call GraphicElementHelpers.ShowStationOnMap(WindowInterop.ProfileForm.pPolyline, zyX, "Identify")
                 Else
@@ -1650,6 +1652,7 @@ Partial Public Class chartControl
                     End If
                 End If
             Next
+            grap.Dispose()
             Return found
         Catch ex As Exception
             LogFile.ET_WriteLogEntry("Error: " & ex.Message & SpatialFunctions.ET_GetVerString, Me.Name & ".HitTestLabel ", False)
