@@ -158,6 +158,7 @@ Public Class profileSymbology
                 ' be applied before drawing.
                 fillPath.Transform(trMatrix)
                 _fill.Draw(g, fillPath)
+                fillPath.Dispose()
 
                 Dim drawPath As New System.Drawing.Drawing2D.GraphicsPath
                 drawPath.AddLines(ptArray)
@@ -165,6 +166,7 @@ Public Class profileSymbology
                 ' The outline uses the same closed point array as the fill, so base segments are
                 ' stroked too.
                 _line.Draw(g, drawPath)
+                drawPath.Dispose()
 
                 'Draw labels
                 _symbol.DrawDataPoints(g, labelPList, trMatrix, chartBase)
@@ -198,6 +200,7 @@ Public Class profileSymbology
 
                 For i = pointList.Count - 1 To 0 Step -1
                     barRec = pointList(i)
+                    barW = 10
                     'save original values
                     Dim pColor As Color = _fill.pColor
                     Dim pType As fillType = _fill.pType
@@ -256,13 +259,14 @@ Public Class profileSymbology
                             _fill.Draw(g, barRect)
                             _line.Draw(g, barRect)
                         End If
-
-                        'restore original values
-                        _fill.pColor = pColor
-                        _fill.pType = pType
-                        _line.color = lColor
-                        _line.width = lWidth
+                        fillPath.Dispose()
                     End If
+
+                    'restore original values
+                    _fill.pColor = pColor
+                    _fill.pType = pType
+                    _line.color = lColor
+                    _line.width = lWidth
                 Next
                 'Draw labels
                 _symbol.DrawLabels(g, pointList, symCategories, trMatrix, chartBase)
@@ -288,6 +292,10 @@ Public Class profileSymbology
 
                 For i = pointList.Count - 1 To 0 Step -1
                     cRecord = pointList(i)
+                    'restore original values
+                    _line.color = lColor
+                    _line.width = lWidth
+                    _line.style = lStyle
                     'When symbol is categorized get the width and style
                     If cRecord.pCategory <> String.Empty Then
                         Dim cField As String = cRecord.pCategory
