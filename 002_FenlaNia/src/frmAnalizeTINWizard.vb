@@ -145,8 +145,11 @@ Public Class frmAnalizeTINWizard
         Slope = AspectCheckBox.Checked
         Aspect = HillCheckBox.Checked
         Area = AreaCheckBox.Checked
-        Azimuth = CDbl(Me.AzimuthTextBox.Text)
-        Altitude = CDbl(Me.AltitudeTextBox.Text)
+        ' The sun angles are read only for shaded relief; its boxes may be empty otherwise.
+        If HillCheckBox.Checked Then
+            Azimuth = CDbl(Me.AzimuthTextBox.Text)
+            Altitude = CDbl(Me.AltitudeTextBox.Text)
+        End If
 
         ' Simmetry starts empty so that, after AnalyzeETTin, any non-empty value can be shown as
         ' the failure reason; otherwise the generic failure text is used.
