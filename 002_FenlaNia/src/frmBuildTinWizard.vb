@@ -185,6 +185,7 @@ Public Class frmBuildTINWizard
         frmTinMSG.Left = Me.Left
         frmTinMSG.Top = Me.Top
         frmTinMSG.ShowDialog()
+        frmTinMSG.Dispose()
 
         Me.Close()
 
@@ -293,6 +294,7 @@ Public Class frmBuildTINWizard
             SpatialFunctions.ETReleaseObject(pFeatField)
 
         Catch
+            cmbZ.Items.Clear()
 
         End Try
     End Sub
