@@ -271,7 +271,8 @@ Public Class frmCleanContoursWizard
             Exit Sub
         Else
             ' A tolerance of zero keeps Finish disabled, the same as an empty box.
-            If CDbl(ToleranceTextBox.Text) = 0 Then
+            Dim dTol As Double
+            If Not Double.TryParse(ToleranceTextBox.Text, dTol) OrElse dTol = 0 Then
                 MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             End If
