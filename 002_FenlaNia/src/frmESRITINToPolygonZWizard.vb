@@ -136,8 +136,10 @@ Public Class frmESRITINToPolygonZWizard
         Elevation = ElevationCheckBox.Checked
 
         '**** Parameters of HillShading
-        Azimuth = Convert.ToDouble(AzimuthBox.Text)
-        Altitude = Convert.ToDouble(AltitudeBox.Text)
+        If HillShade Then
+            Azimuth = Convert.ToDouble(AzimuthBox.Text)
+            Altitude = Convert.ToDouble(AltitudeBox.Text)
+        End If
 
         tinlayer = LayerFinder.ET_GetTinLayer(SurfaceName)
 
