@@ -201,8 +201,11 @@ Public Class frmETG_ChangeRasterType
             ' This dialog closes only after the result form is dismissed.
             Me.Close()
 
-        Catch
-            ' I don't want the program to make a big deal if there's an error
+        Catch ex As Exception
+            ' An error is shown to the user and recorded as a failed outcome in the log.
+            MsgBox(ex.Message)
+            Call LogFile.ET_WriteLogEntry(StringTable.LOADSTRING(84143), strText, True)
+            Call LogFile.ET_WriteLogEntry(StringTable.LOADSTRING(83943), "", False)
         Finally
             ' The Finally block also runs after every Exit Sub inside the Try, including the early
             ' exit for an invalid name, so pMxDoc and pMap are always released.
