@@ -179,6 +179,7 @@ Public Class frmETG_ClipEraseRaster
         ' Fills sPath, sName, sFType and bExists from the typed name. Any return value other than
         ' str_NoError is shown as the error text.
         Dim nRes As String = RasterFileUtils.ETG_IsValidRasterName(nam, sPath, sName, sFType, bExists, True)
+        Dim pCopy2 As IRasterDataset2 = Nothing
         Try
             Select Case nRes
                 Case pStrings.GetString("str_NoError")
@@ -196,7 +197,7 @@ Public Class frmETG_ClipEraseRaster
             Dim pFclass As IFeatureClass
             Dim pLayer As IFeatureLayer
             Dim pRaster1 As IRaster
-            Dim pNewRaster, pCopy2 As IRasterDataset2
+            Dim pNewRaster As IRasterDataset2
             Dim sNewRasterName As String = String.Empty
             nCopyType = "RGB"
             Dim pRLayer As IRasterLayer
@@ -282,12 +283,14 @@ Public Class frmETG_ClipEraseRaster
             Call fFinalForm.ShowDialog()
             Call Me.Close()
 
-            ' This is reached only when nothing above threw. The empty Catch skips it otherwise.
-            bAns = RasterFileUtils.ETG_DeleteTempRaster(pCopy2)
+            ' The temp copy is deleted in Finally, whether or not anything above threw.
 
-        Catch
+        Catch ex As Exception
+            Call LogFile.ET_WriteLogEntry(ex.Message, sApp, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Error")
 
         Finally
+            Call RasterFileUtils.ETG_DeleteTempRaster(pCopy2)
             ' Releases the COM references on every exit path, including the early Exit Subs.
             SpatialFunctions.ETReleaseObject(CObj(pMxDoc))
             SpatialFunctions.ETReleaseObject(CObj(pMap))
