@@ -230,7 +230,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
             Dim lNewResultPath2 As String
 
             ' IsNumeric was checked on each text change, but CType uses the current culture and
-            ' throws on bad text. The empty Catch below then ends the run without a message.
+            ' throws on bad text. The Catch below then shows the error and ends the run.
             lXmin = CType(Me.XminTextBox.Text, Double)
             lXmax = CType(Me.XmaxTextBox.Text, Double)
             lYmin = CType(Me.YminTextBox.Text, Double)
@@ -318,7 +318,8 @@ Partial Public Class frmETG_ClipRasterEnvelope
             lWizardSummary.Top = Me.Top
             Dim result As System.Windows.Forms.DialogResult = lWizardSummary.ShowDialog()
             Me.Close()
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, lText)
         Finally
             ' Runs on every exit from the Try, including the early Exit Sub paths, so these
             ' references are always released.
@@ -379,7 +380,7 @@ Partial Public Class frmETG_ClipRasterEnvelope
     Private Sub ET_FillResultLayer()
 
         If Me.cmbLay.SelectedIndex < 0 Then
-            Me.MainWizard.CurrentPage.FinishEnabled = False
+            Me.MainWizard.CurrentPage.NextEnabled = False
             Exit Sub
         ElseIf Me.txtResult.Text = String.Empty Then
             Me.MainWizard.CurrentPage.NextEnabled = False
