@@ -145,6 +145,7 @@ Public Class frmETG_ContoursToRaster
 
             Me.Close()
         Catch ex As Exception
+            MsgBox(ex.Message, , Title)
         Finally
             ' These run on every exit from the Try, including the early Exit Sub paths.
             SpatialFunctions.ETReleaseObject(pMxDoc)
@@ -183,7 +184,7 @@ Public Class frmETG_ContoursToRaster
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
-        If CDbl(Me.CellSizeBox.Text) = 0.0 Then
+        If Not IsNumeric(Me.CellSizeBox.Text) OrElse CDbl(Me.CellSizeBox.Text) = 0.0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
