@@ -268,7 +268,7 @@ Partial Class frmETG_CostDistanceWSource
         Me.labL3.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.labL3.Size = New System.Drawing.Size(103, 18)
         Me.labL3.TabIndex = 30
-        Me.labL3.Text = "Cell size"
+        Me.labL3.Text = "Maximum distance"
         '
         'labL2
         '
@@ -281,7 +281,7 @@ Partial Class frmETG_CostDistanceWSource
         Me.labL2.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.labL2.Size = New System.Drawing.Size(103, 18)
         Me.labL2.TabIndex = 29
-        Me.labL2.Text = "Maximum distance"
+        Me.labL2.Text = "Cell size"
         '
         'CellSizeUnitsLabel
         '
