@@ -220,7 +220,9 @@ Public Class frmETG_Density
             ' The wizard closes after the result dialog is dismissed, whether the run succeeded or
             ' failed.
             Me.Close()
-        Catch
+        Catch ex As Exception
+            Call App.LogFile.ET_WriteLogEntry(My.Resources.str10197, sTitle, True)
+            Dim iErr As MsgBoxResult = MsgBox(ex.Message, MsgBoxStyle.OkOnly, sTitle)
         Finally
             ' This runs on every exit from the Try, including the early Exit Subs.
             App.SpatialFunctions.ETReleaseObject(pMxDoc)
@@ -337,15 +339,16 @@ Public Class frmETG_Density
         If CellSize.Text = String.Empty Then
             Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
         End If
-        ' The checks run in order, so empty text is rejected before CDbl sees it. All five
+        ' The checks run in order, so empty text is rejected before it is parsed. All five
         ' conditions must pass before Finish is enabled.
-        If CDbl(CellSize.Text) <= 0 Then
+        Dim dCheck As Double
+        If Not Double.TryParse(CellSize.Text, dCheck) OrElse dCheck <= 0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
         End If
         If Cutoff.Text = String.Empty Then
             Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
         End If
-        If CDbl(Cutoff.Text) <= 0 Then
+        If Not Double.TryParse(Cutoff.Text, dCheck) OrElse dCheck <= 0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
         End If
         If FieldList.SelectedIndex < 0 Then
