@@ -185,12 +185,13 @@ Public Class frmETG_EsriTINToRaster
             fResultForm.Top = Me.Top
 
             lResult = fResultForm.ShowDialog()
+            fResultForm.Dispose()
 
             ' The dialog closes after the report is dismissed, whatever the conversion result.
             Me.Close()
 
         Catch ex As Exception
-            'ignore any errors
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, ET.Resources.Instance.GetString("Error"))
 
         Finally
             ' Finally also runs on the Exit Sub paths inside the Try, so the document and map
@@ -321,7 +322,8 @@ Public Class frmETG_EsriTINToRaster
             Exit Sub
         End If
 
-        If CDbl(CellSizeTextBox.Text) = 0 Then
+        Dim dValue As Double
+        If Not Double.TryParse(CellSizeTextBox.Text, dValue) OrElse dValue = 0 Then
             ExportWizard.CurrentPage.FinishEnabled = False
         Else
             ExportWizard.CurrentPage.FinishEnabled = True
