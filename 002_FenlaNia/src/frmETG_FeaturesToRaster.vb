@@ -226,6 +226,7 @@ Public Class frmETG_FeaturesToRaster
 
 
         Catch excep As System.Exception
+            Dim msg = MsgBox(excep.Message, MsgBoxStyle.OkOnly, My.Resources.strETGeoWizardsCaption)
         Finally ' This code will always run. 
             ' This runs on every path out of the Try, including the early Exit Sub calls.
             SpatialFunctions.ETReleaseObject(pMxDoc)
@@ -243,6 +244,7 @@ Public Class frmETG_FeaturesToRaster
         Dim pFeatureLayer As ESRI.ArcGIS.Carto.IFeatureLayer
         'set the coordinate system to the layer name
         pFeatureLayer = LayerFinder.ET_getLayer(LayerCombo.Text)
+        If pFeatureLayer Is Nothing Then Exit Sub
         Dim pFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass = pFeatureLayer.FeatureClass
         Dim pGeoDataset As ESRI.ArcGIS.Geodatabase.IGeoDataset = pFeatureClass
         Dim pSpatRef As ESRI.ArcGIS.Geometry.ISpatialReference = pGeoDataset.SpatialReference
