@@ -161,8 +161,8 @@ Public Class frmETG_IDW
             If Not IsNumeric(NumPointsTextBox.Text) Then
                 nbrPoints = 12
             Else
-                ' Converting to Short throws for values above 32767; the empty Catch below
-                ' swallows it, so Finish then does nothing and the dialog stays open. Zero is
+                ' Converting to Short throws for values above 32767; the Catch below
+                ' reports it, and the dialog stays open. Zero is
                 ' passed through unchanged.
                 nbrPoints = CType(NumPointsTextBox.Text, Short)
                 If nbrPoints < 0 Then
@@ -214,7 +214,8 @@ Public Class frmETG_IDW
             res.ShowDialog()
 
             Me.Close()
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, , Me.Text)
         Finally
             ' Finally also runs on the early Exit Sub paths above, so these release calls happen
             ' on every exit.
@@ -325,7 +326,7 @@ Public Class frmETG_IDW
             Exit Sub
         End If
         'be sure a cell size has been entered.
-        If CType(CellSizeTextBox.Text, Double) = 0 Then
+        If Not IsNumeric(CellSizeTextBox.Text) OrElse CType(CellSizeTextBox.Text, Double) = 0 Then
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
