@@ -169,8 +169,8 @@ Public Class frmETG_RasterDistance
         ' sw(30084) is the message to show.
         Dim sValidate As String = RasterFileUtils.ETG_IsValidRasterName(sResultRaster, sTmpWorkspace, sTmpRasterName, sBadness, bOverwrite, True)
 
-        ' Any exception leaves the dialog open with no message, but Finally still releases the COM
-        ' objects.
+        ' Any exception is shown and logged and leaves the dialog open, and Finally still releases
+        ' the COM objects.
         Try
             If sValidate <> StringTable.sw(30084) Then
                 Dim r As MsgBoxResult = MsgBox(sValidate)
@@ -248,8 +248,9 @@ Public Class frmETG_RasterDistance
             newform.Top = Me.Top
             Dim res As DialogResult = newform.ShowDialog
             Me.Close()
-        Catch
-
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry(ex.Message, sMethodNme, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sMethodNme)
         Finally
             SpatialFunctions.ETReleaseObject(pMxDoc)
             SpatialFunctions.ETReleaseObject(pMap)
@@ -357,7 +358,8 @@ Public Class frmETG_RasterDistance
 
             Exit Sub
         End If
-        If CDbl(CellSizeBox.Text) = 0 Then
+        Dim dCellSize As Double
+        If Not Double.TryParse(CellSizeBox.Text, dCellSize) OrElse dCellSize = 0 Then
             Wizard1.CurrentPage.FinishEnabled = False
 
             Exit Sub
