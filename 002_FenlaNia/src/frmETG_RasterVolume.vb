@@ -163,13 +163,15 @@ Public Class frmETG_RasterVolume
                             ' The full raster is taken from the converted dataset before that
                             ' dataset is passed to ETG_DeleteTempRaster.
                             pRaster = pOrasterDataset.CreateFullRaster
-                            'Delete Newly Created Raster Layer
-                            pTempDeleted = ETG_DeleteTempRaster(pOrasterDataset)
                         End If
                     End If
                     ' sFactor starts empty. If the result is Nothing and sFactor has text, that
                     ' text becomes the failure message shown at 454.
                     pRasterDatasetOut = WindowInterop.CoreEngine.VolumeOfRaster(pRaster, sLocation, sName, sExt, sSurfaceType, dInput, sFactor)
+                    'Delete Newly Created Raster Layer
+                    If Not pOrasterDataset Is Nothing Then
+                        pTempDeleted = ETG_DeleteTempRaster(pOrasterDataset)
+                    End If
                     '-----------With Any luck We should have Results Ok then------------
                     Dim SuccessForm As New ResultForm
                     SuccessForm.Text = sThisForm
@@ -199,6 +201,8 @@ Public Class frmETG_RasterVolume
                     Exit Sub
             End Select
         Catch ex As Exception
+            ET_WriteLogEntry(ex.Message, sThisForm, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sThisForm)
         Finally
             ' Exit Sub at 398, 411 and 413 is inside the Try, so these releases still run on those
             ' early returns.
