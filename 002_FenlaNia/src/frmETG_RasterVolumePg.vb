@@ -215,10 +215,13 @@ Public Class frmETG_RasterVolumePg
             f.Left = Me.Left
             f.Top = Me.Top
             Dim result As DialogResult = f.ShowDialog
+            f.Dispose()
 
             ' The wizard closes after the result dialog, whether or not the raster was made.
             Me.Close()
         Catch ex As Exception
+            ET_WriteLogEntry(ETbarr.Failed, key, True)
+            MsgBox(ex.Message, , ETbarr.WarningCap)
         Finally
             ETReleaseObject(CObj(pMxDoc))
             ETReleaseObject(CObj(pMap))
