@@ -198,9 +198,12 @@ Public Class frmETG_ReplaceNoData
             frmBox.Left = Me.Left
             frmBox.Top = Me.Top
             frmBox.ShowDialog()
+            frmBox.Dispose()
             Me.Close()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, ProjName)
+            LogFile.ET_WriteLogEntry("Error", ProjName, True)
         Finally
             ' This runs on every Exit Sub inside the Try as well, so the document and map
             ' references are always released.
