@@ -158,10 +158,9 @@ Public Class frmETG_SlopeAspectHill
                 If GridUtilities.ETG_CanChangeType(InputRaster, 0, My.Resources.Floating_Point_Decimal, 0, 0) Then
                     pChangeDs = GridUtilities.ETG_ChangeDataType(InputRaster, tempF, tempN, My.Resources.Text_Type, My.Resources.Floating_Point_Decimal, False, False, Msg)
                     InputRaster = Nothing
-                    ' The full raster is taken from the converted dataset before that temporary
-                    ' dataset is deleted on the next line.
+                    ' The full raster is taken from the converted dataset. That temporary
+                    ' dataset is deleted once the tool has run.
                     InputRaster = pChangeDs.CreateFullRaster
-                    Dim OK As Boolean = RasterFileUtils.ETG_DeleteTempRaster(pChangeDs)
                 End If
             End If
             Select Case m_Function
@@ -179,6 +178,9 @@ Public Class frmETG_SlopeAspectHill
                     Dim HillAz As Double = CType(Me.AzimuthBox.Text, Double)
                     pDEMds = WindowInterop.CoreEngine.HillshadeRaster(InputRaster, RastPath, RastName, Format, HillAz, HillAlt, FeedBack)
             End Select
+            If pChangeDs Is Nothing = False Then
+                Dim OK As Boolean = RasterFileUtils.ETG_DeleteTempRaster(pChangeDs)
+            End If
 
             'Display some message if successful
             Dim frmM As New ResultForm
@@ -228,7 +230,9 @@ Public Class frmETG_SlopeAspectHill
             ' Only then does the wizard close.
             Dim diagr As System.Windows.Forms.DialogResult = frmM.ShowDialog
             Me.Close()
-        Catch
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry("ToolNotSuccessful", Msg, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Msg)
             Return
         Finally
             Call SpatialFunctions.ETReleaseObject(pDoc)
