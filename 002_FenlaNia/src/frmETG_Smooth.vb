@@ -251,6 +251,9 @@ Partial Public Class frmETG_Smooth
             Me.Close()
         Catch ex As Exception
             ' exit gracefully if there is an error
+            LogFile.ET_WriteLogEntry(conProcError & " " & ex.Message, Me.Text, True)
+            LogFile.ET_WriteLogEntry(conETLogTab_1 & conETLineSeparator, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         Finally
             ' This runs on every path, including the early Exit Sub calls and the exception path,
