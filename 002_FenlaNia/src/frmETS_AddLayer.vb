@@ -669,6 +669,7 @@ Public Class frmETS_AddLayer
             Else
                 'reordering using delete/insert
                 defList.RemoveAt(OLVSourceIndex)
+                If e.DropTargetLocation = DropTargetLocation.BelowItem Then OLVTargetIndex += 1
                 defList.Insert(OLVTargetIndex, OLVSourceItem)
             End If
 
