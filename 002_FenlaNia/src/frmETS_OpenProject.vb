@@ -98,18 +98,18 @@ Public Class frmETS_OpenProject
 
             bIsValid = App.LayerFieldNames.ET_loadObjectDefinitions(Me.FileNameTextBox.Text, layerCollection, projType, sMessage)
 
+            'types de projet
+            Select Case projType
+               Case ETG.PROJECT_TYPE_NEW
+                  Me.ProjTypeLabel.Text = "New Project"
+               Case Else
+                  Me.ProjTypeLabel.Text = "Existing Project"
+            End Select
+
             ' On a failed load the list is hidden and Save is disabled, so the dialog cannot
             ' return OK.
             If Not bIsValid Then
                Me.MessageLabel.Text = sMessage
-
-               'types de projet
-               Select Case projType
-                  Case ETG.PROJECT_TYPE_NEW
-                     Me.ProjTypeLabel.Text = "New Project"
-                  Case Else
-                     Me.ProjTypeLabel.Text = "Existing Project"
-               End Select
 
 
                ' cacher la liste view de merge
