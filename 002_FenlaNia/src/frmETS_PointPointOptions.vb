@@ -472,7 +472,11 @@ Public Class frmETS_PointPointOptions
                     ' newPosition is not shifted. Example: D dropped at 1 gives A,B,C and then
                     ' A,D,B,C.
                     defList.RemoveAt(index)
-                    defList.Insert(newPosition, sourceParameter)
+                    If (e.DropTargetLocation = BrightIdeasSoftware.DropTargetLocation.BelowItem) Then
+                        defList.Insert(newPosition + 1, sourceParameter)
+                    Else
+                        defList.Insert(newPosition, sourceParameter)
+                    End If
 
                 End If
                 DefinitionListView.SetObjects(defList)
@@ -508,6 +512,7 @@ Public Class frmETS_PointPointOptions
                     End If
                     pDef.pColor = ColorPicker.Color
                     Dim tmpImage As Bitmap = pDef.GetImage()
+                    pDef.pImage = tmpImage
                     DefinitionListView.SetObjects(defList)
                 ElseIf (e.Column.Index = LineColorColumn.Index) Then
                     e.Cancel = True
@@ -519,6 +524,7 @@ Public Class frmETS_PointPointOptions
                     End If
                     pDef.pColor2 = ColorPicker.Color
                     Dim tmpImage As Bitmap = pDef.GetImage()
+                    pDef.pImage = tmpImage
                     DefinitionListView.SetObjects(defList)
                 ElseIf (e.Column.Index = SymbolColumn.Index) Then
                     e.Cancel = True
