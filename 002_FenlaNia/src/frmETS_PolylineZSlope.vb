@@ -209,8 +209,8 @@ Public Class frmETS_PolylineZSlope
     End Sub
 
     ''' <summary>
-    ''' Next is enabled only when a layer is selected, an output path is set and the NoData box is
-    ''' not empty.
+    ''' Next is enabled only when a layer is selected, an output path is set and the NoData, linear
+    ''' and angle boxes are not empty.
     ''' </summary>
     Private Sub checkstep()
         Dim ll As Integer = cmbLay.SelectedIndex
@@ -223,7 +223,7 @@ Public Class frmETS_PolylineZSlope
             Me.MainWizard.CurrentPage.NextEnabled = False
             Exit Sub
         End If
-        If NoDataTextBox.Text = String.Empty Then
+        If NoDataTextBox.Text = String.Empty OrElse LinearTextBox.Text = String.Empty OrElse AngleTextBox.Text = String.Empty Then
             Me.MainWizard.CurrentPage.NextEnabled = False
         Else
             Me.MainWizard.CurrentPage.NextEnabled = True
