@@ -12,6 +12,8 @@ Imports App.AppConfig
 Partial Public Class frmETS_Profile
     Inherits System.Windows.Forms.Form
 
+    Private _zoomInCursor As Cursor
+
 
 #Region "User Control"
     ''' <summary>
@@ -70,10 +72,14 @@ Partial Public Class frmETS_Profile
 
             NewButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ' The cursor is built from embedded resource bytes; each selection creates a new
-            ' Cursor.
-            ms = New IO.MemoryStream(cursorZoomIn)
-            cControl.Cursor = New Cursor(ms)
+            ' The cursor is built once from embedded resource bytes and reused on later
+            ' selections.
+            If _zoomInCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorZoomIn)
+                _zoomInCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _zoomInCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67061)
