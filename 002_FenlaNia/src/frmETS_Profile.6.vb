@@ -31,7 +31,7 @@ Partial Public Class frmETS_Profile
     ''' Save the chart to an image file
     ''' </summary>
     Private Sub SaveChartImage(ByVal e As Object, ByVal g As System.EventArgs) Handles SaveImageButton.Click
-        Dim oBitmap As System.Drawing.Bitmap
+        Dim oBitmap As System.Drawing.Bitmap = Nothing
         Dim oRect As System.Drawing.Rectangle
         Dim oFormat As System.Drawing.Imaging.ImageFormat
         Dim sExtension As String
@@ -74,6 +74,8 @@ Partial Public Class frmETS_Profile
             End If
         Catch ex As Exception
             Call ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString, Me.Name & StringTable.GetString(69852), False)
+        Finally
+            If oBitmap IsNot Nothing Then oBitmap.Dispose()
         End Try
     End Sub
     ''' <summary>
