@@ -59,8 +59,10 @@ Partial Public Class frmETS_Profile
                 ' For a move upward, remove first and then insert. The removal is at or after
                 ' targetIx, so targetIx still points at the target. For example, with [A,B,C,D],
                 ' dragging D (3) onto B (1) gives [A,D,B,C].
+                ' A drop below the target inserts after it instead.
                 If targetIx <= index Then
                     cControl.colNames.RemoveAt(index)
+                    If CType(g, BrightIdeasSoftware.OlvDropEventArgs).DropTargetLocation = BrightIdeasSoftware.DropTargetLocation.BelowItem Then targetIx += 1
                     cControl.colNames.Insert(targetIx, tCol)
                 Else
                     ' For a move downward, insert first and then remove. The insert is after
@@ -244,13 +246,14 @@ Partial Public Class frmETS_Profile
                 If TypeOf (cControl.ColProfiles.Item(tTab)) Is  _
                     ZalsaZo.Profile Then
                     'profile
-                    Dim o As New frmETS_ProfileOptions(Me)
+                    Using o As New frmETS_ProfileOptions(Me)
                     o.initProfileProperties(s)
                     o.Location = lv
                     If o.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         Me.Refresh()
                         Exit Sub
                     End If
+                    End Using
                     Exit Sub
                 Else
                     If TypeOf (cControl.ColProfiles.Item(tTab)) Is  _
@@ -264,7 +267,9 @@ Partial Public Class frmETS_Profile
                                 oi = New frmETS_InterPointOptions(Me)
                                 oi.initInterPointProperties(s)
                                 oi.Location = lv
-                                If oi.ShowDialog() <> Windows.Forms.DialogResult.OK Then
+                                Dim oiResult As Windows.Forms.DialogResult = oi.ShowDialog()
+                                oi.Dispose()
+                                If oiResult <> Windows.Forms.DialogResult.OK Then
                                     Exit Sub
                                 End If
                                 Me.Refresh()
@@ -275,6 +280,7 @@ Partial Public Class frmETS_Profile
                                 If oil.ShowDialog() = Windows.Forms.DialogResult.OK Then
                                     Me.Refresh()
                                 End If
+                                oil.Dispose()
                         End Select
                         Exit Sub
                     Else
@@ -286,7 +292,9 @@ Partial Public Class frmETS_Profile
                             ' object.
                             opp = New frmETS_PointPointOptions(Me, tTab)
                             opp.Location = lv
-                            If opp.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                            Dim oppResult As Windows.Forms.DialogResult = opp.ShowDialog()
+                            opp.Dispose()
+                            If oppResult = Windows.Forms.DialogResult.Cancel Then
                                 Exit Sub
                             End If
                             Exit Sub
