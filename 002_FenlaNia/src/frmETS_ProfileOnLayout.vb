@@ -200,8 +200,8 @@ Public Class frmETS_ProfileOnLayout
             Draw_Profile_Line()
             'Add profile group element to the graphic level
             pGraphicsCon.AddElement(pGroupElement, 0)
-            ' Only the background draw phase of that extent is refreshed.
-            pAV.PartialRefresh(esriViewDrawPhase.esriViewBackground, Nothing, pEnv)
+            ' Only the graphics draw phase of that extent is refreshed.
+            pAV.PartialRefresh(esriViewDrawPhase.esriViewGraphics, Nothing, pEnv)
         Catch ex As Exception
             Dim strError As String = gcsError1 & ex.Message _
                     & ET_GetVerString()
@@ -270,7 +270,7 @@ Public Class frmETS_ProfileOnLayout
             pVertScale = CDbl(txtZFactor.Text)
             ' pUnitCoef turns the typed scale into the divisor from map units to page units.
             ' Example: with the map in meters, the page in centimeters and scale 10000, pUnitCoef
-            ' = 1 * 0.01 and pHorzScale = 100, so 1730 m of profile is 17.3 cm wide.
+            ' = 0.01 / 1 and pHorzScale = 100, so 1730 m of profile is 17.3 cm wide.
             pHorzScale = CDbl(txtScale.Text) * pUnitCoef
             'Height and width of the pane in layout units
             pInputHeight = (pLength100 - pLength10) * pVertScale / pHorzScale
@@ -1709,8 +1709,8 @@ Public Class frmETS_ProfileOnLayout
         End Try
     End Sub
     ''' <summary>
-    ''' Returns the focus map frame's scale. Through dCoef it also returns meters per map unit times
-    ''' meters per page unit. It sets pLayoutLinUnits from the page units and makes the layout the
+    ''' Returns the focus map frame's scale. Through dCoef it also returns meters per page unit divided
+    ''' by meters per map unit. It sets pLayoutLinUnits from the page units and makes the layout the
     ''' active view.
     ''' </summary>
     Public Function getDataframeScale(ByRef dCoef As Double) As Double
@@ -1749,7 +1749,7 @@ Public Class frmETS_ProfileOnLayout
             'getUnits
             dMapScale = ipMapFrame.MapScale
             ' Example: a map in meters (1) and a page in inches (0.0254) give 0.0254.
-            dCoef = dblMapNumber * dblLayoutNumber
+            dCoef = dblLayoutNumber / dblMapNumber
 
             Return dMapScale
 
