@@ -384,6 +384,7 @@ Public Class frmETS_ProfileOnView
             Dim sProcedureName As String = "Main_CalcVertices"
             Dim sErrorMsg As String = ETHelperFunctions.m_RM_Controls.GetString("ETS_MSG_512") & ex.Message & SpatialFunctions.ET_GetVerString()
             LogFile.ET_WriteLogEntry(sErrorMsg, Me.Name & sProcedureName, False)
+            Throw
         End Try
     End Sub
 
@@ -431,11 +432,11 @@ Public Class frmETS_ProfileOnView
         Dim pMxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         pMap = pMxDoc.FocusMap
         pGEOMS = New STE_GenFRClass
+        Dim pInFeatureBuffer As IFeatureBuffer = Nothing
+        Dim pInFeCursor As IFeatureCursor = Nothing
         Try
             Dim iFID As Integer
             Dim pInputFClass As IFeatureClass
-            Dim pInFeatureBuffer As IFeatureBuffer
-            Dim pInFeCursor As IFeatureCursor
             Dim i As Integer
             Dim pLine As IPolyline
             Dim pCross As IPolyline
@@ -490,6 +491,7 @@ Public Class frmETS_ProfileOnView
                     Dim vElm As Object = pInFeCursor.InsertFeature(pInFeatureBuffer)
                 Next i
             End If
+            pInFeCursor.Flush()
             LayerFinder.ET_AddLayerToMap(pInputFClass, pMap)
             ' The success message is shown only after every insert and the layer add have
             ' completed without an exception.
@@ -499,6 +501,8 @@ Public Class frmETS_ProfileOnView
             Dim sErrorMsg As String = ETHelperFunctions.m_RM_Controls.GetString("ETS_MSG_512") & ex.Message & SpatialFunctions.ET_GetVerString()
             LogFile.ET_WriteLogEntry(sErrorMsg, Me.Name & sProcedureName, False)
         Finally
+            SpatialFunctions.ETReleaseObject(CObj(pInFeCursor))
+            SpatialFunctions.ETReleaseObject(CObj(pInFeatureBuffer))
             pMxDoc = Nothing
             pMap = Nothing
         End Try
