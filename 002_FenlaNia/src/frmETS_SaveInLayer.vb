@@ -102,6 +102,7 @@ Public Class frmETS_SaveInLayer
         Dim pFClass As IFeatureClass
         Dim pFLayer As IFeatureLayer
         Dim pField As Integer
+        Dim bInOperation As Boolean
 
         iLenText = Len(Trim(SurfaceComboBox.Text))
         If iLenText = 0 Then
@@ -145,6 +146,7 @@ Public Class frmETS_SaveInLayer
 
             ' Start and stop bracket all inserts so they form one undo step.
             Editor.StartOperation()
+            bInOperation = True
 
             ' A polyline layer gets one line through all rows in grid order; any other shape type
             ' gets one point feature per row.
@@ -183,12 +185,16 @@ Public Class frmETS_SaveInLayer
                 pPolylineEdit = pCollection
                 pZAware = pPolylineEdit
                 pZAware.ZAware = True
-                pInvalidEnv.Add(pPolylineEdit)
+                pInvalidEnv.Add(pPolylineEdit.Envelope)
+                pPolylineEdit.SpatialReference = pMap.SpatialReference
+                pPolylineEdit.Project(pSpRefProj)
                 pFBuffer.Shape = pPolylineEdit
                 pFCursor.InsertFeature(pFBuffer)
             End If
 
+            pFCursor.Flush()
             Editor.StopOperation("Создание линии")
+            bInOperation = False
             ' Redraw after the operation so the new features show.
             pInvalidEnv.Invalidate(esriScreenCache.esriAllScreenCaches)
 
@@ -201,8 +207,14 @@ Public Class frmETS_SaveInLayer
 
         Catch ex As Exception
             LogFile.ET_WriteLogEntry("ошибка при проверке на наличия объекта в таблице атрибутов - " & ex.Message & SpatialFunctions.ET_GetVerString, Name & ".frmETS_AddAddressLine", False)
-            Exit Sub
+            If bInOperation Then
+                Editor.AbortOperation()
+            End If
+            Throw
         Finally
+            If pFCursor IsNot Nothing Then
+                SpatialFunctions.ETReleaseObject(CObj(pFCursor))
+            End If
             pMxDoc = Nothing
             pMap = Nothing
         End Try
