@@ -41,8 +41,8 @@ Public Class frmETS_SaveNewLayer
                     Exit Sub
                 End If
             End If
-            ' saveNewFC logs and swallows its own errors, so this line is reached whether or not
-            ' the feature class was written.
+            ' saveNewFC logs its own errors and passes them on, so the dialog closes only when the
+            ' feature class was written.
             saveNewFC()
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
@@ -126,6 +126,7 @@ Public Class frmETS_SaveNewLayer
                 pSR = pMap.SpatialReference
 
                 Dim esuCollect As ESRI.ArcGIS.Geometry.IPointCollection = Nothing
+                Dim pCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = Nothing
                 surfRaster = New ETS30_100.STE_GenFR
                 Try
                     Dim newGeomType As String
@@ -141,7 +142,7 @@ Public Class frmETS_SaveNewLayer
 
                     'the height will be the Z value of the data being exported that is reported as a value
                     Dim ETstationFieldIndex As Integer = pFeatClass.FindField("ETstationField")
-                    Dim pCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = pFeatClass.Insert(True)
+                    pCursor = pFeatClass.Insert(True)
                     ' One buffer serves every insert; only the shape and the station value change
                     ' from row to row.
                     Dim pFBuffer As ESRI.ArcGIS.Geodatabase.IFeatureBuffer = pFeatClass.CreateFeatureBuffer
@@ -193,13 +194,18 @@ Public Class frmETS_SaveNewLayer
                     Else
                         typeString = newGeomType
                     End If
+                    pCursor.Flush()
                     ET_AddLayerToMap(pFeatClass, pMap)
                     MsgBox("Successfully added " & typeString & " " & pDetails.baseName)
                     Exit Sub
                 Catch ex As Exception
                     ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), Me.Name & ": saveNewFC ", False)
-                    Exit Sub
+                    Throw
                 Finally
+                    If pCursor IsNot Nothing Then
+                        SpatialFunctions.ETReleaseObject(CObj(pCursor))
+                        pCursor = Nothing
+                    End If
                     pDoc = Nothing
                     pMap = Nothing
                     pSR = Nothing
