@@ -154,6 +154,7 @@ Public Class frmETS_Visibility
         ' This is read before the Try, so m_FCDetails must already hold the chosen output.
         resultName = m_FCDetails.fullName
         Dim newPolygonFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Dim ScreenTip As ResultForm = Nothing
         Try
             'Route of last resort in case someone is not using a unique file name
             If m_FCDetails.classReplace = True Then
@@ -180,7 +181,7 @@ Public Class frmETS_Visibility
             '-------------------------------------------------------------------
             Call LogFile.ET_WriteLogEntry(Localization.Info_COPY_Original_Shape, Me.Text, True)
 
-            Dim ScreenTip As New ResultForm
+            ScreenTip = New ResultForm
             ScreenTip.Text = Me.Text
             ' LayerCombo supplies the observer feature class and SecondLayerCombo supplies the
             ' target feature class.
@@ -292,7 +293,10 @@ Public Class frmETS_Visibility
             'close this form
             Me.Close()
         Catch ex As Exception
+            Call LogFile.ET_WriteLogEntry(ex.Message, Me.Text, True)
+            Dim returnedValue As MsgBoxResult = MsgBox(ex.Message, MsgBoxStyle.OkOnly, Localization.Msgbox_Warning_text)
         Finally
+            If ScreenTip IsNot Nothing Then ScreenTip.Dispose()
             ' Finally runs on every exit path, including the early Exit Subs and the Exit Sub
             ' inside classReplace.
             SpatialFunctions.ETReleaseObject(pMxDocument)
