@@ -159,7 +159,7 @@ Public Class frmETS_VolumeForPolygons
             End If
             what0 = System.String.Empty
             LogFile.ET_WriteLogEntry(StringTable.sw(29319), previewTitle, True)
-            Dim dlgRes As New ResultForm
+            Using dlgRes As New ResultForm
             dlgRes.Text = previewTitle
             Dim layer As ESRI.ArcGIS.Carto.IFeatureLayer
             Dim pFtCl As ESRI.ArcGIS.Geodatabase.IFeatureClass
@@ -237,7 +237,10 @@ Public Class frmETS_VolumeForPolygons
             dlgRes.Top = Me.Top
             Dim dlgResult As DialogResult = dlgRes.ShowDialog
             Me.Close()
+            End Using
         Catch ex As Exception
+            LogFile.ET_WriteLogEntry(ex.Message, previewTitle, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, previewTitle)
         Finally
             ' COM references are released on every exit from the Try, including the early Exit Sub
             ' paths.
