@@ -214,7 +214,7 @@ Public Class frmFeaturesTo3D
           Dim pInRaster As IRaster = ETG_OpenRasterFromLayer(pRasterLayer)
           Dim pConvertedRaster As IRasterDataset2 = Nothing
           ' Integer conversion goes through a temporary raster. The full raster is created from it
-          ' before the temporary dataset is passed to delete, so keep that order.
+          ' and processed before the temporary dataset is passed to delete, so keep that order.
           If ETG_NeedToChangeType(pInRaster) Then
             Dim strOutDir As String = LicenseChecks.cc()
             Dim strTempRasterName As String = ETG_GetTempRasterName(ET_messages(ID_TEMP_RASTER), "")
@@ -224,11 +224,13 @@ Public Class frmFeaturesTo3D
             pConvertedRaster = ETG_ChangeDataType(pInRaster, strOutDir, strTempRasterName, ET_messages(ID_TEMP_RASTER), ET_messages(ID_INTEGER), False, False, strTitle)
             pInRaster = Nothing
             pInRaster = pConvertedRaster.CreateFullRaster
-            Dim vbRes0 As Boolean = ETG_DeleteTempRaster(pConvertedRaster)
           End If
 
           'Read raster surface
           pOutFC = WindowInterop.CoreEngine.FeaturesTo3DRaster(pFC, pInRaster, strResultFile, sampleValue, mess)
+          If Not pConvertedRaster Is Nothing Then
+            Dim vbRes0 As Boolean = ETG_DeleteTempRaster(pConvertedRaster)
+          End If
       End Select
 
       'write messes to log file
@@ -252,10 +254,12 @@ Public Class frmFeaturesTo3D
       m_frmLists.StartPosition = FormStartPosition.Manual : m_frmLists.Left = Me.Left : m_frmLists.Top = Me.Top
       ' The result form is modal, so this dialog closes only after the user dismisses it.
       vbRes = m_frmLists.ShowDialog()
+      m_frmLists.Dispose()
       Me.Close()
       Exit Sub
 
-    Catch
+    Catch ex As Exception
+      MsgBox(ET_messages(ID_FAILED_MSG) & vbCrLf & ex.Message, , strTitle)
       Exit Sub
     Finally
       ' The document and map are released on every path, including early exits and exceptions.
