@@ -320,7 +320,13 @@ Public Class frmMultipatchToFromPolygon
             frmF.Top = Me.Top
             Dim r As DialogResult = frmF.ShowDialog()
             Me.Close()
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, vbCritical, sCaption)
+            Try
+                LogFile.ET_WriteLogEntry(ETM.ET_LOG_FAILED_FORM, sCaption, True)
+                LogFile.ET_WriteLogEntry(ETM.ET_ERR_BLANK, "", False)
+            Catch
+            End Try
         Finally
             SpatialFunctions.ETReleaseObject(pMxDoc)
             SpatialFunctions.ETReleaseObject(pMap)
