@@ -154,6 +154,7 @@ Public Class frmMultiplyOffsetZs
                     Wizard1.labDescription.Text = StringTable.g_sLanguage(30255) & m_ClassDetails.fullName & StringTable.g_sLanguage(118189)
                     Wizard1.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
+                    setFinishEnabled()
                     Exit Sub
                 End If
             End If
@@ -207,12 +208,14 @@ Public Class frmMultiplyOffsetZs
             MyActivity.Left = Me.Left
             MyActivity.Top = Me.Top
             Dim RetVal1 = MyActivity.ShowDialog()
+            MyActivity.Dispose()
 
             ' Closes after the result is acknowledged, whether or not the class was created.
             Me.Close()
             Exit Sub
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, sTitle)
             Exit Sub
         Finally
             ' These releases run on every exit path, including the early exit after a failed
