@@ -235,11 +235,15 @@ Public Class frmTIN2EdgesNodes
             pfrmT2F.Top = Me.Top
 
             Dim Res As DialogResult = pfrmT2F.ShowDialog()
+            pfrmT2F.Dispose()
 
             ' Runs only after the modal status dialog is dismissed.
             Me.Close()
 
         Catch ex As Exception
+            LogFile.ET_WriteLogEntry(StringTable.sw(84143), Me.Text, True)
+            LogFile.ET_WriteLogEntry(ex.Message, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Runs on every exit from the Try, including the early Exit Sub paths, so the document
             ' and map references are always released.
