@@ -222,7 +222,9 @@ Public Class frmTinVolume
             Dim di As DialogResult
             di = frm2.ShowDialog()
             Me.Close()
-        Catch
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry(ex.Message, msgTitle, True)
+            MsgBox(ex.Message, vbOKOnly, msgTitle)
         Finally
             ' Runs on success, early Exit Sub and error alike, so the document and map references
             ' are always released.
