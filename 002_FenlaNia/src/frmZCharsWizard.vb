@@ -294,11 +294,11 @@ Public Class frmZCharsWizard
             Me.MainWizard.CurrentPage.FinishEnabled = False
         ElseIf Not IsNumeric(LinearValueBox.Text) Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
-        ElseIf CInt(LinearValueBox.Text) < 0 Then
+        ElseIf CDbl(LinearValueBox.Text) < 0 OrElse CDbl(LinearValueBox.Text) >= Long.MaxValue Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
         ElseIf Not IsNumeric(AngleValueBox.Text) Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
-        ElseIf CInt(AngleValueBox.Text) < 0 Then
+        ElseIf CDbl(AngleValueBox.Text) < 0 OrElse CDbl(AngleValueBox.Text) >= Long.MaxValue Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
         ElseIf NewShapeOption.Checked Then
             If (txtResult.Text = "") Then
