@@ -289,8 +289,8 @@ Public Class frmZonalStatistics
             Dim iRet As DialogResult = frmResults.ShowDialog()
             Me.Close()
 
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sFunctionName)
         Finally
             '----------------------------
             SpatialFunctions.ETReleaseObject(pMxDoc)
