@@ -18,6 +18,7 @@ Namespace ESRI.ArcGIS.Editor
         ReadOnly Property Display() As ESRI.ArcGIS.Display.IScreenDisplay
         Sub StartOperation()
         Sub StopOperation(ByVal menuText As String)
+        Sub AbortOperation()
         Sub InvertAgent(ByVal loc As IPoint, ByVal hDC As Integer)
         Sub StartEditing(ByVal workspace As ESRI.ArcGIS.Geodatabase.IWorkspace)
         Sub StopEditing(ByVal saveChanges As Boolean)
@@ -67,6 +68,10 @@ Namespace ESRI.ArcGIS.Editor
             m_operations += 1
         End Sub
         Public Sub StopOperation(ByVal menuText As String) Implements IEditor.StopOperation
+            If m_operations > 0 Then m_operations -= 1
+        End Sub
+        ''' <summary>Edits are written at once, so an aborted operation only ends.</summary>
+        Public Sub AbortOperation() Implements IEditor.AbortOperation
             If m_operations > 0 Then m_operations -= 1
         End Sub
         ''' <summary>The snap agent is drawn on screen only: nothing to do here.</summary>

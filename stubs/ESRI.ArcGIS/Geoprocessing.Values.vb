@@ -53,6 +53,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub AddError(ByVal errorCode As Integer, ByVal message As String)
         Sub ReplaceError(ByVal index As Integer, ByVal errorCode As Integer, ByVal message As String)
         Sub ReplaceWarning(ByVal index As Integer, ByVal message As String)
+        Sub Replace(ByVal index As Integer, ByVal message As IGPMessage)
     End Interface
 
     Public Class GPMessages
@@ -90,6 +91,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
         Public Sub ReplaceWarning(index As Integer, message As String) Implements IGPMessages.ReplaceWarning
             SetAt(index, New GPMessage With {.Type = esriGPMessageType.esriGPMessageTypeWarning, .Description = message})
+        End Sub
+        Public Sub Replace(index As Integer, message As IGPMessage) Implements IGPMessages.Replace
+            SetAt(index, message)
         End Sub
     End Class
 
