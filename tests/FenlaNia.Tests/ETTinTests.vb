@@ -368,6 +368,19 @@ Public Class ETTinTests
     End Sub
 
     <Fact>
+    Public Sub AnalyzeDialogWithoutShadedReliefLeavesTheSunBoxesUnread()
+        MapWith(BuiltPlaneTin())
+        Using f = Dialog("frmAnalizeTINWizard")
+            CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox).SelectedIndex = 0
+            CType(Member(f, "AzimuthTextBox"), System.Windows.Forms.TextBox).Text = ""
+            CType(Member(f, "ElevationCheckBox"), System.Windows.Forms.CheckBox).Checked = True
+            SetOutput(f, "m_FC", P("elev.shp"))
+            FinishDialog(f, "MainWizard_FinishClick")
+        End Using
+        Assert.All(Rows(P("elev.shp")), Sub(r) Assert.Equal(0.0, CDbl(r.V("ET_MinZ"))))
+    End Sub
+
+    <Fact>
     Public Sub SlopeDialogWritesDegreesAndReportsSuccess()
         Dim map = MapWith(BuiltPlaneTin())
         Dim msg As String

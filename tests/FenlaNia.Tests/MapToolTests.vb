@@ -379,4 +379,13 @@ Public Class MapToolTests
         CloseProfile()
     End Sub
 
+    <Fact>
+    Public Sub ThePolylineToolGivesWayToTheNextTool()
+        MapWithPlane()
+        Dim tool As New FenlaNia.ETS_PolylineOnSurface()
+        tool.OnCreate(m_app)
+        tool.OnClick()
+        Assert.True(tool.Deactivate())
+    End Sub
+
 End Class

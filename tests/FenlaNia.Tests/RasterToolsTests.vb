@@ -79,4 +79,11 @@ Public Class RasterToolsTests
         Assert.Equal({12.0, 255.0, 255.0, 7.0}, {c(0, 0), c(0, 1), c(1, 0), c(1, 1)})
     End Sub
 
+    <Fact>
+    Public Sub GridOffsetsCountWholeCellsAndOneMorePastHalfACell()
+        ' 126 is 12.6 cells: 13. 15 is exactly one and a half cells: not past half, so 1.
+        Assert.Equal(13, CInt(CallApp("GridUtilities", "ETG_GetOffset", 126.0, 10.0)))
+        Assert.Equal(1, CInt(CallApp("GridUtilities", "ETG_GetOffset", 15.0, 10.0)))
+    End Sub
+
 End Class

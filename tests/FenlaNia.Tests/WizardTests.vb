@@ -79,6 +79,16 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub AStartIndexPastTheLastPageShowsTheLastPage()
+        Using f As New ThreePageForm
+            f.Show()
+            f.MainWizard.StartItemIndex = 5
+            Assert.Same(f.Pages(2), f.MainWizard.CurrentPage)
+            Assert.True(f.Pages(2).Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AFormScaledToALargerFontShowsTheWholeWizard()
         Using f As New ThreePageForm
             ' As the dialogs' designers set them: a fixed wizard size on a form scaling to its font.
