@@ -1,5 +1,5 @@
 ' The named texts the polyline and polygon map tools read and no file held, written from their
-' callers (branch map). et_msgs.id_N is StringTable id N under another name; the rest are the ids
+' callers. et_msgs.id_N is StringTable id N under another name; the rest are the ids
 ' the other tools use for the same text, or plain names.
 Imports FenlaNia
 Namespace Global.App

@@ -1,4 +1,4 @@
-' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group Analysis (JOBS.md),
+' Replacement for the missing core engine assembly ETS30_100: the engine methods of group Analysis,
 ' declared with the signatures their GP callers imply. The raster analysis methods (cut/fill,
 ' volume, viewshed, zonal statistics, contours from a raster) compute through the kernels in
 ' Kernels/RasterKernelsSurface.vb and write their result where the caller names it; on failure
@@ -26,13 +26,13 @@ Partial Public Class ETS_CoreClass
         Try
             If inputFeatureClass Is Nothing OrElse surfRaster Is Nothing Then strOutMessage = "CutFillRaster: no pad polygons or no surface" : Return Nothing
             If inputFeatureClass.FindField(strPaddingValue) < 0 Then strOutMessage = "CutFillRaster: no field " & strPaddingValue : Return Nothing
-            Dim surface As KGrid = EngineDataD2.GridOfRaster(surfRaster)
-            Dim pads As List(Of KShape) = EngineDataE.ShapesOf(inputFeatureClass, strPaddingValue)
+            Dim surface As KGrid = AnalysisData.GridOfRaster(surfRaster)
+            Dim pads As List(Of KShape) = FeatureData.ShapesOf(inputFeatureClass, strPaddingValue)
             Dim cf As KGrid = RasterKernelsSurface.CutFillGrid(surface, pads)
             Dim cutArea, cutVolume, fillArea, fillVolume As Double
             RasterKernelsSurface.CutFillTotals(cf, cutArea, cutVolume, fillArea, fillVolume)
             strOutMessage = String.Format(Globalization.CultureInfo.InvariantCulture, "Cut area {0} volume {1}; fill area {2} volume {3}", cutArea, cutVolume, fillArea, fillVolume)
-            Return EngineDataD1.WriteGrid(cf, strRasterPath, strRasterFile, False, EngineData.SpatialReferenceOf(surfRaster))
+            Return RasterData.WriteGrid(cf, strRasterPath, strRasterFile, False, EngineData.SpatialReferenceOf(surfRaster))
         Catch ex As Exception
             strOutMessage = "CutFillRaster: " & ex.Message
             Return Nothing
@@ -47,9 +47,9 @@ Partial Public Class ETS_CoreClass
         Try
             If pRInRst Is Nothing Then strProcMsg = "VolumeOfRaster: no input raster" : Return Nothing
             Dim area, volume As Double
-            Dim v As KGrid = RasterKernelsSurface.VolumeGrid(EngineDataD2.GridOfRaster(pRInRst), surface_level, compare_type, area, volume)
+            Dim v As KGrid = RasterKernelsSurface.VolumeGrid(AnalysisData.GridOfRaster(pRInRst), surface_level, compare_type, area, volume)
             strProcMsg = String.Format(Globalization.CultureInfo.InvariantCulture, "Area {0} volume {1}", area, volume)
-            Return EngineDataD1.WriteGrid(v, RDSName, RDSDir, False, EngineData.SpatialReferenceOf(pRInRst))
+            Return RasterData.WriteGrid(v, RDSName, RDSDir, False, EngineData.SpatialReferenceOf(pRInRst))
         Catch ex As Exception
             strProcMsg = "VolumeOfRaster: " & ex.Message
             Return Nothing
@@ -66,12 +66,12 @@ Partial Public Class ETS_CoreClass
         ' none), refractCoef the target offset. Each cell: how many observers see it.
         Try
             If featureclass Is Nothing OrElse pRaster Is Nothing Then errMsg = "ViewshedRaster: no observers or no surface" : Return Nothing
-            Dim observers As List(Of KShape) = EngineDataE.ShapesOf(featureclass, heightValue)
+            Dim observers As List(Of KShape) = FeatureData.ShapesOf(featureclass, heightValue)
             If String.IsNullOrEmpty(heightValue) OrElse featureclass.FindField(heightValue) < 0 Then observers.ForEach(Sub(o) o.Value = 0)
             Dim radio As Double = If(maxRadius > 0, maxRadius, 1)
             Dim refraction As Double = 1 - (1 - minRadius) / radio
-            Dim v As KGrid = RasterKernelsSurface.ViewshedGrid(EngineDataD2.GridOfRaster(pRaster), observers, refractCoef, minmaxRes, setRadius, refraction, 0, 0)
-            Return EngineDataD1.WriteGrid(v, rsName, rsPath, True, EngineData.SpatialReferenceOf(pRaster))
+            Dim v As KGrid = RasterKernelsSurface.ViewshedGrid(AnalysisData.GridOfRaster(pRaster), observers, refractCoef, minmaxRes, setRadius, refraction, 0, 0)
+            Return RasterData.WriteGrid(v, rsName, rsPath, True, EngineData.SpatialReferenceOf(pRaster))
         Catch ex As Exception
             errMsg = "ViewshedRaster: " & ex.Message
             Return Nothing
@@ -87,8 +87,8 @@ Partial Public Class ETS_CoreClass
         ' receives the reason on failure.
         Try
             If pInFeatureClass Is Nothing OrElse pRaster Is Nothing Then sParam2 = "ZonalStatistics: no zones or no value raster" : Return Nothing
-            Dim values As KGrid = EngineDataD2.GridOfRaster(pRaster)
-            Dim zones As List(Of KShape) = EngineDataE.ShapesOf(pInFeatureClass, Nothing)
+            Dim values As KGrid = AnalysisData.GridOfRaster(pRaster)
+            Dim zones As List(Of KShape) = FeatureData.ShapesOf(pInFeatureClass, Nothing)
             Dim stats As List(Of RasterKernelsSurface.KZoneStats) = RasterKernelsSurface.ZonalStats(values, zones)
             Dim names() As String = {"_MIN", "_MAX", "_RNG", "_AVG", "_SUM", "_VAR", "_STD", "_MED", "_PRC", "_MAJ", "_MNT"}
             Dim extra As New List(Of IField)
@@ -101,9 +101,9 @@ Partial Public Class ETS_CoreClass
             Dim prefix As String = If(sParam, "")
             If Len(prefix) > 3 Then prefix = Left(prefix, 3) & "_RS" Else If Len(prefix) <> 0 Then prefix &= "_RS"
             For Each n As String In names
-                extra.Add(EngineDataD2.NewField(prefix & n, If(n = "_MIN", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)))
+                extra.Add(AnalysisData.NewField(prefix & n, If(n = "_MIN", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)))
             Next
-            Dim out As IFeatureClass = EngineDataD2.NewFeatureClass(sOutputFC, esriGeometryType.esriGeometryPolygon, False, CType(pInFeatureClass, IGeoDataset).SpatialReference, extra)
+            Dim out As IFeatureClass = AnalysisData.NewFeatureClass(sOutputFC, esriGeometryType.esriGeometryPolygon, False, CType(pInFeatureClass, IGeoDataset).SpatialReference, extra)
             Dim cur As IFeatureCursor = pInFeatureClass.Search(Nothing, False)
             Dim ins As IFeatureCursor = out.Insert(True)
             Dim src As IFeature = cur.NextFeature()
@@ -141,18 +141,18 @@ Partial Public Class ETS_CoreClass
         Try
             If pRaster Is Nothing Then strMsg = "InterpolateContoursRaster: no input raster" : Return Nothing
             If dInterval <= 0 Then strMsg = "InterpolateContoursRaster: the interval must be greater than 0" : Return Nothing
-            Dim g As KGrid = EngineDataD2.GridOfRaster(pRaster)
+            Dim g As KGrid = AnalysisData.GridOfRaster(pRaster)
             Dim lines As List(Of KShape) = RasterKernelsSurface.ContourLines(g, dInterval, dBase)
-            Dim out As IFeatureClass = EngineDataD2.NewFeatureClass(strOutputContours, esriGeometryType.esriGeometryPolyline, True,
+            Dim out As IFeatureClass = AnalysisData.NewFeatureClass(strOutputContours, esriGeometryType.esriGeometryPolyline, True,
                 CType(pRaster, ESRI.ArcGIS.DataSourcesRaster.IRasterProps).SpatialReference,
-                New IField() {EngineDataD2.NewField("CONTOURHEIGHT", esriFieldType.esriFieldTypeDouble)})
+                New IField() {AnalysisData.NewField("CONTOURHEIGHT", esriFieldType.esriFieldTypeDouble)})
             Dim ins As IFeatureCursor = out.Insert(True)
             Dim hIdx As Integer = out.FindField("CONTOURHEIGHT")
             Dim passes As Integer = If(bSmooth, Math.Max(1, CInt(tolerance)), CInt(tolerance))
             For Each l As KShape In lines
                 Dim buf As IFeatureBuffer = out.CreateFeatureBuffer()
                 Dim path As KXY() = TinContourKernels.SmoothLine(l.Parts(0).Select(Function(q) New P3(q.X, q.Y, 0)).ToArray(), passes).Select(Function(q) New KXY(q.X, q.Y)).ToArray()
-                buf.Shape = EngineDataD2.PolylineOf(path, If(bForceZ, 0, l.Value), True)
+                buf.Shape = AnalysisData.PolylineOf(path, If(bForceZ, 0, l.Value), True)
                 buf.Value(hIdx) = l.Value
                 ins.InsertFeature(buf)
             Next

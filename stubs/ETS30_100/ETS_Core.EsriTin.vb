@@ -1,7 +1,7 @@
-' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group EsriTin (JOBS.md),
+' Replacement for the missing core engine assembly ETS30_100: the engine methods of group EsriTin,
 ' declared with the signatures their GP and dialog callers imply. Each reads the TIN's triangles
-' (EngineData.TinTriangles) and runs the job shared with the ET TIN methods (EngineDataF, in
-' EngineData.f.vb) or its own (TinJobs, in EngineData.g.vb), writing a shapefile (or an ASCII grid)
+' (EngineData.TinTriangles) and runs the job shared with the ET TIN methods (TinData, in
+' EngineData.Tins.vb) or its own (TinJobs, in EngineData.EsriTins.vb), writing a shapefile (or an ASCII grid)
 ' at the path the caller names. An exception becomes Nothing with its text in the message.
 
 Imports ESRI.ArcGIS.Geodatabase
@@ -32,12 +32,12 @@ Partial Public Class ETS_CoreClass
     Public Function SlopeFromEsriTin(ByVal pTIN As ITin, ByVal pFolderPath As String, ByVal pClassBreaks As Object, ByVal b As Boolean, ByRef pErrorReturn As String) As IFeatureClass Implements _ETS_Core.SlopeFromEsriTin
         Dim ramp As System.Collections.IEnumerable = TryCast(pClassBreaks, System.Collections.IEnumerable)
         Dim breaks As List(Of Double) = If(ramp Is Nothing, Nothing, ramp.Cast(Of Object)().Select(Function(o) CDbl(o)).OrderBy(Function(v) v).ToList())
-        Return EsriJob(Function() EngineDataF.SlopeTriangles(EngineData.TinTriangles(pTIN), pFolderPath, EngineData.SpatialReferenceOf(pTIN), breaks, b), pTIN, pErrorReturn)
+        Return EsriJob(Function() TinData.SlopeTriangles(EngineData.TinTriangles(pTIN), pFolderPath, EngineData.SpatialReferenceOf(pTIN), breaks, b), pTIN, pErrorReturn)
     End Function
 
     ''' <summary>Called by ETS_GPAspectFromESRITIN.vb.</summary>
     Public Function AspectFromEsriTin(ByVal tin As ITin, ByVal outFeatureCoverName As String, ByRef errorReport As String) As IFeatureClass Implements _ETS_Core.AspectFromEsriTin
-        Return EsriJob(Function() EngineDataF.AspectTriangles(EngineData.TinTriangles(tin), outFeatureCoverName, EngineData.SpatialReferenceOf(tin)), tin, errorReport)
+        Return EsriJob(Function() TinData.AspectTriangles(EngineData.TinTriangles(tin), outFeatureCoverName, EngineData.SpatialReferenceOf(tin)), tin, errorReport)
     End Function
 
     ''' <summary>Called by ETS_GPEdgesEsriTIN.vb and frmTIN2EdgesNodes.vb: as EdgesFromETTin, bSmooth
@@ -47,24 +47,24 @@ Partial Public Class ETS_CoreClass
         ' so a type naming hard, soft or both edges selects no edge; any other type (none) takes
         ' every edge, each once.
         Dim typed As Boolean = System.Text.RegularExpressions.Regex.IsMatch(If(EdgeValueStr, ""), "hard|soft|both", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Return EsriJob(Function() EngineDataF.EdgeLines(If(typed, New List(Of P3()), EngineData.TinTriangles(pTin)), output, EngineData.SpatialReferenceOf(pTin), bSmooth), pTin, errMsg)
+        Return EsriJob(Function() TinData.EdgeLines(If(typed, New List(Of P3()), EngineData.TinTriangles(pTin)), output, EngineData.SpatialReferenceOf(pTin), bSmooth), pTin, errMsg)
     End Function
 
     ''' <summary>Called by ETS_GPNodesEsriTIN.vb and frmTIN2EdgesNodes.vb: as NodesFromETTin, boolTest
     ''' (the dialog's Z check box) gives each node once.</summary>
     Public Function NodesFromEsriTin(ByVal theTin As ITin, ByVal outLocationBase As String, ByVal boolTest As Boolean, ByRef outName As String) As IFeatureClass Implements _ETS_Core.NodesFromEsriTin
-        Return EsriJob(Function() EngineDataF.NodePoints(EngineData.TinTriangles(theTin), outLocationBase, EngineData.SpatialReferenceOf(theTin), boolTest), theTin, outName)
+        Return EsriJob(Function() TinData.NodePoints(EngineData.TinTriangles(theTin), outLocationBase, EngineData.SpatialReferenceOf(theTin), boolTest), theTin, outName)
     End Function
 
     ''' <summary>Called by ETS_GPPeaksAndSinksEsriTIN.vb.</summary>
     Public Function PeaksAndSinksFromEsriTin(ByVal TIN As ITin, ByVal sTempOut As String, ByVal bMaintainCount As Boolean, ByVal bUTF8Encoding As Boolean, ByRef sLogFile As String) As IFeatureClass Implements _ETS_Core.PeaksAndSinksFromEsriTin
-        Return EsriJob(Function() EngineDataF.PeakSinkPoints(EngineData.TinTriangles(TIN), sTempOut, EngineData.SpatialReferenceOf(TIN), bMaintainCount, bUTF8Encoding), TIN, sLogFile)
+        Return EsriJob(Function() TinData.PeakSinkPoints(EngineData.TinTriangles(TIN), sTempOut, EngineData.SpatialReferenceOf(TIN), bMaintainCount, bUTF8Encoding), TIN, sLogFile)
     End Function
 
     ''' <summary>Called by ETS_GPContoursFromEsriTIN.vb and frmInterpolateContours.vb: as
     ''' InterpolateContoursETTin, value1 the smoothing passes.</summary>
     Public Function InterpolateContoursEsriTin(ByVal pTinInLayer As ITin, ByVal pTriOutputFC As String, ByVal pContourInterval As Object, ByVal pBaseZ As Double, ByVal value1 As Integer, ByVal bCreateSuperelevations As Boolean, ByRef strMapUnit As String, Optional ByVal bForceZ As Boolean = False) As IFeatureClass Implements _ETS_Core.InterpolateContoursEsriTin
-        Return EsriJob(Function() EngineDataF.ContourLines(EngineData.TinTriangles(pTinInLayer), pTriOutputFC, EngineData.SpatialReferenceOf(pTinInLayer), CDbl(pContourInterval), pBaseZ, bCreateSuperelevations, value1, bForceZ), pTinInLayer, strMapUnit)
+        Return EsriJob(Function() TinData.ContourLines(EngineData.TinTriangles(pTinInLayer), pTriOutputFC, EngineData.SpatialReferenceOf(pTinInLayer), CDbl(pContourInterval), pBaseZ, bCreateSuperelevations, value1, bForceZ), pTinInLayer, strMapUnit)
     End Function
 
     ''' <summary>Called by ETS_GPVolumeOfEsriTIN.vb.</summary>
@@ -74,17 +74,17 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPVolumeOfPolygonsEsriTIN.vb.</summary>
     Public Function VolumeOfPolygonsEsriTin(ByVal pFeatClass1 As IFeatureClass, ByVal pTin As ITin, ByVal sOutFC As String, ByVal fSrcVal As Double, ByVal sZField As String, ByRef sOutTypeField As String) As IFeatureClass Implements _ETS_Core.VolumeOfPolygonsEsriTin
-        Return EsriJob(Function() EngineDataF.VolumesInPolygons(EngineData.TinTriangles(pTin), pFeatClass1, sOutFC, fSrcVal, sZField, False), pTin, sOutTypeField)
+        Return EsriJob(Function() TinData.VolumesInPolygons(EngineData.TinTriangles(pTin), pFeatClass1, sOutFC, fSrcVal, sZField, False), pTin, sOutTypeField)
     End Function
 
     ''' <summary>Called by ETS_GPCutFillEsriTIN.vb.</summary>
     Public Function CutFillEsriTin(ByVal fcInputLayer As IFeatureClass, ByVal tinInput As ITin, ByVal outFeatClass As String, ByVal forceheight As Double, ByVal selDirection As String, ByRef typeOfCut As String) As IFeatureClass Implements _ETS_Core.CutFillEsriTin
-        Return EsriJob(Function() EngineDataF.VolumesInPolygons(EngineData.TinTriangles(tinInput), fcInputLayer, outFeatClass, forceheight, selDirection, True), tinInput, typeOfCut)
+        Return EsriJob(Function() TinData.VolumesInPolygons(EngineData.TinTriangles(tinInput), fcInputLayer, outFeatClass, forceheight, selDirection, True), tinInput, typeOfCut)
     End Function
 
     ''' <summary>Called by ETS_GPVisibilityEsriTIN.vb.</summary>
     Public Function VisibilityEsriTin(ByVal pinTin As ITin, ByVal pInPtsFC As IFeatureClass, ByVal pInTargetFC As IFeatureClass, ByVal outputName As String, ByVal obsFieldName As String, ByVal tarFieldName As String, ByVal outtargP As Boolean, ByVal refractConst As Double, ByVal refractfactor As Double, ByRef srcRef As String) As IFeatureClass Implements _ETS_Core.VisibilityEsriTin
-        Return EsriJob(Function() EngineDataF.SightLines(EngineData.TinTriangles(pinTin), pInPtsFC, pInTargetFC, outputName, obsFieldName, tarFieldName, outtargP, refractConst, refractfactor), pinTin, srcRef)
+        Return EsriJob(Function() TinData.SightLines(EngineData.TinTriangles(pinTin), pInPtsFC, pInTargetFC, outputName, obsFieldName, tarFieldName, outtargP, refractConst, refractfactor), pinTin, srcRef)
     End Function
 
     ''' <summary>Called by ETS_GPPolygonToMultipatchEsriTIN.vb.</summary>
@@ -94,12 +94,12 @@ Partial Public Class ETS_CoreClass
 
     ''' <summary>Called by ETS_GPPolygon3dCharsEsriTIN.vb and frmMultipatchToFromPolygon.vb.</summary>
     Public Function Polygon3DCharsEsriTin(ByVal pPolygonFC As IFeatureClass, ByVal pTin As ITin, ByVal sOutName As String, ByRef sMessage As String) As IFeatureClass Implements _ETS_Core.Polygon3DCharsEsriTin
-        Return EsriJob(Function() EngineDataF.Polygon3DChars(EngineData.TinTriangles(pTin), pPolygonFC, sOutName), pTin, sMessage)
+        Return EsriJob(Function() TinData.Polygon3DChars(EngineData.TinTriangles(pTin), pPolygonFC, sOutName), pTin, sMessage)
     End Function
 
     ''' <summary>Called by ETS_GPFeaturesTo3DEsriTIN.vb.</summary>
     Public Function FeaturesTo3DEsriTin(ByVal pInputFeatureClass As IFeatureClass, ByVal pTin As ITin, ByVal strOutputTin As String, ByVal bolPreserveShape As Boolean, ByRef strOutputMsgs As String) As IFeatureClass Implements _ETS_Core.FeaturesTo3DEsriTin
-        Return EsriJob(Function() EngineDataF.FeaturesTo3D(EngineData.TinTriangles(pTin), pInputFeatureClass, strOutputTin, bolPreserveShape), pTin, strOutputMsgs)
+        Return EsriJob(Function() TinData.FeaturesTo3D(EngineData.TinTriangles(pTin), pInputFeatureClass, strOutputTin, bolPreserveShape), pTin, strOutputMsgs)
     End Function
 
     ''' <summary>Called by ETS_GPEsriTINToPolygonZ.vb.</summary>

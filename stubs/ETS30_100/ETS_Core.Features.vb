@@ -1,6 +1,6 @@
-' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group Features (JOBS.md),
+' Replacement for the missing core engine assembly ETS30_100: the engine methods of group Features,
 ' with the signatures their GP callers and dialogs imply, computed through the kernels of
-' Kernels/RasterKernelsFeatures.vb on the stand-in's data (EngineData.e.vb). Each writes its result
+' Kernels/RasterKernelsFeatures.vb on the stand-in's data (EngineData.Features.vb). Each writes its result
 ' where the caller names it (folder and name; an ASCII grid or a shapefile) and returns the new
 ' dataset, or Nothing with the reason in its ByRef message.
 
@@ -48,7 +48,7 @@ Partial Public Class ETS_CoreClass
             Next
         Next
         Try
-            Return EngineDataD1.WriteGrid(g, folder, name, whole, EngineData.SpatialReferenceOf(srcData))
+            Return RasterData.WriteGrid(g, folder, name, whole, EngineData.SpatialReferenceOf(srcData))
         Catch ex As Exception
             msg = "cannot write " & System.IO.Path.Combine(folder, name) & ": " & ex.Message
             Return Nothing
@@ -63,7 +63,7 @@ Partial Public Class ETS_CoreClass
         If fc Is Nothing Then
             msg = "no input feature class" : Return Nothing
         End If
-        shapes = EngineDataE.ShapesOf(fc, valueField, weightField, priorityField)
+        shapes = FeatureData.ShapesOf(fc, valueField, weightField, priorityField)
         If cellSize <= 0 AndAlso shapes.Count > 0 Then
             ' no cell size given: the longer side of the features' extent in 250 cells
             Dim x0, y0, x1, y1 As Double
@@ -71,7 +71,7 @@ Partial Public Class ETS_CoreClass
             cellSize = Math.Max(x1 - x0, y1 - y0) / 250
             If cellSize <= 0 Then cellSize = 1
         End If
-        Return EngineDataE.TemplateFor(shapes, cellSize, msg, snap)
+        Return FeatureData.TemplateFor(shapes, cellSize, msg, snap)
     End Function
 
     ''' <summary>Least accumulated cost from the features over the cost raster (a grid of 1s over
@@ -88,8 +88,8 @@ Partial Public Class ETS_CoreClass
             If fc Is Nothing Then
                 msg = "no source feature class" : Return Nothing
             End If
-            cost = EngineDataD2.GridOfRaster(costRaster)
-            shapes = EngineDataE.ShapesOf(fc, valueField, "", priorityField)
+            cost = AnalysisData.GridOfRaster(costRaster)
+            shapes = FeatureData.ShapesOf(fc, valueField, "", priorityField)
         End If
         Dim alloc As KGrid = Nothing
         Dim dist As KGrid = RasterKernelsFeatures.CostDistanceGrid(cost, shapes, maxCost, alloc)
@@ -111,7 +111,7 @@ Partial Public Class ETS_CoreClass
     ''' one with the higher Z-value field wins. A snap raster sets the cell origin and clips the extent.</summary>
     Public Function FeaturesToRaster(ByVal pFeatureClass As IFeatureClass, ByVal strdatadesc As String, ByVal strargdir As String, ByVal strrasterdesc As String, ByVal strValueField As String, ByVal dblCellSize As Double, ByVal strzValueField As String, ByVal pInputrasterdataset As IRaster, ByRef strOutput As String) As IRasterDataset2 Implements _ETS_Core.FeaturesToRaster
         Dim shapes As List(Of KShape) = Nothing
-        Dim snap As KGrid = If(pInputrasterdataset Is Nothing, Nothing, EngineDataD2.GridOfRaster(pInputrasterdataset))
+        Dim snap As KGrid = If(pInputrasterdataset Is Nothing, Nothing, AnalysisData.GridOfRaster(pInputrasterdataset))
         Dim t As KGrid = ShapesAndGridE(pFeatureClass, strValueField, dblCellSize, shapes, strOutput, "", strzValueField, snap)
         If t Is Nothing Then Return Nothing
         Return SaveGridE(RasterKernelsFeatures.FeaturesToGrid(t, shapes), strdatadesc, strargdir, pFeatureClass, strOutput)
@@ -236,20 +236,20 @@ Partial Public Class ETS_CoreClass
             strOutRasterUsed = "no output feature class given" : Return Nothing
         End If
         Try
-            Dim surface As KGrid = EngineDataD2.GridOfRaster(pInputRaster)
+            Dim surface As KGrid = AnalysisData.GridOfRaster(pInputRaster)
             Dim extra As New List(Of IField), srcIdx As New List(Of Integer)
             For i As Integer = 0 To pInputFeatures.Fields.FieldCount - 1
                 Dim f As IField = pInputFeatures.Fields.Field(i)
                 If f.Type = esriFieldType.esriFieldTypeOID OrElse f.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
                 extra.Add(f) : srcIdx.Add(i)
             Next
-            Dim outFc As IFeatureClass = EngineDataD2.NewFeatureClass(strOutFeat, pInputFeatures.ShapeType, True, EngineData.SpatialReferenceOf(pInputFeatures), extra)
+            Dim outFc As IFeatureClass = AnalysisData.NewFeatureClass(strOutFeat, pInputFeatures.ShapeType, True, EngineData.SpatialReferenceOf(pInputFeatures), extra)
             Dim cur As IFeatureCursor = pInputFeatures.Search(Nothing, False)
             Dim feat As IFeature = cur.NextFeature()
             While feat IsNot Nothing
                 If feat.Shape IsNot Nothing Then
                     Dim o As IFeature = outFc.CreateFeature()
-                    o.Shape = EngineDataE.Draped(feat.Shape, surface, dDefRasterValue)
+                    o.Shape = FeatureData.Draped(feat.Shape, surface, dDefRasterValue)
                     For k As Integer = 0 To srcIdx.Count - 1
                         o.Value(outFc.FindField(extra(k).Name)) = feat.Value(srcIdx(k))
                     Next

@@ -1,4 +1,4 @@
-' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group Polylines (JOBS.md),
+' Replacement for the missing core engine assembly ETS30_100: the engine methods of group Polylines,
 ' declared with the signatures their GP callers and dialogs imply. Each reads the input feature class
 ' of the ArcObjects stand-in, runs the polyline kernels (PolylineKernels, TinKernels.Footprint) and
 ' writes a new shapefile at the path the caller names; Nothing with the reason in the ByRef message.
@@ -25,7 +25,7 @@ Partial Public Class ETS_CoreClass
     Private Shared Function CheckZLines(ByVal fc As IFeatureClass, ByRef sMessage As String) As Boolean
         If fc Is Nothing Then sMessage = "No input feature class." : Return False
         If fc.ShapeType <> esriGeometryType.esriGeometryPolyline Then sMessage = "The input does not hold polylines." : Return False
-        If Not EngineDataH.HasZ(fc) Then sMessage = "The input has no Z values." : Return False
+        If Not PolylineData.HasZ(fc) Then sMessage = "The input has no Z values." : Return False
         Return True
     End Function
 
@@ -38,32 +38,32 @@ Partial Public Class ETS_CoreClass
         If iHeight < 0 Then sMessage = "The height field " & sHeightField & " is not in the input." : Return Nothing
         If dTolerance < 0 Then sMessage = "The gap tolerance is negative." : Return Nothing
         Dim lines As New List(Of (Height As Double, Points As P3()))
-        For Each f As IFeature In EngineDataF.FeaturesOf(pContourFC)
+        For Each f As IFeature In TinData.FeaturesOf(pContourFC)
             Dim v As Object = f.Value(iHeight)
             If v Is Nothing OrElse v Is DBNull.Value Then Continue For
-            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
+            For Each part As P3() In TinData.PartsOf(f.Shape)
                 lines.Add((CDbl(v), part))
             Next
         Next
         Dim joined = PolylineKernels.JoinContours(lines, dTolerance)
-        Dim out = EngineDataH.CreateOutput(sOutputPath, Nothing, esriGeometryType.esriGeometryPolyline, sMessage, sHeightField & ":D")
+        Dim out = PolylineData.CreateOutput(sOutputPath, Nothing, esriGeometryType.esriGeometryPolyline, sMessage, sHeightField & ":D")
         If out Is Nothing Then Return Nothing
         For Each l In joined
-            out.Add(EngineDataH.MakeShape(esriGeometryType.esriGeometryPolyline, {l.Points}, Nothing), Nothing, (sHeightField, CObj(l.Height)))
+            out.Add(PolylineData.MakeShape(esriGeometryType.esriGeometryPolyline, {l.Points}, Nothing), Nothing, (sHeightField, CObj(l.Height)))
         Next
         Return out.Finish()
     End Function
 
     ''' <summary>Writes a copy of a polyline class with each part passed through clean.</summary>
     Private Shared Function CopyLines(ByVal fc As IFeatureClass, ByVal sOutputPath As String, ByVal clean As Func(Of P3(), P3()), ByRef sMessage As String) As IFeatureClass
-        Dim out = EngineDataH.CreateOutput(sOutputPath, fc, fc.ShapeType, sMessage)
+        Dim out = PolylineData.CreateOutput(sOutputPath, fc, fc.ShapeType, sMessage)
         If out Is Nothing Then Return Nothing
-        For Each f As IFeature In EngineDataF.FeaturesOf(fc)
+        For Each f As IFeature In TinData.FeaturesOf(fc)
             Dim parts As New List(Of P3())
-            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
+            For Each part As P3() In TinData.PartsOf(f.Shape)
                 parts.Add(clean(part))
             Next
-            out.Add(EngineDataH.MakeShape(fc.ShapeType, parts, out.SpatialReference), f)
+            out.Add(PolylineData.MakeShape(fc.ShapeType, parts, out.SpatialReference), f)
         Next
         Return out.Finish()
     End Function
@@ -102,21 +102,21 @@ Partial Public Class ETS_CoreClass
         Dim percent As Boolean = CBool(bPercent)
         Dim breaks As New List(Of Double) From {Math.Min(dClassBound1, dClassBound2), Math.Max(dClassBound1, dClassBound2)}
         If breaks(0) = breaks(1) Then breaks.RemoveAt(1)
-        Dim out = EngineDataH.CreateOutput(sOutputPath, pInputFC, esriGeometryType.esriGeometryPolyline, sMessage, "SLPCLSSD:L", "SLPSGMNTN:L")
+        Dim out = PolylineData.CreateOutput(sOutputPath, pInputFC, esriGeometryType.esriGeometryPolyline, sMessage, "SLPCLSSD:L", "SLPSGMNTN:L")
         If out Is Nothing Then Return Nothing
-        Dim pts As EngineDataH.OutputClass = Nothing
+        Dim pts As PolylineData.OutputClass = Nothing
         If Not String.IsNullOrEmpty(sIntersectPath) Then
-            pts = EngineDataH.CreateOutput(sIntersectPath, Nothing, esriGeometryType.esriGeometryPoint, sMessage, "SRCID:L", "CLSFROM:L", "CLSTO:L")
+            pts = PolylineData.CreateOutput(sIntersectPath, Nothing, esriGeometryType.esriGeometryPoint, sMessage, "SRCID:L", "CLSFROM:L", "CLSTO:L")
             If pts Is Nothing Then Return Nothing
         End If
-        For Each f As IFeature In EngineDataF.FeaturesOf(pInputFC)
-            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
+        For Each f As IFeature In TinData.FeaturesOf(pInputFC)
+            For Each part As P3() In TinData.PartsOf(f.Shape)
                 Dim pieces = PolylineKernels.SplitBySlope(part, breaks, percent, dNoData, 2)
                 For i As Integer = 0 To pieces.Count - 1
-                    out.Add(EngineDataH.MakeShape(esriGeometryType.esriGeometryPolyline, {pieces(i).Points}, out.SpatialReference), f,
+                    out.Add(PolylineData.MakeShape(esriGeometryType.esriGeometryPolyline, {pieces(i).Points}, out.SpatialReference), f,
                             ("SLPCLSSD", CObj(pieces(i).SlopeClass)), ("SLPSGMNTN", CObj(pieces(i).SegmentNo)))
                     If pts IsNot Nothing AndAlso i > 0 Then
-                        pts.Add(EngineDataH.MakeShape(esriGeometryType.esriGeometryPoint, {pieces(i).Points}, out.SpatialReference), Nothing,
+                        pts.Add(PolylineData.MakeShape(esriGeometryType.esriGeometryPoint, {pieces(i).Points}, out.SpatialReference), Nothing,
                                 ("SRCID", CObj(f.OID)), ("CLSFROM", CObj(pieces(i - 1).SlopeClass)), ("CLSTO", CObj(pieces(i).SlopeClass)))
                     End If
                 Next
@@ -135,14 +135,14 @@ Partial Public Class ETS_CoreClass
     Public Function PolylineZCharacteristics(ByVal pInputFC As IFeatureClass, ByVal value1 As Boolean, ByVal pOutputFC As String, ByVal pUseZ As Integer, ByVal pNumOfLen As Integer, ByVal pthreshold As Double, ByRef pOutFile As String) As IFeatureClass Implements _ETS_Core.PolylineZCharacteristics
         If Not CheckZLines(pInputFC, pOutFile) Then Return Nothing
         If pUseZ < 0 OrElse pUseZ > 15 OrElse pNumOfLen < 0 OrElse pNumOfLen > 15 Then pOutFile = "The number of decimals lies outside 0 to 15." : Return Nothing
-        Dim feats As List(Of IFeature) = EngineDataF.FeaturesOf(pInputFC).ToList()
+        Dim feats As List(Of IFeature) = TinData.FeaturesOf(pInputFC).ToList()
         Dim target As String = pOutputFC
         If String.IsNullOrEmpty(target) AndAlso Not value1 Then
             Dim ds As IDataset = CType(pInputFC, IDataset)
             target = System.IO.Path.Combine(ds.Workspace.PathName, ds.Name)
             StandInData.DeletePath(target)
         End If
-        Dim out = EngineDataH.CreateOutput(target, pInputFC, esriGeometryType.esriGeometryPolyline, pOutFile,
+        Dim out = PolylineData.CreateOutput(target, pInputFC, esriGeometryType.esriGeometryPolyline, pOutFile,
                                            "ID:L", "CNT:L", "LEN2D:D", "LEN3D:D", "MINZ:D", "MAXZ:D", "MEANZ:D", "MINMAX:D", "BASEZ:D", "ENDZ:D",
                                            "SLOPE:D", "MAXSLOPE:D", "MINBOXX:D", "MAXBOXX:D", "MINBOXY:D", "MAXBOXY:D")
         If out Is Nothing Then Return Nothing
@@ -150,7 +150,7 @@ Partial Public Class ETS_CoreClass
         Dim rl As Func(Of Double, Object) = Function(v) If(Double.IsNaN(v), DBNull.Value, CObj(Math.Round(v, pNumOfLen)))
         For Each f As IFeature In feats
             Dim all As New List(Of P3)
-            For Each part As P3() In EngineDataF.PartsOf(f.Shape)
+            For Each part As P3() In TinData.PartsOf(f.Shape)
                 all.AddRange(part)
             Next
             Dim c As LineChars = PolylineKernels.LineCharacteristics(all, pthreshold)
@@ -166,7 +166,7 @@ Partial Public Class ETS_CoreClass
     ''' input with every vertex Z plus dblZValue.</summary>
     Public Function OffsetZ(ByVal inputFC As IFeatureClass, ByVal outFCSTR As String, ByVal dblZValue As Double, ByRef strStepName As String) As IFeatureClass Implements _ETS_Core.OffsetZ
         If inputFC Is Nothing Then strStepName = "No input feature class." : Return Nothing
-        If Not EngineDataH.HasZ(inputFC) Then strStepName = "The input has no Z values." : Return Nothing
+        If Not PolylineData.HasZ(inputFC) Then strStepName = "The input has no Z values." : Return Nothing
         Return CopyLines(inputFC, outFCSTR, Function(pts) PolylineKernels.OffsetZ(pts, dblZValue), strStepName)
     End Function
 
@@ -174,7 +174,7 @@ Partial Public Class ETS_CoreClass
     ''' input with every vertex Z times dConversionFactor.</summary>
     Public Function MultiplyZ(ByVal pInputFeatureClass As IFeatureClass, ByVal sOutputData As String, ByVal dConversionFactor As Double, ByRef sErrorMessage As String) As IFeatureClass Implements _ETS_Core.MultiplyZ
         If pInputFeatureClass Is Nothing Then sErrorMessage = "No input feature class." : Return Nothing
-        If Not EngineDataH.HasZ(pInputFeatureClass) Then sErrorMessage = "The input has no Z values." : Return Nothing
+        If Not PolylineData.HasZ(pInputFeatureClass) Then sErrorMessage = "The input has no Z values." : Return Nothing
         Return CopyLines(pInputFeatureClass, sOutputData, Function(pts) PolylineKernels.MultiplyZ(pts, dConversionFactor), sErrorMessage)
     End Function
 
@@ -186,11 +186,11 @@ Partial Public Class ETS_CoreClass
         If multipatchClass.ShapeType <> esriGeometryType.esriGeometryMultiPatch AndAlso multipatchClass.ShapeType <> esriGeometryType.esriGeometryPolygon Then
             msgSTR = "The input does not hold multipatches." : Return Nothing
         End If
-        Dim out = EngineDataH.CreateOutput(sOutputFeat, multipatchClass, esriGeometryType.esriGeometryPolygon, msgSTR)
+        Dim out = PolylineData.CreateOutput(sOutputFeat, multipatchClass, esriGeometryType.esriGeometryPolygon, msgSTR)
         If out Is Nothing Then Return Nothing
-        For Each f As IFeature In EngineDataF.FeaturesOf(multipatchClass)
+        For Each f As IFeature In TinData.FeaturesOf(multipatchClass)
             Dim tris As New List(Of P3())
-            For Each face As P3() In EngineDataF.PartsOf(f.Shape)
+            For Each face As P3() In TinData.PartsOf(f.Shape)
                 Dim n As Integer = face.Length
                 If n > 1 AndAlso face(0).X = face(n - 1).X AndAlso face(0).Y = face(n - 1).Y AndAlso face(0).Z = face(n - 1).Z Then n -= 1
                 If n < 3 Then Continue For
@@ -202,7 +202,7 @@ Partial Public Class ETS_CoreClass
                 Next
             Next
             For Each poly As List(Of P3()) In TinVolumeKernels.Footprint(tris)
-                out.Add(EngineDataH.MakeShape(esriGeometryType.esriGeometryPolygon, poly, out.SpatialReference), f)
+                out.Add(PolylineData.MakeShape(esriGeometryType.esriGeometryPolygon, poly, out.SpatialReference), f)
             Next
         Next
         Return out.Finish()

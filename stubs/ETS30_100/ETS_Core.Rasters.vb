@@ -1,4 +1,4 @@
-' Replacement for the missing core engine assembly ETS30_100: the engine methods of job group Rasters (JOBS.md),
+' Replacement for the missing core engine assembly ETS30_100: the engine methods of group Rasters,
 ' declared with the signatures their GP tools and dialogs imply. Each reads the input raster (an
 ' ASCII grid of the stand-in) into a KGrid, runs its kernel (Kernels/RasterKernelsSurface.vb) and
 ' writes the result as an ASCII grid at folder\name as the caller names it; Nothing with the reason
@@ -33,7 +33,7 @@ Partial Public Class ETS_CoreClass
             Dim whole As Boolean = UCase(sDataType).StartsWith("INT")
             Dim v As Double = If(whole, Math.Round(CDbl(ConstantValue)), CDbl(ConstantValue))
             Dim g As KGrid = KGrid.ForExtent(ext.XMin, ext.YMin, ext.XMax, ext.YMax, Cellsize, If(v = -9999, -9998, -9999))
-            Return EngineDataD1.WriteGrid(RasterKernelsSurface.ConstantGrid(g, v), sPath, sFilename, whole, sref)
+            Return RasterData.WriteGrid(RasterKernelsSurface.ConstantGrid(g, v), sPath, sFilename, whole, sref)
         Catch ex As Exception
             sCommand = ": " & ex.Message
             Return Nothing
@@ -53,10 +53,10 @@ Partial Public Class ETS_CoreClass
             Dim rnd As New Random()
             If hills Then
                 If lngNumFeat < 1 OrElse NumClass <= 0 Then UVPict = ": the number of hills and the height must be greater than 0" : Return Nothing
-                Return EngineDataD1.WriteGrid(RasterKernelsSurface.RandomHillsGrid(g, lngNumFeat, NumClass, rnd), Folder, RasterName, False, pSpatRef)
+                Return RasterData.WriteGrid(RasterKernelsSurface.RandomHillsGrid(g, lngNumFeat, NumClass, rnd), Folder, RasterName, False, pSpatRef)
             End If
             If lngNumFeat > NumClass Then UVPict = ": the minimum is greater than the maximum" : Return Nothing
-            Return EngineDataD1.WriteGrid(RasterKernelsSurface.RandomUniformGrid(g, lngNumFeat, NumClass, True, rnd), Folder, RasterName, True, pSpatRef)
+            Return RasterData.WriteGrid(RasterKernelsSurface.RandomUniformGrid(g, lngNumFeat, NumClass, True, rnd), Folder, RasterName, True, pSpatRef)
         Catch ex As Exception
             UVPict = ": " & ex.Message
             Return Nothing
@@ -67,11 +67,11 @@ Partial Public Class ETS_CoreClass
     Private Shared Function RasterToRaster(ByVal r As IRaster, ByVal folder As String, ByVal name As String, ByVal whole As Boolean,
                                            ByVal kernel As Func(Of KGrid, KGrid), ByRef msg As String) As IRasterDataset2
         Try
-            Dim g As KGrid = EngineDataD2.GridOfRaster(r)
+            Dim g As KGrid = AnalysisData.GridOfRaster(r)
             If g Is Nothing Then msg = ": no input raster" : Return Nothing
             Dim o As KGrid = kernel(g)
             If o Is Nothing Then msg = ": no cell of the input is left" : Return Nothing
-            Return EngineDataD1.WriteGrid(o, folder, name, whole, EngineData.SpatialReferenceOf(r))
+            Return RasterData.WriteGrid(o, folder, name, whole, EngineData.SpatialReferenceOf(r))
         Catch ex As Exception
             msg = ": " & ex.Message
             Return Nothing
@@ -104,13 +104,13 @@ Partial Public Class ETS_CoreClass
     ''' <summary>ETS_GPCleanBoundaries, frmETG_Smooth (generalise): zone edges smoothed by expanding
     ''' and shrinking the zones; the cells stay whole numbers when the input's are.</summary>
     Public Function CleanBoundaries(ByVal inrst As IRaster, ByVal eFol As String, ByVal ieFC As String, ByVal pNameRas As String, ByRef outname2 As String) As IRasterDataset2 Implements _ETS_Core.CleanBoundaries
-        Return RasterToRaster(inrst, eFol, ieFC, EngineDataD1.IsWhole(inrst), Function(g) RasterKernelsSurface.BoundaryCleanGrid(g), outname2)
+        Return RasterToRaster(inrst, eFol, ieFC, RasterData.IsWhole(inrst), Function(g) RasterKernelsSurface.BoundaryCleanGrid(g), outname2)
     End Function
 
     ''' <summary>ETS_GPClipRasterWithEnvelope, frmETG_ClipRasterEnvelope: the cells overlapping the envelope.</summary>
     Public Function ClipRasterWithEnvelope(ByVal inputRaster As IRaster, ByVal theClipEnvelope As IEnvelope, ByVal outputWorkspace As String, ByVal outputname As String, ByVal errormessage As String, ByRef messagelevel As String) As IRasterDataset2 Implements _ETS_Core.ClipRasterWithEnvelope
         If theClipEnvelope Is Nothing OrElse theClipEnvelope.IsEmpty Then messagelevel = ": no clip envelope" : Return Nothing
-        Return RasterToRaster(inputRaster, outputWorkspace, outputname, EngineDataD1.IsWhole(inputRaster),
+        Return RasterToRaster(inputRaster, outputWorkspace, outputname, RasterData.IsWhole(inputRaster),
                               Function(g) RasterKernelsSurface.ClipToEnvelope(g, theClipEnvelope.XMin, theClipEnvelope.YMin, theClipEnvelope.XMax, theClipEnvelope.YMax), messagelevel)
     End Function
 
@@ -132,9 +132,9 @@ Partial Public Class ETS_CoreClass
     Private Shared Function MaskRaster(ByVal r As IRaster, ByVal fc As IFeatureClass, ByVal folder As String, ByVal name As String,
                                        ByVal keepInside As Boolean, ByRef msg As String) As IRasterDataset2
         If fc Is Nothing Then msg = ": no polygon feature class" : Return Nothing
-        Dim polys As List(Of KShape) = EngineDataD1.PolygonsOf(fc)
+        Dim polys As List(Of KShape) = RasterData.PolygonsOf(fc)
         If polys.Count = 0 Then msg = ": the feature class holds no polygon" : Return Nothing
-        Return RasterToRaster(r, folder, name, EngineDataD1.IsWhole(r), Function(g) RasterKernelsSurface.MaskWithPolygons(g, polys, keepInside), msg)
+        Return RasterToRaster(r, folder, name, RasterData.IsWhole(r), Function(g) RasterKernelsSurface.MaskWithPolygons(g, polys, keepInside), msg)
     End Function
 
 End Class

@@ -1,5 +1,5 @@
 ' Replacement for the missing core engine assembly ETS30_100: ETS_Core, ETS_CoreClass and _ETS_Core
-' are one class. Its methods are declared in partial files by job group (ETS_Core.Rasters.vb,
+' are one class. Its methods are declared in partial files by kind of data (ETS_Core.Rasters.vb,
 ' .Analysis.vb, .Features.vb, .ETTin.vb, .EsriTin.vb, .Polylines.vb), each with the
 ' signature its callers imply. A method that fails returns Nothing with the reason in its ByRef
 ' message.

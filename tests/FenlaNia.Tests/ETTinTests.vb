@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
-''' <summary>The ET TIN jobs (JOBS.md F) through their GP tools, behind the licence check: each tool
+''' <summary>The ET TIN jobs through their GP tools, behind the licence check: each tool
 ''' made as the factory makes it, its parameters filled as text, Validate then Execute, on small
 ''' shapefiles written to a temp folder. An ET TIN is a PolygonZ shapefile, one triangle a polygon.</summary>
 Public Class ETTinTests

@@ -3,7 +3,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
-''' <summary>The Esri TIN jobs (JOBS.md G) through their GP tools, on TIN folders written here: a
+''' <summary>The Esri TIN jobs through their GP tools, on TIN folders written here: a
 ''' plane rising 1 in x (slope 45 degrees, facing west) and a pyramid 5 high over a 10 x 10 square.
 ''' The tools write the shared log file, so these run apart from the other classes.</summary>
 <Collection("EsriTin")>

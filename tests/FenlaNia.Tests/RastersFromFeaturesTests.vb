@@ -3,7 +3,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports System.Windows.Forms
 
-''' <summary>Rasters from features (JOBS.md E). The GP tools run to their raster-name check, which
+''' <summary>Rasters from features. The GP tools run to their raster-name check, which
 ''' splits paths at a hidden separator and so refuses every real path (the job stops there from
 ''' that start); the engine methods then get the parts the check would have given, in the order the
 ''' tools pass them, and the tests check the cells by hand. Small shapefiles and ASCII grids in a

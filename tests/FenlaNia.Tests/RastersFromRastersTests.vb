@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geoprocessing
 
-''' <summary>Rasters from rasters (JOBS.md D1) through their GP tools, made as the factory makes
+''' <summary>Rasters from rasters through their GP tools, made as the factory makes
 ''' them, behind IsLicensed: Validate, then Execute, on small grids and shapefiles in a temp folder;
 ''' the dialogs opened as the launcher opens them. The dialogs set the program's one application and
 ''' show message boxes, so this class runs apart from the others (not in parallel).</summary>

@@ -1,4 +1,4 @@
-' GraphicElementHelpers members that only the map tools call (branch map): the graphics selection
+' GraphicElementHelpers members that only the map tools call: the graphics selection
 ' dialog of ETS_SelectGraphics, written from its caller and from ElementSelectionForm's controls.
 Imports FenlaNia
 Imports ESRI.ArcGIS.ArcMapUI

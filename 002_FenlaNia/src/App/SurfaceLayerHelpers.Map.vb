@@ -1,4 +1,4 @@
-' SurfaceLayerHelpers members that only the map tools call (branch map), written from their callers:
+' SurfaceLayerHelpers members that only the map tools call, written from their callers:
 ' the sight line, cross-section, feature and graphic tools open or update the profile window for a
 ' line, and check the surface's resolution where the user clicked.
 Imports ESRI.ArcGIS.Carto

@@ -1,4 +1,4 @@
-' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for job group F (ET TINs): the unique
+' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for ET TINs: the unique
 ' value renderer frmTINSlopeAspect sets on its result layers. The stand-in
 ' draws nothing; the renderer keeps what it is given so it can be read back.
 

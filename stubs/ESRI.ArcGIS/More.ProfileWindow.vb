@@ -1,5 +1,5 @@
-' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's profile window (branch
-' profile). Surfaces that give a height at a point (ASCII grids through RasterSurface, TIN folders),
+' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's profile window.
+' Surfaces that give a height at a point (ASCII grids through RasterSurface, TIN folders),
 ' and the geometry members the profile window calls. Only the members FenlaNia calls.
 
 Imports ESRI.ArcGIS.Geometry

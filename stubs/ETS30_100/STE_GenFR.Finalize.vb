@@ -1,5 +1,5 @@
-' Stand-in for the licence component of the missing engine assembly ETS30_100 (addition, branch
-' app): ETS_Finalize2, which the raster calculator calls on each finished raster. Like the rest of
+' Stand-in for the licence component of the missing engine assembly ETS30_100 (addition):
+' ETS_Finalize2, which the raster calculator calls on each finished raster. Like the rest of
 ' this licence server stand-in it grants nothing: it leaves the dataset as it is and answers False.
 
 Partial Public Interface _STE_GenFR

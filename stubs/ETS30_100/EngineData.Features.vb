@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.DataSourcesRaster
 
-Friend Module EngineDataE
+Friend Module FeatureData
 
     ''' <summary>
     ''' The features of a class as shapes. Value: the number in valueField; where the class has no
@@ -23,13 +23,13 @@ Friend Module EngineDataE
             If f.Shape IsNot Nothing Then
                 Dim s As KShape = ShapeOf(f.Shape)
                 If vi >= 0 Then
-                    s.Value = EngineDataF.NumberOf(f, valueField, 0)
+                    s.Value = TinData.NumberOf(f, valueField, 0)
                 Else
                     Dim z As Double = FirstZ(f.Shape)
                     s.Value = If(Double.IsNaN(z), f.OID, z)
                 End If
-                If wi >= 0 Then s.Weight = EngineDataF.NumberOf(f, weightField, 0)
-                If pi >= 0 Then s.Priority = EngineDataF.NumberOf(f, priorityField, 0)
+                If wi >= 0 Then s.Weight = TinData.NumberOf(f, weightField, 0)
+                If pi >= 0 Then s.Priority = TinData.NumberOf(f, priorityField, 0)
                 res.Add(s)
             End If
             f = cur.NextFeature()

@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-Friend Module EngineDataH
+Friend Module PolylineData
 
     ''' <summary>A Z-aware shape of the given type made of parts of P3.</summary>
     Public Function MakeShape(ByVal geomType As esriGeometryType, ByVal parts As IEnumerable(Of P3()), ByVal sr As ISpatialReference) As IGeometry
@@ -116,10 +116,10 @@ Friend Module EngineDataH
         For Each spec As String In extra
             Dim parts() As String = spec.Split(":"c)
             If names.Contains(parts(0).ToUpperInvariant()) Then Continue For
-            fields.Add(EngineDataD2.NewField(parts(0), If(parts(1) = "L", esriFieldType.esriFieldTypeInteger, If(parts(1) = "S", esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeDouble))))
+            fields.Add(AnalysisData.NewField(parts(0), If(parts(1) = "L", esriFieldType.esriFieldTypeInteger, If(parts(1) = "S", esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeDouble))))
             names.Add(parts(0).ToUpperInvariant())
         Next
-        out.FeatureClass = EngineDataD2.NewFeatureClass(path, geomType, True, out.SpatialReference, fields)
+        out.FeatureClass = AnalysisData.NewFeatureClass(path, geomType, True, out.SpatialReference, fields)
         out.Cursor = out.FeatureClass.Insert(True)
         Return out
     End Function

@@ -1,5 +1,5 @@
-' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's profile dialogs (branch
-' pdlg). Only the members FenlaNia calls.
+' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's profile dialogs.
+' Only the members FenlaNia calls.
 
 Namespace ESRI.ArcGIS.Framework
     ''' <summary>The running application, as a type to cast the application reference to.</summary>
@@ -15,7 +15,7 @@ Namespace ESRI.ArcGIS.ArcMapUI
 End Namespace
 
 ' ---- The profile on the page layout: units, gradient fills, the page and its map frame (only the
-' members frmETS_ProfileOnLayout calls; its symbols, group elements and rings are in More.fix.vb).
+' members frmETS_ProfileOnLayout calls; its symbols, group elements and rings are in More.GraphicElements.vb).
 
 Namespace ESRI.ArcGIS.esriSystem
     Public Enum esriUnits

@@ -1,6 +1,6 @@
 ' Part of the stand-in for the missing engine ETS30_100: the Esri TIN side of the TIN work. An Esri
 ' TIN (the stand-in's TIN folder) gives its triangles as a plain triangle list, so the Esri TIN
-' methods run the same jobs as the ET TIN methods (EngineDataF in EngineData.f.vb). Here the volume
+' methods run the same jobs as the ET TIN methods (TinData in EngineData.Tins.vb). Here the volume
 ' report of a whole TIN, the triangles with their characteristics (EsriTIN2TIN, AnalyzeETTin) and the
 ' polygon draped as a multipatch (both PolygonToMultipatch methods).
 
@@ -75,8 +75,8 @@ Friend Module TinJobs
         If withAspect Then fields.Add(("ET_Aspect", D))
         If withHillshade Then fields.Add(("ET_Hillsh", D))
         If withArea Then fields.AddRange({("ET_Area2D", D), ("ET_Area3D", D)})
-        Dim fc = EngineDataF.CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, sr, fields.ToArray())
-        EngineDataF.WriteRows(fc, tris.Select(Function(t)
+        Dim fc = TinData.CreateOutput(outPath, esriGeometryType.esriGeometryPolygon, sr, fields.ToArray())
+        TinData.WriteRows(fc, tris.Select(Function(t)
                                                   Dim c = TinKernels.TriangleChars(t)
                                                   Dim v As New List(Of Object)
                                                   If elevation Then v.AddRange({c.MinZ, c.MaxZ, c.MeanZ})
@@ -84,7 +84,7 @@ Friend Module TinJobs
                                                   If withAspect Then v.Add(c.Aspect)
                                                   If withHillshade Then v.Add(TinKernels.Hillshade(c.SlopeDegrees, c.Aspect, azimuth, altitude))
                                                   If withArea Then v.AddRange({c.Area2D, c.Area3D})
-                                                  Return (EngineDataF.PolygonZ({TinKernels.Clockwise(t)}), v.ToArray())
+                                                  Return (TinData.PolygonZ({TinKernels.Clockwise(t)}), v.ToArray())
                                               End Function))
         Return fc
     End Function
@@ -95,18 +95,18 @@ Friend Module TinJobs
     Public Function DrapedMultipatch(ByVal tris As List(Of P3()), ByVal polygons As IFeatureClass, ByVal outPath As String) As IFeatureClass
         If tris.Count = 0 Then Throw New ArgumentException("the TIN has no triangles")
         Dim index As New TinIndex(tris)
-        Dim fc = EngineDataF.CreateOutput(outPath, esriGeometryType.esriGeometryMultiPatch, EngineData.SpatialReferenceOf(polygons),
+        Dim fc = TinData.CreateOutput(outPath, esriGeometryType.esriGeometryMultiPatch, EngineData.SpatialReferenceOf(polygons),
                                           ("ET_PolyID", esriFieldType.esriFieldTypeInteger), ("ET_Area2D", D), ("ET_Area3D", D), ("ET_MinZ", D), ("ET_MaxZ", D), ("ET_MeanZ", D))
         Dim rows As New List(Of (Shape As IGeometry, Values As Object()))
-        For Each f In EngineDataF.FeaturesOf(polygons)
-            Dim rings = EngineDataF.PartsOf(f.Shape)
+        For Each f In TinData.FeaturesOf(polygons)
+            Dim rings = TinData.PartsOf(f.Shape)
             Dim draped = TinVolumeKernels.DrapePolygon(index, rings).Where(Function(t) Math.Abs(TinKernels.SignedArea2D(t)) > 0).ToList()
             If draped.Count = 0 Then Continue For
             Dim c = TinKernels.SurfaceCharsOf(draped)
             Dim outline = rings.Select(Function(r) TinKernels.DrapeLine(index, r, False).Select(Function(q) New P3(q.X, q.Y, If(Double.IsNaN(q.Z), 0, q.Z))).ToArray())
-            rows.Add((EngineDataF.PolygonZ(outline, True), New Object() {f.OID, c.Area2D, c.Area3D, c.MinZ, c.MaxZ, c.MeanZ}))
+            rows.Add((TinData.PolygonZ(outline, True), New Object() {f.OID, c.Area2D, c.Area3D, c.MinZ, c.MaxZ, c.MeanZ}))
         Next
-        EngineDataF.WriteRows(fc, rows)
+        TinData.WriteRows(fc, rows)
         Return fc
     End Function
 

@@ -9,7 +9,7 @@ Imports System.Linq
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-Friend Module EngineDataF
+Friend Module TinData
 
 #Region "Reading"
 
@@ -74,13 +74,13 @@ Friend Module EngineDataF
         Return System.IO.Path.Combine(folder, name)
     End Function
 
-    ''' <summary>A new Z-aware shapefile feature class (EngineDataD2.NewFeatureClass) with the given
+    ''' <summary>A new Z-aware shapefile feature class (AnalysisData.NewFeatureClass) with the given
     ''' fields (name, type), in a folder that exists.</summary>
     Public Function CreateOutput(ByVal fullPath As String, ByVal geomType As esriGeometryType, ByVal sr As ISpatialReference,
                                  ByVal ParamArray fields() As (Name As String, Type As esriFieldType)) As IFeatureClass
         Dim folder As String = If(String.IsNullOrEmpty(fullPath), "", System.IO.Path.GetDirectoryName(fullPath))
         If folder = "" OrElse Not System.IO.Directory.Exists(folder) Then Throw New ArgumentException("no such output folder: " & folder)
-        Return EngineDataD2.NewFeatureClass(fullPath, geomType, True, sr, fields.Select(Function(fd) EngineDataD2.NewField(fd.Name, fd.Type)).ToList())
+        Return AnalysisData.NewFeatureClass(fullPath, geomType, True, sr, fields.Select(Function(fd) AnalysisData.NewField(fd.Name, fd.Type)).ToList())
     End Function
 
     ''' <summary>Writes the rows (shape, values in the order of the fields after the shape) and saves.</summary>

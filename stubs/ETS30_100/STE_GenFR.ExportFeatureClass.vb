@@ -1,4 +1,4 @@
-' Stand-in for a member of the missing engine assembly ETS30_100 (addition, branch pdlg): the
+' Stand-in for a member of the missing engine assembly ETS30_100 (addition): the
 ' export feature class the profile window's "save to a new layer" writes into. It creates a plain
 ' Z-enabled shapefile; it checks and grants no licence.
 
@@ -21,9 +21,9 @@ Partial Public Class STE_GenFRClass
         Dim gt As esriGeometryType = esriGeometryType.esriGeometryPolyline
         If sGeomType = "PointsZ" Then
             gt = esriGeometryType.esriGeometryPoint
-            extra.Add(EngineDataD2.NewField("ETstationField", esriFieldType.esriFieldTypeString))
+            extra.Add(AnalysisData.NewField("ETstationField", esriFieldType.esriFieldTypeString))
         End If
-        Return EngineDataD2.NewFeatureClass(sFullName, gt, True, sr, extra)
+        Return AnalysisData.NewFeatureClass(sFullName, gt, True, sr, extra)
     End Function
 End Class
 
@@ -39,6 +39,6 @@ Partial Public Class STE_GenFRClass
         Dim sr As ISpatialReference = Nothing
         Dim doc As ESRI.ArcGIS.ArcMapUI.IMxDocument = TryCast(If(pApp Is Nothing, Nothing, pApp.Document), ESRI.ArcGIS.ArcMapUI.IMxDocument)
         If doc IsNot Nothing Then sr = doc.FocusMap.SpatialReference
-        Return EngineDataD2.NewFeatureClass(sFullName, esriGeometryType.esriGeometryPolyline, False, sr, New List(Of IField) From {EngineDataD2.NewField("GrLayer", esriFieldType.esriFieldTypeString)})
+        Return AnalysisData.NewFeatureClass(sFullName, esriGeometryType.esriGeometryPolyline, False, sr, New List(Of IField) From {AnalysisData.NewField("GrLayer", esriFieldType.esriFieldTypeString)})
     End Function
 End Class

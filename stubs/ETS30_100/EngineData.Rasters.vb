@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.DataSourcesRaster
 
-Friend Module EngineDataD1
+Friend Module RasterData
 
     ''' <summary>Whether a raster's cells are whole numbers (an integer pixel type).</summary>
     Public Function IsWhole(ByVal r As IRaster) As Boolean

@@ -1,5 +1,5 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's raster helpers, raster
-' calculator and layer finder (branch app): colours, colour ramps and fill symbols, the raster
+' calculator and layer finder: colours, colour ramps and fill symbols, the raster
 ' class-breaks renderer, progress dialogs and step progressors (nothing is shown: they hold their
 ' settings), the cancel tracker. Only the members those files call.
 

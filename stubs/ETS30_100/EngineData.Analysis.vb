@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.DataSourcesRaster
 
-Friend Module EngineDataD2
+Friend Module AnalysisData
 
     ''' <summary>The cells of a raster (band 1) as a KGrid; Nothing when there is no raster.</summary>
     Public Function GridOfRaster(ByVal r As IRaster) As KGrid

@@ -1,5 +1,5 @@
 ' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for the rasters-from-rasters dialogs
-' (branch d1). A spatial reference of the stand-in has an XY domain and no Z or M domain.
+' A spatial reference of the stand-in has an XY domain and no Z or M domain.
 
 Namespace ESRI.ArcGIS.Geometry
 

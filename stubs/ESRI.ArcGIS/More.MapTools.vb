@@ -1,4 +1,4 @@
-' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's map tools (branch map).
+' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for FenlaNia's map tools.
 ' The events of the map's graphics, view, map and document, the editor's events, and the rubber-band
 ' feedbacks a tool draws while the user sketches (here they keep the points given to them). Only the
 ' members FenlaNia calls.

@@ -1,5 +1,5 @@
-' Stand-in for ObjectListView (namespace BrightIdeasSoftware), additions for the profile window
-' (branch profile): designer code brackets its set-up of a list in BeginInit and EndInit.
+' Stand-in for ObjectListView (namespace BrightIdeasSoftware), additions for the profile window:
+' designer code brackets its set-up of a list in BeginInit and EndInit.
 
 Namespace BrightIdeasSoftware
     Partial Public Class ObjectListView

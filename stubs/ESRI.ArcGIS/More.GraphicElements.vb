@@ -1,4 +1,4 @@
-' Stand-in additions (branch fix): the graphic elements and symbols App.GraphicElementHelpers and
+' Stand-in additions: the graphic elements and symbols App.GraphicElementHelpers and
 ' the profile's layout dialog draw with (marker, line, polygon, text and group elements; simple
 ' marker, line, fill, text and character marker symbols, a text's size; fonts), the selected
 ' graphics' bounds, a document's default symbols, a polygon's rings. Plain in-memory objects: an element keeps its geometry, name, type, custom

@@ -1,4 +1,4 @@
-' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for job group H (polylines and Z
+' Plain stand-in for ArcGIS Desktop (ArcObjects): additions for polylines and Z
 ' values): the feature layer's renderer-side interface that frmZCharsWizard declares.
 
 Namespace ESRI.ArcGIS.Carto
