@@ -98,11 +98,11 @@ Public Class frmAnalizeTINWizard
     End Sub
     Private Sub MainWizard_FinishClick() Handles MainWizard.FinishClick
         Dim loc As String
+        Dim Hillshade As Boolean
         Dim Aspect As Boolean
         Dim Slope As Boolean
-        Dim Elevation As Boolean
         Dim Area As Boolean
-        Dim Relief As Boolean
+        Dim Elevation As Boolean
         Dim Altitude As Double
         Dim Azimuth As Double
         Dim Simmetry As String
@@ -140,13 +140,13 @@ Public Class frmAnalizeTINWizard
         End If
 
         'get the option values
-        Relief = ElevationCheckBox.Checked
-        Elevation = SlopeCheckBox.Checked
-        Slope = AspectCheckBox.Checked
-        Aspect = HillCheckBox.Checked
+        Elevation = ElevationCheckBox.Checked
+        Slope = SlopeCheckBox.Checked
+        Aspect = AspectCheckBox.Checked
+        Hillshade = HillCheckBox.Checked
         Area = AreaCheckBox.Checked
         ' The sun angles are read only for shaded relief; its boxes may be empty otherwise.
-        If HillCheckBox.Checked Then
+        If Hillshade Then
             Azimuth = CDbl(Me.AzimuthTextBox.Text)
             Altitude = CDbl(Me.AltitudeTextBox.Text)
         End If
@@ -161,8 +161,8 @@ Public Class frmAnalizeTINWizard
 
         ' A Nothing result means the analysis failed. Only a non-Nothing class is added to the
         ' map.
-        outFC = WindowInterop.CoreEngine.AnalyzeETTin(pFeatw, loc, Relief, Elevation, Slope, _
-                               Aspect, Azimuth, Altitude, Area, Simmetry)
+        outFC = WindowInterop.CoreEngine.AnalyzeETTin(pFeatw, loc, Elevation, Slope, Aspect, _
+                               Hillshade, Azimuth, Altitude, Area, Simmetry)
 
         Dim frmMsg As New ResultForm
         frmMsg.Text = myTitle
