@@ -439,8 +439,8 @@ Public Class ETS_GPAnalyzeTIN
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
 
             ' From here on, the runtime values are read by index, in the order ParameterInfo
-            ' defines.
-            m_paramInfo = paramvalues
+            ' defines, from a local; the definitions Validate keeps stay in the field.
+            Dim m_paramInfo As IArray = paramvalues
 
             paramvar = CType(m_paramInfo.Element(0), IGPParameter)
             m_inValue = paramvar.Value

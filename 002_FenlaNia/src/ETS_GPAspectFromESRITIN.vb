@@ -252,7 +252,8 @@ Public Class ETS_GPAspectFromEsriTIN
             'make sure the ET_Core is instantiated
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-            m_paramvalues = paramvalues
+            ' A local holds this run's values, so the definitions Validate keeps stay in the field.
+            Dim m_paramvalues As IArray = paramvalues
             Dim pGPVar As IGPVariable
 
             'parameter 0 is inESRITIN and needs to be validated
@@ -265,12 +266,16 @@ Public Class ETS_GPAspectFromEsriTIN
                 m_inputInTin = m_gpUtilities.UnpackGPValue(m_inputInTin)
             End If
             ' A TIN dataset is opened only when its path exists. A TIN layer is decoded and its
-            ' dataset taken. Any other type reports an error on parameter 0.
+            ' dataset taken. A missing dataset or any other type reports an error on parameter 0
+            ' and the tool stops.
             Select Case m_inputInTin.DataType.Name
                 Case My.Resources.Strings.gpDETinType
                     If m_gpUtilities.Exists(m_inputInTin) Then
                         Dim inDs As IDataset = m_gpUtilities.OpenDataset(m_inputInTin)
                         tin = CType(inDs, ITin)
+                    Else
+                        message.AddError(2, pGPParam.Name & My.Resources.Strings.GPasFrPnv)
+                        Return
                     End If
 
                 Case My.Resources.Strings.gpGPTinLayerType
@@ -279,6 +284,7 @@ Public Class ETS_GPAspectFromEsriTIN
 
                 Case Else
                     message.AddError(2, pGPParam.Name & My.Resources.Strings.GPasFrPnv)
+                    Return
             End Select
 
             'parameter 1 is outFeatureCover

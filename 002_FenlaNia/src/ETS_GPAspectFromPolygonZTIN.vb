@@ -263,7 +263,8 @@ Public Class ETS_GPAspectFromPolygonZTIN
             'make sure the ET_Core is instantiated
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-            m_paramvalues = paramvalues
+            ' A local holds this run's values, so the definitions Validate keeps stay in the field.
+            Dim m_paramvalues As IArray = paramvalues
             Dim pGPVar As IGPVariable
 
             'parameter 0 in polygon feature layer

@@ -192,8 +192,7 @@ Public Class ETS_GPChangeRasterType
             inputraster = Nothing
 
             ' ParameterInfo builds a new array on every call, so it is cached here. Execute
-            ' replaces m_Parameters with the runtime values, and a later Validate on the same
-            ' instance then uses those.
+            ' reads its runtime values from a local and leaves these definitions alone.
             If m_Parameters Is Nothing Then
                 m_Parameters = Me.ParameterInfo
             End If
@@ -312,7 +311,7 @@ Public Class ETS_GPChangeRasterType
                 WindowInterop.CoreEngine = New ETS30_100.ETS_Core
             End If
 
-            m_Parameters = paramvalues
+            Dim m_Parameters As IArray = paramvalues
             Param = m_Parameters.Element(0)
             m_InputValue = Param.Value
             ' A parameter can arrive as a variable rather than a value. It is unpacked so

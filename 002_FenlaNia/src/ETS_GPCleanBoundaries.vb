@@ -373,17 +373,17 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
             outras = Nothing
 
             ' Conversion happens only when it is both needed and possible. Otherwise the original
-            ' raster goes to the engine unchanged.
+            ' raster goes to the engine unchanged. A converted copy is deleted after the engine call.
+            Dim outTemp As IRasterDataset2 = Nothing
             If GridUtilities.ETG_NeedToChangeType(inrst) Then
 
                 Dim inG As String = LicenseChecks.cc()
                 Dim iName As String = RasterFileUtils.ETG_GetTempRasterName(My.Resources.Text_Type, "")
 
                 If GridUtilities.ETG_CanChangeType(inrst, 0, My.Resources.Floating_Point_Decimal, 0, 0) Then
-                    Dim outTemp As IRasterDataset2 = GridUtilities.ETG_ChangeDataType(inrst, inG, iName, My.Resources.Text_Type, My.Resources.Floating_Point_Decimal, False, False, DisplayName, "C")
+                    outTemp = GridUtilities.ETG_ChangeDataType(inrst, inG, iName, My.Resources.Text_Type, My.Resources.Floating_Point_Decimal, False, False, DisplayName, "C")
                     inrst = Nothing
                     inrst = outTemp.CreateFullRaster
-                    Success = RasterFileUtils.ETG_DeleteTempRaster(outTemp)
 
                 End If
 
@@ -392,6 +392,7 @@ ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Ge
 
             ' outname2 starts empty and is only used in the error text below.
             outras2 = WindowInterop.CoreEngine.CleanBoundaries(inrst, eFol, ieFC, pNameRas, outname2)
+            If Not outTemp Is Nothing Then Success = RasterFileUtils.ETG_DeleteTempRaster(outTemp)
             If outras2 Is Nothing Then
                 message.AddError(2, "---ERROR--- " & DisplayName & outname2)
                 ' The failure path still writes the "Finishing" entry, so the log run is closed.

@@ -375,8 +375,8 @@ Public Class ETS_GPCleanPolylineZSpikes
       ' Instanciate Core
       If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-      ' Get Parameter
-      m_pParamArray = paramvalues
+      ' Get Parameter (a local, so the definitions Validate uses stay in the field)
+      Dim m_pParamArray As IArray = paramvalues
       pParameter = m_pParamArray.Element(0)
       pGPValue = pParameter.Value
 
@@ -416,6 +416,7 @@ Public Class ETS_GPCleanPolylineZSpikes
           m_pGPUtils.Delete(pGPValue)
         Else
           message.AddError(2, sOutputPath & My.Resources.strAlreadyExistsOverwriteOption)
+          Exit Sub
         End If
       End If
 

@@ -444,8 +444,8 @@ Public Class ETS_GPClipRasterWithEnvelope
 
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-            'set class wide _paramInfoArray so all can use it.
-            m_paramInfoArray = paramvalues
+            'a local array holds the run's values; the class wide definitions stay for Validate.
+            Dim m_paramInfoArray As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
             Dim parameter As IGPParameter
 
@@ -513,6 +513,7 @@ Public Class ETS_GPClipRasterWithEnvelope
                 Case Else
                     message.AddError(2, validResult)
             End Select
+            If validResult <> StringTable.GetString(30084) Then Exit Sub
 
 
             'grab extent

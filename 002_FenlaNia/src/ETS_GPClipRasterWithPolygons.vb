@@ -347,7 +347,7 @@ Public Class ETS_GPClipRasterWithPolygons
             End If
 
             ' Only the "Raster Layer" and "Raster Dataset" type names are opened. Any other type
-            ' adds an error.
+            ' adds an error and the tool stops.
             If pIGPValue.DataType.Name = "GPRasterLayer" Then
                 oRasterLayer = CType(pGPUtilities.OpenDataset(pIGPValue), ESRI.ArcGIS.Carto.IRasterLayer)
                 pRaster = RasterHelpers.ETG_OpenRasterFromLayer(oRasterLayer)
@@ -356,6 +356,7 @@ Public Class ETS_GPClipRasterWithPolygons
                 pRaster = pRasterDataset.CreateFullRaster
             Else
                 message.AddError(2, pParameter.Name & ": unknown Data type")
+                Exit Sub
             End If
 
             '2- Input Polygon feature class
@@ -397,6 +398,7 @@ Public Class ETS_GPClipRasterWithPolygons
                 Case Else
                     message.AddError(2, sMsg)
             End Select
+            If sMsg <> ETS_Const.cDatObj_Ok Then Exit Sub
 
             '4- Output workspace
             pParameter = CType(pActualParameters.Element(2), ESRI.ArcGIS.Geoprocessing.IGPParameter)
@@ -424,7 +426,6 @@ Public Class ETS_GPClipRasterWithPolygons
                     pTmpDataset = GridUtilities.ETG_ChangeDataType(pRaster, sTmpRasterFile, sTmpRasterName, ETS_PcstInputOutputString.TempETGrid, _
                                             StringTable.sw(527), False, False, DisplayName)
                     pRaster = Nothing : pRaster = pTmpDataset.CreateFullRaster
-                    bOK = RasterFileUtils.ETG_DeleteTempRaster(pTmpDataset)
                 End If
             End If
 
@@ -432,6 +433,7 @@ Public Class ETS_GPClipRasterWithPolygons
             ' it.
             pRasterDataset = pETSSys.ClipRasterWithFeatures(pRaster, pFeatureClass, sOutWorkspace, sOutRasterName, _
                         ETS_PcstInputOutputString.csNone, sOurRaster)
+            If Not pTmpDataset Is Nothing Then bOK = RasterFileUtils.ETG_DeleteTempRaster(pTmpDataset)
 
             ' A Nothing result is the only failure signal from the clip. It is reported as an
             ' error and recorded with two log entries.

@@ -167,8 +167,7 @@ Public Class ETS_GPContoursFromEsriTIN
         Dim pLayerFileName As String = String.Empty
         Dim aFileType As String
         Try
-            ' Filled only when still Nothing. After Execute has run on this instance, the loop
-            ' below walks that run's paramvalues instead.
+            ' Filled only when still Nothing; Execute leaves these definitions as they are.
             If pEnumGPEnvironment Is Nothing Then pEnumGPEnvironment = IGPFunction_ParameterInfo
 
             ' Standard checks run first. The custom checks below only replace or add to these
@@ -259,9 +258,9 @@ CONTINUE_Renamed:
         Try
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-            ' Keeps this run's parameters for the reads below and for any later Validate on this
-            ' instance.
-            pEnumGPEnvironment = paramvalues
+            ' A local holds this run's parameters, so the definitions Validate uses stay in the
+            ' field.
+            Dim pEnumGPEnvironment As IArray = paramvalues
             'Get the tool parameters from the array
             'Defaults to Input TIN
             Dim pTinInLayer As ITin = Nothing
@@ -273,18 +272,20 @@ CONTINUE_Renamed:
                 pValue = m_gpUtilities.UnpackGPValue(pValue)
             End If
             If pValue.DataType.Name = "DETin" Then
-                ' When the TIN does not exist, pTinInLayer stays Nothing and is passed to the
-                ' engine as is.
+                ' When the TIN does not exist, an error is added and the tool stops.
                 If m_gpUtilities.Exists(pValue) Then
 
                     pTinInLayer = m_gpUtilities.OpenDataset(pValue)
+                Else
+                    message.AddError(2, pParameter.Name & " must be a FeatureLayer, or 3D Analyst TIN layer Type.")
+                    Exit Sub
                 End If
             ElseIf pValue.DataType.Name = "GPTinLayer" Then
                 Dim pTinLayer As ITinLayer = m_gpUtilities.DecodeLayer(pValue)
                 pTinInLayer = pTinLayer.Dataset
             Else
-                ' Adding this error does not stop the run; the steps below still execute.
                 message.AddError(2, pParameter.Name & " must be a FeatureLayer, or 3D Analyst TIN layer Type.")
+                Exit Sub
             End If
 
             'Get the tool parameters from the array
@@ -305,8 +306,8 @@ CONTINUE_Renamed:
                     message.AddWarning(pTriOutputFC & "already Exists ... DELETING dataset")
                     m_gpUtilities.Delete(pValue)
                 Else
-                    ' Execution goes on after this error as well.
                     message.AddError(2, pTriOutputFC & "already exists and overWrite set to False")
+                    Exit Sub
                 End If
             End If
             'Get the tool parameters from the array

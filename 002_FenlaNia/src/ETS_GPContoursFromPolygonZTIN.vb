@@ -348,9 +348,6 @@ Public Class ETS_GPContoursFromPolygonZTIN
         Try
             ' The core engine is shared through WindowInterop and is created only on first use.
             If (WindowInterop.CoreEngine Is Nothing) Then WindowInterop.CoreEngine = New ETS_Core
-            ' The cached parameter info is replaced with this run's values. A later Validate will
-            ' find it set and will iterate these values instead of rebuilding from ParameterInfo.
-            m_FenlaNiaParamInfo = paramvalues
 
             ETSParameter = paramvalues.Element(0)
             m_FenlaNiaParam_LyrInputTIN = ETSParameter.Value
@@ -380,8 +377,10 @@ Public Class ETS_GPContoursFromPolygonZTIN
                     ' same name.
                     m_gpUtilities.Delete(m_FenlaNiaParam_LyrInputTIN)
                 Else
-                    ' An existing output with overwriting disabled is reported as an error.
+                    ' An existing output with overwriting disabled is reported as an error, and the
+                    ' tool stops.
                     message.AddError(2, strOutputContoursName & " already exists. Cannot overwrite.")
+                    Exit Sub
                 End If
             End If
 

@@ -365,8 +365,8 @@ Public Class ETS_GPContoursFromRaster
                 WindowInterop.CoreEngine = New ETS_Core
             End If
 
-            'Set class level variables
-            m_paramvalues = paramvalues
+            'A local holds this run's values, so the definitions Validate uses stay in the field
+            Dim m_paramvalues As IArray = paramvalues
             Dim pGPParam As IGPParameter = m_paramvalues.Element(0)
             m_value = pGPParam.Value
 
@@ -382,6 +382,7 @@ Public Class ETS_GPContoursFromRaster
 
             Else
                 message.AddError(2, pGPParam.Name + " is not a recognized raster surface at 10.0.")
+                Exit Sub
             End If
 
             '1. Set output variable
@@ -403,6 +404,7 @@ Public Class ETS_GPContoursFromRaster
                     m_gpUtilities.Delete(m_value)
                 Else
                     message.AddError(2, strOutputContours + " already exists")
+                    Exit Sub
                 End If
             End If
 
@@ -446,10 +448,9 @@ Public Class ETS_GPContoursFromRaster
                 If (GridUtilities.ETG_CanChangeType(pRaster, 0, "64_BIT", iMinPix, iMaxPix) = True) Then
                     pNewRaster = GridUtilities.ETG_ChangeDataType(pRaster, strTempRaster, strTempRaster2, "raa", "64_BIT", False, False, Me.iGPFunction2_DisplayName, "Preparing Input Raster...")
                     pRaster = Nothing
-                    ' The full raster is created from the converted copy before
-                    ' ETG_DeleteTempRaster is called on that dataset.
+                    ' The full raster is created from the converted copy, which is deleted once
+                    ' the contours have been built.
                     pRaster = pNewRaster.CreateFullRaster
-                    bCanConvert = RasterFileUtils.ETG_DeleteTempRaster(pNewRaster)
                 End If
             End If
 
@@ -457,6 +458,7 @@ Public Class ETS_GPContoursFromRaster
             ' strMsg receives the engine's failure text. A result of Nothing means no contours
             ' were produced.
             contours = CType(WindowInterop.CoreEngine, _ETS_Core).InterpolateContoursRaster(pRaster, strOutputContours, dContourIntervalInput, dBaseContourInput, 0, bSmoothContours, strMsg)
+            If Not pNewRaster Is Nothing Then RasterFileUtils.ETG_DeleteTempRaster(pNewRaster)
             If contours Is Nothing Then
                 message.AddError(2, "Create Contours From Raster function failed. " + Me.iGPFunction2_DisplayName + strMsg)
                 LogFile.ET_WriteLogEntry(StringTable.sw(29365), Me.iGPFunction2_DisplayName, True)

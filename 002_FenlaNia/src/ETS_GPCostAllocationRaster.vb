@@ -384,8 +384,9 @@ Public Class ETS_GPCostAllocationRaster
             ' The core engine is created once and shared through WindowInterop.
             If pCore Is Nothing Then WindowInterop.CoreEngine = New ETS_CoreClass
 
-            ' From here on, pArrayEnv holds this run's values, not the template.
-            pArrayEnv = paramvalues
+            ' From here on, the local pArrayEnv holds this run's values; the template stays in the
+            ' field.
+            Dim pArrayEnv As IArray = paramvalues
 
             'Decode the Input stream FeatureClass 
             pParam = pArrayEnv.Element(0)
@@ -414,6 +415,7 @@ Public Class ETS_GPCostAllocationRaster
                 pValuesRaster = pInRasterDS.CreateFullRaster
             Else
                 message.AddError(2, pParam.Name & " is not a raster layer or raster dataset")
+                Exit Sub
             End If
 
             pParam = pArrayEnv.Element(2)
@@ -458,6 +460,7 @@ Public Class ETS_GPCostAllocationRaster
                 Case Else
                     message.AddError(2, sOutMessage)
             End Select
+            If sOutMessage <> StringTable.sw(30084) Then Exit Sub
 
             'Decode the cost allocation field parameter
             pParam = pArrayEnv.Element(3)

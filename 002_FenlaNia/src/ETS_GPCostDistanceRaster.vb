@@ -361,8 +361,8 @@ Public Class ETS_GPCostDistanceRaster
                 WindowInterop.CoreEngine = New ETS30_100.ETS_Core
             End If
 
-            ' Set pParams equal to the param values so that we can use the Output parameter object for it's name
-            pParams = paramvalues
+            ' A local pParams holds the param values, so the definitions Validate uses stay in the field
+            Dim pParams As IArray = paramvalues
 
             ' Check the parameters in pParams to see if there are values
             param = CType(pParams.Element(0), IGPParameter)
@@ -390,6 +390,7 @@ Public Class ETS_GPCostDistanceRaster
                 pRasterSource = pInputRasterDataset.CreateFullRaster
             Else
                 message.AddError(2, param.Name & StringTable.sw(29011))
+                Exit Sub
             End If
 
             param = CType(pParams.Element(2), IGPParameter)

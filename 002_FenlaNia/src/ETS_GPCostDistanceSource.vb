@@ -351,8 +351,8 @@ Public Class ETS_GPCostDistanceSource
             ' The engine is created on first use and then shared through WindowInterop.
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS_CoreClass
 
-            ' From here the array holds this run's values, replacing the cached definitions.
-            pParameterInfoArray = paramvalues
+            ' From here a local array holds this run's values; the cached definitions stay.
+            Dim pParameterInfoArray As IArray = paramvalues
             pParameter = pParameterInfoArray.Element(0)
 
 

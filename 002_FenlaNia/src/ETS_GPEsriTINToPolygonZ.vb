@@ -360,9 +360,6 @@ NoRun:
                 ' The core engine is created on first use and shared through WindowInterop.
                 WindowInterop.CoreEngine = New ETS_CoreClass
             End If
-            ' From here on the stored parameter array holds the run's values, not the definitions
-            ' from ParameterInfo.
-            pParamArray = paramvalues
             'Input Tin Layer Name 
             pgpPar1 = paramvalues.Element(0)
             pGPval = pgpPar1.Value
@@ -370,17 +367,22 @@ NoRun:
             ' see the real data.
             If TypeOf pGPval Is IGPVariable Then pGPval = pGPUtil.UnpackGPValue(pGPval)
             ' A dataset value is opened from its path, and a layer value is decoded to reach its
-            ' surface; any other type only gets an error message.
+            ' surface; a missing dataset or any other type gets an error message and the tool
+            ' stops.
             If pGPval.DataType.Name = My.Resources.GPT_ESRITinDataSetType Then 'this has teh Tin path name 
                 If pGPUtil.Exists(pGPval) Then
                     Dim EsriTin As IDataset = pGPUtil.OpenDataset(pGPval)
                     pinTIN = CType(EsriTin, ITin)
+                Else
+                    message.AddError(2, pgpPar1.Name & My.Resources.BadInputData1)
+                    Exit Sub
                 End If
             ElseIf pGPval.DataType.Name = My.Resources.GPT_ESRITinLayerType Then 'this has tinlayer name 
                 Dim pTINlayer As ITinLayer = CType(pGPUtil.DecodeLayer(pGPval), ITinLayer)
                 pinTIN = pTINlayer.Dataset
             Else
                 message.AddError(2, pgpPar1.Name & My.Resources.BadInputData1)
+                Exit Sub
             End If
 
             'Output Polygon Feature Class Name
@@ -390,13 +392,14 @@ NoRun:
             Dim sOutfc As String = pGPval.GetAsText
             Dim gpSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when overwrite is allowed; otherwise an error is
-            ' reported and the run still reaches the core call.
+            ' reported and the tool stops.
             If pGPUtil.Exists(pGPval) Then
                 If gpSettings.OverwriteOutput = True Then
                     message.AddWarning(sOutfc & My.Resources.msgDelOutFile)
                     pGPUtil.Delete(pGPval)
                 Else
                     message.AddError(2, sOutfc & My.Resources.msgFileExists)
+                    Exit Sub
                 End If
             End If
             ''lighting input 

@@ -278,7 +278,8 @@ Finish:
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass 'Initialize the Class...
 
             'in_features: (GPFeatureLayer)
-            m_paramvalues = paramvalues : pParameter = m_paramvalues.Element(0) : m_pArguments = pParameter.Value
+            ' A local holds this run's values, so the definitions Validate uses stay in the field.
+            Dim m_paramvalues As IArray = paramvalues : pParameter = m_paramvalues.Element(0) : m_pArguments = pParameter.Value
             ' A parameter can hold a variable instead of a value; unpacking gives the underlying
             ' value either way.
             Dim pGPVariable As IGPVariable = TryCast(m_pArguments, IGPVariable)
@@ -291,7 +292,7 @@ Finish:
             pGPVariable = TryCast(m_pArguments, IGPVariable)
             If Not pGPVariable Is Nothing Then m_pArguments = m_pGPUtilities.UnpackGPValue(m_pArguments)
             ' A TIN dataset is opened only if it exists; a TIN layer is decoded to reach its
-            ' dataset.
+            ' dataset. Without a TIN an error is added and the tool stops.
             Select Case m_pArguments.DataType.Name
                 Case StringTable.sw(28804)
                     If m_pGPUtilities.Exists(m_pArguments) = True Then pTin = CType(m_pGPUtilities.OpenDataset(m_pArguments), ESRI.ArcGIS.Geodatabase.ITin)
@@ -299,7 +300,12 @@ Finish:
                     pTin = CType(m_pGPUtilities.DecodeLayer(m_pArguments), ESRI.ArcGIS.Carto.ITinLayer).Dataset
                 Case Else
                     message.AddError(2, pParameter.Name & StringTable.sw(29011))
+                    Exit Sub
             End Select
+            If pTin Is Nothing Then
+                message.AddError(2, pParameter.Name & StringTable.sw(29011))
+                Exit Sub
+            End If
 
             'output_features: (DEFeatureClass)
             pParameter = m_paramvalues.Element(2) : m_pArguments = pParameter.Value

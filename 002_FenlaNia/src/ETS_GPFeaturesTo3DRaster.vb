@@ -340,9 +340,9 @@ Public Class ETS_GPFeaturesTo3DRaster
             Dim pInputRasterDS As IRasterDataset2 = Nothing
             Dim pInputRasterLayer As IRasterLayer = Nothing
             Dim pOutputFC As IFeatureClass = Nothing
-            ' From here m_pArguments holds the run's parameter values, not the definitions from
-            ' ParameterInfo.
-            m_pArguments = paramvalues
+            ' From here the local m_pArguments holds the run's parameter values; the definitions
+            ' Validate uses stay in the field.
+            Dim m_pArguments As IArray = paramvalues
             pParam = m_pArguments.Element(0)
             m_ParamValues = pParam.Value
 
@@ -370,6 +370,7 @@ Public Class ETS_GPFeaturesTo3DRaster
                 pInputRaster = pInputRasterDS.CreateFullRaster
             Else
                 message.AddError(2, pParam.Name & ": Invalid Input Raster (Dataset or Layer)")
+                Return
             End If
 
             pParam = m_pArguments.Element(2)

@@ -374,8 +374,9 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             ' 1       Store the paramvalues array as member vars to be used in other methods
             ' ============================================================================
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass()
-            ' This replaces whatever Validate stored with the values for this run.
-            m_Parameters = paramvalues
+            ' The local m_Parameters holds this run's values; the definitions Validate stored stay
+            ' in the field.
+            Dim m_Parameters As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
             ' 2       Retrieve key parameters then perform task
             ' ============================================================================
@@ -409,7 +410,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
             ' ================================
             Dim pgeoprcsrGPSettings As IGeoProcessorSettings = envMgr
             ' An existing output is deleted, with a warning, only when the overwrite setting
-            ' allows it. Otherwise an error is added to the messages.
+            ' allows it. Otherwise an error is added to the messages and the tool stops.
             If m_gpUtilities.Exists(m_pGpValue) Then
                 Dim bOverwriteResult As Boolean = pgeoprcsrGPSettings.OverwriteOutput
                 If bOverwriteResult = True Then
@@ -417,6 +418,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                     m_gpUtilities.Delete(m_pGpValue)
                 Else
                     message.AddError(2, sOutputFeat & StringTable.sw(29133))
+                    Exit Sub
                 End If
             End If
 

@@ -361,12 +361,13 @@ exitValidation:
 
             If gpUtilities.Exists(pGPValue) Then
                 ' The existing output is deleted only when overwrite is allowed in the
-                ' environment. Otherwise an error is added.
+                ' environment. Otherwise an error is added and the tool stops.
                 If pGPSettings.OverwriteOutput = True Then
                     message.AddWarning(sOutputData + " already exists - Deleting it")
                     gpUtilities.Delete(pGPValue)
                 Else
                     message.AddError(2, sOutputData + " already exists")
+                    Exit Sub
                 End If
             End If
             ' get the conversion factor

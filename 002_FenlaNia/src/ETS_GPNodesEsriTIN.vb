@@ -150,9 +150,8 @@ Public Class ETS_GPNodesEsriTIN
         Dim args As IGPMessages = New GPMessagesClass
 
         Try
-            ' The parameter definitions are built from ParameterInfo only on the first call. After
-            ' Execute runs, this field holds the run's parameter values instead, and later
-            ' validations use those.
+            ' The parameter definitions are built from ParameterInfo only on the first call and
+            ' reused by later validations.
             If argsIn Is Nothing Then argsIn = ParameterInfo
 
             args = gpUtils.InternalValidate(argsIn, paramvalues, updateValues, True, envMgr)
@@ -290,9 +289,9 @@ Public Class ETS_GPNodesEsriTIN
             '..Worker should always be set up JIC.
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
 
-            ' From here on argsIn holds the run's values, not the parameter definitions, and
-            ' Validate reuses it later.
-            argsIn = paramvalues 'update argument in input array by resetting the value of array
+            ' From here on the local argsIn holds the run's values. The definitions Validate
+            ' built stay in the field.
+            Dim argsIn As IArray = paramvalues
 
             param = argsIn.Element(0)
             pTinIn = param.Value
@@ -304,8 +303,8 @@ Public Class ETS_GPNodesEsriTIN
 
             Select Case pTinIn.DataType.Name
                 Case "DETin"
-                    ' A DETin that does not exist leaves theTin as Nothing. AddError below does
-                    ' not stop the run either, so the node step is still reached.
+                    ' A DETin that does not exist leaves theTin as Nothing, which stops the
+                    ' run below.
                     If gpUtils.Exists(pTinIn) = True Then
                         Dim theDataset As IDataset = gpUtils.OpenDataset(pTinIn)
                         theTin = CType(theDataset, ITin)
@@ -315,7 +314,12 @@ Public Class ETS_GPNodesEsriTIN
                     theTin = theLayer.Dataset
                 Case Else
                     message.AddError(2, param.Name & " - passed an illogical input tin")
+                    Exit Sub
             End Select
+            If theTin Is Nothing Then
+                message.AddError(2, param.Name & " - passed an illogical input tin")
+                Exit Sub
+            End If
 
 
             param = argsIn.Element(1)
@@ -331,13 +335,14 @@ Public Class ETS_GPNodesEsriTIN
             outLocation = envMgr
 
             ' An existing output is deleted only when overwriting is allowed. Otherwise an error
-            ' is added, but the run goes on.
+            ' is added and the run stops.
             If gpUtils.Exists(pTinIn) = True Then
                 If outLocation.OverwriteOutput = True Then
                     message.AddWarning(outLocationBase & " already exists. The output will be overwritten.")
                     Call gpUtils.Delete(pTinIn)
                 Else
                     message.AddError(2, outLocationBase & " already exists.")
+                    Exit Sub
                 End If
             End If
 

@@ -308,8 +308,8 @@ Public Class ETS_GPOffsetZs
                 WindowInterop.CoreEngine = New ETS30_100.ETS_Core
             End If
 
-            ' Assign the input array to the global array
-            argInputArray = paramvalues
+            ' The run's values go to a local array. The definitions Validate built stay in the field.
+            Dim argInputArray As IArray = paramvalues
             ' ****************************************************************
             ' Get Parameters *************************************************
             ' ****************************************************************
@@ -336,13 +336,14 @@ Public Class ETS_GPOffsetZs
             ' Delete Output FeatureClass if it already exists and if overwrite set to true
             Dim envMgrNew As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when overwriting is enabled, and a warning is
-            ' written before the delete.
+            ' written before the delete. Otherwise an error is added and the tool stops.
             If gpUtilities.Exists(argInParameters) = True Then
                 If envMgrNew.OverwriteOutput = True Then
                     message.AddWarning(outFCSTR & StringTable.sw(29070))
                     gpUtilities.Delete(argInParameters)
                 Else
                     message.AddError(2, outFCSTR & StringTable.sw(29133))
+                    Exit Sub
                 End If
             End If
 

@@ -356,7 +356,9 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                 WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
             End If
 
-            m_paramvarray = paramvalues
+            ' The run's values go to a local m_paramvarray. The definitions Validate built stay in
+            ' the field.
+            Dim m_paramvarray As IArray = paramvalues
 
             pParam = CType(m_paramvarray.Element(0), IGPParameter)
             m_pInputValue = pParam.Value
@@ -395,6 +397,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                     m_gpUtilities.Delete(m_pInputValue)
                 Else
                     message.AddError(2, strOutTinFC & Polygon3dCharsMessages.sOverwriteExistFileErr)
+                    Exit Sub
                 End If
             End If
 

@@ -333,8 +333,9 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
             ' The core engine is created once and shared across runs.
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
 
-            ' From here on the runtime values replace the definitions cached by Validate.
-            argValArr = paramvalues
+            ' From here on the local argValArr holds the runtime values. The definitions cached by
+            ' Validate stay in the field.
+            Dim argValArr As IArray = paramvalues
 
             'Get the fc
             param = CType(argValArr.Element(0), IGPParameter)
@@ -370,13 +371,14 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
             gpEnv = CType(envMgr, IGeoProcessorSettings)
 
             ' An existing output is deleted only when overwrite is enabled. Otherwise an error is
-            ' added.
+            ' added and the tool stops.
             If m_GPUtilities.Exists(m_paramvalues) Then
                 If gpEnv.OverwriteOutput Then
                     message.AddWarning(outPutPath & " already exists. It will be overwritten.")
                     m_GPUtilities.Delete(m_paramvalues)
                 Else
                     message.AddError(2, outPutPath & " already exists. To overwrite existing outputs, set geoprocessing environment overwrite to true.")
+                    Exit Sub
                 End If
             End If
 

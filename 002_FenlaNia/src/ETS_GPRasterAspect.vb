@@ -229,8 +229,9 @@ Public Class ETS_GPRasterAspect
         Try
             ' The core engine is created on first use and reused for later runs.
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS_CoreClass
-            ' From here on m_ParameterInfo holds the runtime values rather than the definitions.
-            m_ParameterInfo = paramvalues
+            ' From here on the local m_ParameterInfo holds the runtime values. The definitions
+            ' Validate built stay in the field.
+            Dim m_ParameterInfo As IArray = paramvalues
             pOutputParam = m_ParameterInfo.Element(0)
             m_pInDE = pOutputParam.Value
             Dim pVarOutputDirectory As IGPVariable = TryCast(m_pInDE, IGPVariable)
@@ -246,6 +247,7 @@ Public Class ETS_GPRasterAspect
                     pInRaster = pInRasterDS.CreateFullRaster
                 Case Else
                     message.AddError(2, pOutputParam.Name & "Invalid Raster Dataset")
+                    Exit Sub
             End Select
 
             pOutputParam = m_ParameterInfo.Element(1)
@@ -280,6 +282,7 @@ Public Class ETS_GPRasterAspect
                 Case Else
                     message.AddError(2, strValid)
             End Select
+            If strValid <> StringTable.sw(30084) Then Exit Sub
 
             Dim strPath2 As String = String.Empty
 

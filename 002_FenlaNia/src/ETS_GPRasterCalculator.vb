@@ -528,9 +528,9 @@ Public Class ETS_GPRasterCalculator
                 CoreEngine = New ETS_Core
             End If
 
-            ' From here pParameterInfo holds the run's values. The next Validate call reuses it as
-            ' the definition array.
-            pParameterInfo = paramvalues
+            ' From here the local pParameterInfo holds the run's values. The definitions the
+            ' next Validate call reuses stay in the field.
+            Dim pParameterInfo As IArray = paramvalues
             pGPParam = pParameterInfo.Element(0)
             pGPVal = pGPParam.Value
             ' Model variables wrap the real value and must be unpacked before the data type can be

@@ -20,8 +20,8 @@ Public Class ETS_GPRasterHillshade
     ''' </summary>
     Private m_Value As IGPValue
     ''' <summary>
-    ''' Validate fills this from ParameterInfo on first use. Execute replaces it with the values it
-    ''' is given.
+    ''' Validate fills this from ParameterInfo on first use. Execute reads its values from a
+    ''' local of the same name and leaves this alone.
     ''' </summary>
     Dim m_Parameters As IArray
     Dim m_GPUtilities As GPUtilities = New GPUtilitiesClass
@@ -321,7 +321,7 @@ Public Class ETS_GPRasterHillshade
 
             'obtain the parameter values
             'The internal DEM raster
-            m_Parameters = paramvalues
+            Dim m_Parameters As IArray = paramvalues
             param = CType(m_Parameters.Element(0), IGPParameter)
             m_Value = param.Value
             ' A model variable holds the actual value inside it, so it has to be unpacked before

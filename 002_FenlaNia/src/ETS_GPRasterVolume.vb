@@ -268,9 +268,9 @@ Public Class ETS_GPRasterVolume
         Try
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_CoreClass
 
-            ' From here on the cached array holds the runtime values, not the definitions built in
-            ' ParameterInfo.
-            pParamInfos = paramvalues
+            ' From here on the local pParamInfos holds the runtime values. The definitions
+            ' Validate built stay in the field.
+            Dim pParamInfos As IArray = paramvalues
             pParam = pParamInfos.Element(0)
             pGpValue = pParam.Value
             ' Values that arrive as variables are unpacked to their underlying value before use.
@@ -286,6 +286,7 @@ Public Class ETS_GPRasterVolume
                     pRInRst = pRasterDS.CreateFullRaster
                 Case Else
                     message.AddError(2, pParam.Name & " Parameter Is Not A Valid Raster Layer Or Raster Dataset Type.")
+                    Exit Sub
             End Select
 
             pParam = pParamInfos.Element(1)
@@ -325,6 +326,7 @@ Public Class ETS_GPRasterVolume
                 Case Else
                     message.AddError(2, RasterValidate)
             End Select
+            If RasterValidate <> StringTable.sw(30084) Then Exit Sub
 
             pParam = pParamInfos.Element(2)
             pGpValue = pParam.Value
@@ -362,16 +364,16 @@ Public Class ETS_GPRasterVolume
                 If GridUtilities.ETG_CanChangeType(pRInRst, 0, "MEAN", minError, maxError) Then
                     pTmpRasterDS = GridUtilities.ETG_ChangeDataType(pRInRst, SysTmpFile, TempRasterName, "PT_FLOAT", "MEAN", False, False, DisplayName, "")
                     pRInRst = Nothing
-                    ' The full raster is made from the temporary dataset before that dataset is
-                    ' deleted on the next line.
+                    ' The full raster is made from the temporary dataset, which is deleted once
+                    ' the volume raster has been built.
                     pRInRst = pTmpRasterDS.CreateFullRaster
-                    success = RasterFileUtils.ETG_DeleteTempRaster(pTmpRasterDS)
                 End If
             End If
 
             ' If this returns Nothing the run has failed, and strProcMsg carries the engine's
             ' reason.
             out_RasterDSNew = WindowInterop.CoreEngine.VolumeOfRaster(pRInRst, RDSName, RDSDir, RasterExt, compare_type, surface_level, strProcMsg)
+            If pTmpRasterDS IsNot Nothing Then success = RasterFileUtils.ETG_DeleteTempRaster(pTmpRasterDS)
 
             If out_RasterDSNew Is Nothing Then
                 message.AddError(2, "Error Creating " & DisplayName & strProcMsg)

@@ -405,9 +405,9 @@ Public Class ETS_GPReplaceNoData
     Dim dblReplaceVal As Double
     '
     Try
-        ' From here on m_ParameterInfo holds this run's values, not the definitions built by
-        ' ParameterInfo.
-        m_ParameterInfo = paramvalues
+        ' From here on the local m_ParameterInfo holds this run's values. The definitions
+        ' Validate built stay in the field.
+        Dim m_ParameterInfo As IArray = paramvalues
         'Get the target surface
         cParameter = CType(m_ParameterInfo.Element(0), IGPParameter)
         m_InValue = cParameter.Value
@@ -423,6 +423,7 @@ Public Class ETS_GPReplaceNoData
         cTargetSourceRaster = cSourceRasterDataset.CreateFullRaster
       Else
         message.AddError(2, (cParameter.Name + StringTable.GetString(29011)))
+        Exit Sub
       End If
       'Get the dest surface
       Dim strSurface, strFileName, strPath, strExtension, strValRes As String
@@ -464,6 +465,7 @@ Public Class ETS_GPReplaceNoData
         Case Else      'Not a valid name
           message.AddError(2, strValRes)
       End Select
+      If strValRes <> StringTable.GetString(30084) Then Exit Sub
       'Get the replacing surface
       cParameter = CType(m_ParameterInfo.Element(2), IGPParameter)
       m_InValue = cParameter.Value
@@ -481,6 +483,7 @@ Public Class ETS_GPReplaceNoData
           cReplaceSourceRaster = cReplaceSourceRasterDataset.CreateFullRaster
         Else
           message.AddError(2, (cParameter.Name + StringTable.GetString(29011)))
+          Exit Sub
         End If
       End If
       'Get the val to replace

@@ -300,9 +300,9 @@ Public Class ETS_GPSlopeFromEsriTIN
             Dim pTIN As ITin = Nothing
 
             'Input Esri TIN
-            m_parameterInfos = paramvalues
-            ' From here on m_parameterInfos holds this run's values, not the definitions. Validate
-            ' rebuilds definitions only when it is Nothing.
+            Dim m_parameterInfos As IArray = paramvalues
+            ' From here on the local m_parameterInfos holds this run's values. The definitions
+            ' Validate built stay in the field.
             Dim parameter As IGPParameter
             Dim inputEsriTin As IFeatureClass = Nothing
             parameter = m_parameterInfos.Element(0)
@@ -313,19 +313,23 @@ Public Class ETS_GPSlopeFromEsriTIN
             End If
 
 
-            ' When a DETin does not exist, pTIN stays Nothing.
+            ' A DETin that does not exist, like any other input type, adds an error and the run
+            ' stops.
             If m_Value.DataType.Name = "DETin" Then
                 If m_gpUtilities.Exists(m_Value) Then
                     Dim pdataset As IDataset = m_gpUtilities.OpenDataset(m_Value)
                     pTIN = CType(pdataset, ITin)
+                Else
+                    message.AddError(2, parameter.Name & ":  Must be a Esri Tin File")  'Dataset is not valid
+                    Exit Sub
                 End If
             ElseIf m_Value.DataType.Name = "GPTinLayer" Then
                 ' get the TIN from the layer
                 Dim pLayer As ITinLayer = m_gpUtilities.DecodeLayer(m_Value)
                 pTIN = pLayer.Dataset
             Else
-                ' Adding an error does not leave the Sub; the following steps still run.
                 message.AddError(2, parameter.Name & ":  Must be a Esri Tin File")  'Dataset is not valid
+                Exit Sub
             End If
 
             ' get the output file parameter
@@ -340,7 +344,7 @@ Public Class ETS_GPSlopeFromEsriTIN
             Dim pcurrentGPEnv As IGeoProcessorSettings = envMgr
 
             ' An existing output is deleted only when overwrite is allowed in the environment.
-            ' Otherwise an error is added and the run continues.
+            ' Otherwise an error is added and the run stops.
             If m_gpUtilities.Exists(m_Value) Then
                 If (pcurrentGPEnv.OverwriteOutput = True) Then
                     message.AddWarning(pFolderPath & ": Dataset will be overwritten")
@@ -348,6 +352,7 @@ Public Class ETS_GPSlopeFromEsriTIN
                     m_gpUtilities.Delete(m_Value)
                 Else
                     message.AddError(2, pFolderPath & ": Dataset already exists, failing")
+                    Exit Sub
                 End If
 
             End If

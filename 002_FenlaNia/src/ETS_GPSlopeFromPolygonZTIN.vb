@@ -290,7 +290,6 @@ Public Class ETS_GPSlopeFromPolygonZTIN
                 WindowInterop.CoreEngine = New ETS30_100.ETS_Core
             End If
 
-            v_ParamInfo = paramvalues
             Dim pParam As IGPParameter
 
             Dim ipFClass As ESRI.ArcGIS.geodatabase.IFeatureClass = Nothing
@@ -315,13 +314,14 @@ Public Class ETS_GPSlopeFromPolygonZTIN
 
             Dim ipGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when the overwrite-output setting is on;
-            ' otherwise an error is added.
+            ' otherwise an error is added and the run stops.
             If v_GPUtilities.Exists(v_Value) Then
                 If ipGPSettings.OverwriteOutput Then 'overwrite output
                     message.AddWarning(strOutFClass & et_Resources.Mess014)
                     v_GPUtilities.Delete(v_Value)
                 Else
                     message.AddError(2, strOutFClass & et_Resources.Mess015)
+                    Exit Sub
                 End If
 
             End If

@@ -20,8 +20,8 @@ Public Class ETS_GPSplitPolylineBySlope
     ''' </summary>
     Private pInValue As IGPValue
     ''' <summary>
-    ''' Validate fills this lazily with the parameter definitions, but Execute replaces it with the
-    ''' runtime values, so it holds whichever array was assigned last.
+    ''' Validate fills this lazily with the parameter definitions; Execute reads the runtime
+    ''' values from a local of the same name and leaves this field alone.
     ''' </summary>
     Private paramvarArray As IArray
     Private gpUtilities2 As GPUtilities = New GPUtilities
@@ -502,9 +502,9 @@ Public Class ETS_GPSplitPolylineBySlope
             ' Make sure instance of ETS Toolbar functions initialized
             If WindowInterop.CoreEngine Is Nothing Then WindowInterop.CoreEngine = New ETS30_100.ETS_Core
 
-            ' From here on, paramvarArray holds the runtime values rather than the parameter
-            ' definitions.
-            paramvarArray = paramvalues
+            ' From here on, the local paramvarArray holds the runtime values. The parameter
+            ' definitions Validate built stay in the field.
+            Dim paramvarArray As IArray = paramvalues
 
             ' Prepare InFeature
             gpParam = paramvarArray.Element(0)
@@ -539,13 +539,14 @@ Public Class ETS_GPSplitPolylineBySlope
 
             Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' With overwrite on, the existing output is deleted with a warning so the core call
-            ' can create it again; otherwise an error message is added.
+            ' can create it again; otherwise an error message is added and the run stops.
             If gpUtilities2.Exists(pInValue) = True Then
                 If pGPSettings.OverwriteOutput = True Then
                     message.AddWarning(pInName + ETS_Constants.GP_UpdateExisting)
                     gpUtilities2.Delete(pInValue)
                 Else
                     message.AddError(2, pInName + ETS_Constants.GP_FCAlreadyExists)
+                    Exit Sub
                 End If
             End If
 
@@ -582,6 +583,7 @@ Public Class ETS_GPSplitPolylineBySlope
                         gpUtilities2.Delete(pInValue)
                     Else
                         message.AddError(2, pInName + ETS_Constants.GP_FCAlreadyExists)
+                        Exit Sub
                     End If
                 End If
             End If

@@ -285,6 +285,9 @@ Public Class ETS_GPVolumeOfEsriTIN
                         Dim pDataSet As IDataset
                         pDataSet = m_gpUtilities.OpenDataset(_gpValue)
                         pTin = pDataSet
+                    Else
+                        message.AddError(2, param.Name & StringTable.GetString(29011))
+                        Exit Sub
                     End If
                 Case StringTable.GetString(28783)
                     ' CType throws if the decoded layer is not a TIN layer; that lands in the
@@ -293,7 +296,7 @@ Public Class ETS_GPVolumeOfEsriTIN
                     pTin = pTinLayer.Dataset
                 Case Else
                     message.AddError(2, param.Name & StringTable.GetString(29011))
-
+                    Exit Sub
             End Select
 
             param = pParamValues.Element(1)

@@ -381,16 +381,20 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
             inParamPolygon = pParam.Value
             If TypeOf inParamPolygon Is IGPVariable Then inParamPolygon = gpUtils.UnpackGPValue(inParamPolygon)
             ' A dataset type is opened only when it exists. A layer type is decoded and its
-            ' dataset is taken.
+            ' dataset is taken. Anything else adds an error and the run stops.
             If inParamPolygon.DataType.Name = StringTable.GetString(28804) Then ' EsriTIN
                 If gpUtils.Exists(inParamPolygon) Then
                     pTin = gpUtils.OpenDataset(inParamPolygon)
+                Else
+                    message.AddError(2, pParam.Name & StringTable.GetString(29011))
+                    Exit Sub
                 End If
             ElseIf inParamPolygon.DataType.Name = StringTable.GetString(28783) Then  ' TIN
                 Dim pTinLy As ITinLayer = gpUtils.DecodeLayer(inParamPolygon)
                 pTin = pTinLy.Dataset
             Else
                 message.AddError(2, pParam.Name & StringTable.GetString(29011))
+                Exit Sub
             End If
             '  Get the Output 
             ' get the data element from the value table

@@ -303,9 +303,9 @@ Public Class ETS_GPVoronoi
             End If
 
 
-            ' This overwrites the shared field that Validate also uses, so a later Validate on
-            ' this instance compares against these run values, not a fresh ParameterInfo.
-            pArgArray = paramvalues
+            ' The run values are held in a local, so the field Validate uses keeps the
+            ' parameter definitions.
+            Dim pArgArray As IArray = paramvalues
 
             Dim pParam As IGPParameter
 
@@ -371,8 +371,6 @@ Public Class ETS_GPVoronoi
                     Return
             End Select
 
-
-JumpVoronoi:
 
             pParam = CType(pArgArray.Element(2), IGPParameter)
             pInv = pParam.Value

@@ -249,8 +249,7 @@ Public Class ETS_GPWeightedVoronoi
         Dim surface As IDEGeoDataset
         Try
 
-            ' The parameter schema is built only once and reused by later validations. Execute
-            ' also replaces this field with the incoming values.
+            ' The parameter schema is built only once and reused by later validations.
             If ([paramArray] Is Nothing) Then [paramArray] = IGPFunction_ParameterInfo
 
             ' Internal validation fills one message per parameter. The checks below replace the
@@ -391,8 +390,9 @@ NEXT_PARAMETER:
             ' The core engine is created on first use and shared through WindowInterop.
             If (WindowInterop.CoreEngine Is Nothing) Then WindowInterop.CoreEngine = New ETS_CoreClass
 
-            ' From here on, paramArray holds the run values rather than the parameter definitions.
-            [paramArray] = paramvalues
+            ' From here on, the local paramArray holds the run values. The field keeps the
+            ' parameter definitions Validate uses.
+            Dim [paramArray] As IArray = paramvalues
 
             ' Specify input points
             param = [paramArray].Element(0)

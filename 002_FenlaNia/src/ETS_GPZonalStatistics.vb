@@ -22,8 +22,8 @@ Public Class ETS_GPZonalStatistics
     Dim pArguments As ESRI.ArcGIS.esriSystem.IArray
     Dim pGPUtility As ESRI.ArcGIS.Geoprocessing.GPUtilities
     ''' <summary>
-    ''' pInputField holds the Statistics_Type text between Validate calls and is rewritten there
-    ''' into the field prefix.
+    ''' pInputField is Validate's working text for Statistics_Type, read afresh where it is used;
+    ''' the output schema turns it into the field prefix.
     ''' </summary>
     Dim pInputField As String
 
@@ -168,8 +168,8 @@ Public Class ETS_GPZonalStatistics
             ' The shared engine is created on first use and reused by later runs.
             If CoreEngine Is Nothing Then CoreEngine = New ETS_CoreClass
 
-            ' a 4 parameters array 
-            pArguments = paramvalues
+            ' a 4 parameters array (a local: the field keeps the definitions Validate uses)
+            Dim pArguments As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
             ' start to process
             ' 1. get the input feature class/layer
@@ -633,9 +633,8 @@ Public Class ETS_GPZonalStatistics
 
                         Case 3
 
-                            ' This text is kept in a field so it lasts between calls. Index 2 is
-                            ' handled before index 3 in the same pass, so the output schema built
-                            ' above reads the current value itself.
+                            ' The output schema built above reads Statistics_Type itself. Here the
+                            ' text is only checked for its length.
                             pInputField = pInputValue.GetAsText() 'Statistics_Type
 
                             ' Only a warning is raised. The longer text is still accepted and

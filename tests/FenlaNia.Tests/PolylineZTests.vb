@@ -114,11 +114,11 @@ Public Class PolylineZTests
         Dim msgs = Run(New FenlaNia.ETS_GPOffsetZs, pars, flat, P("o1"), "1")
         Assert.Contains("no Z values", Errors(msgs))
         Assert.False(File.Exists(P("o1.shp")))
-        ' An existing output with overwrite off: the tool reports it and the engine leaves it.
+        ' An existing output with overwrite off: the tool reports it and stops before the engine.
         Dim src As String = Line(0, 0, 1, 1, 1, 2)
         Run(New FenlaNia.ETS_GPOffsetZs, pars, src, P("o2"), "1")
         msgs = Run(New FenlaNia.ETS_GPOffsetZs, pars, src, P("o2"), "5")
-        Assert.Contains("already exists", Errors(msgs))
+        Assert.Equal(P("o2") & App.StringTable.sw(29133) & ";", Errors(msgs))
         Assert.Equal({2.0, 3.0}, Zs(Read(P("o2"))(0).Parts(0)))
     End Sub
 
