@@ -112,7 +112,10 @@ Imports App
         End Select
         assemblyPath = Me.GetType().Assembly.Location
         args = "/u """ & assemblyPath & """"
-        Dim instCheck As Process = Diagnostics.Process.Start(regasmexe, args)
+        ' Uninstall waits for regasm to exit before it returns.
+        Using instCheck As Process = Diagnostics.Process.Start(regasmexe, args)
+            instCheck.WaitForExit()
+        End Using
 
     End Sub
 End Class

@@ -89,6 +89,7 @@ Public NotInheritable Class ETSRasterCalc
     Public Overrides Sub OnClick()
         Dim frm As New frmETG_RasterCalc
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
 End Class

@@ -351,6 +351,7 @@ Imports App
 
             'project it in the layer's SR as you're probably already is his since it's selected in TOC
             Dim pGeometry As IGeometry = m_pPolylineFeedback.Stop()
+            m_pPolylineFeedback = Nothing
 
             If pGeometry Is Nothing Then
                 Exit Sub
@@ -438,6 +439,9 @@ Imports App
         Finally
             ' This runs on every exit from the Try, including the early Exit Sub branches, so the
             ' sketch is always discarded and the next click starts a new line.
+            If m_pPolylineFeedback IsNot Nothing Then
+                m_pPolylineFeedback.Stop()
+            End If
             m_pPolylineFeedback = Nothing
             SpatialFunctions.ETReleaseObject(m_mxdoc)
             SpatialFunctions.ETReleaseObject(pMap)
@@ -446,9 +450,16 @@ Imports App
 
     Public Overrides Function Deactivate() As Boolean
         Try
-            ' Erases the agent before another tool takes over. m_pLastPoint is set to Nothing,
-            ' which the check in OnMouseMove guards against on the next move.
-            m_editor.InvertAgent(m_pLastPoint, 0)
+            ' A sketch in progress is stopped, which erases it, and the agent is erased before
+            ' another tool takes over. m_pLastPoint is set to Nothing, which the check in
+            ' OnMouseMove guards against on the next move.
+            If m_pPolylineFeedback IsNot Nothing Then
+                m_pPolylineFeedback.Stop()
+                m_pPolylineFeedback = Nothing
+            End If
+            If m_editor.EditState = esriEditState.esriStateEditing Then
+                m_editor.InvertAgent(m_pLastPoint, 0)
+            End If
             m_pLastPoint = Nothing
             Return MyBase.Deactivate()
         Catch ex As Exception
@@ -461,7 +472,9 @@ Imports App
             MyBase.Refresh(hDC)
             ' A repaint wipes inverted drawings, so the agent and any sketch in progress are drawn
             ' again onto the refreshed device context.
-            m_editor.InvertAgent(m_pLastPoint, hDC)
+            If m_editor.EditState = esriEditState.esriStateEditing Then
+                m_editor.InvertAgent(m_pLastPoint, hDC)
+            End If
             If m_pPolylineFeedback IsNot Nothing Then
                 m_pPolylineFeedback.Refresh(hDC)
             End If

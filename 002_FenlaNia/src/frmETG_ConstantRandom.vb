@@ -372,8 +372,10 @@ Public Class frmETG_ConstantRandom
                 End If
 
                 ' CInt would throw on non-numeric text, so the IsNumeric check above must come
-                ' first. Equal values are refused, so the range is never empty.
-                If CInt(RandomMinTextBox.Text) >= CInt(RandomMaxTextBox.Text) Then
+                ' first, and on values past the Integer range, which are refused before it. Equal
+                ' values are refused, so the range is never empty.
+                If Math.Abs(CDbl(RandomMinTextBox.Text)) > Integer.MaxValue OrElse Math.Abs(CDbl(RandomMaxTextBox.Text)) > Integer.MaxValue OrElse _
+                    CInt(RandomMinTextBox.Text) >= CInt(RandomMaxTextBox.Text) Then
                     Me.MainWizard.CurrentPage.NextEnabled = False
                     Exit Sub
                 End If

@@ -231,11 +231,9 @@ Public Class frmETG_CostDistanceWRaster
                     pTempRaster = GridUtilities.ETG_ChangeDataType(pRaster, sPath, sOutFC, "GRID", "EDM_ELEV", False, False, msg)
                     'set the raster equal to the new raster object
                     pRaster = Nothing
-                    ' The full raster is taken from the converted dataset before that temporary
-                    ' dataset is deleted.
+                    ' The full raster is taken from the converted dataset, and that temporary
+                    ' dataset is deleted only after the engine call.
                     pRaster = pTempRaster.CreateFullRaster
-                    'delete the temporary layer
-                    bTempLayer = RasterFileUtils.ETG_DeleteTempRaster(pTempRaster)
 
                 End If
             End If
@@ -257,6 +255,10 @@ Public Class frmETG_CostDistanceWRaster
                 pOutRaster = WindowInterop.CoreEngine.CostDistanceRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, sElevField, tD, strMessage)
             ElseIf fun = "ET_ApportionCostSurface" Then
                 pOutRaster = WindowInterop.CoreEngine.CostAllocationRaster(pRaster, pFclass, sRasterPath, sRasterName, sRasterLayerName, tD, strMessage)
+            End If
+            'delete the temporary layer
+            If Not pTempRaster Is Nothing Then
+                bTempLayer = RasterFileUtils.ETG_DeleteTempRaster(pTempRaster)
             End If
 
             Dim fName As New ResultForm

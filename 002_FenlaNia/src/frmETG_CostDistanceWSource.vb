@@ -572,8 +572,9 @@ Public Class frmETG_CostDistanceWSource
 
         End If
 
-        ' CDbl needs numeric text. The KeyPress filter on the box is what keeps it numeric.
-        If CDbl(CellSizeTextBox.Text) = 0 Then
+        ' Text that is not a number, such as pasted text, keeps Finish disabled like zero.
+        Dim dCell As Double
+        If Not Double.TryParse(CellSizeTextBox.Text, dCell) OrElse dCell = 0 Then
 
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub

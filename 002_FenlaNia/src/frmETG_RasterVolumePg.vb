@@ -175,8 +175,8 @@ Public Class frmETG_RasterVolumePg
             changeRaster = Nothing
 
             ' When the raster type must change, a native-format copy is made in the temp location.
-            ' The full raster is built from that copy before the temp dataset is deleted. If
-            ' ETG_CanChangeType refuses, the original raster is used unchanged.
+            ' The full raster is built from that copy, and the temp dataset is deleted only after
+            ' the engine call. If ETG_CanChangeType refuses, the original raster is used unchanged.
             If ETG_NeedToChangeType(InputRaster) = True Then
                 TempPath = LicenseChecks.cc()
                 TempName = ETG_GetTempRasterName(ETbarr.RasterNative, "")
@@ -184,13 +184,14 @@ Public Class frmETG_RasterVolumePg
                     changeRaster = ETG_ChangeDataType(InputRaster, TempPath, TempName, ETbarr.RasterNative, ETbarr.RasterGranger, False, False, key)
                     InputRaster = Nothing
                     InputRaster = changeRaster.CreateFullRaster
-
-                    Deleted = ETG_DeleteTempRaster(changeRaster)
                 End If
             End If
 
             ' Nothing here means failure; localResult may then hold the reason.
             outRasterDataset = WindowInterop.CoreEngine.CutFillRaster(fs, InputRaster, InputRaster2, ResultV, FieldV, Item, localResult)
+            If Not changeRaster Is Nothing Then
+                Deleted = ETG_DeleteTempRaster(changeRaster)
+            End If
 
 
             ' Success adds the result under the name ResultV to the focus map. Both branches write

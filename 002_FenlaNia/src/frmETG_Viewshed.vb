@@ -240,13 +240,15 @@ Public Class frmETG_Viewshed
                                 False, LogID, StringTable.sw(30932))
                     mdRaster = Nothing
                     mdRaster = rDataSet2.CreateFullRaster
-                    TempDeleted = RasterFileUtils.ETG_DeleteTempRaster(rDataSet2)
                 End If
             End If
 
             ' A Nothing result means the viewshed failed. outErr then holds the reason, and an
             ' empty outErr falls back to a generic message.
             rDataSet = WindowInterop.CoreEngine.ViewshedRaster(pFeatureClass, mdRaster, PT, PRW, PO, ViewHeightField, Cutoff, CurvCorrect, RefractionCoeff, RadioWaveCoeff, OffB, outErr)
+            If Not rDataSet2 Is Nothing Then
+                TempDeleted = RasterFileUtils.ETG_DeleteTempRaster(rDataSet2)
+            End If
 
             Dim fViewshedRaster As New ResultForm
             fViewshedRaster.Text = LogID

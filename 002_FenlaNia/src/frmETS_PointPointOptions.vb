@@ -646,13 +646,16 @@ Public Class frmETS_PointPointOptions
             SelectListBox.Visible = False
             If (symbolCol = SymbolColumn.Index) Then
                 pGraphicDef.pSymbol = SelectListBox.Text
+                pGraphicDef.pImage = pGraphicDef.GetImage()
                 DefinitionListView.SetObjects(defList)
             ElseIf (symbolCol = LineTypeColumn.Index) Then
                 pGraphicDef.lineType = SelectListBox.Text
+                pGraphicDef.pImage = pGraphicDef.GetImage()
                 DefinitionListView.SetObjects(defList)
             ElseIf (symbolCol = SizeColumn.Index) Then
                 ' pSize is stored as an integer, so the item text is converted here.
                 pGraphicDef.pSize = CInt(SelectListBox.Text)
+                pGraphicDef.pImage = pGraphicDef.GetImage()
                 DefinitionListView.SetObjects(defList)
             End If
         Catch ex As Exception

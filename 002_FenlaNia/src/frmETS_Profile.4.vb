@@ -13,6 +13,11 @@ Partial Public Class frmETS_Profile
     Inherits System.Windows.Forms.Form
 
     Private _zoomInCursor As Cursor
+    Private _zoomOutCursor As Cursor
+    Private _infoCursor As Cursor
+    Private _measureCursor As Cursor
+    Private _labelCursor As Cursor
+    Private _labelDeleteCursor As Cursor
 
 
 #Region "User Control"
@@ -104,8 +109,12 @@ Partial Public Class frmETS_Profile
 
             OpenButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ms = New IO.MemoryStream(cursorZoomOut)
-            cControl.Cursor = New Cursor(ms)
+            If _zoomOutCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorZoomOut)
+                _zoomOutCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _zoomOutCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67090)
@@ -192,8 +201,12 @@ Partial Public Class frmETS_Profile
 
             CopyButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ms = New IO.MemoryStream(cursorInfo)
-            cControl.Cursor = New Cursor(ms)
+            If _infoCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorInfo)
+                _infoCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _infoCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67255)
@@ -219,8 +232,12 @@ Partial Public Class frmETS_Profile
             ' The scale box is visible only while the measure tool is active; every other tool
             ' hides it.
             ScaleTextBox.Visible = True
-            ms = New IO.MemoryStream(cursorMeasure)
-            cControl.Cursor = New Cursor(ms)
+            If _measureCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorMeasure)
+                _measureCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _measureCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67288)
@@ -244,8 +261,12 @@ Partial Public Class frmETS_Profile
 
             PasteButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ms = New IO.MemoryStream(cursorLabel)
-            cControl.Cursor = New Cursor(ms)
+            If _labelCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorLabel)
+                _labelCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _labelCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67319)
@@ -269,8 +290,12 @@ Partial Public Class frmETS_Profile
 
             CutButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ms = New IO.MemoryStream(cursorLabelDelete)
-            cControl.Cursor = New Cursor(ms)
+            If _labelDeleteCursor Is Nothing Then
+                ms = New IO.MemoryStream(cursorLabelDelete)
+                _labelDeleteCursor = New Cursor(ms)
+                ms.Dispose()
+            End If
+            cControl.Cursor = _labelDeleteCursor
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67346)

@@ -127,7 +127,8 @@ Partial Public Class frmETS_Profile
     ''' </summary>
     Private Sub OpenSampleDistance(ByVal e As Object, ByVal g As System.EventArgs) Handles SampleDistanceButton.Click
         Try
-            Dim ot As New frmETS_SampleDistance
+            Dim newVal As Double
+            Using ot As New frmETS_SampleDistance
             ' "#0" rounds to whole units, e.g. 1234.6 shows as 1235.
             ot.LineLengthLabel.Text = _profilePolyline.Length.ToString("#0")
             ot.SampleDistanceTextBox.Text = AppConfig.Settings.SampleDistance.ToString
@@ -138,7 +139,8 @@ Partial Public Class frmETS_Profile
             If Not ot.ShowDialog() = DialogResult.OK Then Exit Sub
             ' Non-numeric text makes CDbl throw. The exception is caught and logged, and the
             ' setting stays unchanged.
-            Dim newVal As Double = CDbl(ot.SampleDistanceTextBox.Text)
+            newVal = CDbl(ot.SampleDistanceTextBox.Text)
+            End Using
             ' Only an exact change triggers a rebuild. Entering the same value does nothing.
             If newVal = AppConfig.Settings.SampleDistance Then Exit Sub
             ' The setting is stored before the rebuild, so it keeps the new value even if the
@@ -424,41 +426,45 @@ Partial Public Class frmETS_Profile
                 Dim profSymbol As profileSymbology = CType(cControl.ColSymbology.Item(e), profileSymbology)
 
                 If TypeOf cControl.ColProfiles.Item(e) Is ZalsaZo.Profile Then
-                    Dim ot As New frmETS_ProfileOptions(Me)
+                    Using ot As New frmETS_ProfileOptions(Me)
                     ot.initProfileProperties(profSymbol)
                     ot.Location = pOffsetPoint
                     If ot.ShowDialog() = DialogResult.OK Then Me.Refresh()
+                    End Using
                 ElseIf TypeOf cControl.ColProfiles.Item(e) Is pInter Then
                     Dim profInter As pInter = CType(cControl.ColProfiles.Item(e), pInter)
                     ' Intersection types other than these two open no dialog.
                     If profInter.Type = StringTable.GetString(41281) Then
-                        Dim ot As New frmETS_InterPointOptions(Me)
+                        Using ot As New frmETS_InterPointOptions(Me)
                         ot.initInterPointProperties(profSymbol)
                         ot.Location = pOffsetPoint
                         Dim oResult As DialogResult = ot.ShowDialog()
                         If oResult = DialogResult.OK Then
                             Me.Refresh()
                         End If
+                        End Using
                     ElseIf profInter.Type = StringTable.GetString(41308) Then
-                        Dim ot As New frmETS_InterLineOptions(Me)
+                        Using ot As New frmETS_InterLineOptions(Me)
                         ot.initInterLineProperties(profSymbol)
                         ot.Location = pOffsetPoint
                         Dim oResult As DialogResult = ot.ShowDialog()
                         If oResult = DialogResult.OK Then
                             Me.Refresh()
                         End If
+                        End Using
                     End If
                 ElseIf TypeOf cControl.ColProfiles.Item(e) Is pPoint Then
                     Dim profPoint As pPoint
                     profPoint = CType(cControl.ColProfiles.Item(e), pPoint)
                     ' The point options form receives the key itself rather than the symbology.
-                    Dim ot As New frmETS_PointPointOptions(Me, e)
+                    Using ot As New frmETS_PointPointOptions(Me, e)
 
                     ot.Location = pOffsetPoint
                     Dim oResult As DialogResult = ot.ShowDialog()
                     If oResult = DialogResult.OK Then
                         Me.Refresh()
                     End If
+                    End Using
                 End If
             End If
 

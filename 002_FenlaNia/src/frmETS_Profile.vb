@@ -223,10 +223,15 @@ Partial Public Class frmETS_Profile
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            ' Only the designer container is disposed, and only when called from Dispose rather
-            ' than from the finalizer.
+            ' The designer container and the tool cursors cached in frmETS_Profile.4.vb are
+            ' disposed only when called from Dispose rather than from the finalizer.
             If disposing AndAlso _components IsNot Nothing Then
                 _components.Dispose()
+            End If
+            If disposing Then
+                For Each c As Cursor In New Cursor() {_zoomInCursor, _zoomOutCursor, _infoCursor, _measureCursor, _labelCursor, _labelDeleteCursor}
+                    If c IsNot Nothing Then c.Dispose()
+                Next
             End If
         Finally
             ' Finally makes sure the base form is disposed even if disposing the components

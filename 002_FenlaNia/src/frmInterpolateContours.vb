@@ -378,15 +378,17 @@ Public Class frmInterpolateContours
                         If GridUtilities.ETG_CanChangeType(ras, 0, "32_BIT_FLOAT", dMin, dMax) = True Then
                             fullRaster = GridUtilities.ETG_ChangeDataType(ras, tempRootName, tempName, "FullSurface", "32_BIT_FLOAT", False, False, "Interpolate Contours", "Changing raster data type")
                             ras = Nothing
-                            ' The full raster is taken from the converted dataset before that
-                            ' temporary dataset is deleted, and the contouring then runs on it.
+                            ' The full raster is taken from the converted dataset, and that
+                            ' temporary dataset is deleted only after the contouring has run.
                             ras = fullRaster.CreateFullRaster
-                            Dim bDeleted As Boolean
-                            bDeleted = RasterFileUtils.ETG_DeleteTempRaster(fullRaster)
                         End If
                     End If
 
                     varResultContour = WindowInterop.CoreEngine.InterpolateContoursRaster(ras, outContFile, cInterval, cBase, tol, False, Nothing, doZ)
+                    If Not fullRaster Is Nothing Then
+                        Dim bDeleted As Boolean
+                        bDeleted = RasterFileUtils.ETG_DeleteTempRaster(fullRaster)
+                    End If
             End Select
 
             ' When the engine returns no feature class, the result is reported as a failure and no

@@ -239,15 +239,17 @@ Public Class frmZonalStatistics
                 If GridUtilities.ETG_CanChangeType(pInRaster, 0, StringTable.sw(30923), dLowValue, dHighValue) = True Then
                     pOutDS = GridUtilities.ETG_ChangeDataType(pInRaster, sWorkspace, sOutRaster, StringTable.sw(30896), StringTable.sw(30923), False, False, sFunctionName, StringTable.sw(30932))
                     pInRaster = Nothing
-                    ' The full raster is built from the converted dataset before the temporary
-                    ' dataset is deleted.
+                    ' The full raster is built from the converted dataset, and the temporary
+                    ' dataset is deleted only after the engine has used it.
                     pInRaster = pOutDS.CreateFullRaster
-                    bDeleted = RasterFileUtils.ETG_DeleteTempRaster(pOutDS)
                 End If
             End If
             '*************************************************************
 
             pOutFeatClass = WindowInterop.CoreEngine.ZonalStatistics(pFeatClass, pInRaster, sResultTable, sPrefix, sErrorMsg)
+            If Not pOutDS Is Nothing Then
+                bDeleted = RasterFileUtils.ETG_DeleteTempRaster(pOutDS)
+            End If
 
             ' On success the layer is added and two log entries are written. On failure the
             ' engine's message is shown if it set one, otherwise a generic one.

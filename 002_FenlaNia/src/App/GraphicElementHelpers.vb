@@ -1319,7 +1319,9 @@ Module GraphicElementHelpers
                     pClone = pEle
                     Dim pELc As IElement = pClone.Clone
                     pGr.AddElement(pELc)
-                    pEnv.Union(pEle.Geometry.Envelope)
+                    Dim pEnvEle As IEnvelope = New Envelope
+                    pEle.QueryBounds(pAv.ScreenDisplay, pEnvEle)
+                    pEnv.Union(pEnvEle)
                     pGC.DeleteElement(pEle)
                 End If
 

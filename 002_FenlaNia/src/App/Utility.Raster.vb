@@ -942,9 +942,9 @@ Module GridUtilities
         'return: new value
         Dim lOffset As Int32
         ' The sign is dropped, so -125 and 125 give the same offset. With 10-unit cells, 125 has
-        ' remainder 5, which is not above half a cell, so the result is CInt(12.5) = 12.
+        ' remainder 5, which is not above half a cell, so the result is Floor(12.5) = 12.
         dReal = Math.Abs(dReal)
-        If (dReal Mod dCell) > (dCell * 0.5) Then lOffset = CInt(Math.Floor(dReal / dCell)) + 1 Else lOffset = CInt(dReal / dCell)
+        If (dReal Mod dCell) > (dCell * 0.5) Then lOffset = CInt(Math.Floor(dReal / dCell)) + 1 Else lOffset = CInt(Math.Floor(dReal / dCell))
         Return lOffset
 
     End Function

@@ -297,6 +297,7 @@ Namespace ZalsaZo
                     symPath.Transform(trMatrix)
                     'Draw the symbol for each point 
                     Dim pathPts() As PointF = symPath.PathPoints
+                    symPath.Dispose()
                     Dim i As Integer
                     For i = 0 To pathPts.Length - 1
                         Dim pointX As Single = pathPts(i).X
@@ -446,6 +447,7 @@ Namespace ZalsaZo
                 symPath.Transform(trMatrix)
                 'Draw the symbol for each point 
                 Dim pathPts() As PointF = symPath.PathPoints
+                symPath.Dispose()
                 ' The shape is built once from the current type and size before the loop, so every
                 ' point of the intersection gets the same symbol.
                 Dim temp As Drawing2D.GraphicsPath = Me.MakePath(g)
@@ -470,6 +472,7 @@ Namespace ZalsaZo
                                 mBorder.Draw(g, temp)
                             End If
                             g.Transform = curTransform
+                            curTransform.Dispose()
                             'Draw labels
                             If mLabelVis > 0 Then
                                 ' Unlike DrawPoints, a negative labelVisible hides labels here;
@@ -511,6 +514,7 @@ Namespace ZalsaZo
                         Next
                     End Using
                 End Using
+                g.SmoothingMode = oldSmoothMode
             Catch ex As Exception
             End Try
         End Sub
@@ -561,6 +565,8 @@ Namespace ZalsaZo
 
                             Dim pathPtsTop() As PointF = symPathTop.PathPoints
                             Dim pathPtsBot() As PointF = symPathBot.PathPoints
+                            symPathTop.Dispose()
+                            symPathBot.Dispose()
                             Dim temp As Drawing2D.GraphicsPath = Me.MakePath(g)
                             Using temp
                                 Dim bounds As RectangleF = temp.GetBounds
@@ -644,6 +650,7 @@ Namespace ZalsaZo
                                     Next
                                 End Using
                             End Using
+                            g.SmoothingMode = oldSmoothMode
                         End If
                     End If
                 End If
@@ -687,6 +694,7 @@ Namespace ZalsaZo
                             labelPath.AddLines(lPoints.ToArray)
                             labelPath.Transform(trMatrix)
                             Dim pathPts() As PointF = labelPath.PathPoints
+                            labelPath.Dispose()
                             Dim temp As Drawing2D.GraphicsPath = Me.MakePath(g)
                             Using temp
                                 Dim bounds As RectangleF = temp.GetBounds
@@ -736,6 +744,7 @@ Namespace ZalsaZo
                                     Next
                                 End Using
                             End Using
+                            g.SmoothingMode = oldSmoothMode
                         End If
                     End If
                 End If
@@ -815,6 +824,7 @@ Namespace ZalsaZo
                 mFill.Draw(g, symPath)
                 mBorder.Draw(g, symPath)
                 g.Transform = curTransform
+                curTransform.Dispose()
             End Using
         End Sub
 
@@ -863,6 +873,7 @@ Namespace ZalsaZo
                         mFill.Draw(g, symPath)
                         mBorder.Draw(g, symPath)
                         g.Transform = curTransform
+                        curTransform.Dispose()
                     End Using
                 End Using
             Catch ex As Exception

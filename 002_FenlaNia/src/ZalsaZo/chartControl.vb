@@ -1493,6 +1493,7 @@ Partial Public Class chartControl
                     ls.symbol.DrawLabelPoints(grap, labelPs, matrix, chartPane.chartBase, label)
                     grap.ResetClip()
                     grap.Dispose()
+                    matrix.Dispose()
 
                     Call GraphicElementHelpers.ShowStationOnMap(WindowInterop.ProfileForm.pPolyline, zyX, "Identify")
                 Else
@@ -1653,6 +1654,7 @@ Partial Public Class chartControl
                 End If
             Next
             grap.Dispose()
+            matrix.Dispose()
             Return found
         Catch ex As Exception
             LogFile.ET_WriteLogEntry("Error: " & ex.Message & SpatialFunctions.ET_GetVerString, Me.Name & ".HitTestLabel ", False)

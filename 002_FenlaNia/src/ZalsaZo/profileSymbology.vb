@@ -345,6 +345,8 @@ Public Class profileSymbology
                         If extractChart Then
                             _line.Draw(g, vertLine)
                         End If
+                        vertLine.Dispose()
+                        drawPath.Dispose()
                     End If
                 Next
 
@@ -424,17 +426,19 @@ Public Class profileSymbology
                     Case "NoData"
                         line.color = AppConfig.Settings.VisColorNoData
                 End Select
+                hLine.Dispose()
                 If AppConfig.Settings.VisDrawBreaklines Then
-                    Dim brLine As New Drawing2D.GraphicsPath
                     If Not vSegment.vList Is Nothing Then
                         ' A path needs at least two points. Exiting inside Try skips the rest
                         ' without error.
                         If vSegment.vList.Count <= 1 Then Exit Sub
+                        Dim brLine As New Drawing2D.GraphicsPath
                         brLine.AddLines(vSegment.vList.ToArray)
                         brLine.Transform(trMatrix)
                         ' Break lines are always 1 px wide, in the segment's colour.
                         line.width = 1
                         line.Draw(g, brLine)
+                        brLine.Dispose()
                     End If
                 End If
             End If
