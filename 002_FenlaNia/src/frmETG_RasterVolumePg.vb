@@ -100,8 +100,8 @@ Public Class frmETG_RasterVolumePg
         End If
     End Sub
 
-    Private Sub wizR_OnMoveNext(ByVal oldPage As NorlaTro.WizardPage) Handles Wizard.OnMoveNext
-        If oldPage Is WizardPage2 Then
+    Private Sub wizR_OnMoveNext(ByVal newPage As NorlaTro.WizardPage) Handles Wizard.OnMoveNext
+        If newPage Is WizardPage2 Then
             InitForm2()
         End If
     End Sub

@@ -223,7 +223,7 @@ Partial Public Class frmETS_Profile
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            ' The designer container and the tool cursors cached in frmETS_Profile.4.vb are
+            ' The designer container and the tool cursors cached in frmETS_Profile.ChartTools.vb are
             ' disposed only when called from Dispose rather than from the finalizer.
             If disposing AndAlso _components IsNot Nothing Then
                 _components.Dispose()
