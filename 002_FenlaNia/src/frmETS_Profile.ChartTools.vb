@@ -19,6 +19,16 @@ Partial Public Class frmETS_Profile
     Private _labelCursor As Cursor
     Private _labelDeleteCursor As Cursor
 
+    ''' <summary>The tool cursor built from its resource bytes on first use; later selections reuse it.</summary>
+    Private Function CachedCursor(ByRef cached As Cursor, ByVal bytes() As Byte) As Cursor
+        If cached Is Nothing Then
+            Using ms As New IO.MemoryStream(bytes)
+                cached = New Cursor(ms)
+            End Using
+        End If
+        Return cached
+    End Function
+
 
 #Region "User Control"
     ''' <summary>
@@ -65,8 +75,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectZoomInTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewButton.Click
         Try
             cControl.Tool = StringTable.sw(41652)
-            Dim ms As IO.MemoryStream
-
             ' Unchecking every toolbar button and then checking one keeps exactly one tool shown
             ' as active.
             For Each tsbptr As Object In MainToolStrip.Items
@@ -77,14 +85,7 @@ Partial Public Class frmETS_Profile
 
             NewButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            ' The cursor is built once from embedded resource bytes and reused on later
-            ' selections.
-            If _zoomInCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorZoomIn)
-                _zoomInCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _zoomInCursor
+            cControl.Cursor = CachedCursor(_zoomInCursor, cursorZoomIn)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67061)
@@ -99,8 +100,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectZoomOutTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenButton.Click
         Try
             cControl.Tool = StringTable.sw(41665)
-            Dim ms As IO.MemoryStream
-
             For Each tsbptr As Object In MainToolStrip.Items
                 If TypeOf tsbptr Is ToolStripButton Then
                     CType(tsbptr, ToolStripButton).CheckState = CheckState.Unchecked
@@ -109,12 +108,7 @@ Partial Public Class frmETS_Profile
 
             OpenButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            If _zoomOutCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorZoomOut)
-                _zoomOutCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _zoomOutCursor
+            cControl.Cursor = CachedCursor(_zoomOutCursor, cursorZoomOut)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67090)
@@ -191,8 +185,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectInfoTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyButton.Click
         Try
             cControl.Tool = StringTable.sw(41687)
-            Dim ms As IO.MemoryStream
-
             For Each tsbptr As Object In MainToolStrip.Items
                 If TypeOf tsbptr Is ToolStripButton Then
                     CType(tsbptr, ToolStripButton).CheckState = CheckState.Unchecked
@@ -201,12 +193,7 @@ Partial Public Class frmETS_Profile
 
             CopyButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            If _infoCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorInfo)
-                _infoCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _infoCursor
+            cControl.Cursor = CachedCursor(_infoCursor, cursorInfo)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67255)
@@ -220,8 +207,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectMeasureTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshButton.Click
         Try
             cControl.Tool = StringTable.sw(41704)
-            Dim ms As IO.MemoryStream
-
             For Each tsbptr As Object In MainToolStrip.Items
                 If TypeOf tsbptr Is ToolStripButton Then
                     CType(tsbptr, ToolStripButton).CheckState = CheckState.Unchecked
@@ -232,12 +217,7 @@ Partial Public Class frmETS_Profile
             ' The scale box is visible only while the measure tool is active; every other tool
             ' hides it.
             ScaleTextBox.Visible = True
-            If _measureCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorMeasure)
-                _measureCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _measureCursor
+            cControl.Cursor = CachedCursor(_measureCursor, cursorMeasure)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67288)
@@ -251,8 +231,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectLabelTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteButton.Click
         Try
             cControl.Tool = StringTable.sw(41719)
-            Dim ms As IO.MemoryStream
-
             For Each tsbptr As Object In MainToolStrip.Items
                 If TypeOf tsbptr Is ToolStripButton Then
                     CType(tsbptr, ToolStripButton).CheckState = CheckState.Unchecked
@@ -261,12 +239,7 @@ Partial Public Class frmETS_Profile
 
             PasteButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            If _labelCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorLabel)
-                _labelCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _labelCursor
+            cControl.Cursor = CachedCursor(_labelCursor, cursorLabel)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67319)
@@ -280,8 +253,6 @@ Partial Public Class frmETS_Profile
     Private Sub SelectLabelDeleteTool(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CutButton.Click
         Try
             cControl.Tool = StringTable.sw(41730)
-            Dim ms As IO.MemoryStream
-
             For Each tsbptr As Object In MainToolStrip.Items
                 If TypeOf tsbptr Is ToolStripButton Then
                     CType(tsbptr, ToolStripButton).CheckState = CheckState.Unchecked
@@ -290,12 +261,7 @@ Partial Public Class frmETS_Profile
 
             CutButton.CheckState = CheckState.Checked
             ScaleTextBox.Visible = False
-            If _labelDeleteCursor Is Nothing Then
-                ms = New IO.MemoryStream(cursorLabelDelete)
-                _labelDeleteCursor = New Cursor(ms)
-                ms.Dispose()
-            End If
-            cControl.Cursor = _labelDeleteCursor
+            cControl.Cursor = CachedCursor(_labelDeleteCursor, cursorLabelDelete)
         Catch ex As Exception
             Dim sErrMsg As String = StringTable.sw(28451) & ex.Message & ET_GetVerString()
             Dim sRoutine As String = Me.Name & StringTable.sw(67346)
