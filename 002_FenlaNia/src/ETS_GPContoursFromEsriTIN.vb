@@ -231,11 +231,11 @@ Public Class ETS_GPContoursFromEsriTIN
                         pOutValue = pDEDataset
                         m_gpUtilities.PackGPValue(pOutValue, pParamVar)
                     End If
-                ElseIf pOutputChk = 2 Then
-
                 ElseIf pOutputChk = 3 Then
-                    ' Index 3 is Base Z. Text that is not a number makes CDbl throw, which ends up
-                    ' in the Catch below.
+
+                ElseIf pOutputChk = 2 Then
+                    ' Index 2 is the contour interval; Base Z (index 3) may be zero or below. Text
+                    ' that is not a number makes CDbl throw, which ends up in the Catch below.
                     If CDbl(pValue.GetAsText) <= 0 Then
                         pMessages.ReplaceError(pOutputChk, 2, pParam.DisplayName & " Field must be greater than Zero")
                     End If

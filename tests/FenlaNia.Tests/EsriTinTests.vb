@@ -135,6 +135,10 @@ Public Class EsriTinTests
         For i As Integer = 0 To pc.PointCount - 1
             Assert.Equal(2.5, pc.Point(i).Z, 9)
         Next
+        ' Validate refuses an interval of zero; a base Z of zero is valid.
+        Dim tool As IGPFunction = New FenlaNia.ETS_GPContoursFromEsriTIN
+        Dim pars As IArray = FillParameters(tool, {Pyramid(d), IO.Path.Combine(d, "cont0.shp"), "0", "0", "false"})
+        Assert.Equal("Contour Interval Field must be greater than Zero", Errors(tool.Validate(pars, True, New GPEnvironmentManager)))
     End Sub
 
     ''' <summary>A shapefile of features at the given parts (one ring or one point each).</summary>
