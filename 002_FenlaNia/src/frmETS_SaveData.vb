@@ -244,8 +244,8 @@ Public Class frmETS_SaveData
                 objRow = SurfaceGrid.Rows(rowInd)
                 'For each datagridview value
                 For colInd = 0 To objRow.Cells.Count - 1
-                    'Get the value
-                    valueToEx = objRow.Cells(colInd).Value.ToString
+                    'Get the value, with a point for decimals so a comma only separates fields
+                    valueToEx = Convert.ToString(objRow.Cells(colInd).Value, Globalization.CultureInfo.InvariantCulture)
                     'Write it
                     objWriter.Write(valueToEx)
                     'If this is no the last element

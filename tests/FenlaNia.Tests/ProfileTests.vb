@@ -95,11 +95,23 @@ Public Class ProfileTests
     <Fact>
     Public Sub ProfileDataListsTheChosenSurfacesHeightAtEachStation()
         Using f As FenlaNia.frmETS_Profile = OpenWindow(Line(20, 30, 80, 30)), d As New FenlaNia.frmETS_SaveData(f)
-            d.pPolyline = Line(20, 30, 80, 30)
+            d.pPolyline = Line(20, 30.25, 80, 30.25)
             d.SurfaceComboBox.Items.Add("plane")
             d.SurfaceComboBox.SelectedIndex = 1
-            ' The fourth station, 30 along the line, lies at (50, 30) where z = 110.
+            ' The fourth station, 30 along the line, lies at (50, 30.25); its height 110 is the window's, at (50, 30).
             Assert.Equal(110.0, CDbl(d.SurfaceGrid.Rows(3).Cells("plane").Value), 3)
+            ' Exported under a decimal-comma culture, each number stays one field.
+            Dim csv As String = IO.Path.Combine(m_dir, "data.csv")
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Using w As New IO.StreamWriter(csv)
+                    d.GetType().GetMethod("writeDataInCSV", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d, {w})
+                End Using
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Equal("50,30.25,30,110", IO.File.ReadAllLines(csv)(4))
         End Using
     End Sub
 
