@@ -261,7 +261,7 @@ Public Class frmETG_EsriTINToRaster
             Dim sExt As String
             ' Only the last four characters are checked for a dot. For "C:\out\dem" they are
             ' "\dem", with no dot, so the name is treated as GRID; "dem.tif" keeps its own format.
-            sExt = sFile.Substring(Len(sFile) - 4)
+            sExt = Strings.Right(sFile, 4)
             If InStr(sExt, ".") = 0 Then
                 Dim sResultFile As String
                 sResultFile = RasterFileUtils.ETG_ChangeRasterFormat(sFile, ET.Resources.Instance.GetString("GRID"))

@@ -270,9 +270,9 @@ Public Class frmETG_IDW
         If ResultRst <> ET_GetLanguageString("Val_OutputGoodToGo") Then  'Result: not a valid output name, or cancelled.
             txtResult.Text = String.Empty
         Else
-            ' This takes the last four characters of the chosen name, so strResult must be at
-            ' least four characters long or Substring throws.
-            Dim Extn As String = strResult.Substring(Len(strResult) - 4)
+            ' This takes the last four characters of the chosen name; an empty name, returned
+            ' when an overwrite is declined, gives an empty ending.
+            Dim Extn As String = Strings.Right(strResult, 4)
 
             ' A name whose ending does not contain cFileRasterFolder is rewritten to the "Raster"
             ' format, and the format box is set to match.

@@ -305,7 +305,7 @@ Public Class frmETG_RasterDistance
         Else
             ' When the last four characters do not contain sw(27863), the name is converted to the
             ' sw(30896) format, and the format combo shows that choice.
-            Dim sExt As String = sResult.Substring(Len(sResult) - 4)
+            Dim sExt As String = Strings.Right(sResult, 4)
             If InStr(sExt, StringTable.sw(27863), CompareMethod.Binary) = 0 Then
                 Dim sNewraster As String = RasterFileUtils.ETG_ChangeRasterFormat(sResult, StringTable.sw(30896))
                 txtResult.Text = sNewraster

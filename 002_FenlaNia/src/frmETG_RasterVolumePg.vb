@@ -282,7 +282,7 @@ Public Class frmETG_RasterVolumePg
             ' The last four characters show whether an extension is present. For example "out.img"
             ' ends in ".img" and keeps its name and format. "volume" ends in "lume", so the native
             ' format is applied.
-            Dim tmp = Newname.Substring(Len(Newname) - 4)
+            Dim tmp = Strings.Right(Newname, 4)
             If InStr(tmp, ".") = 0 Then
                 Dim test = ETG_ChangeRasterFormat(Newname, ETbarr.RasterNative)
                 Me.txtResult.Text = test
