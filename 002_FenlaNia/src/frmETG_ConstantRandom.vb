@@ -235,7 +235,7 @@ Public Class frmETG_ConstantRandom
                     fGridDataset = WindowInterop.CoreEngine.CreateConstantRaster(sPath, sName, sFormat, pEnv, m_SpRef, _
                                                                 sValueT, dCellSize, vConstant, sOutput)
 
-                ' Under "GC" CreateRandomRaster takes the integer range, and TestNext shows
+                ' Under "GR" CreateRandomRaster takes the integer range, and TestNext shows
                 ' RandomGroup for this code.
                 Case "GR"
 
@@ -283,8 +283,9 @@ Public Class frmETG_ConstantRandom
             ' ShowDialog blocks, so the wizard closes only after the result form is dismissed.
             Me.Close()
 
-        Catch
-
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry("Process failed.", sTitle, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sTitle)
         Finally
             ' Releases the COM references taken from the application for this call.
             Call SpatialFunctions.ETReleaseObject(pMxdoc)

@@ -299,7 +299,8 @@ Public Class frmETG_CostDistanceWRaster
             ' ShowDialog blocks, so the wizard closes only after the result window is dismissed.
             Me.Close()
         Catch ex As Exception
-            'error
+            LogFile.ET_WriteLogEntry("Failure:", msg, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, msg)
         Finally
             ' Finally also runs on the Exit Sub paths inside Try, so these references are released
             ' on every exit.

@@ -402,8 +402,9 @@ Public Class frmETG_CostDistanceWSource
             ' The wizard closes only after the result dialog is dismissed.
             Me.Close()
 
-        Catch
-
+        Catch ex As Exception
+            LogFile.ET_WriteLogEntry(ET_LogLine4, sFuncName, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sFuncName)
         Finally
             'release COM objects
             SpatialFunctions.ETReleaseObject(pMxDocument)
@@ -478,7 +479,7 @@ Public Class frmETG_CostDistanceWSource
                 Dim myLastChars As String
 
                 ' Compares the last four characters with ET_dotGRD, e.g. "dem.tif" gives ".tif".
-                myLastChars = sO.Substring(Len(sO) - 4)
+                myLastChars = Strings.Right(sO, 4)
 
                 ' Any other extension is rewritten to the ERDAS format and the format box follows.
                 ' A matching name keeps the format reported in mySR.

@@ -279,6 +279,8 @@ Public Class frmETG_Viewshed
             Me.Close()
 
         Catch ex As Exception
+            LogFile.ET_WriteLogEntry(StringTable.sw(84143), LogID, True)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, LogID)
         Finally
             SpatialFunctions.ETReleaseObject(mxDoc)
             SpatialFunctions.ETReleaseObject(pMap)
@@ -337,7 +339,7 @@ Public Class frmETG_Viewshed
                 ' The last four characters of the chosen name are taken as its extension; for
                 ' "view.abc" that is ".abc". A name without sw(27863) there is rewritten to format
                 ' sw(30896).
-                ext = strShape.Substring(Len(strShape) - 4)
+                ext = Strings.Right(strShape, 4)
                 If InStr(ext, StringTable.sw(27863)) = 0 Then
 
                     Dim outstring As String
