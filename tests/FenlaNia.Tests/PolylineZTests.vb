@@ -248,9 +248,14 @@ Public Class PolylineZTests
         Using f As Form = Dialog("frmMultiplyOffsetZs", App.StringTable.sw(109602))
             Dim lay As ComboBox = CType(Member(f, "cmbLay"), ComboBox)
             Assert.Equal({"in"}, lay.Items.Cast(Of String).ToArray())
+            ' Finish is off until a layer, an output and a number are given.
+            Dim finish As Button = CType(Member(f, "Wizard1"), NorlaTro.Wizard).cmdFinish
+            Assert.False(finish.Enabled)
             lay.SelectedIndex = 0
-            CType(Member(f, "OffsetTextBox"), TextBox).Text = "-4"
             SetOutput(f, "m_ClassDetails", P("down.shp"))
+            CType(Member(f, "txtResult"), TextBox).Text = P("down.shp")
+            CType(Member(f, "OffsetTextBox"), TextBox).Text = "-4"
+            Assert.True(finish.Enabled)
             FinishDialog(f, "Wizard1_FinishClick")
         End Using
         Assert.Equal({6.0, 16.0}, Zs(Read(P("down.shp"))(0).Parts(0)))
