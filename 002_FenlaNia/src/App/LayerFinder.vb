@@ -1069,12 +1069,12 @@ FoundOutFunction:
                                 Case gETAllLayerType
                                     pRasterLayers.Add(pLayer.Name)
                                 Case "Float"
-                                    ' With one band, a pixel type of 9 or below counts as Float
-                                    ' and 10 to 11 counts as Integer. Any other sType adds
+                                    ' ETG_GetPixelType numbers the integer types 1 to 9 and the
+                                    ' float types 10 (F32) and 11 (F64). Any other sType adds
                                     ' nothing.
-                                    If iPixelType <= 9 Then pRasterLayers.Add(pLayer.Name)
-                                Case "Integer"
                                     If iPixelType > 9 And iPixelType <= 11 Then pRasterLayers.Add(pLayer.Name)
+                                Case "Integer"
+                                    If iPixelType <= 9 Then pRasterLayers.Add(pLayer.Name)
                             End Select
                         End If
                     Else
@@ -1082,12 +1082,10 @@ FoundOutFunction:
                             Case gETAllLayerType
                                 pRasterLayers.Add(pLayer.Name)
                             Case "Float"
-                                ' Without the single-band filter, Float stops at 8 and 9 counts as
-                                ' Integer. The same raster can therefore land in a different list
-                                ' depending on bSingle.
-                                If iPixelType < 9 Then pRasterLayers.Add(pLayer.Name)
+                                ' The same split as above, without the single-band filter.
+                                If iPixelType > 9 And iPixelType <= 11 Then pRasterLayers.Add(pLayer.Name)
                             Case "Integer"
-                                If iPixelType >= 9 And iPixelType <= 11 Then pRasterLayers.Add(pLayer.Name)
+                                If iPixelType <= 9 Then pRasterLayers.Add(pLayer.Name)
                         End Select
                     End If
                 End If
