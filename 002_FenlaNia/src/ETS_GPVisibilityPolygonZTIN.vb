@@ -92,7 +92,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                 Dim pGPParam As IGPParameterEdit
                 Dim pParam As IGPParameterEdit3
                 ' This single UID instance becomes the control for both field parameters below.
-                pUID.Value = "esriGeoprocessingUI.GPFeatureLayerCombo"
+                pUID.Value = "esriGeoDatabaseUI.FieldEditor_Getter"
                 [paramArray] = New ESRI.ArcGIS.esriSystem.ArrayClass
 
                 ' First parameter observer
