@@ -105,7 +105,9 @@ Public Class ETS_GPMultiplyZs
                 Dim pGPParameterEdit As IGPParameterEdit = New GPParameterClass
                 Dim pPointDomain As IGPFeatureClassDomain = New GPFeatureClassDomainClass
 
-                ' Only polyline layers are accepted as input.
+                ' Point, multipoint and polyline layers are accepted as input.
+                pPointDomain.AddType(esriGeometryType.esriGeometryPoint)
+                pPointDomain.AddType(esriGeometryType.esriGeometryMultipoint)
                 pPointDomain.AddType(esriGeometryType.esriGeometryPolyline)
 
                 'add the input feature layer parameter
@@ -273,15 +275,15 @@ Public Class ETS_GPMultiplyZs
                             pFieldEdit = pFields
                         End If
 
-                        ' The output value is cloned and given the new shape type and field list,
-                        ' then packed back into the parameter, so tools downstream see the output
-                        ' schema before Execute runs.
+                        ' The output value is cloned and given the input's shape type, which the
+                        ' copy keeps, and the new field list, then packed back into the parameter,
+                        ' so tools downstream see the output schema before Execute runs.
                         pClone = CType(pGPValue, IClone)
                         pGPValue2 = CType(pClone.Clone, IGPValue)
 
 
                         pOutClass = CType(pGPValue2, IDEFeatureClass)
-                        pOutClass.ShapeType = esriGeometryType.esriGeometryPolyline
+                        pOutClass.ShapeType = pFeatureClass.ShapeType
                         pInDETable = CType(pOutClass, IDETable)
                         pInDETable.Fields = pFieldEdit
                         pGPValue2 = CType(pInDETable, IGPValue)

@@ -95,7 +95,7 @@ Public Class PolylineZTests
     End Sub
 
     <Fact>
-    Public Sub MultiplyZsScalesEveryVertexAndDeclaresAPolylineOutput()
+    Public Sub MultiplyZsScalesEveryVertexAndDeclaresTheInputsShapeType()
         Dim pars As IArray = Nothing
         ' The output named as the tool's point-file choice passes Validate's name check.
         Dim msgs = Run(New FenlaNia.ETS_GPMultiplyZs, pars, Line(0, 0, 100, 10, 0, -10), P("Output point file"), "0.3048")
@@ -105,6 +105,15 @@ Public Class PolylineZTests
         Dim z = Zs(Read(P("Output point file"))(0).Parts(0))
         Assert.Equal(30.48, z(0), 9)
         Assert.Equal(-3.048, z(1), 9)
+        ' A point layer, the tool's own kind of input, passes Validate and is declared as points.
+        Dim pts As String = TestShapes.WriteShapefile(m_dir, "pts", esriGeometryType.esriGeometryPoint, True, {}, New Object() {New Point With {.X = 5, .Y = 5, .Z = 50}})
+        Dim outPts As String = Path.Combine(Directory.CreateDirectory(P("pts")).FullName, "Output point file")
+        Dim tool As IGPFunction = New FenlaNia.ETS_GPMultiplyZs
+        pars = FillParameters(tool, {pts, outPts, "0.3048"})
+        Assert.Equal("", Errors(tool.Validate(pars, True, New GPEnvironmentManager)))
+        Assert.Equal(esriGeometryType.esriGeometryPoint, CType(CType(pars.Element(1), IGPParameter).Value, IDEFeatureClass).ShapeType)
+        Assert.Equal("", Errors(Run(tool, pars, pts, outPts, "0.3048")))
+        Assert.Equal(15.24, Zs(Read(outPts)(0).Parts(0))(0), 9)
     End Sub
 
     <Fact>
