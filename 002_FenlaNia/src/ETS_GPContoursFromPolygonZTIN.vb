@@ -301,16 +301,17 @@ Public Class ETS_GPContoursFromPolygonZTIN
                             ' Packing writes the described schema into the output parameter, so
                             ' the dialog and later tools can see it before Execute runs.
                             m_gpUtilities.PackGPValue(FCDescription, m_FenlaNiaParam_Parameter)
-                        ' No range check is applied to the interval in this method.
-                        Case 2
+                        ' No range check is applied to the base contour, which may be zero or
+                        ' below.
+                        Case 3
 
                         Case Else
-                            If (i = 3) Then
+                            If (i = 2) Then
                                 ' CDbl parses with the current culture. Text that does not parse
                                 ' throws into the Catch below, which reports it as a general
                                 ' Validate error.
                                 Dim zfactor As Double = CDbl(m_FenlaNiaParam_LyrInputTIN.GetAsText())
-                                ' For the base contour parameter, zero and negative values are
+                                ' For the contour interval, zero and negative values are
                                 ' rejected. For example, 0 fails and 0.5 passes.
                                 If zfactor <= 0 Then
                                     propG_Messages.ReplaceError(i, 2, m_FenlaNiaParam_Info_Parameter.DisplayName & " is too small.")

@@ -173,6 +173,10 @@ Public Class ETTinTests
             Assert.Equal(5.0, pt.X, 9)
         Next
         Assert.Contains(c, Function(r) CDbl(r.V("ET_Contour")) = 0.25)
+        ' Validate refuses an interval of zero; a base contour of zero is valid.
+        Dim tool As IGPFunction = New FenlaNia.ETS_GPContoursFromPolygonZTIN
+        Dim v As IGPMessages = tool.Validate(FillParameters(tool, {PlaneTin(), P("c0.shp"), "0", "0", "false"}), True, New GPEnvironmentManager)
+        Assert.Equal({"Interval is too small."}, Enumerable.Range(0, v.Count).Select(Function(i) v.GetMessage(i)).Where(Function(m) m.IsError).Select(Function(m) m.Description))
     End Sub
 
     <Fact>
