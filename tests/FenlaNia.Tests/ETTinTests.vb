@@ -174,9 +174,8 @@ Public Class ETTinTests
         Next
         Assert.Contains(c, Function(r) CDbl(r.V("ET_Contour")) = 0.25)
         ' Validate refuses an interval of zero; a base contour of zero is valid.
-        Dim tool As IGPFunction = New FenlaNia.ETS_GPContoursFromPolygonZTIN
-        Dim v As IGPMessages = tool.Validate(FillParameters(tool, {PlaneTin(), P("c0.shp"), "0", "0", "false"}), True, New GPEnvironmentManager)
-        Assert.Equal({"Interval is too small."}, Enumerable.Range(0, v.Count).Select(Function(i) v.GetMessage(i)).Where(Function(m) m.IsError).Select(Function(m) m.Description))
+        Assert.True(FieldRefused(New FenlaNia.ETS_GPContoursFromPolygonZTIN, 2, PlaneTin(), P("c0.shp"), "0", "0", "false"))
+        Assert.False(FieldRefused(New FenlaNia.ETS_GPContoursFromPolygonZTIN, 3, PlaneTin(), P("c0.shp"), "0", "0", "false"))
     End Sub
 
     <Fact>
