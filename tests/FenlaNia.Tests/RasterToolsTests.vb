@@ -53,6 +53,10 @@ Public Class RasterToolsTests
         Assert.Equal(0.5, c(0, 1))
         Assert.Equal(-9999.0, c(1, 0))     ' root of -1
         Assert.Equal(Math.Sqrt(2) / 2, c(1, 1), 10)
+        ' With bInt and A alone, NoData is -32768 and values are whole numbers.
+        CallApp("RasterCalculator", "ETG_CalcRastersA", m_dir, "qi.asc", "", a, Nothing, Nothing, Nothing, expr, True, True, True)
+        c = Cells("qi.asc")
+        Assert.Equal({-32768.0, 0.0, -32768.0, 1.0}, c.Cast(Of Double).ToArray())
     End Sub
 
     <Fact>

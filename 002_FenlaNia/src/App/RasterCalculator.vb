@@ -322,13 +322,12 @@ Module RasterCalculator
             ' Set raster properties
             lNumCellsProcessed = 2
 
-            ' Inputs that were not given keep the default value of rstPixelType, so they take part
-            ' in this comparison too. When the types differ, NoData is stored as a Single taken
-            ' from A.
-            If nPixelTypeA <> nPixelTypeB _
-                Or nPixelTypeA <> nPixelTypeC _
-                Or nPixelTypeA <> nPixelTypeC _
-                Or nPixelTypeA <> nPixelTypeD Then
+            ' Only the inputs that were given are compared with A. When a type differs, NoData is
+            ' stored as a Single taken from A.
+            If (bRasterBExists AndAlso nPixelTypeA <> nPixelTypeB) _
+                Or (bRasterCExists AndAlso nPixelTypeA <> nPixelTypeC) _
+                Or (bRasterCExists AndAlso nPixelTypeA <> nPixelTypeC) _
+                Or (bRasterDExists AndAlso nPixelTypeA <> nPixelTypeD) Then
                 varNoData = CSng(dNoDataA)
             Else
                 ' With bInt the output NoData is -32768, the smallest signed 16-bit value,
@@ -1126,10 +1125,10 @@ Module RasterCalculator
             ' Set raster properties
             lNumCellsProcessed = 2
 
-            If nPixelTypeA <> nPixelTypeB _
-                Or nPixelTypeA <> nPixelTypeC _
-                Or nPixelTypeA <> nPixelTypeC _
-                Or nPixelTypeA <> nPixelTypeD Then
+            If (bRasterBExists AndAlso nPixelTypeA <> nPixelTypeB) _
+                Or (bRasterCExists AndAlso nPixelTypeA <> nPixelTypeC) _
+                Or (bRasterCExists AndAlso nPixelTypeA <> nPixelTypeC) _
+                Or (bRasterDExists AndAlso nPixelTypeA <> nPixelTypeD) Then
                 varNoData = CDbl(dNoDataA)
             Else
                 If bInt Then
