@@ -525,11 +525,11 @@ Public Class frmETG_RasterCalc
                 TxtExpression.Text = sInsert
             ElseIf iCurrentSelectionCount = 0 Then 'text already there, no selection 
                 sTextLeft = sText.Substring(0, iCurrentCursor)
-                sTextRight = sText.Substring(iCurrentCursor, iLenTextBeforeInsert - iCurrentCursor)
+                sTextRight = sText.Substring(iCurrentCursor, Len(sText) - iCurrentCursor)
                 TxtExpression.Text = sTextLeft & sInsert & sTextRight
             ElseIf iCurrentSelectionCount > 0 Then 'text already there, something selected 
                 sTextLeft = sText.Substring(0, iCurrentCursor)
-                sTextRight = sText.Substring(iCurrentCursor + iCurrentSelectionCount, iLenTextBeforeInsert - iCurrentCursor - iCurrentSelectionCount)
+                sTextRight = sText.Substring(iCurrentCursor + iCurrentSelectionCount, Len(sText) - iCurrentCursor - iCurrentSelectionCount)
                 TxtExpression.Text = sTextLeft & sInsert & sTextRight
             End If
 

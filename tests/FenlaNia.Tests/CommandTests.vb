@@ -111,6 +111,26 @@ Public Class CommandTests
         Assert.Equal(window, ClickShows(CType(Activator.CreateInstance(command), ESRI.ArcGIS.ADF.BaseClasses.BaseCommand)))
     End Sub
 
+    ''' <summary>A function button inserts its call at the caret, or in place of the selection, and
+    ''' keeps the text on its right, spaces included.</summary>
+    <Fact>
+    Public Sub RasterCalculatorInsertsAFunctionKeepingTheTextAroundIt()
+        Using calc As New FenlaNia.frmETG_RasterCalc()
+            ' Without a raster layer in the map the window closes on load, so its button's handler is
+            ' called as a click calls it.
+            Dim click = GetType(FenlaNia.frmETG_RasterCalc).GetMethod("FunctionCmd_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim sin As String = calc.CmdSin.Text & "()"
+            calc.TxtExpression.Text = "1 + 2  "
+            calc.TxtExpression.SelectionStart = 7
+            click.Invoke(calc, {calc.CmdSin, EventArgs.Empty})
+            Assert.Equal("1 + 2  " & sin, calc.TxtExpression.Text)
+            calc.TxtExpression.Text = "  1 + 2"
+            calc.TxtExpression.Select(2, 1)
+            click.Invoke(calc, {calc.CmdSin, EventArgs.Empty})
+            Assert.Equal("  " & sin & " + 2", calc.TxtExpression.Text)
+        End Using
+    End Sub
+
     ''' <summary>The about window shows the licence server's answer in place of a licensee, and no key
     ''' typed in the licence window registers.</summary>
     <Fact>
