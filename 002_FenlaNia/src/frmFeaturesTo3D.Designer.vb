@@ -67,7 +67,7 @@ Partial Class frmFeaturesTo3D
     Me.DetailsPage.Controls.Add(Me.cmbLay)
     Me.DetailsPage.Controls.Add(Me.labS1)
     Me.DetailsPage.Controls.Add(Me.labS0)
-    Me.DetailsPage.FinishEnabled = True
+    Me.DetailsPage.FinishEnabled = False
     Me.DetailsPage.HelpText = "The All Features To 3D dialog allows you to choose a feature class, TIN, and fea" & _
         "ture class to create a 3D feature class based on a 3D TIN."
     Me.DetailsPage.Location = New System.Drawing.Point(0, 50)
