@@ -320,7 +320,7 @@ Public Class frmETG_CostDistanceWSource
 
                 Case ET_TagCostDistanceSource
 
-                    ' Needs a selected source field. checkWizard enforces one only for this tag.
+                    ' Needs a selected source field. checkWizard enforces one for this tag and the next.
                     myInRas = ElfComboBox.Items(ElfComboBox.SelectedIndex).ToString
                     pDEMraster = WindowInterop.CoreEngine.CostDistanceSource(pFc, myPath, myRas, myExt, myInRas, sVF, myMD, myMinAll, myOgText)
 
@@ -404,6 +404,7 @@ Public Class frmETG_CostDistanceWSource
 
         Catch ex As Exception
             LogFile.ET_WriteLogEntry(ET_LogLine4, sFuncName, True)
+            LogFile.ET_WriteLogEntry(ET_LogLine3, "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, sFuncName)
         Finally
             'release COM objects
@@ -561,8 +562,8 @@ Public Class frmETG_CostDistanceWSource
     End Sub
 
     ''' <summary>
-    ''' Finish needs a non-empty, non-zero cell size, and for cost distance a selected source field
-    ''' as well.
+    ''' Finish needs a non-empty, non-zero cell size, and for cost distance and cost allocation a
+    ''' selected source field as well.
     ''' </summary>
     Private Sub checkWizard()
 
@@ -581,7 +582,7 @@ Public Class frmETG_CostDistanceWSource
             Exit Sub
 
         End If
-        If msGPfun = ET_TagCostDistanceSource Then
+        If msGPfun = ET_TagCostDistanceSource Or msGPfun = ET_TagCostAllocationSource Then
 
             If ElfComboBox.SelectedIndex < 0 Then
 
