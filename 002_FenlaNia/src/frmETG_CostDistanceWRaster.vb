@@ -452,9 +452,9 @@ Public Class frmETG_CostDistanceWRaster
         For feildIDx = 0 To pFields.FieldCount - 1
             pField = pFields.Field(feildIDx)
             Select Case pField.Type
-                ' Field types whose enum value is below 2 are left out. Every other type, text and
-                ' geometry included, is listed.
-                Case Is < 2
+                ' Only numeric fields (types below String) are listed. Text, date, OID, geometry
+                ' and the other types are left out.
+                Case Is >= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString
                 Case Else
                     longListText = pField.Name
                     int32_Pos = _cmbElf.Items.Add(pField.Name)
