@@ -208,10 +208,10 @@ Public Class ETS_GPSlopeFromEsriTIN
                     End If
                     Dim pTheOutputRasterName As String
                     pTheOutputRasterName = m_Value.GetAsText()
-                    ' A full path is cut to its last folder part and written back into the value.
+                    ' A full path is put in the ETS path format and written back into the value.
                     ' The message SetAsText returns is not used.
                     If pTheOutputRasterName.Contains("\") Then
-                        pTheOutputRasterName = FileTypeResolver.ET_GetLeafName(pTheOutputRasterName)
+                        pTheOutputRasterName = FileTypeResolver.ETG_ConvertPathToETSFormat(pTheOutputRasterName)
                         'Now put it back in the parameter
                         Dim pID As IGPMessage = m_Value.SetAsText(pTheOutputRasterName)
                     End If

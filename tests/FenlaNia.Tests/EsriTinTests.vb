@@ -83,6 +83,10 @@ Public Class EsriTinTests
             ' Default degree breaks 0.5, 1.5, 3, 6, 12, 25, 45, 90: 45 falls in the seventh class.
             Assert.Equal(6, Num(f, "ET_Class"))
         Next
+        ' A TIN picked by its full path, written with backslashes, keeps that path.
+        Dim out2 As String = IO.Path.Combine(d, "slope2.shp")
+        Assert.Equal("", Errors(Run(New FenlaNia.ETS_GPSlopeFromEsriTIN, IO.Path.Combine(d, "tin").Replace("/", "\"), out2, "Horn", "")))
+        Assert.Equal(2, FeaturesAt(out2).Count)
     End Sub
 
     <Fact>
