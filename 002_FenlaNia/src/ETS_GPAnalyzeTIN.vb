@@ -271,6 +271,7 @@ Public Class ETS_GPAnalyzeTIN
                         ' Get Tin polygon fc and add fields
                         valueParam = CType(paramvalues.Element(0), IGPParameter)
                         Dim valueTemp As IGPValue = m_gpUtilities.UnpackGPValue(valueParam)
+                        If valueTemp.IsEmpty() Then Continue For
                         Dim dETable As IDETable = m_gpUtilities.DecodeDETable(valueTemp)
                         Dim deFC As IDEFeatureClass = DirectCast(dETable, IDEFeatureClass)
                         Dim outFieldsEdit As IFieldsEdit = CType(dETable.Fields, IFieldsEdit)

@@ -257,6 +257,7 @@ Public Class ETS_GPBuildTIN : Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
                     Else
                         Dim inputparam As IGPParameter = paramvalues.Element(0)
                         Dim inputValue As IGPValue = Me.pGPutil.UnpackGPValue(inputparam)
+                        If inputValue.IsEmpty() Then Continue For
                         Dim inDetable As IDETable = Me.pGPutil.DecodeDETable(inputValue)
                         Dim inputIDE As IDEFeatureClass = CType(inDetable, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
                         Dim inFields As IFieldsEdit = CType(inDetable.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)

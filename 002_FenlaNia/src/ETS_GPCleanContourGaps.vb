@@ -214,6 +214,7 @@ Public Class ETS_GPCleanContourGaps
                             ' The output schema is derived from parameter 0, so the parameter
                             ' order set up in ParameterInfo must not change.
                             Dim pGPVal1 As IGPValue = m_gpUtilities.UnpackGPValue(CType(paramvalues.Element(0), IGPParameter))
+                            If pGPVal1.IsEmpty() Then Exit Select
                             Dim pFlayer As IDETable = m_gpUtilities.DecodeDETable(pGPVal1)
                             Dim pInFeatClass As IDEFeatureClass = CType(pFlayer, IDEFeatureClass)
                             Dim pFields As IFieldsEdit = CType(pFlayer.Fields, IFieldsEdit)

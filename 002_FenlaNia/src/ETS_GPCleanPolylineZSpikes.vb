@@ -292,6 +292,7 @@ Public Class ETS_GPCleanPolylineZSpikes
               ' Hole die Tabelle des ersten Parameters, um die Korrektheit der ausgegebenen Feldnamen sicherzustellen.
               pFirstParam = paramvalues.Element(0)
               pValue = m_pGPUtils.UnpackGPValue(pFirstParam)
+              If pValue.IsEmpty() Then Exit Select
 
               ' Ermittle die Felder der Ausgabetabellen als gemeinsamen Fieldset.
               ' http://forums.esri.com/Thread.asp?c=8&f=89&t=108648

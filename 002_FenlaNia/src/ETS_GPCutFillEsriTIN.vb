@@ -260,6 +260,7 @@ Public Class ETS_GPCutFillEsriTIN
                             pipeTin = arcGIS.UnpackGPValue(pApplicationParam)
 
                             Dim tmpFeatureClass As IDETable
+                            If pipeTin.IsEmpty() Then Continue For
 
                             tmpFeatureClass = arcGIS.DecodeDETable(pipeTin)
                             Dim pFeatClass As IDEFeatureClass

@@ -262,6 +262,7 @@ Public Class ETS_GPCutFillPolygonZTIN
                             ' is chosen for the second.
                             Dim gpParamKDAAS = CType(paramvalues.Element(0), IGPParameter)
                             Dim ipGPValueKDAAS = mipUtils.UnpackGPValue(gpParamKDAAS)
+                            If ipGPValueKDAAS.IsEmpty() Then Continue For
                             Dim ipDETable = mipUtils.DecodeDETable(ipGPValueKDAAS)
                             Dim ipDEFeatureClassKDAAS = CType(ipDETable, IDEFeatureClass)
 

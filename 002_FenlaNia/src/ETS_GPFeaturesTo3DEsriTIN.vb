@@ -216,6 +216,7 @@ Public Class ETS_GPFeaturesTo3DEsriTIN
                         ' call's values, so it follows whatever input the user has just chosen.
                         Dim pGPParam1 As IGPParameter = paramvalues.Element(0)
                         Dim pGPValue1 As IGPValue = m_pGPUtilities.UnpackGPValue(pGPParam1)
+                        If pGPValue1.IsEmpty() Then GoTo Finish
                         Dim pDETable As IDETable = m_pGPUtilities.DecodeDETable(pGPValue1)
                         Dim pDEFeatureClass As IDEFeatureClass = pDETable
 

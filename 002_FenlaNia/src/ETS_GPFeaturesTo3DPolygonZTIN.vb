@@ -270,6 +270,7 @@ Public Class ETS_GPFeaturesTo3DPolygonZTIN
 
                         Dim gtpStr As IGPParameter = paramvalues.Element(0)
                         Dim gpVal As IGPValue = m_utilities.UnpackGPValue(gtpStr)
+                        If gpVal.IsEmpty() Then GoTo NextParam
                         Dim gpTable As IDETable = m_utilities.DecodeDETable(gpVal)
                         Dim fcInput As IDEFeatureClass = CType(gpTable, IDEFeatureClass)
 

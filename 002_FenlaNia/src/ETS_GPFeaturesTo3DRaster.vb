@@ -269,6 +269,7 @@ Public Class ETS_GPFeaturesTo3DRaster
                             'format is ok
                             Dim pParamFeatureClass As IGPParameter = paramvalues.Element(0)
                             Dim pParamFC As IGPValue = m_Utilities.UnpackGPValue(pParamFeatureClass)
+                            If pParamFC.IsEmpty() Then Continue For
 
                             Dim pOutputFC As IDETable = m_Utilities.DecodeDETable(pParamFC)
                             Dim pDeFC As IDEFeatureClass = pOutputFC

@@ -232,6 +232,7 @@ Public Class ETS_GPMultipatchToPolygon : Implements ESRI.ArcGIS.Geoprocessing.IG
                             ' Get input featurename to copy its structure ----
                             Dim pGPParValue As IGPParameter = paramvalues.Element(0)
                             Dim pInGPValue As IGPValue = m_gpUtilities.UnpackGPValue(pGPParValue)
+                            If pInGPValue.IsEmpty() Then Exit Select
                             Dim pIoDEtable As IDETable = m_gpUtilities.DecodeDETable(pInGPValue)
                             Dim pOioDEFeatClass As IDEFeatureClass = pIoDEtable
                             Dim pODEFields As IFieldsEdit = pIoDEtable.Fields

@@ -244,6 +244,7 @@ Public Class ETS_GPMultiplyZs
                         ' must decode as a table.
                         Dim pParameter As IGPParameter = paramvalues.Element(0)
                         Dim pGPValue1 As IGPValue = gpUtilities.UnpackGPValue(pParameter)
+                        If pGPValue1.IsEmpty() Then GoTo nextParameter
                         Dim pInDETable As IDETable = gpUtilities.DecodeDETable(pGPValue1)
                         pFeatureClass = pInDETable
 

@@ -239,6 +239,7 @@ Public Class ETS_GPOffsetZs
                         ' paramvalues, so it depends on the input staying at index 0.
                         oFinGPParameter = CType(paramvalues.Element(0), IGPParameter)
                         finGPVal = gpUtilities.UnpackGPValue(oFinGPParameter)
+                        If finGPVal.IsEmpty() Then Continue For
                         ideTbl = gpUtilities.DecodeDETable(finGPVal)
                         ideFC = CType(ideTbl, IDEFeatureClass)
                         orgFlds = CType(ideTbl.Fields, IFieldsEdit)

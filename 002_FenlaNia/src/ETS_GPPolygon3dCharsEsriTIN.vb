@@ -224,8 +224,8 @@ Public Class ETS_GPPolygon3dCharsEsriTIN
                             'Create - Polygon 3DChar Feature Class
                             Dim inParam As IGPParameter = paramvalues.Element(0)
                             Dim inValFC As IGPValue = m_GPUtils.UnpackGPValue(inParam)
+                            If inValFC.IsEmpty() Then Continue For
                             Dim inDETable As IDETable = m_GPUtils.DecodeDETable(inValFC)
-                            If inDETable Is Nothing Then Continue For
                             Dim inDEFeatureClass As IDEFeatureClass = DirectCast(inDETable, IDEFeatureClass)
 
                             'Get the fields

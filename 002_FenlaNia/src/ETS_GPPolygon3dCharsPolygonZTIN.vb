@@ -239,6 +239,7 @@ Public Class ETS_GPPolygon3dCharsPolygonZTIN
                         ' the polygon layer.
                         Dim pTinValue As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
                         Dim pInputTinValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_gpUtilities.UnpackGPValue(pTinValue)
+                        If pInputTinValue.IsEmpty() Then Continue For
                         Dim pDeTbl As ESRI.ArcGIS.Geodatabase.IDETable = m_gpUtilities.DecodeDETable(pInputTinValue)
                         Dim pInputDEFC As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = pDeTbl
                         Dim pInputFieldsEdit As ESRI.ArcGIS.Geodatabase.IFieldsEdit = pDeTbl.Fields

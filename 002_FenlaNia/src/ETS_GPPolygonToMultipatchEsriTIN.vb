@@ -214,6 +214,7 @@ Public Class ETS_GPPolygonToMultipatchEsriTIN
                                 ' 0.
                                 Dim pInParam As IGPParameter = paramvalues.Element(0)
                                 Dim pInValue As IGPValue = MyGPutils.UnpackGPValue(pInParam)
+                                If pInValue.IsEmpty() Then Continue For
                                 Dim pInTable As ESRI.ArcGIS.Geodatabase.IDETable = MyGPutils.DecodeDETable(pInValue)
                                 Dim pInFeatClass As IDEFeatureClass = pInTable
                                 Dim afields As IFieldsEdit = pInTable.Fields

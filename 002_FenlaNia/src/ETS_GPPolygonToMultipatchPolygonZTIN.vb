@@ -218,6 +218,7 @@ Public Class ETS_GPPolygonToMultipatchPolygonZTIN : Implements IGPFunction
                             Dim inputParam As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
 
                             Dim val1 As IGPValue = m_GPUtilities.UnpackGPValue(inputParam)
+                            If val1.IsEmpty() Then Continue For
                             Dim val2 As IDETable = m_GPUtilities.DecodeDETable(val1)
 
                             Dim FC3_FCT As IDEFeatureClass = CType(val2, IDEFeatureClass)

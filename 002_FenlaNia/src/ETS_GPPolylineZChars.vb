@@ -318,6 +318,7 @@ Public Class ETS_GPPolylineZChars
                         ' read again here from paramvalues.
                         pGPParam = CType(paramvalues.Element(0), IGPParameter)
                         pGPvalue = pUtils.UnpackGPValue(pGPParam)
+                        If pGPvalue.IsEmpty() Then GoTo NextOne
 
                         'then decode it 
                         Dim pInputTable As IDETable

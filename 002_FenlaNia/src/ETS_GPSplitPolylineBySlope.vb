@@ -299,6 +299,7 @@ Public Class ETS_GPSplitPolylineBySlope
                         If errorLayerName <> String.Empty Then
                             Dim pGPParameter1 As IGPParameter = paramvalues.Element(0)
                             Dim pInValue0 As IGPValue = gpUtilities2.UnpackGPValue(pGPParameter1)
+                            If pInValue0.IsEmpty() Then Continue For
                             ' The output schema starts from a clone of the input's fields, so
                             ' adding fields below does not alter the input table's field set.
                             Dim pDETable As IDETable = gpUtilities2.DecodeDETable(pInValue0)

@@ -378,6 +378,7 @@ Public Class ETS_GPVisibilityEsriTIN
                             'get the input feature class for it srcrefid
                             Dim prependParam As IGPParameter = paramvalues.Element(0)
                             Dim pPrependvalue As IGPValue = m_GPUtils.UnpackGPValue(prependParam)
+                            If pPrependvalue.IsEmpty() Then Continue For
                             Dim pinDE As IDETable = m_GPUtils.DecodeDETable(pPrependvalue)
                             Dim pinFC As IDEFeatureClass = CType(pinDE, IDEFeatureClass)
                             Dim outfieldsEdit As IFieldsEdit = CType(pinDE.Fields, IFieldsEdit)

@@ -327,6 +327,7 @@ Public Class ETS_GPVisibilityPolygonZTIN
                                 ' observer layer.
                                 Dim pParam As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
                                 Dim pGpValue As IGPValue = pGPUtil.UnpackGPValue(pParam)
+                                If pGpValue.IsEmpty() Then Exit Select
                                 Dim pDetab As IDETable = pGPUtil.DecodeDETable(pGpValue)
                                 Dim pDeFeatClass As IDEFeatureClass = CType(pDetab, IDEFeatureClass)
                                 Dim pFieldsEdit As IFieldsEdit = CType(pDetab.Fields, IFieldsEdit)

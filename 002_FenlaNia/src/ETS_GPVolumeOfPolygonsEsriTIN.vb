@@ -262,6 +262,7 @@ Public Class ETS_GPVolumeOfPolygonsEsriTIN
                             ' built.
                             If sPostfix <> String.Empty Then     ' No check needed
                                 Dim pInputDE As IGPValue = gpUtils.UnpackGPValue(paramvalues.Element(0))
+                                If pInputDE.IsEmpty() Then Continue For
                                 Dim inDETable As IDETable = gpUtils.DecodeDETable(pInputDE)
                                 '  C a s t   t o  ==IDEFeatureClass==
                                 Dim pInput_DEFeatureClass As IDEFeatureClass = inDETable

@@ -244,6 +244,7 @@ Public Class ETS_GPVolumeOfPolygonsPolygonZTIN
                             If Not stOut = String.Empty Then
                                 Dim cpParameter As IGPParameter = TryCast(paramvalues.Element(0), IGPParameter)
                                 Dim cpValue As IGPValue = pGPUtil.UnpackGPValue(cpParameter)
+                                If cpValue.IsEmpty() Then Exit Select
                                 ' The output schema comes from parameter 0, not from the Z
                                 ' polygons.
                                 Dim pDETable As IDETable = pGPUtil.DecodeDETable(cpValue)

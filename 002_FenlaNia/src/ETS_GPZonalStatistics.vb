@@ -464,6 +464,7 @@ Public Class ETS_GPZonalStatistics
                                 ' actually chosen.
                                 pGPParam2 = paramvalues.Element(0)
                                 pGPVal = pGPUtility.UnpackGPValue(pGPParam2)
+                                If pGPVal.IsEmpty() Then Continue For
 
                                 pDd = pGPUtility.DecodeDETable(pGPVal)
                                 pFeatureClass2 = pDd
