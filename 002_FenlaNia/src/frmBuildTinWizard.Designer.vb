@@ -61,7 +61,7 @@ Partial Class frmBuildTINWizard
         Me.FirstWizardPage.Controls.Add(Me.cmbLay)
         Me.FirstWizardPage.Controls.Add(Me.labS1)
         Me.FirstWizardPage.Controls.Add(Me.labS0)
-        Me.FirstWizardPage.FinishEnabled = True
+        Me.FirstWizardPage.FinishEnabled = False
         Me.FirstWizardPage.HelpText = My.Resources.str123679
         Me.FirstWizardPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstWizardPage.Name = "WizardPage1"

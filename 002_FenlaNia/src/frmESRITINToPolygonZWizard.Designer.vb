@@ -75,7 +75,7 @@ Partial Class frmESRITINToPolygonZWizard
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.PromptLabel1)
         Me.FirstPage.Controls.Add(Me.PromptLabel0)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "3D analyst tools for triangulated irregular network"
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "WizardPage1"

@@ -67,7 +67,7 @@ Partial Class frmETS_VolumeForPolygons
         Me.FirstPage.Controls.Add(Me.LayerComboBox)
         Me.FirstPage.Controls.Add(Me.Step1Label)
         Me.FirstPage.Controls.Add(Me.Step0Label)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "General information about the tool"
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "FirstPage"

@@ -59,7 +59,7 @@ Partial Class frmMultipatchToFromPolygon
         Me.ResultPage.Controls.Add(Me.cmbLay)
         Me.ResultPage.Controls.Add(Me.labS1)
         Me.ResultPage.Controls.Add(Me.labS0)
-        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.FinishEnabled = False
         Me.ResultPage.HelpText = "Complete the form. When you click on the Finish button, the operation is started." & _
             ""
         Me.ResultPage.Location = New System.Drawing.Point(0, 50)

@@ -61,7 +61,7 @@ Partial Class frmTIN2EdgesNodes
         Me.ResultPage.Controls.Add(Me.cmbLay)
         Me.ResultPage.Controls.Add(Me.SecondaryLabel)
         Me.ResultPage.Controls.Add(Me.PrimaryLabel)
-        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.FinishEnabled = False
         Me.ResultPage.HelpText = "Select surface theme"
         Me.ResultPage.Location = New System.Drawing.Point(0, 50)
         Me.ResultPage.Name = "ResultPage"

@@ -63,7 +63,7 @@ Partial Class frmTINSlopeAspect
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "Conduct Surface Slope and Aspect Analysis. See the helpfile for important informat" & _
             "ion."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)

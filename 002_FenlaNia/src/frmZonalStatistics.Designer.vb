@@ -64,7 +64,7 @@ Partial Class frmZonalStatistics
         Me.SettingsPage.Controls.Add(Me.cmbLay)
         Me.SettingsPage.Controls.Add(Me.labS1)
         Me.SettingsPage.Controls.Add(Me.labS0)
-        Me.SettingsPage.FinishEnabled = True
+        Me.SettingsPage.FinishEnabled = False
         Me.SettingsPage.HelpText = ""
         Me.SettingsPage.Location = New System.Drawing.Point(0, 50)
         Me.SettingsPage.Name = "WizardPage1"

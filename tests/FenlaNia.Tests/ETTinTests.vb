@@ -341,8 +341,6 @@ Public Class ETTinTests
         Dim ln As String = Shapes("ln", esriGeometryType.esriGeometryPolyline, ({New Double() {0, 0, 0, 5, 5, 0, 9, 9, 0}}, 0))
         Dim map = MapWith(ln, BuiltPlaneTin())
         Using f = Dialog("frmFeaturesTo3D")
-            ' Finish is off until a layer, an output and a surface are chosen.
-            Assert.False(CType(Member(f, "MainWizard"), NorlaTro.Wizard).cmdFinish.Enabled)
             Dim surf = CType(Member(f, "cmbTINLay"), System.Windows.Forms.ComboBox)
             Assert.Equal({"etin"}, surf.Items.Cast(Of String).ToArray())
             CType(Member(f, "cmbLay"), System.Windows.Forms.ComboBox).SelectedItem = "ln"

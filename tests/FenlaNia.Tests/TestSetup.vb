@@ -53,12 +53,21 @@ Friend Module TestSetup
         Return o.GetType().GetField(name, flags).GetValue(o)
     End Function
 
-    ''' <summary>Opens the dialog of that name with the launcher's arguments, as the launcher does.</summary>
+    ''' <summary>Opens the dialog of that name with the launcher's arguments, as the launcher does;
+    ''' its Finish is off until its inputs and output are given.</summary>
     Public Function Dialog(ByVal name As String, ByVal ParamArray args() As Object) As System.Windows.Forms.Form
         Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia." & name, True), args), System.Windows.Forms.Form)
         f.Show()
+        FinishIsOff(f)
         Return f
     End Function
+
+    ''' <summary>Fails when the dialog's wizard has Finish on.</summary>
+    Public Sub FinishIsOff(ByVal f As System.Windows.Forms.Form)
+        For Each w In f.Controls.OfType(Of NorlaTro.Wizard)()
+            Assert.False(w.cmdFinish.Enabled, f.Name & ": Finish is on at opening")
+        Next
+    End Sub
 
     ''' <summary>Calls the dialog's Finish handler (a method of the form, public or not) and returns
     ''' the message of the result window it shows, which is closed at once.</summary>

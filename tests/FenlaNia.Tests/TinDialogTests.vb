@@ -68,6 +68,7 @@ Public Class TinDialogTests
             t.Start()
             Dim f = CType(Activator.CreateInstance(GetType(App.ResultForm).Assembly.GetType("FenlaNia.frmMultipatchToFromPolygon", True), {mode}), Form)
             f.Show()
+            FinishIsOff(f)
             Return f
         End Using
     End Function
