@@ -207,11 +207,9 @@ Public Class RastersFromFeaturesTests
             End Using
         Next
         ' Cost allocation needs a source field (an integer one): pts has none, so Finish stays off.
-        Dim t2 As Type = GetType(FenlaNia.ETS_GPIDW).Assembly.GetType("FenlaNia.frmETG_CostDistanceWSource", True)
-        Using dlg As Form = CType(Activator.CreateInstance(t2, {"CostAllocationSource"}), Form)
-            Dim flags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-            CType(t2.GetProperty("cmbLay", flags).GetValue(dlg), ComboBox).SelectedItem = "pts"
-            Assert.False(CType(t2.GetProperty("MainWizard", flags).GetValue(dlg), NorlaTro.Wizard).cmdFinish.Enabled)
+        Using dlg As Form = Dialog("frmETG_CostDistanceWSource", "CostAllocationSource")
+            CType(Member(dlg, "cmbLay"), ComboBox).SelectedItem = "pts"
+            FinishIsOff(dlg)
         End Using
         Finally
             FenlaNia.ETHelperFunctions.m_App = before

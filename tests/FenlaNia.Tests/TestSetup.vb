@@ -65,7 +65,7 @@ Friend Module TestSetup
     ''' <summary>Fails when the dialog's wizard has Finish on.</summary>
     Public Sub FinishIsOff(ByVal f As System.Windows.Forms.Form)
         For Each w In f.Controls.OfType(Of NorlaTro.Wizard)()
-            Assert.False(w.cmdFinish.Enabled, f.Name & ": Finish is on at opening")
+            Assert.False(w.cmdFinish.Enabled, f.Name & ": Finish is on before its inputs are given")
         Next
     End Sub
 
