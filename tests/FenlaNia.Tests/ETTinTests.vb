@@ -218,8 +218,7 @@ Public Class ETTinTests
         Assert.Equal({36.0, 0.2, 0.8}, {Math.Round(CDbl(mp.V("ET_Area2D")), 9), Math.Round(CDbl(mp.V("ET_MinZ")), 9), Math.Round(CDbl(mp.V("ET_MaxZ")), 9)})
         ' An output named while the input is still empty adds no error to the parameters' own messages.
         Dim mpTool As IGPFunction = New FenlaNia.ETS_GPPolygonToMultipatchPolygonZTIN
-        Dim mpPars As IArray = mpTool.ParameterInfo
-        CType(mpPars.Element(2), IGPParameterEdit).Value = CType(mpPars.Element(2), IGPParameter).DataType.CreateValue(P("mp2.shp"))
+        Dim mpPars As IArray = FillParameters(mpTool, {Nothing, Nothing, P("mp2.shp")})
         Dim mpMsgs As IGPMessages = mpTool.Validate(mpPars, True, New GPEnvironmentManager)
         Assert.Equal(mpPars.Count, mpMsgs.Count)
 
